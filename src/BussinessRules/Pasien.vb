@@ -1,0 +1,262 @@
+Imports System.Data.SqlTypes
+Imports DRAVANIX.Common
+
+Namespace BussinessRules
+
+
+    ''' <summary>
+    ''' Holds the details of one patient.
+    ''' </summary>
+    Public Class Pasien
+        Inherits BRInteractionBase
+
+
+        ''' <summary>
+        ''' Every SqlString and SqlDateTime field starts as Null. Norm, Nama, Marga, kdseks,
+        ''' TglLahir, notelepon, jalan and gang refuse an explicit Null but stay Null if never set.
+        ''' StatusPasien, JenisKelamin and Alergi accept Null.
+        ''' </summary>
+        Private _norm As SqlString
+        Private _nama As SqlString
+        Private _marga As SqlString
+        Private _kdseks As SqlString
+        Private _notelepon As SqlString
+        Private _jalan As SqlString
+        Private _gang As SqlString
+
+        Private _Alergi As SqlString
+        Private _StatusPasien As SqlString
+        Private _jeniskelamin As SqlString
+
+
+        Private _tgllahir As SqlDateTime
+
+        ''' <summary>
+        ''' The age parts are separate plain Integers with a default of 0, so an unset age cannot be
+        ''' told apart from zero. Nothing here derives them from TglLahir or checks that they agree.
+        ''' </summary>
+        Private _umurtahun As Integer
+        Private _umurbulan As Integer
+        Private _umurhari As Integer
+        ''' <summary>
+        ''' These plain String fields default to Nothing rather than a SqlString Null, so callers
+        ''' test them against Nothing or with String.IsNullOrEmpty, not with IsNull.
+        ''' </summary>
+        Private _kddokter As String
+        Private _catatan As String
+        Private _nmfile As String
+        Public Sub New()
+
+        End Sub
+        Public Sub New(ByVal strConnectionString As String)
+            ConnectionString = strConnectionString
+        End Sub
+        Public Property StatusPasien() As SqlString
+
+            Get
+                Return _StatusPasien
+            End Get
+
+            Set(ByVal Value As SqlString)
+                _StatusPasien = Value
+            End Set
+
+        End Property
+        Public Property JenisKelamin() As SqlString
+
+            Get
+                Return _jeniskelamin
+            End Get
+
+            Set(ByVal Value As SqlString)
+                _jeniskelamin = Value
+            End Set
+
+        End Property
+        Public Property Alergi() As SqlString
+
+            Get
+                Return _Alergi
+            End Get
+
+            Set(ByVal Value As SqlString)
+                _Alergi = Value
+            End Set
+
+        End Property
+        Public Property Norm() As SqlString
+
+            Get
+                Return _norm
+            End Get
+
+            Set(ByVal Value As SqlString)
+                If Value.IsNull Then
+                    ' The exception names the parameter "norm" in lower case, so code that matches
+                    ' on ParamName must use that spelling.
+                    Throw New ArgumentOutOfRangeException("norm", "No. RM can't be NULL")
+                End If
+                _norm = Value
+            End Set
+
+        End Property
+
+        Public Property Nama() As SqlString
+
+            Get
+                Return _nama
+            End Get
+
+            Set(ByVal Value As SqlString)
+                If Value.IsNull Then
+                    Throw New ArgumentOutOfRangeException("Nama", "Nama can't be NULL")
+                End If
+                _nama = Value
+            End Set
+
+        End Property
+        Public Property Marga() As SqlString
+
+            Get
+                Return _marga
+            End Get
+
+            Set(ByVal Value As SqlString)
+                If Value.IsNull Then
+                    Throw New ArgumentOutOfRangeException("Marga", "Marga can't be NULL")
+                End If
+                _marga = Value
+            End Set
+
+        End Property
+
+        Public Property kdseks() As SqlString
+
+            Get
+                Return _kdseks
+            End Get
+
+            Set(ByVal Value As SqlString)
+                If Value.IsNull Then
+                    Throw New ArgumentOutOfRangeException("Kdseks", "Kdseks can't be NULL")
+                End If
+                _kdseks = Value
+            End Set
+
+        End Property
+        Public Property TglLahir() As SqlDateTime
+
+            Get
+                Return _tgllahir
+            End Get
+
+            Set(ByVal Value As SqlDateTime)
+                If Value.IsNull Then
+                    Throw New ArgumentOutOfRangeException("TglLahir", "TglLahir can't be NULL")
+                End If
+                _tgllahir = Value
+            End Set
+
+        End Property
+        Public Property notelepon() As SqlString
+
+            Get
+                Return _notelepon
+            End Get
+
+            Set(ByVal Value As SqlString)
+                If Value.IsNull Then
+                    Throw New ArgumentOutOfRangeException("notelepon", "notelepon can't be NULL")
+                End If
+                _notelepon = Value
+            End Set
+
+        End Property
+        Public Property jalan() As SqlString
+
+            Get
+                Return _jalan
+            End Get
+
+            Set(ByVal Value As SqlString)
+                If Value.IsNull Then
+                    Throw New ArgumentOutOfRangeException("jalan", "jalan can't be NULL")
+                End If
+                _jalan = Value
+            End Set
+
+        End Property
+        Public Property gang() As SqlString
+
+            Get
+                Return _gang
+            End Get
+
+            Set(ByVal Value As SqlString)
+                If Value.IsNull Then
+                    Throw New ArgumentOutOfRangeException("gang", "gang can't be NULL")
+                End If
+                _gang = Value
+            End Set
+
+        End Property
+        Public Property UmurTahun() As Integer
+
+            Get
+                Return _umurtahun
+            End Get
+
+            Set(ByVal Value As Integer)
+                ' Any Integer is accepted here, including negative values.
+                _umurtahun = Value
+            End Set
+
+        End Property
+        Public Property UmurBulan() As Integer
+
+            Get
+                Return _umurbulan
+            End Get
+
+            Set(ByVal Value As Integer)
+                _umurbulan = Value
+            End Set
+
+        End Property
+        Public Property UmurHari() As Integer
+
+            Get
+                Return _umurhari
+            End Get
+
+            Set(ByVal Value As Integer)
+                _umurhari = Value
+            End Set
+
+        End Property
+        Public Property KdDokter() As String
+            Get
+                Return _kddokter
+            End Get
+            Set(ByVal Value As String)
+                _kddokter = Value
+            End Set
+        End Property
+        Public Property Catatan() As String
+            Get
+                Return _catatan
+            End Get
+            Set(ByVal Value As String)
+                _catatan = Value
+            End Set
+        End Property
+        Public Property NmFile() As String
+            Get
+                Return _nmfile
+            End Get
+            Set(ByVal Value As String)
+                _nmfile = Value
+            End Set
+        End Property
+    End Class
+End Namespace

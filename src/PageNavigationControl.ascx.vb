@@ -1,0 +1,4 @@
+Partial Public Class PageNavigationControl
+    Inherits System.Web.UI.Page
+
+End Class

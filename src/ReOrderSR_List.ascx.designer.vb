@@ -1,0 +1,2 @@
+Partial Public Class  ReOrderSR_List
+End Class

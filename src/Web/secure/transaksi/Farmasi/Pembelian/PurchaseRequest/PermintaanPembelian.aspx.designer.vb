@@ -1,0 +1,107 @@
+Option Strict On
+Option Explicit On
+
+Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseRequest
+
+    Partial Public Class PermintaanPembelian
+
+        '''<summary>
+        '''lblTgl control.
+        '''</summary>
+        '''<remarks>
+        '''Auto-generated field.
+        '''To modify move field declaration from designer file to code-behind file.
+        '''</remarks>
+        Protected WithEvents lblTgl As Global.System.Web.UI.WebControls.Label
+
+        '''<summary>
+        '''ddlGudang control.
+        '''</summary>
+        '''<remarks>
+        '''Auto-generated field.
+        '''To modify move field declaration from designer file to code-behind file.
+        '''</remarks>
+        Protected WithEvents ddlGudang As Global.System.Web.UI.WebControls.DropDownList
+
+        '''<summary>
+        '''gridPermintaanPembelian control.
+        '''</summary>
+        '''<remarks>
+        '''Auto-generated field.
+        '''To modify move field declaration from designer file to code-behind file.
+        '''</remarks>
+        Protected WithEvents gridPermintaanPembelian As Global.System.Web.UI.WebControls.DataGrid
+
+        '''<summary>
+        '''ValidationSummary control.
+        '''</summary>
+        '''<remarks>
+        '''Auto-generated field.
+        '''To modify move field declaration from designer file to code-behind file.
+        '''</remarks>
+        Protected WithEvents ValidationSummary As Global.System.Web.UI.WebControls.ValidationSummary
+
+        '''<summary>
+        '''CSSToolbar control.
+        '''</summary>
+        '''<remarks>
+        '''Auto-generated field.
+        '''To modify move field declaration from designer file to code-behind file.
+        '''</remarks>
+        Protected WithEvents CSSToolbar As Global.DRAVANIX.Web.CSSToolbar
+
+        '''<summary>
+        '''pnlGrid control.
+        '''</summary>
+        '''<remarks>
+        '''Auto-generated field.
+        '''To modify move field declaration from designer file to code-behind file.
+        '''</remarks>
+        Protected WithEvents pnlGrid As Global.System.Web.UI.WebControls.Panel
+
+        '''<summary>
+        '''pnlMessage control.
+        '''</summary>
+        '''<remarks>
+        '''Auto-generated field.
+        '''To modify move field declaration from designer file to code-behind file.
+        '''</remarks>
+        Protected WithEvents pnlMessage As Global.System.Web.UI.WebControls.Panel
+
+        '''<summary>
+        '''lblMessage control.
+        '''</summary>
+        '''<remarks>
+        '''Auto-generated field.
+        '''To modify move field declaration from designer file to code-behind file.
+        '''</remarks>
+        Protected WithEvents lblMessage As Global.System.Web.UI.WebControls.Label
+
+        '''<summary>
+        '''btnDone control.
+        '''</summary>
+        '''<remarks>
+        '''Auto-generated field.
+        '''To modify move field declaration from designer file to code-behind file.
+        '''</remarks>
+        Protected WithEvents btnDone As Global.System.Web.UI.WebControls.Button
+
+        '''<summary>
+        '''btnGeneratedPO control.
+        '''</summary>
+        '''<remarks>
+        '''Auto-generated field.
+        '''To modify move field declaration from designer file to code-behind file.
+        '''</remarks>
+        Protected WithEvents btnGeneratedPO As Global.System.Web.UI.WebControls.Button
+
+        '''<summary>
+        '''btnCetak control.
+        '''</summary>
+        '''<remarks>
+        '''Auto-generated field.
+        '''To modify move field declaration from designer file to code-behind file.
+        '''</remarks>
+        Protected WithEvents btnCetak As Global.System.Web.UI.WebControls.Button
+    End Class
+End Namespace
