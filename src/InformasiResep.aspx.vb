@@ -78,7 +78,7 @@ Partial Class InformasiResep
 
         Dim adapter As New DRAVANIX.Common.BussinessRules.datars
         With adapter
-            If .SelectOne(DRAVANIX.Common.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
+            If .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
                 lblCompanyName.Text = .nmrs
                 lblCompanyAddress.Text = .almrs1
                 ' For example, "Tlp./Fax. 111, 222/ 333".

@@ -153,7 +153,7 @@ Namespace BussinessRules
                     cmd.CommandText = "dbo.[sprs_AnggotaInstansi_SelectOne]"
                 Case DRAVANIXRecStatus.NextRecord
                     cmd.CommandText = "dbo.[sprs_AnggotaInstansi_SelectNext]"
-                Case DRAVANIXRecStatus.PrevRecord
+                Case DRAVANIXRecStatus.PreviousRecord
                     cmd.CommandText = "dbo.[sprs_AnggotaInstansi_SelectPrev]"
             End Select
 

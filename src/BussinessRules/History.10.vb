@@ -13,7 +13,7 @@ Imports DRAVANIX.Medinfras.Common.Security
 
 Namespace BussinessRules
     Partial Public Class History
-        Inherits DRAVANIX.Medinfras.Common.BRInteractionBase
+        Inherits BRInteractionBase
 
         Private Function IsFaktorSame_TR_F(ByVal notransaksi As String, ByVal kdbarang As String) As Boolean
 

@@ -202,7 +202,7 @@ Namespace BussinessRules
         Private Function strPoliReg(ByVal regNo As String) As String
             Dim oReg As New Registrasi(DRAVANIX.Common.HisConfiguration.ConnectionString)
             oReg.noreg = New SqlString(regNo)
-            If (oReg.SelectForInfoReg(DRAVANIX.SystemFrameWork.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0) Then
+            If (oReg.SelectForInfoReg(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0) Then
                 Return oReg.KdPoli.Value.Trim
             Else
                 Return Nothing

@@ -11,6 +11,7 @@ Namespace BussinessRules
         CurrentRecord = 0
         NextRecord = 1
         PreviousRecord = 2
+        TraceRecord = 3
     End Enum
 
     Public Interface ICommonDBAccess

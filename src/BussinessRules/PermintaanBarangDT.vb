@@ -338,7 +338,7 @@ Namespace BussinessRules
             End Try
         End Function
 
-        Public Function SelectByNoMinta(Optional ByVal recStatus As DRAVANIX.Common.DRAVANIXRecStatus = DRAVANIX.Common.DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Public Function SelectByNoMinta(Optional ByVal recStatus As DRAVANIX.BussinessRules.DRAVANIXRecStatus = DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord) As DataTable
             Dim dt As New DataTable("fm_permintaandt")
             Dim cmdToExecute As SqlClient.SqlCommand = New SqlClient.SqlCommand
             Dim adapter As New SqlClient.SqlDataAdapter(cmdToExecute)

@@ -205,17 +205,17 @@ Namespace BussinessRules
 
         End Function
 
-        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIX.Common.DRAVANIXRecStatus = DRAVANIX.Common.DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIX.BussinessRules.DRAVANIXRecStatus = DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord) As DataTable
             Dim cmd As SqlCommand = New SqlCommand
 
             ' All three handled statuses run the same procedure. The row returned depends only on
             ' the key parameters, not on the status.
             Select Case recStatus
-                Case DRAVANIX.Common.DRAVANIXRecStatus.FirstRecord
+                Case DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord
                     cmd.CommandText = "spmd_WorkListDT_SelectOne"
-                Case DRAVANIX.Common.DRAVANIXRecStatus.NextRecord
+                Case DRAVANIX.BussinessRules.DRAVANIXRecStatus.NextRecord
                     cmd.CommandText = "spmd_WorkListDT_SelectOne"
-                Case DRAVANIX.Common.DRAVANIXRecStatus.PrevRecord
+                Case DRAVANIX.BussinessRules.DRAVANIXRecStatus.PreviousRecord
                     cmd.CommandText = "spmd_WorkListDT_SelectOne"
             End Select
             cmd.CommandType = CommandType.StoredProcedure
@@ -584,16 +584,16 @@ Namespace BussinessRules
 
         End Function
 
-        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIX.Common.DRAVANIXRecStatus = DRAVANIX.Common.DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIX.BussinessRules.DRAVANIXRecStatus = DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord) As DataTable
             Dim cmd As SqlCommand = New SqlCommand
 
             ' All three handled statuses run the same procedure, so the row depends only on @NoJO.
             Select Case recStatus
-                Case DRAVANIX.Common.DRAVANIXRecStatus.FirstRecord
+                Case DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord
                     cmd.CommandText = "spmd_WorkListHD_SelectOne"
-                Case DRAVANIX.Common.DRAVANIXRecStatus.NextRecord
+                Case DRAVANIX.BussinessRules.DRAVANIXRecStatus.NextRecord
                     cmd.CommandText = "spmd_WorkListHD_SelectOne"
-                Case DRAVANIX.Common.DRAVANIXRecStatus.PrevRecord
+                Case DRAVANIX.BussinessRules.DRAVANIXRecStatus.PreviousRecord
                     cmd.CommandText = "spmd_WorkListHD_SelectOne"
             End Select
             cmd.CommandType = CommandType.StoredProcedure

@@ -10,7 +10,7 @@ Namespace BussinessRules
     ''' runs.
     ''' </summary>
     Public Class zataktif
-        Inherits DRAVANIX.Common.BRInteractionBase
+        Inherits BRInteractionBase
 
 #Region "Constructor"
 
@@ -226,7 +226,7 @@ Namespace BussinessRules
     ''' current field values and reports failure as False or Nothing.
     ''' </summary>
     Public Class zataktifDEM
-        Inherits DRAVANIX.Common.BRInteractionBase
+        Inherits BRInteractionBase
 
 #Region "Constructor"
 

@@ -7,14 +7,6 @@ Namespace BussinessRules.RawatDarurat
     Partial Public Class bayar
         Inherits BRInteractionBase
 
-        Private _usrupdate As System.Data.SqlTypes.SqlString
-        Private _pembayar As System.Data.SqlTypes.SqlString
-        Private _noReg As System.Data.SqlTypes.SqlString
-        Private _keterangan As System.Data.SqlTypes.SqlString
-        Private _nobayar1 As System.Data.SqlTypes.SqlString
-        Private _nokwitansi As System.Data.SqlTypes.SqlString
-        Private _nobayar2 As System.Data.SqlTypes.SqlString
-        Private _app As System.Data.SqlTypes.SqlString
 
         ''' <summary>
         ''' To execute sprd_bayar_SelectByOtomatisTglBayar stored procedure and fill then into a DataTable object.

@@ -14,14 +14,8 @@ Namespace BussinessRules.RawatDarurat
 
         'Header Table
 
-        Private _kartu1 As System.Data.SqlTypes.SqlString
-        Private _bank1 As System.Data.SqlTypes.SqlString
-        Private _noKartu1 As System.Data.SqlTypes.SqlString
 
-        Private _kdStatusBayar As System.Data.SqlTypes.SqlString
 
-        Private _kartu2 As System.Data.SqlTypes.SqlString
-        Private _pemegangkartu As System.Data.SqlTypes.SqlString
 
 
 #End Region

@@ -8,26 +8,8 @@ Namespace BussinessRules.RawatDarurat
         Inherits BRInteractionBase
 
 
-        Private _kartu4 As SqlString
-        Private _noKartu3 As SqlString
-        Private _noKartu2 As SqlString
-        Private _kartu3 As SqlString
-        Private _bank3 As SqlString
-        Private _bank4 As SqlString
-        Private _usrbatal As SqlString
-        Private _usrinsert As SqlString
-        Private _noKartu4 As SqlString
-        Private _bank2 As SqlString
-        Private _norm As SqlString
-        Private _kdinstansi As SqlString
-        Private _noinvoice As SqlString
-        Private _pemegangkartu2 As SqlString
-        Private _pemegangkartu3 As SqlString
-        Private _pemegangkartu4 As SqlString
 
 
-        Private _shift As SqlString
-        Private _kdtpdiskon As SqlString
 
         ''' <summary>
         ''' The slot 2 card fields (Bank2, NoKartu2) reject Null, but the payment amount fields do

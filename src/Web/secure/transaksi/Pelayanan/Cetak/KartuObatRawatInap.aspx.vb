@@ -281,7 +281,7 @@ Public Class KartuObatRawatInap
             End If
 
             Dim myBusRs As New DRAVANIX.Common.BussinessRules.datars
-            Dim myDTRs As DataTable = myBusRs.SelectOne(DRAVANIX.Common.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
+            Dim myDTRs As DataTable = myBusRs.SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
 
             Dim mydt As DataTable
             Dim myBusObjResep As ResepRiHd

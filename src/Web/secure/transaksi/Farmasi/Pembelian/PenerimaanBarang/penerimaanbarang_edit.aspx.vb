@@ -528,7 +528,7 @@ Partial Public Class penerimaanBarang
                     ' number as the only parameter.
                     Response.Write(.UrlPrintPreview(Context.Request.Url.Host, "medicalrecord"))
                 End With
-                CType(myReport, DRAVANIX.Common.BussinessRules.BRInteractionBase).Dispose()
+                CType(myReport, DRAVANIX.BussinessRules.BRInteractionBase).Dispose()
                 myReport = Nothing
         End Select
     End Sub

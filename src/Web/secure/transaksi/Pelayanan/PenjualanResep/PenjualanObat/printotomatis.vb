@@ -64,7 +64,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
                 Apot = Methods.GetSettingParameter("kabagfm", "FM_")
                 Dim dtTable As New DataTable
                 Dim rsAdm As New Common.BussinessRules.datars
-                Call rsAdm.SelectOne(Common.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
+                Call rsAdm.SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
 
 
                 Dim dt As New DataTable

@@ -63,7 +63,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
                     Dim oDT As New DataTable()
 
                     Dim oRs As New Common.BussinessRules.datars()
-                    oRs.SelectOne(Common.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
+                    oRs.SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
 
                     Dim oObatDt As New DataTable
                     oObatDt = ohdrDT.SelectByNoResep
