@@ -9,7 +9,7 @@ Partial Class InformasiResep
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If Not IsPostBack Then
-            If Not Me.IsCanShowForm(MODULE_ID) Then
+            If Not Me(MODULE_ID) Then
                 Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
             End If
             Dim curDepartmentID As String = String.Empty

@@ -1,4 +1,4 @@
 Partial Public Class PageNavigationControl
-    Inherits System.Web.UI.Page
+    Inherits System.Web.UI.UserControl
 
 End Class

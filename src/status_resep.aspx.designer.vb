@@ -20,7 +20,7 @@ Partial Public Class StatusResep
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents RadMenu As Global.DRAVANIX.RadMenu
+    Protected WithEvents RadMenu As Global.Telerik.Web.UI.RadMenu
 
     '''<summary>
     '''panelgridRinci control.

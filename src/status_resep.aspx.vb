@@ -11,7 +11,7 @@ Public Class StatusResep
 		If Not IsPostBack Then
 			' Only users with write access to this module may open the page; anyone else gets an
 			' exception. The check runs on first load only.
-			If Not PB_CacheUsersAuth.IsModuleWrite(MODULE_ID) Then
+			If Not AllowEdit(MODULE_ID) Then
 				Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
 			End If
 

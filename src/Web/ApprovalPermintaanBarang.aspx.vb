@@ -234,7 +234,7 @@ Partial Public Class ApprovalPermintaanBarang
     ''' Only tidNew is handled. It reloads the grid and binds the page again.
     ''' </summary>
     Private Sub mdlToolbar_commandBarClick(ByVal sender As Object, _
-                           ByVal e As DRAVANIX.Web.CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
+                           ByVal e As CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
         Select Case e
             Case CSSToolbarItem.tidNew
                 Call CommonFunction.ShowPanel(pnlGrid, True)

@@ -30,7 +30,7 @@ Public Class InformasiHargaRI
 
         ' The privilege check runs on every request, postbacks included, and throws instead of
         ' rendering.
-        If Not Me.IsHavePrivilege("252B") Then
+        If Not Me("252B") Then
             Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
         End If
 

@@ -13,7 +13,7 @@ Public Class KontrolPermintaan
 
 #Region "Member Variables"
 	''' <summary>
-	''' Module code checked by GetModuleInfo on the first request.
+	''' Module code checked by the page access check on the first request.
 	''' </summary>
 	Private MODULE_ID As String = "H11D"
 	Private _kdgudang As String = String.Empty
@@ -76,8 +76,8 @@ Public Class KontrolPermintaan
 
 		If Not IsPostBack Then
 			' Access is checked only on the first request. Postbacks do not repeat the check.
-			If Not Me.GetModuleInfo(Me.MODULE_ID) Then
-				Throw New Exception(ACCESS_DENIED)
+			If Not Me(Me.MODULE_ID) Then
+				Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
 			Else
 				Me.lbtnKodeGudangDist.Attributes.Add("OnClick", "ShowDialogGudang('" & Me.txtKodeGudangDist.ClientID & "');")
 				Me.txtKodeGudangDist.Attributes.Add("OnKeyDown", "HookKeyCode(urlbGudang,document.getElementById('" & Me.txtKodeGudangDist.ClientID & "').value,'" & Me.txtKodeGudangDist.ClientID & "','kdgudang');")

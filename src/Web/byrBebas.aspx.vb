@@ -147,7 +147,7 @@ Namespace Web
 
                 ' The privilege check runs only on first load, and a denied user gets an exception
                 ' instead of the page.
-                If Not Me.IsHavePrivilege(MODULE_ID) Then
+                If Not Me(MODULE_ID) Then
                     Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
                 End If
 

@@ -393,10 +393,9 @@ Partial Public Class byrBebas2
                 _Batal()
             Case CSSToolbarItem.tidNew
                 prepareScreen()
-            ' tidLast opens the next record and tidFirst the previous one.
-            Case CSSToolbarItem.tidLast
+            Case CSSToolbarItem.tidNext
                 _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.NextRecord)
-            Case CSSToolbarItem.tidFirst
+            Case CSSToolbarItem.tidPrevious
                 _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.PreviousRecord)
             Case CSSToolbarItem.tidSave
 

@@ -141,7 +141,7 @@ Public Class searchresults2
         ReDim strProcsParameter(0)
         ReDim strProcsValue(0)
 
-        Dim objSearchEngine As Global.SearchEngine = New Global.SearchEngine
+        Dim objSearchEngine As Global.DRAVANIX.Web.SearchEngine = New Global.DRAVANIX.Web.SearchEngine
         Dim values As DataTable
 
         ' The result view is assumed first. ShowFilterDlg reverses these panels if the result set

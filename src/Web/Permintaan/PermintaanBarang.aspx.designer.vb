@@ -14,7 +14,7 @@ Partial Public Class PermintaanBarang
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents CSSToolbar As Global.DRAVANIX.Web.CSSToolbar
+    Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
 
     '''<remarks>
     '''Auto-generated field.

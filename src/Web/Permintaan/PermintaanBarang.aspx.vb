@@ -325,7 +325,7 @@ Public Class PermintaanBarang
         End With
     End Sub
 
-    Private Sub mdlToolbar_commandBarClick(ByVal sender As System.Object, ByVal e As DRAVANIX.Web.CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
+    Private Sub mdlToolbar_commandBarClick(ByVal sender As System.Object, ByVal e As CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
         Select Case e
             Case CSSToolbarItem.tidApprove
                 _post = True
@@ -346,7 +346,7 @@ Public Class PermintaanBarang
                 clearAddNewRow()
                 _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.NextRecord)
 
-            Case CSSToolbarItem.tidPrev
+            Case CSSToolbarItem.tidPrevious
                 CommonFunction.ShowPanel(panelPermintaanAddNewRow, False)
                 clearAddNewRow()
                 _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.PreviousRecord)

@@ -26,7 +26,7 @@ Public Class InformasiHargaBeliItem
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' The privilege check runs on every request, postbacks included.
-        If Not Me.IsHavePrivilege("82007") Then
+        If Not Me("82007") Then
             Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
         End If
 

@@ -147,7 +147,7 @@ Partial Public Class MatriksSupplierItem
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents CSSToolbar As Global.DRAVANIX.Web.secure.master.CSSToolbar
+    Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
 
     '''<summary>
     '''pnlHeader control.

@@ -49,7 +49,7 @@ Public Class MatriksSupplierItem
         setToolbarVisibleButton()
         ' Checked after the toolbar is set up. Users without the module right get an exception
         ' instead of the page.
-        If Not Me.Apps(MODULE_ID) Then
+        If Not Me(MODULE_ID) Then
             Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
         End If
         CommonFunction.ShowPanel(panelSupplier, True)

@@ -16,7 +16,7 @@ Namespace Web.secure.utilities
 			If Not IsPostBack Then
 				' Only users with write access to this module may open the page; anyone else gets
 				' an exception and no grid. The check runs on first load only, not on postbacks.
-				If Not Me.PB_CacheUsersAuth.IsModuleWrite(MODULE_ID) Then
+				If Not AllowEdit(MODULE_ID) Then
 					Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
 				End If
 				If ReadQueryString() Then

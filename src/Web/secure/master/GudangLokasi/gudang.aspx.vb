@@ -45,7 +45,7 @@ Public Class gudang
         setToolbarVisibleButton()
 
         '-- hidden button yang tidak di-maintain 
-        If Not Me.Page.IsOkee(MODULE_ID) Then
+        If Not Me(MODULE_ID) Then
             ' A user without access to MODULE_ID gets an exception instead of the page.
             Throw New Exception(GetGlobalResourceObject("ErrorMessage", "AccessdeniedOnPage").ToString())
         End If
@@ -196,10 +196,10 @@ Public Class gudang
                 prepareScreen()
                 LokasiPrepareScreen()
 
-            Case CSSToolbarItem.tidBrowseNext
+            Case CSSToolbarItem.tidNext
                 _Open(DRAVANIXRecStatus.NextRecord)
 
-            Case CSSToolbarItem.tidBrowsePrev
+            Case CSSToolbarItem.tidPrevious
                 _Open(DRAVANIXRecStatus.PreviousRecord)
 
             Case CSSToolbarItem.tidSave

@@ -67,7 +67,7 @@ Public Class markup
 
         setToolbarVisibleButton()
         '//-----Try to access directly with typing URL in browser.
-        If Not MyBase.HasAccessToModule(MODULE_ID) Then
+        If Not Me(MODULE_ID) Then
             ' The toolbar is set up before this check, but the exception stops the page before any
             ' data is loaded or shown.
             Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
@@ -189,7 +189,7 @@ Public Class markup
                 prepareScreen()
             Case CSSToolbarItem.tidNext
                 _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.NextRecord)
-            Case CSSToolbarItem.tidPrev
+            Case CSSToolbarItem.tidPrevious
                 _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.PreviousRecord)
             Case CSSToolbarItem.tidSave
                 _save()

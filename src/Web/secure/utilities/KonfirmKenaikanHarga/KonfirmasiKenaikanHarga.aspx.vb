@@ -41,7 +41,7 @@ Namespace Web.secure.utilities.KonfirmKenaikanHarga
                 setToolbarVisibleButton()
 
                 ' Checking Permission
-                If Not Me.Tools(MODULE_ID) Then _
+                If Not Me(MODULE_ID) Then _
                     Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
 
                 ' Set Toolbar

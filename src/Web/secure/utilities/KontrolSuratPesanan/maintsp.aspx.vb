@@ -71,7 +71,7 @@ Public Class maintsp
 
         setToolbarVisibleButton()
 
-        If Not MyBase.CheckMenuAccess(MODULE_ID) Then
+        If Not Me(MODULE_ID) Then
             Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
         End If
 

@@ -39,7 +39,7 @@ Namespace Web.secure.utilities.ReOrderDist
 			If Not Me.Page.IsClientScriptBlockRegistered("opendist") Then Me.Page.RegisterClientScriptBlock("opendist", script.ToString())
 			If IsPostBack = False Then
 				' The access check runs only on the first load.
-				If Not Me.IsAuthorizeIDString(Me.MODULE_ID.Trim) Then
+				If Not Me(Me.MODULE_ID.Trim) Then
 					Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
 				End If
 				' Both buttons stay disabled until a reorder list has been computed.

@@ -38,7 +38,7 @@ Namespace Web.secure.utilities.ReOrderPermintaanPemb
 
             'cek hak akses
             If Not Me("B063") Then
-                Throw New Exception(GetAccessDenied())
+                Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
             End If
 
             ' On postback the sections are rebuilt with the same IDs ("section0", "section1",

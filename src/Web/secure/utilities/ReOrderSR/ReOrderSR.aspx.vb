@@ -27,7 +27,7 @@ Public Class ReOrderSR : Inherits PageBase
 
         'untuk buka detail permintaan
         msg.Append("<script language=JavaScript> function opendist(querystring){" & Environment.NewLine)
-        msg.Append("var url = '" & Page.UrlBase & "/secure/transaksi/Farmasi/Permintaan/PermintaanBarang.aspx?id='+querystring;" & Environment.NewLine)
+        msg.Append("var url = '" & PageBase.UrlBase & "/secure/transaksi/Farmasi/Permintaan/PermintaanBarang.aspx?id='+querystring;" & Environment.NewLine)
         msg.Append("var hwnd = window.open(url, '_blank', 'status=yes,toolbar=no,menubar=no,location=no,resizable=yes,scrollbars=yes');}<")
         msg.Append("/")
         msg.Append("script>")
@@ -40,7 +40,7 @@ Public Class ReOrderSR : Inherits PageBase
 
 
         ' Load runs before button events, so this check also guards every postback handler.
-        If Not Me.IsHavingAccess(MODULE_ID) Then
+        If Not Me(MODULE_ID) Then
             Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
         End If
 

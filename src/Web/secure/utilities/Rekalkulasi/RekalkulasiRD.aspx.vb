@@ -31,8 +31,8 @@ Namespace Web.secure.utilities.Rekalkulasi
 #Region " Page Event Handlers "
 		Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 			' The privilege check runs on every request, including postbacks.
-			If Not Me.HasPrivilege(MODULE_ID) Then
-				Throw New Exception(ERR_ACCESS_DENIED)
+			If Not Me(MODULE_ID) Then
+				Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
 			End If
 
 			' On postback the fields and checkbox states must survive for the event handlers, so

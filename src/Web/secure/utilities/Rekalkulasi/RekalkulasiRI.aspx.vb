@@ -30,7 +30,7 @@ Partial Public Class RekalkulasiRI
 
         ' The permission check runs before the postback test, so every request is checked,
         ' postbacks included.
-        If HasAccessPermission(MODULE_ID) = False Then Throw New Exception(ACCESS_DENIED)
+        If Me(MODULE_ID) = False Then Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
         If IsPostBack Then Return
 
         prepareScreen()

@@ -12,7 +12,7 @@ Partial Public Class Verifikasi
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents caltglawal As Global.calendarModule2
+    Protected WithEvents caltglawal As Global.DRAVANIX.Web.calendarModule2
 
     '''<summary>
     '''caltglakhir control.
@@ -21,7 +21,7 @@ Partial Public Class Verifikasi
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents caltglakhir As Global.calendarModule2
+    Protected WithEvents caltglakhir As Global.DRAVANIX.Web.calendarModule2
 
     '''<summary>
     '''lBtnRefresh control.

@@ -23,7 +23,7 @@ Partial Public Class Verifikasi
         ' This check runs before the postback exit, so every request to the page is checked,
         ' including button clicks and sorts.
         If (CBool(Me(MODULE_ID)) = False) Then
-            Throw New Exception(RESOURCES.STR_ACCESS_DENIED & "<br/>" & RESOURCES.STR_ACCESS_DENIED_SUB & "<br/>" & RESOURCES.STR_ACCESS_DENIED_ADVICE)
+            Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
         End If
 
         ' The defaults below are set only on the first request, so a postback does not reset the

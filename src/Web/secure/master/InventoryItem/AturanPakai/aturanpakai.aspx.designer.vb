@@ -120,6 +120,6 @@ Partial Public Class aturanpakai
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents CSSToolbar As Global.CSSToolbar
+    Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
 End Class
 End Namespace

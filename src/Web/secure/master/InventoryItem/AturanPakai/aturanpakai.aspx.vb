@@ -37,7 +37,7 @@ Partial Class aturanpakai
         Me.CSSToolbar.MenuID = MODULE_ID.Trim
         setToolbarVisibleButton()
         ' This throws, so nothing below runs without read access.
-        If Not _HasReadAccessRight(MODULE_ID) Then Throw New Exception(ACCESS_DENIED)
+        If Not Me(MODULE_ID) Then Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
         Call CommonFunction.ShowPanel(Me.panelHeader, True)
         Dim _flag As Boolean = ReadQueryString()
         If _flag = True Then
@@ -74,9 +74,9 @@ Partial Class aturanpakai
                 Call _delete()
             Case CSSToolbarItem.tidNew
                 Call prepareScreen()
-            Case CSSToolbarItem.tidLookUpNext
+            Case CSSToolbarItem.tidNext
                 Call _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.NextRecord)
-            Case CSSToolbarItem.tidLookUpPrevious
+            Case CSSToolbarItem.tidPrevious
                 Call _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.PreviousRecord)
             Case CSSToolbarItem.tidSave
                 Call _update()

@@ -12,7 +12,7 @@ Namespace Web.secure.master.InventoryItem.Embalace
         '''Auto-generated field.
         '''To modify move field declaration from designer file to code-behind file.
         '''</remarks>
-        Protected WithEvents CSSToolbar As Global.DRAVANIX.Web.CSSToolbar
+        Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
 
         '''<summary>
         '''lbtnKodeKemasan control.

@@ -42,12 +42,12 @@ Namespace Web.secure.master.InventoryItem.Embalace
 
                 '-- Prepare Access Right 
                 If (MODULE_ID.Trim <> "") Then
-                    If Not Me.CanAccess(MODULE_ID) Then
-                        Throw New Exception(Constant.ErrorMessage.EACCES_DENIED)
+                    If Not Me(MODULE_ID) Then
+                        Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
                     End If
                 Else
                     ' An empty module ID is refused the same way as a missing access right.
-                    Throw New Exception(Constant.ErrorMessage.EACCES_DENIED)
+                    Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
                 End If
 
 
@@ -198,7 +198,7 @@ Namespace Web.secure.master.InventoryItem.Embalace
         End Sub
 
         ' ---------------------------------------------------------------------
-        Private Sub mdlToolbar_commandBarClick(ByVal sender As Object, ByVal e As DRAVANIX.Web.CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
+        Private Sub mdlToolbar_commandBarClick(ByVal sender As Object, ByVal e As CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
             Select Case e
                 Case CSSToolbarItem.tidDelete
                     _deleteKemasan()

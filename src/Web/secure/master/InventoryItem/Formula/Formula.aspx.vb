@@ -58,7 +58,7 @@ Partial Public Class Formula
 
         ' This throws after the toolbar is set up, so an unauthorized user gets an error page
         ' instead of the form.
-        If Not Me.IsMenuAuthorized(MODULE_ID) Then
+        If Not Me(MODULE_ID) Then
             Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
         End If
 
@@ -183,7 +183,7 @@ Partial Public Class Formula
 
     Private Sub mdlToolbar_commandBarClick(ByVal sender As Object, ByVal e As CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
         Select Case e
-            Case CSSToolbarItem.tidDeleteHd
+            Case CSSToolbarItem.tidDelete
                 _deleteFormula()
             Case CSSToolbarItem.tidNew
                 prepareScreen()
@@ -191,7 +191,7 @@ Partial Public Class Formula
                 _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.NextRecord)
             Case CSSToolbarItem.tidPrevious
                 _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.PreviousRecord)
-            Case CSSToolbarItem.tidSaveHd
+            Case CSSToolbarItem.tidSave
                 _save()
         End Select
     End Sub

@@ -44,7 +44,7 @@ Partial Public Class KontrakSupplierItem
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents calTglMulai As Global.calendarModule2
+    Protected WithEvents calTglMulai As Global.DRAVANIX.Web.calendarModule2
 
     '''<summary>
     '''calTglAkhir control.
@@ -53,7 +53,7 @@ Partial Public Class KontrakSupplierItem
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents calTglAkhir As Global.calendarModule2
+    Protected WithEvents calTglAkhir As Global.DRAVANIX.Web.calendarModule2
 
     '''<summary>
     '''lblID control.

@@ -32,7 +32,7 @@ Namespace Web.secure.master.InventoryItem.MasterItem
         Protected WithEvents panelPemakaian As Global.System.Web.UI.WebControls.Panel
         Protected WithEvents dgPemakaian As Global.System.Web.UI.WebControls.DataGrid
         Protected WithEvents ValidationSummary As Global.System.Web.UI.WebControls.ValidationSummary
-        Protected WithEvents CSSToolbar As Global.DRAVANIX.Web.CSSToolbar
+        Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
 
         <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
@@ -186,7 +186,7 @@ Namespace Web.secure.master.InventoryItem.MasterItem
                 Case CSSToolbarItem.tidDelete
                     _delete()
                     '-add new record
-                Case CSSToolbarItem.tidAdd
+                Case CSSToolbarItem.tidNew
                     CommonFunction.ShowPanel(panelPemakaian, True)
                     CSSToolbar(CSSToolbarItem.tidSave) = True
                     CSSToolbar(CSSToolbarItem.tidDelete) = True

@@ -143,7 +143,7 @@ Partial Public Class konvsat
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents CSSToolbar As Global.DRAVANIX.Web.CSSToolbar
+    Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
 
     '''<summary>
     '''chk_AddNewRow_isActive control.

@@ -79,8 +79,8 @@ Partial Public Class konvsat2
                     Me._openSatuan()
                     ' Save and Delete are enabled only after a row has been loaded into the entry
                     ' panel.
-                    Me.CSSToolbar.Item(CSS.CSSToolbar.CSSToolbarItem.tidSave) = True
-                    Me.CSSToolbar.Item(CSS.CSSToolbar.CSSToolbarItem.tidDelete) = True
+                    Me.CSSToolbar.Item(CSSToolbarItem.tidSave) = True
+                    Me.CSSToolbar.Item(CSSToolbarItem.tidDelete) = True
                 End If
                 CommonFunction.Focus(Me, AddNewRow_txtKodeSatuan.ClientID)
             Case "__delete"
@@ -111,8 +111,8 @@ Partial Public Class konvsat2
                 Me._delete(Me.AddNewRow_txtKodeSatuan.Text)
             Case CSSToolbarItem.tidNew
                 CommonFunction.ShowPanel(Me.panelKonvSatAddNewRow, True)
-                Me.CSSToolbar.Item(CSS.CSSToolbar.CSSToolbarItem.tidSave) = True
-                Me.CSSToolbar.Item(CSS.CSSToolbar.CSSToolbarItem.tidDelete) = True
+                Me.CSSToolbar.Item(CSSToolbarItem.tidSave) = True
+                Me.CSSToolbar.Item(CSSToolbarItem.tidDelete) = True
                 Me.AddNewRow_txtFaktor.Text = String.Empty
                 Me.AddNewRow_txtKodeSatuan.Text = String.Empty
                 Me.AddNewRow_txtFaktor.Text = "0.00"

@@ -463,9 +463,9 @@ Public Class masterItem
         Select Case e
             Case CSSToolbarItem.tidDelete
                 _delete()
-            Case CSSToolbarItem.tidAdd
+            Case CSSToolbarItem.tidNew
                 prepareScreen()
-            Case CSSToolbarItem.tidLast
+            Case CSSToolbarItem.tidNext
                 _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.NextRecord)
             Case CSSToolbarItem.tidPrevious
                 _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.PreviousRecord)

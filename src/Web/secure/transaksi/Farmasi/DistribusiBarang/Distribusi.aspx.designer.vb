@@ -359,7 +359,7 @@ Partial Public Class Distribusi
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents CSSToolbar As Global.CSSToolbar
+    Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
 
     '''<summary>
     '''pnlPosting control.

@@ -356,7 +356,7 @@ Partial Public Class Distribusi : Inherits PageBase
                 _deleteDistribusi()
             Case CSSToolbarItem.tidNew
                 prepareScreen()
-            Case CSSToolbarItem.tidLast
+            Case CSSToolbarItem.tidNext
                 _Open(DRAVANIXRecStatus.NextRecord)
             Case CSSToolbarItem.tidPrevious
                 _Open(DRAVANIXRecStatus.PreviousRecord)

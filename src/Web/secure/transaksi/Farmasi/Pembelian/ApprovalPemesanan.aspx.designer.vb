@@ -32,7 +32,7 @@ Public Class ApprovalPemesanan
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents CSSToolbar As Global.DRAVANIX.Web.CSSToolbar
+    Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
 
     '''<summary>
     '''lbtnKodeSupplier control.

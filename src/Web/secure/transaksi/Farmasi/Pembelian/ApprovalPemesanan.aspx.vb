@@ -49,7 +49,7 @@ Partial Public Class ApprovalPemesanan : Inherits PageBase
         Me.CSSToolbar.MenuID = Me.MODULE_ID.Trim
         setToolbarVisibleButton()
 
-        If Not Me.POCheckAuthorized(MODULE_ID) Then
+        If Not Me(MODULE_ID) Then
             Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
         End If
 

@@ -65,7 +65,7 @@ Public Class KartuObatRawatInap
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not IsPostBack Then
             ' The access check runs only on the first request. Postbacks are not rechecked here.
-            If Not Me.IsAllowAccess("B117") Then
+            If Not Me("B117") Then
                 Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
             End If
             prepareScreen()

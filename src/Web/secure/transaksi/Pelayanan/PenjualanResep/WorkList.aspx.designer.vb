@@ -21,7 +21,7 @@ Partial Public Class WorkList
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents calTanggal As Global.DRAVANIX.Web.UI.calendarModule2
+    Protected WithEvents calTanggal As Global.DRAVANIX.Web.calendarModule2
 
     '''<summary>
     '''ddlPnjMedis control.
@@ -228,7 +228,7 @@ Partial Public Class WorkList
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Edit_calTglLahir As Global.DRAVANIX.Web.UI.calendarModule2
+    Protected WithEvents Edit_calTglLahir As Global.DRAVANIX.Web.calendarModule2
 
     '''<summary>
     '''Edit_txtTglLahir control.
@@ -309,7 +309,7 @@ Partial Public Class WorkList
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Edit_calTglRencanaRealisasi As Global.DRAVANIX.Web.UI.calendarModule2
+    Protected WithEvents Edit_calTglRencanaRealisasi As Global.DRAVANIX.Web.calendarModule2
 
     '''<summary>
     '''Edit_txtJamRencana control.
@@ -525,7 +525,7 @@ Partial Public Class WorkList
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents calTglLahir As Global.DRAVANIX.Web.UI.calendarModule2
+    Protected WithEvents calTglLahir As Global.DRAVANIX.Web.calendarModule2
 
     '''<summary>
     '''txtTglLahir control.
@@ -651,7 +651,7 @@ Partial Public Class WorkList
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents calTglRegistrasi As Global.DRAVANIX.Web.UI.calendarModule2
+    Protected WithEvents calTglRegistrasi As Global.DRAVANIX.Web.calendarModule2
 
     '''<summary>
     '''ddlAsalPasienRegistrasi control.

@@ -593,7 +593,7 @@ Partial Public Class pengembalianBrgKonsi
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents CSSToolbar As Global.DRAVANIX.Web.controls.CSSToolbar
+    Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
 
     '''<summary>
     '''btnUpdate control.

@@ -36,7 +36,7 @@ Public Class pengembalianBrgKonsi
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If IsPostBack Then Exit Sub
-        If Me.IsHavingAccess(MODULE_ID) = False Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        If Me(MODULE_ID) = False Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
 
         Me.CSSToolbar.UserGroupID = Me.LoggedOnUserGroupID.Trim
         Me.CSSToolbar.MenuID = MODULE_ID.Trim
@@ -339,7 +339,7 @@ Public Class pengembalianBrgKonsi
                 End If
                 _deleteNoPenerimaan()
 
-            Case CSSToolbarItem.tidAddNew
+            Case CSSToolbarItem.tidNew
                 CommonFunction.ShowPanel(panelPenerimaanAddNewRow, False)
                 prepareScreen()
 

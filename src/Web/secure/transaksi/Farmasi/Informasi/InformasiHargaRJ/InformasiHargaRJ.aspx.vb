@@ -55,8 +55,8 @@ Public Partial Class InformasiHargaRJ
         If IsPostBack Then
             Exit Sub
         Else
-            If Not HasAccessAs(ModuleID.Trim) Then
-                Throw New Exception(CONST_MSG_ACCESS_DENIED)
+            If Not Me(ModuleID.Trim) Then
+                Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
             End If
             ' The client-side dialog is given the textbox's rendered ID so the chosen item code
             ' lands in txtKodeItem.

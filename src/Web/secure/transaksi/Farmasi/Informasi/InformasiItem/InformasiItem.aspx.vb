@@ -44,7 +44,7 @@ Namespace Web.secure.transaksi.Farmasi.Informasi.InformasiItem
                 Exit Sub
             End If
             If Not Me(MODULE_ID) Then
-                Throw New Exception(ErrorHelper.ACCESS_DENIED(Request.ApplicationPath))
+                Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
             End If
 
             ' The pickers get the rendered ClientID, not the server ID, so they can write the

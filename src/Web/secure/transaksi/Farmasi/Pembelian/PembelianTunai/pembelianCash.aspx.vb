@@ -31,7 +31,7 @@ Public Class pembelianCash
         CSSToolbar.MenuID = MODULE_ID.Trim
         setToolbarVisibleButton()
 
-        If Me.HasAccessFor(MODULE_ID) = False Then
+        If Me(MODULE_ID) = False Then
             Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
         Else
             CommonFunction.ShowPanel(panelHeader, True)
@@ -198,11 +198,11 @@ Public Class pembelianCash
 
     Private Sub setToolbarVisibleButton()
         With CSSToolbar
-            .VisibleButton(CommonVars.CSSToolbarItem.tidPrint) = False
-            .VisibleButton(CommonVars.CSSToolbarItem.tidSave) = Me.AllowEdit(MODULE_ID.Trim)
-            .VisibleButton(CommonVars.CSSToolbarItem.tidApprove) = AllowEdit(MODULE_ID.Trim)
-            .VisibleButton(CommonVars.CSSToolbarItem.tidDelete) = Me.AllowDelete(MODULE_ID.Trim)
-            .VisibleButton(CommonVars.CSSToolbarItem.tidVoid) = Me.AllowEdit(MODULE_ID.Trim)
+            .VisibleButton(CSSToolbarItem.tidPrint) = False
+            .VisibleButton(CSSToolbarItem.tidSave) = Me.AllowEdit(MODULE_ID.Trim)
+            .VisibleButton(CSSToolbarItem.tidApprove) = AllowEdit(MODULE_ID.Trim)
+            .VisibleButton(CSSToolbarItem.tidDelete) = Me.AllowDelete(MODULE_ID.Trim)
+            .VisibleButton(CSSToolbarItem.tidVoid) = Me.AllowEdit(MODULE_ID.Trim)
         End With
     End Sub
 
@@ -233,7 +233,7 @@ Public Class pembelianCash
                 clearAddNewRow()
                 _Open(DRAVANIXRecStatus.NextRecord)
 
-            Case CSSToolbarItem.tidPrev
+            Case CSSToolbarItem.tidPrevious
                 clearAddNewRow()
                 _Open(DRAVANIXRecStatus.PreviousRecord)
 
@@ -399,9 +399,9 @@ Public Class pembelianCash
         CommonFunction.ShowPanel(pnlPosting, True)
         CommonFunction.ShowPanel(pnlVoid, False)
         With CSSToolbar
-            .VisibleButton(CommonVars.CSSToolbarItem.tidApprove) = False
-            .VisibleButton(CommonVars.CSSToolbarItem.tidSave) = False
-            .VisibleButton(CommonVars.CSSToolbarItem.tidDelete) = False
+            .VisibleButton(CSSToolbarItem.tidApprove) = False
+            .VisibleButton(CSSToolbarItem.tidSave) = False
+            .VisibleButton(CSSToolbarItem.tidDelete) = False
         End With
     End Sub
 
@@ -443,9 +443,9 @@ Public Class pembelianCash
                     CommonFunction.ShowPanel(pnlPosting, True)
                     CommonFunction.ShowPanel(pnlVoid, False)
                     With CSSToolbar
-                        .VisibleButton(CommonVars.CSSToolbarItem.tidApprove) = False
-                        .VisibleButton(CommonVars.CSSToolbarItem.tidSave) = False
-                        .VisibleButton(CommonVars.CSSToolbarItem.tidDelete) = False
+                        .VisibleButton(CSSToolbarItem.tidApprove) = False
+                        .VisibleButton(CSSToolbarItem.tidSave) = False
+                        .VisibleButton(CSSToolbarItem.tidDelete) = False
                     End With
                 Else
                     PembBebas_btnAddNewRow.Enabled = True
@@ -462,10 +462,10 @@ Public Class pembelianCash
                     CommonFunction.ShowPanel(pnlPosting, False)
                     CommonFunction.ShowPanel(pnlVoid, True)
                     With CSSToolbar
-                        .VisibleButton(CommonVars.CSSToolbarItem.tidApprove) = False
-                        .VisibleButton(CommonVars.CSSToolbarItem.tidVoid) = False
-                        .VisibleButton(CommonVars.CSSToolbarItem.tidSave) = False
-                        .VisibleButton(CommonVars.CSSToolbarItem.tidDelete) = False
+                        .VisibleButton(CSSToolbarItem.tidApprove) = False
+                        .VisibleButton(CSSToolbarItem.tidVoid) = False
+                        .VisibleButton(CSSToolbarItem.tidSave) = False
+                        .VisibleButton(CSSToolbarItem.tidDelete) = False
                     End With
                 End If
             Else

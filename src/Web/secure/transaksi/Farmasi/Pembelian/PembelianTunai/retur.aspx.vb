@@ -17,7 +17,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PembelianTunai
 
         Dim MODULE_ID As String = "82302"
 
-        Protected WithEvents CSSToolbar As Global.DRAVANIX.Web.CSSToolbar
+        Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
         Protected WithEvents panelHeader As Panel
         Protected WithEvents lBtnNoRetur As LinkButton
         Protected WithEvents txtNoRetur As TextBox
@@ -121,7 +121,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PembelianTunai
 
             ' The toolbar is configured before the access check. A denied user gets an exception
             ' instead of the page.
-            If Not Me.AllowAccess(MODULE_ID) Then
+            If Not Me(MODULE_ID) Then
                 Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
             End If
             CommonFunction.ShowPanel(panelReturAddNewRow, False)

@@ -33,7 +33,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
         Protected WithEvents txtGudang As Global.System.Web.UI.WebControls.TextBox
 
 
-        Private Sub mdlToolbar_commandBarClick(ByVal sender As Object, ByVal e As DRAVANIX.Web.CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
+        Private Sub mdlToolbar_commandBarClick(ByVal sender As Object, ByVal e As CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
 
             Select Case e
 

@@ -25,7 +25,7 @@ Partial Public Class penerimaanBarang
     Protected WithEvents gridSalinPesanan As Global.System.Web.UI.WebControls.DataGrid
     Protected WithEvents btnSavePesanan As Global.System.Web.UI.WebControls.Button
     Protected WithEvents btnCancel As Global.System.Web.UI.WebControls.Button
-    Protected WithEvents CSSToolbar As Global.CSSToolbar
+    Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
     Protected WithEvents cvQtyGrid As Global.System.Web.UI.WebControls.CompareValidator
     Protected WithEvents cvQtyGrid2 As Global.System.Web.UI.WebControls.CompareValidator
     Protected WithEvents cvHargaGrid As Global.System.Web.UI.WebControls.CompareValidator
@@ -34,9 +34,9 @@ Partial Public Class penerimaanBarang
     Protected WithEvents rvDiskonPcGrid As Global.System.Web.UI.WebControls.RangeValidator
     Protected WithEvents rvDiskonPcGrid2 As Global.System.Web.UI.WebControls.RangeValidator
     Protected WithEvents ValidationSummarySalin As Global.System.Web.UI.WebControls.ValidationSummary
-    Protected WithEvents cal2 As Global.calendarModule2
-    Protected WithEvents calExpired As Global.calendarModule2
-    Protected WithEvents calExpired1 As Global.calendarModule2
+    Protected WithEvents cal2 As Global.DRAVANIX.Web.calendarModule2
+    Protected WithEvents calExpired As Global.DRAVANIX.Web.calendarModule2
+    Protected WithEvents calExpired1 As Global.DRAVANIX.Web.calendarModule2
     Protected WithEvents PanelSalinPesanan As Global.System.Web.UI.WebControls.Panel
     Protected WithEvents pnlNotBonus As Global.System.Web.UI.WebControls.Panel
     Protected WithEvents pnlFPajak As Global.System.Web.UI.WebControls.Panel
@@ -58,7 +58,7 @@ Partial Public Class penerimaanBarang
     Protected WithEvents lblCur7 As Global.System.Web.UI.WebControls.Label
     Protected WithEvents lblCur8 As Global.System.Web.UI.WebControls.Label
     Protected WithEvents btnUpdateNoFaktur As Global.System.Web.UI.WebControls.Button
-    Protected WithEvents calTglFaktur As Global.calendarModule2
+    Protected WithEvents calTglFaktur As Global.DRAVANIX.Web.calendarModule2
     Protected WithEvents lblJudulTotalDiskonDT As Global.System.Web.UI.WebControls.Label
     Protected WithEvents btnRightPanelPrint As Global.System.Web.UI.WebControls.ImageButton
     Protected WithEvents rdbCetakan As Global.System.Web.UI.WebControls.RadioButtonList

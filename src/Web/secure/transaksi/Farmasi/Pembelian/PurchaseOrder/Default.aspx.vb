@@ -87,7 +87,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
         Protected WithEvents gridPemesanan As DataGrid
 
         Protected WithEvents panelHeader As Panel
-        Protected WithEvents CSSToolbar As DRAVANIX.Web.CSSToolbar
+        Protected WithEvents CSSToolbar As DRAVANIX.CSSToolbar
 
         Protected WithEvents lblTotal As TextBox
         Protected WithEvents lblDiskon As TextBox
@@ -165,11 +165,11 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
             CSSToolbar.UserGroupID = Me.LoggedOnUserGroupID
             Me.CSSToolbar.MenuID = MODULE_ID.Trim()
             setToolbarVisibleButton()
-            If Not Me.Visible(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+            If Not Me(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
             _InitOtorisasiUser()
-            Me.CommonFunction.ShowPanel(Me.panelHeader)
-            Me.CommonFunction.ShowPanel(Me.panelPemesananAddNewRow, False)
-            Me.CommonFunction.ShowPanel(Me.pnlposting, False)
+            CommonFunction.ShowPanel(Me.panelHeader, True)
+            CommonFunction.ShowPanel(Me.panelPemesananAddNewRow, False)
+            CommonFunction.ShowPanel(Me.pnlposting, False)
 
             Dim fInvReceive As Boolean = ReadQueryString()
             If fInvReceive Then
@@ -199,7 +199,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
         End Sub
 
         Private Sub txtNoBukti_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtNoBukti.TextChanged
-            Me.CommonFunction.ShowPanel(Me.panelPemesananAddNewRow, False)
+            CommonFunction.ShowPanel(Me.panelPemesananAddNewRow, False)
             _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
         End Sub
 
@@ -245,7 +245,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
 
             Select Case e.CommandName
                 Case "_AddNewRow"
-                    Me.CommonFunction.ShowPanel(Me.panelPemesananAddNewRow)
+                    CommonFunction.ShowPanel(Me.panelPemesananAddNewRow, True)
                     clearAddNewRow()
                     If Me.chkPPn.Checked Then
                         Me.Pemesanan_AddNewRow_chkPPN.Checked = True
@@ -262,7 +262,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
                     End If
 
                 Case "Edit" 'Once the user decides to edit the row, bring up appropriate template
-                    Me.CommonFunction.ShowPanel(Me.panelPemesananAddNewRow)
+                    CommonFunction.ShowPanel(Me.panelPemesananAddNewRow, True)
 
 
                     lblKodeItemCurrentRow = CType(e.Item.FindControl("_lblKodeItem"), Label)
@@ -309,7 +309,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
                     Me.Pemesanan_AddNewRow_txtCatatan.Text = Trim(lblCatatanCurrentRow.Text)
                     Me.Pemesanan_AddNewRow_txtSpesifikasi.Text = Trim(lblSpesifikasiCurrentRow.Text)
 
-                    Me.CommonFunction.SelectListItem(Me.Pemesanan_AddNewRow_ddlSatuan, Trim(lblSatuanCurrentRow.Text))
+                    CommonFunction.SelectListItem(Me.Pemesanan_AddNewRow_ddlSatuan, Trim(lblSatuanCurrentRow.Text))
 
                     Dim oItem As inventoryItem = New inventoryItem
                     With oItem
@@ -325,7 +325,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
         End Sub
 
         Private Sub Pemesanan_btnDone_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Pemesanan_btnDone.Click
-            Me.CommonFunction.ShowPanel(Me.panelPemesananAddNewRow, False)
+            CommonFunction.ShowPanel(Me.panelPemesananAddNewRow, False)
             clearAddNewRow()
         End Sub
 
@@ -521,7 +521,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
                     oTRSdudahposting = Nothing
 
                     If CType(Me.lblTotalAftPPn.Text.Trim, Decimal) < _minimumPemesanan Then
-                        Me.CommonFunction.MsgBox(Me, "Saldo Nilai Pemesanan: " + (lblTotalAftPPn.Text.Trim) + " tidak boleh kurang dari Nilai Minimum Pemesanan: " + Format(_minimumPemesanan, "#,##0.00"))
+                        CommonFunction.MsgBox(Me, "Saldo Nilai Pemesanan: " + (lblTotalAftPPn.Text.Trim) + " tidak boleh kurang dari Nilai Minimum Pemesanan: " + Format(_minimumPemesanan, "#,##0.00"))
                         Exit Sub
                     End If
 
@@ -532,14 +532,14 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
                     _deleteNoBukti()
 
                 Case CSSToolbarItem.tidNew
-                    Me.CommonFunction.ShowPanel(Me.panelPemesananAddNewRow, False)
+                    CommonFunction.ShowPanel(Me.panelPemesananAddNewRow, False)
                     prepareScreen()
                 Case CSSToolbarItem.tidNext
-                    Me.CommonFunction.ShowPanel(Me.panelPemesananAddNewRow, False)
+                    CommonFunction.ShowPanel(Me.panelPemesananAddNewRow, False)
                     clearAddNewRow()
                     _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.NextRecord)
                 Case CSSToolbarItem.tidPrevious
-                    Me.CommonFunction.ShowPanel(Me.panelPemesananAddNewRow, False)
+                    CommonFunction.ShowPanel(Me.panelPemesananAddNewRow, False)
                     clearAddNewRow()
                     _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.PreviousRecord)
                 Case CSSToolbarItem.tidSave
@@ -607,7 +607,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
             Me.gridPemesanan.Columns(0).Visible = True
             Me.gridPemesanan.Columns(1).Visible = True
 
-            Me.CommonFunction.ShowPanel(Me.pnlposting, False)
+            CommonFunction.ShowPanel(Me.pnlposting, False)
             CommonFunction.SetDropDownLisToStdData(Me.ddlMataUang, "MATAUANG")
             Me.txtKurs.Text = "1.00"
         End Sub
@@ -749,7 +749,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
                         Me.Pemesanan_btnAddNewRow.Enabled = False
                         Me.gridPemesanan.Columns(0).Visible = False
                         Me.gridPemesanan.Columns(1).Visible = False
-                        Me.CommonFunction.ShowPanel(Me.pnlposting)
+                        CommonFunction.ShowPanel(Me.pnlposting, True)
                         With Me.CSSToolbar
                             .VisibleButton(CSSToolbarItem.tidApprove) = False
                             .VisibleButton(CSSToolbarItem.tidSave) = False
@@ -760,7 +760,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
                         Me.Pemesanan_btnAddNewRow.Enabled = True
                         Me.gridPemesanan.Columns(0).Visible = True
                         Me.gridPemesanan.Columns(1).Visible = True
-                        Me.CommonFunction.ShowPanel(Me.pnlposting, False)
+                        CommonFunction.ShowPanel(Me.pnlposting, False)
                         setToolbarVisibleButton()
 
                     End If
@@ -794,7 +794,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
                     Me.gridPemesanan.Columns(0).Visible = True
                     Me.gridPemesanan.Columns(1).Visible = True
 
-                    Me.CommonFunction.ShowPanel(Me.pnlposting, False)
+                    CommonFunction.ShowPanel(Me.pnlposting, False)
 
                     Me.ddlMataUang.SelectedItem.Selected = False
                     Me.txtKurs.Text = "1.00"
@@ -855,7 +855,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
             Dim tglExpire As Date
             If CBool(setv.GetValue("FM_TglExpiredPO", "FM_")) Then
                 If Me.calExpired.selectedDate <= System.DateTime.Now Then
-                    Me.CommonFunction.MsgBox(Me, "Tanggal Expired Harus Lebih Besar Dari Hari Ini")
+                    CommonFunction.MsgBox(Me, "Tanggal Expired Harus Lebih Besar Dari Hari Ini")
                     Exit Sub
                 Else
                     tglExpire = Me.calExpired.selectedDate

@@ -48,7 +48,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseRequest
         '''Auto-generated field.
         '''To modify move field declaration from designer file to code-behind file.
         '''</remarks>
-        Protected WithEvents CSSToolbar As Global.DRAVANIX.Web.CSSToolbar
+        Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
 
         '''<summary>
         '''pnlGrid control.

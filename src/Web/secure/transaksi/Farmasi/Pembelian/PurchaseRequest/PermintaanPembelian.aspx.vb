@@ -63,8 +63,8 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseRequest
 
             ' The check comes after the toolbar is set up; without view rights the first load ends
             ' in an exception.
-            If Not Me.Security.IsView Then
-                Throw New Exception(CommonConstant.AccessDeniedMessage)
+            If Not Me(MODULE_ID) Then
+                Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
             End If
 
             '

@@ -227,35 +227,35 @@ Public Class pr
 
     Private Sub setToolbarVisibleButton()
         With Me.CSSToolbar
-            .VisibleButton(Web.CSSToolbarItem.tidVoid) = False
-            .VisibleButton(Web.CSSToolbarItem.tidPrint) = False
-            .VisibleButton(Web.CSSToolbarItem.tidSave) = Me.AllowEdit(MODULE_ID.Trim)
-            .VisibleButton(Web.CSSToolbarItem.tidApprove) = Me.AllowEdit(MODULE_ID.Trim)
-            .VisibleButton(Web.CSSToolbarItem.tidDelete) = Me.AllowEdit(MODULE_ID.Trim)
+            .VisibleButton(CSSToolbarItem.tidVoid) = False
+            .VisibleButton(CSSToolbarItem.tidPrint) = False
+            .VisibleButton(CSSToolbarItem.tidSave) = Me.AllowEdit(MODULE_ID.Trim)
+            .VisibleButton(CSSToolbarItem.tidApprove) = Me.AllowEdit(MODULE_ID.Trim)
+            .VisibleButton(CSSToolbarItem.tidDelete) = Me.AllowEdit(MODULE_ID.Trim)
         End With
     End Sub
 
-    Private Sub mdlToolbar_commandBarClick(ByVal sender As Object, ByVal e As Web.CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
+    Private Sub mdlToolbar_commandBarClick(ByVal sender As Object, ByVal e As CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
         Select Case e
-            Case Web.CSSToolbarItem.tidSave
+            Case CSSToolbarItem.tidSave
                 _post = True
                 _save(_post)
-            Case Web.CSSToolbarItem.tidVoid
+            Case CSSToolbarItem.tidVoid
                 _void()
-            Case Web.CSSToolbarItem.tidDelete
+            Case CSSToolbarItem.tidDelete
                 _deleteNoBukti()
-            Case Web.CSSToolbarItem.tidNew
+            Case CSSToolbarItem.tidNew
                 CommonFunction.ShowPanel(panelPermintaanAddNewRow, False)
                 prepareScreen()
-            Case Web.CSSToolbarItem.tidNext
+            Case CSSToolbarItem.tidNext
                 CommonFunction.ShowPanel(panelPermintaanAddNewRow, False)
                 clearAddNewRow()
                 _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.NextRecord)
-            Case Web.CSSToolbarItem.tidPrevious
+            Case CSSToolbarItem.tidPrevious
                 CommonFunction.ShowPanel(panelPermintaanAddNewRow, False)
                 clearAddNewRow()
                 _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.PreviousRecord)
-            Case Web.CSSToolbarItem.tidApprove
+            Case CSSToolbarItem.tidApprove
                 _save()
         End Select
     End Sub
@@ -344,10 +344,10 @@ Public Class pr
                     gridPermintaan.Columns(1).Visible = False
                     CommonFunction.ShowPanel(pnlPosting, True)
                     With Me.CSSToolbar
-                        .VisibleButton(Web.CSSToolbarItem.tidApprove) = False
-                        .VisibleButton(Web.CSSToolbarItem.tidSave) = False
-                        .VisibleButton(Web.CSSToolbarItem.tidDelete) = False
-                        .VisibleButton(Web.CSSToolbarItem.tidVoid) = True
+                        .VisibleButton(CSSToolbarItem.tidApprove) = False
+                        .VisibleButton(CSSToolbarItem.tidSave) = False
+                        .VisibleButton(CSSToolbarItem.tidDelete) = False
+                        .VisibleButton(CSSToolbarItem.tidVoid) = True
                     End With
                 Else
                     Permintaan_btnAddNewRow.Enabled = True

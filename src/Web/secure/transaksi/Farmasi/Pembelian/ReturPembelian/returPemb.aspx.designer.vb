@@ -656,7 +656,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
         '''Auto-generated field.
         '''To modify move field declaration from designer file to code-behind file.
         '''</remarks>
-        Protected WithEvents CSSToolbar As Global.CSSToolbar
+        Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
 
         '''<summary>
         '''pnlPosting control.

@@ -40,7 +40,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
 
                 setToolbarVisibleButton()
 
-                If Not Me.AllowRead(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+                If Not Me(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
                 CommonFunction.ShowPanel(Me.panelReturAddNewRow, False)
                 CommonFunction.ShowPanel(Me.panelSalinRetur, False)
 
@@ -324,7 +324,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                     CommonFunction.ShowPanel(Me.panelReturAddNewRow, False)
                     clearAddNewRow()
                     _Open(BussinessRules.DRAVANIXRecStatus.NextRecord)
-                Case CSSToolbarItem.tidPrev
+                Case CSSToolbarItem.tidPrevious
                     CommonFunction.ShowPanel(Me.panelReturAddNewRow, False)
                     clearAddNewRow()
                     _Open(BussinessRules.DRAVANIXRecStatus.PreviousRecord)

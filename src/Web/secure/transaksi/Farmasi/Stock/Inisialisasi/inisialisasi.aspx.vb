@@ -28,7 +28,7 @@ Public Class inisialisasi
     Protected WithEvents pnlMesage As Global.System.Web.UI.WebControls.Panel
     Protected WithEvents ValidationSummary As Global.System.Web.UI.WebControls.ValidationSummary
     Protected WithEvents lblTgl As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents CSSToolbar As Global.DRAVANIX.Web.CSSToolbar
+    Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
     Protected WithEvents gridCheckItem As Global.System.Web.UI.WebControls.DataGrid
     Protected WithEvents cvQtyGrid As Global.System.Web.UI.WebControls.CompareValidator
     Protected WithEvents listSearch As Global.System.Web.UI.WebControls.DataList
@@ -95,7 +95,7 @@ Public Class inisialisasi
 
         ' The toolbar is configured first, but this throws for users without rights to MODULE_ID,
         ' so nothing below runs and no data is loaded for them.
-        If Not Me.AccessRight(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        If Not Me(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
 
         ShowPanel(pnlGrid, False)
         ShowPanel(panelAddNewRow, False)
@@ -133,7 +133,7 @@ Public Class inisialisasi
                 'New Process 
                 PrepareScreen()
 
-            Case CSSToolbarItem.tidAddNew
+            Case CSSToolbarItem.tidNew
                 ShowPanel(pnlGrid, True)
                 ShowPanel(panelAddNewRow, False)
                 ShowPanel(pnlCheckItem, False)

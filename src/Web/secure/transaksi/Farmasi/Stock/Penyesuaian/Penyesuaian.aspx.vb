@@ -49,7 +49,7 @@ Public Class Penyesuaian
 
         ' Access is checked after the toolbar is configured. Denial throws, so the page does not
         ' render.
-        If Not AllowOpen(MODULE_ID) Then
+        If Not Me(MODULE_ID) Then
             Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
         End If
 
@@ -161,7 +161,7 @@ Public Class Penyesuaian
 
             Case CSSToolbarItem.tidNext
                 Me._Open(DRAVANIXRecStatus.NextRecord)
-            Case CSSToolbarItem.tidPrev
+            Case CSSToolbarItem.tidPrevious
                 Me._Open(DRAVANIXRecStatus.PreviousRecord)
             Case CSSToolbarItem.tidSave
                 If Me.IsPosting Then

@@ -17,7 +17,7 @@ Partial Public Class PenjualanC
     '''<summary>
     '''CSSToolbar control.
     '''</summary>
-    Protected WithEvents CSSToolbar As Global.DRAVANIX.Web.CSSToolbar
+    Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
 
     '''<summary>
     '''pnlposting control.

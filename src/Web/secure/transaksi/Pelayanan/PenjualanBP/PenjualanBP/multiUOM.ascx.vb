@@ -39,7 +39,7 @@ Public Class PenjualanC
 
         setToolbarVisibleButton()
 
-        If Not Me.IsHavingAccess(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        If Not Me(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
 
         CommonFunction.ShowPanel(panelHeader, True)
         CommonFunction.ShowPanel(panelPenjCAddNewRow, False)

@@ -21,7 +21,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
 
                 setToolbarVisibleButton()
 
-                Dim canAccess As Boolean = UserAccess(MODULE_ID)
+                Dim canAccess As Boolean = Me(MODULE_ID)
                 If Not canAccess Then
                     Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>" + _
                                         "If you believe you should be able to view this directory or page, " + _

@@ -77,27 +77,27 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
         End Sub
         Private Sub setToolbarVisibleButton()
             With Me.CSSToolbar
-                .VisibleButton(CSS.CSSToolbarItem.tidPrint) = False
-                .VisibleButton(CSS.CSSToolbarItem.tidVoid) = False
+                .VisibleButton(CSSToolbarItem.tidPrint) = False
+                .VisibleButton(CSSToolbarItem.tidVoid) = False
                 ' Bayar is enabled only with edit rights on this module. Adding rows starts
                 ' disabled.
                 btnBayar.Enabled = Me.AllowEdit(MODULE_ID)
                 btnAddNewRow.Enabled = False
             End With
         End Sub
-        Private Sub mdlToolbar_commandBarClick(ByVal sender As Object, ByVal e As CSS.CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
+        Private Sub mdlToolbar_commandBarClick(ByVal sender As Object, ByVal e As CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
             Select Case e
-                Case CSS.CSSToolbarItem.tidSave
+                Case CSSToolbarItem.tidSave
                     ' Save posts. SaveAs goes through the same _save with posting off.
                     _post = True
                     _save(_post)
-                Case CSS.CSSToolbarItem.tidDelete
+                Case CSSToolbarItem.tidDelete
                     _deleteNoResep()
                     prepareScreen()
-                Case CSS.CSSToolbarItem.tidNew
+                Case CSSToolbarItem.tidNew
                     CommonFunction.ShowPanel(PanelROPAddNewRow, False)
                     prepareScreen()
-                Case CSS.CSSToolbarItem.tidNext
+                Case CSSToolbarItem.tidNext
                     CommonFunction.ShowPanel(PanelROPAddNewRow, False)
                     clearAddNewRow()
                     ' The entry row is cleared before moving, so a half-typed line is not carried
@@ -106,14 +106,14 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
                     txtNoBuktiResep.Text = _OpenNomorfmUtama()
                     _initToolbarAfterOpen()
                     UpdateViewGridResep()
-                Case CSS.CSSToolbarItem.tidPrevious
+                Case CSSToolbarItem.tidPrevious
                     CommonFunction.ShowPanel(PanelROPAddNewRow, False)
                     clearAddNewRow()
                     _Open(DRAVANIXRecStatus.PreviousRecord)
                     txtNoBuktiResep.Text = _OpenNomorfmUtama()
                     _initToolbarAfterOpen()
                     UpdateViewGridResep()
-                Case CSS.CSSToolbarItem.tidSaveAs
+                Case CSSToolbarItem.tidSaveAs
                     _save(False)
 
             End Select

@@ -36,7 +36,7 @@ Partial Class resepBebas
         If Not Me(MODULE_ID) Then
             ' This throws when the check fails, so the page is not shown without access to this
             ' module.
-            Throw New Exception(Common.ConstantManager.GetMessageLogin("1011"))
+            Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
         End If
         ShowPanel(PanelROPAddNewRow, False)
         ShowPanel(PanelPilihResep, False)

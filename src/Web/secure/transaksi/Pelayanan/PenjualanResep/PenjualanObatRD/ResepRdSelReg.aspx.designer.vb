@@ -84,6 +84,6 @@ Partial Public Class ResepRdSelReg
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents calTanggal As Global.calendarModule2
+    Protected WithEvents calTanggal As Global.DRAVANIX.Web.calendarModule2
 End Class
 End Namespace

@@ -1110,7 +1110,7 @@ Partial Public Class resepri
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents CSSToolbar As Global.DRAVANIX.Web.CSSToolbar
+    Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
     
     '''<summary>
     '''gridResep control.
@@ -1380,7 +1380,7 @@ Partial Public Class resepri
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents PatientBanner As Global.DRAVANIX.Web.PatientBanner
+    Protected WithEvents PatientBanner As Global.DRAVANIX.PatientBanner
     
     '''<summary>
     '''lblJudulTotalSelisih control.

@@ -190,7 +190,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                     _initToolbarAfterOpen()
                     UpdateViewGridResep()
 
-                Case CSSToolbarItem.tidPrev
+                Case CSSToolbarItem.tidPrevious
                     CommonFunction.ShowPanel(PanelROPAddNewRow, False)
                     clearAddNewRow()
                     _Open(DRAVANIXRecStatus.PreviousRecord, "", False)

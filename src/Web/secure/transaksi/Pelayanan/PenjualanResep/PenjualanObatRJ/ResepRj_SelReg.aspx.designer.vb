@@ -89,7 +89,7 @@ Partial Public Class ResepRj_SelReg
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents calTanggal As Global.calendarModule2
+    Protected WithEvents calTanggal As Global.DRAVANIX.Web.calendarModule2
 
     '''<summary>
     '''chkAllPasien control.

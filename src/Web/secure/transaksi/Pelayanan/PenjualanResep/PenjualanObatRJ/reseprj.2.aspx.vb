@@ -27,7 +27,7 @@ Partial Public Class reseprj
     Protected WithEvents txtNoBuktiMD As Global.System.Web.UI.WebControls.TextBox
     Protected WithEvents pnlPMedis As Global.System.Web.UI.WebControls.Panel
     Protected WithEvents AddNewRow_txtAturanPakaiLain As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents PatientBanner As Global.DRAVANIX.Web.PatientBanner
+    Protected WithEvents PatientBanner As Global.DRAVANIX.PatientBanner
     Protected WithEvents pnlTxtResep As Global.System.Web.UI.WebControls.Panel
     Protected WithEvents pnlTxtCatatanKlinis As Global.System.Web.UI.WebControls.Panel
     Protected WithEvents rdbEtiket As Global.System.Web.UI.WebControls.RadioButtonList
@@ -85,7 +85,7 @@ Partial Public Class reseprj
 #End Region
 
 #Region " ToolbarPanel "
-    Private Sub mdlToolbar_commandBarClick(ByVal sender As Object, ByVal e As DRAVANIX.Web.CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
+    Private Sub mdlToolbar_commandBarClick(ByVal sender As Object, ByVal e As CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
         Select Case e
             Case CSSToolbarItem.tidApprove
                 Dim x As Boolean

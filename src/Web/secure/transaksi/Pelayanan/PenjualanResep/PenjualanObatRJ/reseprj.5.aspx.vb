@@ -231,9 +231,9 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
                         ' The company panel appears only when the payer code equals the configured
                         ' company payer code.
                         If lblKdJaminBayar.Text = Trim(HisConfiguration.SetVar_KdJmBayarPerusahaan) Then
-                            pnlInstansi.ShowPanel(True)
+                            CommonFunction.ShowPanel(pnlInstansi, True)
                         Else
-                            pnlInstansi.ShowPanel(False)
+                            CommonFunction.ShowPanel(pnlInstansi, False)
                         End If
 
                     Else
@@ -472,7 +472,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
             gridResep.Columns(0).Visible = False
             gridResep.Columns(1).Visible = False
 
-            pnlPosting.ShowPanel(True)
+            CommonFunction.ShowPanel(pnlPosting, True)
             With CSSToolbar
                 .VisibleButton(CSSToolbarItem.tidApprove) = False
                 .VisibleButton(CSSToolbarItem.tidSave) = False

@@ -13,7 +13,7 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
         '''Auto-generated field.
         '''To modify move field declaration from designer file to code-behind file.
         '''</remarks>
-        Protected WithEvents CSSToolbar As Global.MyCS.Common.WebControls.CSSToolbar
+        Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
 
         '''<summary>
         '''PatientBanner control.
@@ -22,7 +22,7 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
         '''Auto-generated field.
         '''To modify move field declaration from designer file to code-behind file.
         '''</remarks>
-        Protected WithEvents PatientBanner As Global.DRAVANIX.Web.secure.include.PatientBanner
+        Protected WithEvents PatientBanner As Global.DRAVANIX.PatientBanner
 
         '''<summary>
         '''lbtnNoBukti control.

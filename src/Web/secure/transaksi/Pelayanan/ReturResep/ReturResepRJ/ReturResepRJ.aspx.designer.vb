@@ -701,7 +701,7 @@ Partial Public Class returResep
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents CSSToolbar As Global.CSSToolbar
+    Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
 
     '''<summary>
     '''PatientBanner control.
@@ -710,7 +710,7 @@ Partial Public Class returResep
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents PatientBanner As Global.PatientBanner
+    Protected WithEvents PatientBanner As Global.DRAVANIX.PatientBanner
 
     '''<summary>
     '''btnRightPanelPrint control.
