@@ -64,7 +64,7 @@ Namespace Web
             rights.MenuID = moduleId
             Dim table As DataTable = rights.SelectOtorisasiMenuByUserGroupIDMenuID()
             rights.Dispose()
-            Return table IsNot Nothing AndAlso table.Rows.Count = 1 AndAlso ProcessNull.GetBoolean(table.Rows(0)(rightColumn))
+            Return table IsNot Nothing AndAlso table.Rows.Count > 0 AndAlso ProcessNull.GetBoolean(table.Rows(0)(rightColumn))
         End Function
 
         Public Function AllowEdit(ByVal moduleId As String) As Boolean
