@@ -1,0 +1,1 @@
+<%@ Application Inherits="DRAVANIX.Global" Language="VB" %>

@@ -1,0 +1,70 @@
+Imports System.Net
+Imports System.Text
+Imports System.Text.RegularExpressions
+
+''' <summary>
+''' Drives pages of the running site (scripts/start.sh) as a browser does: keeps the cookies (the
+''' session) and posts a page's form back with its hidden state and the given fields.
+''' </summary>
+Public Class WebPage
+    Public Const Site As String = "http://127.0.0.1:8080"
+    Private ReadOnly _cookies As New CookieContainer()
+
+    Public Property Url As String
+    Public Property Html As String
+    Public Property Status As HttpStatusCode
+
+    ''' <summary>GETs a page, e.g. Open("/Web/Login.aspx").</summary>
+    Public Function Open(ByVal path As String) As String
+        Return Send(Site & path, Nothing)
+    End Function
+
+    ''' <summary>Posts the current form back: PostBack("txtUser", "admin", "btnLogin", "Login").</summary>
+    Public Function PostBack(ByVal ParamArray nameValues() As String) As String
+        Dim body As New StringBuilder()
+        For Each name As String In New String() {"__VIEWSTATE", "__EVENTVALIDATION", "__VIEWSTATEGENERATOR"}
+            Dim m As Match = Regex.Match(Html, "name=""" & name & """[^>]*value=""([^""]*)""")
+            If m.Success Then Add(body, name, WebUtility.HtmlDecode(m.Groups(1).Value))
+        Next
+        For i As Integer = 0 To nameValues.Length - 2 Step 2
+            Add(body, nameValues(i), nameValues(i + 1))
+        Next
+        Dim action As Match = Regex.Match(Html, "<form[^>]*action=""([^""]*)""", RegexOptions.IgnoreCase)
+        Dim target As String = Url
+        If action.Success Then target = New Uri(New Uri(Url), WebUtility.HtmlDecode(action.Groups(1).Value)).ToString()
+        Return Send(target, body.ToString())
+    End Function
+
+    Private Shared Sub Add(ByVal body As StringBuilder, ByVal name As String, ByVal value As String)
+        If body.Length > 0 Then body.Append("&"c)
+        body.Append(WebUtility.UrlEncode(name)).Append("="c).Append(WebUtility.UrlEncode(value))
+    End Sub
+
+    Private Function Send(ByVal target As String, ByVal body As String) As String
+        Dim request As HttpWebRequest = CType(WebRequest.Create(target), HttpWebRequest)
+        request.CookieContainer = _cookies
+        request.Timeout = 300000
+        If body IsNot Nothing Then
+            request.Method = "POST"
+            request.ContentType = "application/x-www-form-urlencoded"
+            Dim bytes As Byte() = Encoding.UTF8.GetBytes(body)
+            Using s = request.GetRequestStream()
+                s.Write(bytes, 0, bytes.Length)
+            End Using
+        End If
+        Dim response As HttpWebResponse
+        Try
+            response = CType(request.GetResponse(), HttpWebResponse)
+        Catch ex As WebException When ex.Response IsNot Nothing
+            response = CType(ex.Response, HttpWebResponse) ' error pages (e.g. ACCESS DENIED) are read too
+        End Try
+        Using response
+            Status = response.StatusCode
+            Url = response.ResponseUri.ToString()
+            Using reader As New IO.StreamReader(response.GetResponseStream())
+                Html = reader.ReadToEnd()
+            End Using
+        End Using
+        Return Html
+    End Function
+End Class
