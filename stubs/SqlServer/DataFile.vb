@@ -1,0 +1,115 @@
+' Stand-in for Microsoft SQL Server and the DRAVANIX stored procedures: loads the starting tables, keys,
+' rows and procedure routes from the data file (its format is described at the top of data.txt).
+Imports System.Collections.Generic
+Imports System.Globalization
+Imports System.IO
+Imports System.Text.RegularExpressions
+
+Namespace SqlServerStandIn
+
+    Public Module DataFile
+
+        Public Sub Load(ByVal path As String)
+            Dim table As Table = Nothing
+            Dim route As Route = Nothing
+            Dim lineNo As Integer = 0
+            For Each raw As String In File.ReadAllLines(path)
+                lineNo += 1
+                Dim line As String = raw.Trim()
+                If line.Length = 0 OrElse line.StartsWith("#") Then Continue For
+                Dim word As String = line.Split({" "c, ControlChars.Tab}, 2)(0)
+                Dim rest As String = line.Substring(word.Length).Trim()
+                Dim args As String() = rest.Split({" "c, ControlChars.Tab, ","c}, StringSplitOptions.RemoveEmptyEntries)
+                Try
+                    Select Case word.ToLowerInvariant()
+                        Case "table"
+                            If args.Length <> 1 Then Throw New FormatException("table takes one name")
+                            table = Engine.GetTable(args(0))
+                            route = Nothing
+                        Case "key"
+                            If table Is Nothing Then Throw New FormatException("key outside a table section")
+                            table.Key.Clear()
+                            table.Key.AddRange(args)
+                        Case "column"
+                            If table Is Nothing Then Throw New FormatException("column outside a table section")
+                            Dim m As Match = Regex.Match(rest, "^(\S+)\s+(\S+?)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?(\s+identity)?$", RegexOptions.IgnoreCase)
+                            If Not m.Success Then Throw New FormatException("column <name> <type>[(size)] [identity]")
+                            Dim c As Column = table.Columns.Find(Function(x) String.Equals(x.Name, m.Groups(1).Value, StringComparison.OrdinalIgnoreCase))
+                            If c Is Nothing Then c = table.AddColumn(m.Groups(1).Value)
+                            c.Type = ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value)
+                            c.Identity = m.Groups(7).Success
+                        Case "row"
+                            If table Is Nothing Then Throw New FormatException("row outside a table section")
+                            Dim values As List(Of String) = SplitValues(rest)
+                            If values.Count > table.Columns.Count Then Throw New FormatException("more values than the " & table.Columns.Count & " columns declared")
+                            Dim row As New Dictionary(Of String, Cell)(StringComparer.OrdinalIgnoreCase)
+                            For i As Integer = 0 To values.Count - 1
+                                Dim c As Column = table.Columns(i)
+                                Dim v As Object = If(values(i) Is Nothing, Nothing, Engine.Convert(values(i), c.Type))
+                                If values(i) IsNot Nothing AndAlso v Is Nothing Then Throw New FormatException("'" & values(i) & "' is no " & c.Type.Kind.ToString() & " (column " & c.Name & ")")
+                                row(c.Name) = New Cell With {.Type = c.Type, .Value = v}
+                            Next
+                            Engine.FillIdentities(table, row)
+                            table.Rows.Add(row)
+                        Case "proc"
+                            Dim ok As Boolean = args.Length = 1 OrElse args.Length = 3 OrElse (args.Length = 2 AndAlso args(1).ToLowerInvariant() = "none")
+                            If Not ok Then Throw New FormatException("proc <name> [<operation> <table>] (none takes no table)")
+                            Dim name As String = Engine.PlainName(args(0))
+                            If Not Engine.Routes.TryGetValue(name, route) Then
+                                route = New Route
+                                Engine.Routes(name) = route
+                            End If
+                            If args.Length > 1 Then
+                                route.Op = CType([Enum].Parse(GetType(Operation), args(1), True), Operation)
+                                route.Table = If(args.Length = 3, args(2), "")
+                            End If
+                            table = Nothing
+                        Case "param"
+                            If route Is Nothing Then Throw New FormatException("param outside a proc section")
+                            If args.Length <> 2 OrElse Not args(0).StartsWith("@") Then Throw New FormatException("param @<name> <length>")
+                            route.Params.Add(New KeyValuePair(Of String, Integer)(args(0), Integer.Parse(args(1), CultureInfo.InvariantCulture)))
+                        Case Else
+                            Throw New FormatException("unknown statement '" & word & "'")
+                    End Select
+                Catch ex As Exception
+                    Throw New FormatException(path & "(" & lineNo & "): " & ex.Message)
+                End Try
+            Next
+        End Sub
+
+        Private Function ParseType(ByVal name As String, ByVal size As String, ByVal scale As String) As SqlType
+            Dim kind As SqlKind
+            If name.ToLowerInvariant() = "numeric" Then
+                kind = SqlKind.Decimal
+            ElseIf name.ToLowerInvariant() = "uniqueidentifier" Then
+                kind = SqlKind.Guid
+            ElseIf Not [Enum].TryParse(name, True, kind) OrElse IsNumeric(name) Then
+                Throw New FormatException("unknown type '" & name & "'")
+            End If
+            Dim t As New SqlType(kind)
+            If size.ToLowerInvariant() = "max" Then
+                t.Length = -1
+            ElseIf size.Length > 0 AndAlso kind = SqlKind.Decimal Then
+                t.Precision = CByte(size)
+                If scale.Length > 0 Then t.Scale = CByte(scale)
+            ElseIf size.Length > 0 Then
+                t.Length = CInt(size) * If(t.IsUnicode, 2, 1)
+            End If
+            Return t
+        End Function
+
+        ''' <summary>Values between "|", trimmed. NULL is NULL; "..." keeps the text inside as it is ("" for a quote).</summary>
+        Private Function SplitValues(ByVal text As String) As List(Of String)
+            Dim values As New List(Of String)
+            For Each m As Match In Regex.Matches("|" & text, "\|\s*(""(?<q>(?:[^""]|"""")*)""|(?<p>[^|]*))")
+                If m.Groups("q").Success Then
+                    values.Add(m.Groups("q").Value.Replace("""""", """"))
+                Else
+                    Dim v As String = m.Groups("p").Value.Trim()
+                    values.Add(If(String.Equals(v, "NULL", StringComparison.OrdinalIgnoreCase), Nothing, v))
+                End If
+            Next
+            Return values
+        End Function
+    End Module
+End Namespace

@@ -1,0 +1,610 @@
+' Stand-in for Microsoft SQL Server and the DRAVANIX stored procedures: the tables held in memory and
+' what a stored procedure does to them (the rules are described at the top of Program.vb).
+Imports System.Collections.Generic
+Imports System.Data.SqlTypes
+Imports System.Globalization
+Imports System.Text.RegularExpressions
+
+Namespace SqlServerStandIn
+
+    Public Enum SqlKind
+        [Char]
+        VarChar
+        NChar
+        NVarChar
+        Text
+        NText
+        TinyInt
+        SmallInt
+        Int
+        BigInt
+        Bit
+        Real
+        Float
+        [Decimal]
+        Money
+        SmallMoney
+        DateTime
+        SmallDateTime
+        [Date]
+        DateTime2
+        Guid
+        Binary
+        VarBinary
+        Image
+    End Enum
+
+    ''' <summary>A SQL type: Length is the size in bytes of a string or binary type (-1 = max, 0 = not given).</summary>
+    Public Class SqlType
+        Public Kind As SqlKind
+        Public Length As Integer
+        Public Precision As Byte = 18
+        Public Scale As Byte
+
+        Public Sub New(ByVal kind As SqlKind, Optional ByVal length As Integer = 0, Optional ByVal precision As Byte = 18, Optional ByVal scale As Byte = 0)
+            Me.Kind = kind : Me.Length = length : Me.Precision = precision : Me.Scale = scale
+        End Sub
+
+        Public Function Copy() As SqlType
+            Return New SqlType(Kind, Length, Precision, Scale)
+        End Function
+
+        Public ReadOnly Property IsString() As Boolean
+            Get
+                Return Kind <= SqlKind.NText
+            End Get
+        End Property
+
+        Public ReadOnly Property IsUnicode() As Boolean
+            Get
+                Return Kind = SqlKind.NChar OrElse Kind = SqlKind.NVarChar OrElse Kind = SqlKind.NText
+            End Get
+        End Property
+
+        Public ReadOnly Property IsInteger() As Boolean
+            Get
+                Return Kind >= SqlKind.TinyInt AndAlso Kind <= SqlKind.BigInt
+            End Get
+        End Property
+
+        Public ReadOnly Property IsNumber() As Boolean
+            Get
+                Return Kind >= SqlKind.TinyInt AndAlso Kind <= SqlKind.SmallMoney
+            End Get
+        End Property
+
+        Public ReadOnly Property IsDate() As Boolean
+            Get
+                Return Kind >= SqlKind.DateTime AndAlso Kind <= SqlKind.DateTime2
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>A stored value with the type it came with. Value Nothing is NULL.</summary>
+    Public Class Cell
+        Public Type As SqlType
+        Public Value As Object
+    End Class
+
+    Public Class Column
+        Public Name As String
+        Public Type As SqlType          ' Nothing when the column was made by a parameter
+        Public Seen As SqlType          ' the type of the first value stored in it
+        Public Identity As Boolean
+    End Class
+
+    Public Class Table
+        Public Name As String
+        Public Key As New List(Of String)
+        Public Columns As New List(Of Column)
+        Public Rows As New List(Of Dictionary(Of String, Cell))
+
+        Public Function AddColumn(ByVal name As String) As Column
+            Dim c As New Column With {.Name = name}
+            Columns.Add(c)
+            Return c
+        End Function
+    End Class
+
+    Public Class Param
+        Public Name As String           ' as the client sent it, with "@"
+        Public Output As Boolean
+        Public Type As SqlType
+        Public Value As Object
+    End Class
+
+    Public Class ResultSet
+        Public Names As New List(Of String)
+        Public Types As New List(Of SqlType)
+        Public Rows As New List(Of Object())
+    End Class
+
+    Public Class Outcome
+        Public Sets As New List(Of ResultSet)
+        Public RowsAffected As Long = -1
+        Public Note As String = ""
+    End Class
+
+    Public Class Transaction
+        Public Id As Long
+        Public Undo As New List(Of Action)
+    End Class
+
+    Public Enum Operation
+        None
+        Insert
+        Update
+        Delete
+        SelectAll
+        [Select]
+        Search
+    End Enum
+
+    Public Class Route
+        Public Op As Operation
+        Public Table As String
+        Public Params As New List(Of KeyValuePair(Of String, Integer))   ' for the syscolumns query
+    End Class
+
+    ''' <summary>An error the server reports with an ERROR token (number as SQL Server gives it).</summary>
+    Public Class SqlFault
+        Inherits Exception
+        Public ReadOnly Number As Integer
+
+        Public Sub New(ByVal number As Integer, ByVal message As String)
+            MyBase.New(message)
+            Me.Number = number
+        End Sub
+    End Class
+
+    Public Module Engine
+        Public ReadOnly Gate As New Object
+        Public ReadOnly Tables As New Dictionary(Of String, Table)(StringComparer.OrdinalIgnoreCase)
+        Public ReadOnly Routes As New Dictionary(Of String, Route)(StringComparer.OrdinalIgnoreCase)
+        ' Type prefixes, written in lowercase, longest first. AliasPrefixes are those the code's parameters
+        ' use; str, int, mny, bln and dt begin only field names (@dtgldistribusi is d + tgldistribusi).
+        Public ReadOnly Prefixes As String() = {"guid", "cur", "str", "int", "mny", "bln", "da", "dc", "dt", "s", "f", "b", "d", "g", "i"}
+        Public ReadOnly AliasPrefixes As String() = {"guid", "cur", "da", "dc", "s", "f", "b", "d", "g", "i"}
+        Private ReadOnly Invariant As CultureInfo = CultureInfo.InvariantCulture
+
+        Public Function GetTable(ByVal name As String) As Table
+            Dim t As Table = Nothing
+            If Not Tables.TryGetValue(name, t) Then
+                t = New Table With {.Name = name}
+                Tables(name) = t
+            End If
+            Return t
+        End Function
+
+        ''' <summary>"dbo.[x]", "[dbo].[x]" and "x" all give "x".</summary>
+        Public Function PlainName(ByVal name As String) As String
+            name = name.Replace("[", "").Replace("]", "").Trim()
+            Return name.Substring(name.LastIndexOf("."c) + 1).Trim()
+        End Function
+
+        ''' <summary>The operation and table of a procedure: its route in the data file, else sp(module)_(Entity)_(Operation).</summary>
+        Public Function Resolve(ByVal proc As String, ByRef table As String) As Operation
+            Dim r As Route = Nothing
+            If Routes.TryGetValue(proc, r) AndAlso r.Table IsNot Nothing Then
+                table = r.Table
+                Return r.Op
+            End If
+            Dim m As Match = Regex.Match(proc, "^sp[a-z]+_([^_]+)_(.+)$", RegexOptions.IgnoreCase)
+            If Not m.Success Then Return Operation.None
+            table = m.Groups(1).Value
+            Dim op As String = m.Groups(2).Value.ToLowerInvariant()
+            If op.StartsWith("insert") Then Return Operation.Insert
+            If op.StartsWith("update") Then Return Operation.Update
+            If op.StartsWith("delete") Then Return Operation.Delete
+            If op = "selectall" Then Return Operation.SelectAll
+            If op.StartsWith("select") OrElse op.StartsWith("get") Then Return Operation.Select
+            Return Operation.None
+        End Function
+
+        ''' <summary>The name without each known prefix (in lowercase) it starts with, longest prefix first.</summary>
+        Public Function Stripped(ByVal name As String, Optional ByVal list As String() = Nothing) As List(Of String)
+            Dim result As New List(Of String)
+            For Each p As String In If(list, Prefixes)
+                If name.Length > p.Length AndAlso name.StartsWith(p, StringComparison.Ordinal) Then result.Add(name.Substring(p.Length))
+            Next
+            Return result
+        End Function
+
+        ''' <summary>The name a column made by a parameter is also returned under: without its longest
+        ''' parameter prefix; Nothing when it has none.</summary>
+        Private Function AliasOf(ByVal name As String) As String
+            Dim s As List(Of String) = Stripped(name, AliasPrefixes)
+            Return If(s.Count > 0, s(0), Nothing)
+        End Function
+
+        ''' <summary>0: same name, 1: the parameter without its prefix is the column, 2: the column without its
+        ''' prefix is the parameter, 3: both without their prefixes are equal, -1: no match.</summary>
+        Public Function MatchLevel(ByVal param As String, ByVal column As String) As Integer
+            If Same(param, column) Then Return 0
+            Dim ps As List(Of String) = Stripped(param)
+            Dim cs As List(Of String) = Stripped(column)
+            If ps.Exists(Function(s) Same(s, column)) Then Return 1
+            If cs.Exists(Function(s) Same(s, param)) Then Return 2
+            If ps.Exists(Function(s) cs.Exists(Function(c) Same(s, c))) Then Return 3
+            Return -1
+        End Function
+
+        Private Function Same(ByVal a As String, ByVal b As String) As Boolean
+            Return String.Equals(a, b, StringComparison.OrdinalIgnoreCase)
+        End Function
+
+        Public Function FindColumn(ByVal t As Table, ByVal paramName As String) As Column
+            Dim name As String = paramName.TrimStart("@"c)
+            Dim best As Column = Nothing
+            Dim bestLevel As Integer = 4
+            For Each c As Column In t.Columns
+                Dim level As Integer = MatchLevel(name, c.Name)
+                If level >= 0 AndAlso level < bestLevel Then best = c : bestLevel = level
+            Next
+            Return best
+        End Function
+
+        Private Function FindParam(ByVal params As List(Of Param), ByVal column As String) As Param
+            Dim best As Param = Nothing
+            Dim bestLevel As Integer = 4
+            For Each p As Param In params
+                Dim level As Integer = MatchLevel(p.Name.TrimStart("@"c), column)
+                If level >= 0 AndAlso level < bestLevel Then best = p : bestLevel = level
+            Next
+            Return best
+        End Function
+
+        ''' <summary>Runs a stored procedure called as RPC.</summary>
+        Public Function Execute(ByVal procName As String, ByVal params As List(Of Param), ByVal tx As Transaction) As Outcome
+            Dim proc As String = PlainName(procName)
+            Dim tableName As String = Nothing
+            Dim op As Operation = Resolve(proc, tableName)
+            Dim o As New Outcome
+            If op = Operation.None Then
+                o.Note = "no table operation, empty answer"
+                Return o
+            End If
+            Dim inputs As List(Of Param) = params.FindAll(Function(p) Not p.Output)
+            SyncLock Gate
+                Dim t As Table = Nothing
+                If op = Operation.Insert Then t = GetTable(tableName) Else Tables.TryGetValue(tableName, t)
+                If t Is Nothing Then
+                    o.Note = op.ToString().ToLowerInvariant() & " " & tableName & ": no such table, empty answer"
+                    If op = Operation.Update OrElse op = Operation.Delete Then o.RowsAffected = 0
+                    SetRecCount(params, 0)
+                    Return o
+                End If
+                Select Case op
+                    Case Operation.Insert
+                        o.RowsAffected = Insert(t, params, tx)
+                    Case Operation.Update
+                        o.RowsAffected = Update(t, inputs, tx)
+                    Case Operation.Delete
+                        o.RowsAffected = Delete(t, inputs, tx)
+                    Case Operation.SelectAll
+                        AddSet(o, t, t.Rows)
+                    Case Operation.Select
+                        AddSet(o, t, t.Rows.FindAll(Function(r) Matches(t, r, inputs, False)))
+                    Case Operation.Search
+                        Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) Matches(t, r, inputs, True))
+                        AddSet(o, t, rows)
+                        SetRecCount(params, rows.Count)
+                End Select
+                o.Note = op.ToString().ToLowerInvariant() & " " & t.Name & ": " & If(o.Sets.Count > 0, o.Sets(0).Rows.Count, o.RowsAffected).ToString() & " row(s)"
+            End SyncLock
+            Return o
+        End Function
+
+        Private Sub SetRecCount(ByVal params As List(Of Param), ByVal count As Integer)
+            For Each p As Param In params
+                If p.Output AndAlso Same(p.Name, "@recCount") Then p.Value = Convert(count, p.Type)
+            Next
+        End Sub
+
+        Private Function Insert(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction) As Long
+            Dim row As New Dictionary(Of String, Cell)(StringComparer.OrdinalIgnoreCase)
+            For Each p As Param In params
+                Dim c As Column = FindColumn(t, p.Name)
+                If c Is Nothing Then c = t.AddColumn(p.Name.TrimStart("@"c))
+                If p.Output Then p.Value = Convert(NewValue(t, c.Name, p.Type), p.Type)
+                row(c.Name) = New Cell With {.Type = p.Type, .Value = p.Value}
+                If c.Seen Is Nothing Then c.Seen = p.Type
+            Next
+            FillIdentities(t, row)
+            If t.Key.Count > 0 AndAlso t.Key.TrueForAll(Function(k) row.ContainsKey(k) AndAlso row(k).Value IsNot Nothing) Then
+                For Each r As Dictionary(Of String, Cell) In t.Rows
+                    If t.Key.TrueForAll(Function(k) r.ContainsKey(k) AndAlso SameValue(r(k).Value, row(k).Value)) Then
+                        Throw New SqlFault(2627, "Violation of PRIMARY KEY constraint 'PK_" & t.Name & "'. Cannot insert duplicate key in object 'dbo." & t.Name & "'.")
+                    End If
+                Next
+            End If
+            t.Rows.Add(row)
+            If tx IsNot Nothing Then tx.Undo.Add(Sub() t.Rows.Remove(row))
+            Return 1
+        End Function
+
+        ''' <summary>Gives each identity column of the row that has no value a new one.</summary>
+        Public Sub FillIdentities(ByVal t As Table, ByVal row As Dictionary(Of String, Cell))
+            For Each c As Column In t.Columns
+                If c.Identity AndAlso (Not row.ContainsKey(c.Name) OrElse row(c.Name).Value Is Nothing) Then
+                    row(c.Name) = New Cell With {.Type = c.Type, .Value = Convert(NewValue(t, c.Name, c.Type), c.Type)}
+                End If
+            Next
+        End Sub
+
+        ''' <summary>A new GUID for a uniqueidentifier, else one more than the largest number in the column.</summary>
+        Private Function NewValue(ByVal t As Table, ByVal column As String, ByVal type As SqlType) As Object
+            If type IsNot Nothing AndAlso type.Kind = SqlKind.Guid Then Return System.Guid.NewGuid()
+            Dim max As Decimal = 0
+            For Each r As Dictionary(Of String, Cell) In t.Rows
+                Dim c As Cell = Nothing
+                If r.TryGetValue(column, c) AndAlso c.Value IsNot Nothing Then
+                    Dim d As Object = Convert(c.Value, New SqlType(SqlKind.Decimal))
+                    If d IsNot Nothing AndAlso CDec(d) > max Then max = CDec(d)
+                End If
+            Next
+            Return Decimal.Floor(max) + 1
+        End Function
+
+        ''' <summary>The parameters that pick the rows of an Update or Delete: the declared key columns that are
+        ''' given; else, for Delete, every parameter that names a column and, for Update, the first parameter.</summary>
+        Private Function KeyParams(ByVal t As Table, ByVal params As List(Of Param), ByVal forDelete As Boolean) As Dictionary(Of Param, Column)
+            Dim keys As New Dictionary(Of Param, Column)
+            For Each k As String In t.Key
+                Dim p As Param = FindParam(params, k)
+                If p IsNot Nothing Then keys(p) = t.Columns.Find(Function(c) Same(c.Name, k))
+            Next
+            If keys.Count = 0 Then
+                For Each p As Param In params
+                    Dim c As Column = FindColumn(t, p.Name)
+                    If c IsNot Nothing Then keys(p) = c
+                    If Not forDelete Then Exit For
+                Next
+            End If
+            Return keys
+        End Function
+
+        Private Function KeyMatches(ByVal row As Dictionary(Of String, Cell), ByVal keys As Dictionary(Of Param, Column)) As Boolean
+            For Each kv As KeyValuePair(Of Param, Column) In keys
+                Dim c As Cell = Nothing
+                If kv.Value Is Nothing OrElse Not row.TryGetValue(kv.Value.Name, c) OrElse Not SameValue(c.Value, kv.Key.Value) Then Return False
+            Next
+            Return True
+        End Function
+
+        Private Function Update(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction) As Long
+            Dim keys As Dictionary(Of Param, Column) = KeyParams(t, params, False)
+            If keys.Count = 0 Then Return 0
+            Dim count As Long = 0
+            For Each row As Dictionary(Of String, Cell) In t.Rows
+                If Not KeyMatches(row, keys) Then Continue For
+                Dim old As New Dictionary(Of String, Cell)(row, StringComparer.OrdinalIgnoreCase)
+                If tx IsNot Nothing Then
+                    Dim target As Dictionary(Of String, Cell) = row
+                    tx.Undo.Add(Sub()
+                                    target.Clear()
+                                    For Each kv As KeyValuePair(Of String, Cell) In old
+                                        target(kv.Key) = kv.Value
+                                    Next
+                                End Sub)
+                End If
+                For Each p As Param In params
+                    If keys.ContainsKey(p) Then Continue For
+                    Dim c As Column = FindColumn(t, p.Name)
+                    If c Is Nothing Then c = t.AddColumn(p.Name.TrimStart("@"c))
+                    row(c.Name) = New Cell With {.Type = p.Type, .Value = p.Value}
+                    If c.Seen Is Nothing Then c.Seen = p.Type
+                Next
+                count += 1
+            Next
+            Return count
+        End Function
+
+        Private Function Delete(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction) As Long
+            Dim keys As Dictionary(Of Param, Column) = KeyParams(t, params, True)
+            If keys.Count = 0 AndAlso params.Count > 0 Then Return 0
+            Dim count As Long = 0
+            For i As Integer = t.Rows.Count - 1 To 0 Step -1
+                Dim row As Dictionary(Of String, Cell) = t.Rows(i)
+                If Not KeyMatches(row, keys) Then Continue For
+                t.Rows.RemoveAt(i)
+                Dim index As Integer = i
+                If tx IsNot Nothing Then tx.Undo.Add(Sub() t.Rows.Insert(Math.Min(index, t.Rows.Count), row))
+                count += 1
+            Next
+            Return count
+        End Function
+
+        ''' <summary>Select: every non-NULL parameter that names a column must equal it. Search: string
+        ''' parameters match as a prefix, with * and % as wildcards (empty matches all).</summary>
+        Private Function Matches(ByVal t As Table, ByVal row As Dictionary(Of String, Cell), ByVal params As List(Of Param), ByVal search As Boolean) As Boolean
+            For Each p As Param In params
+                If p.Value Is Nothing Then Continue For
+                Dim c As Column = FindColumn(t, p.Name)
+                If c Is Nothing Then Continue For
+                Dim cell As Cell = Nothing
+                Dim value As Object = If(row.TryGetValue(c.Name, cell), cell.Value, Nothing)
+                If search AndAlso p.Type.IsString Then
+                    Dim pattern As String = CStr(p.Value).Replace("*", "%").TrimEnd()
+                    If pattern.Length = 0 Then Continue For
+                    If value Is Nothing Then Return False
+                    Dim rx As String = "^" & Regex.Escape(pattern).Replace("%", ".*").Replace("_", ".") & ".*$"
+                    If Not Regex.IsMatch(Text(value).TrimEnd(), rx, RegexOptions.IgnoreCase Or RegexOptions.Singleline) Then Return False
+                ElseIf Not SameValue(value, p.Value) Then
+                    Return False
+                End If
+            Next
+            Return True
+        End Function
+
+        ''' <summary>SQL equality: NULL equals nothing; strings ignore case and trailing spaces.</summary>
+        Public Function SameValue(ByVal a As Object, ByVal b As Object) As Boolean
+            If a Is Nothing OrElse b Is Nothing Then Return False
+            If IsNumber(a) AndAlso IsNumber(b) Then
+                If TypeOf a Is Double OrElse TypeOf a Is Single OrElse TypeOf b Is Double OrElse TypeOf b Is Single Then
+                    Return System.Convert.ToDouble(a) = System.Convert.ToDouble(b)
+                End If
+                Return System.Convert.ToDecimal(a) = System.Convert.ToDecimal(b)
+            End If
+            If TypeOf a Is Date OrElse TypeOf b Is Date Then
+                Dim da As Object = Convert(a, New SqlType(SqlKind.DateTime))
+                Dim db As Object = Convert(b, New SqlType(SqlKind.DateTime))
+                Return da IsNot Nothing AndAlso db IsNot Nothing AndAlso CDate(da) = CDate(db)
+            End If
+            Return String.Equals(Text(a).TrimEnd(" "c), Text(b).TrimEnd(" "c), StringComparison.OrdinalIgnoreCase)
+        End Function
+
+        Private Function IsNumber(ByVal v As Object) As Boolean
+            Return TypeOf v Is Byte OrElse TypeOf v Is Short OrElse TypeOf v Is Integer OrElse TypeOf v Is Long OrElse
+                TypeOf v Is Decimal OrElse TypeOf v Is Double OrElse TypeOf v Is Single OrElse TypeOf v Is Boolean
+        End Function
+
+        Public Function Text(ByVal v As Object) As String
+            If TypeOf v Is Boolean Then Return If(CBool(v), "1", "0")
+            If TypeOf v Is Date Then Return CDate(v).ToString("yyyy-MM-dd HH:mm:ss.fff", Invariant)
+            If TypeOf v Is Byte() Then Return BitConverter.ToString(CType(v, Byte())).Replace("-", "")
+            Return System.Convert.ToString(v, Invariant)
+        End Function
+
+        ''' <summary>The value in the .NET type that goes with the SQL type; Nothing when it does not convert.</summary>
+        Public Function Convert(ByVal v As Object, ByVal type As SqlType) As Object
+            If v Is Nothing Then Return Nothing
+            Try
+                Dim s As String = TryCast(v, String)
+                Select Case type.Kind
+                    Case SqlKind.Char, SqlKind.VarChar, SqlKind.NChar, SqlKind.NVarChar, SqlKind.Text, SqlKind.NText
+                        Return Text(v)
+                    Case SqlKind.TinyInt, SqlKind.SmallInt, SqlKind.Int, SqlKind.BigInt
+                        Dim n As Long = If(s IsNot Nothing, Long.Parse(s.Trim(), NumberStyles.Any, Invariant), System.Convert.ToInt64(v))
+                        If type.Kind = SqlKind.TinyInt Then Return CByte(n)
+                        If type.Kind = SqlKind.SmallInt Then Return CShort(n)
+                        If type.Kind = SqlKind.Int Then Return CInt(n)
+                        Return n
+                    Case SqlKind.Bit
+                        If s IsNot Nothing Then
+                            s = s.Trim().ToLowerInvariant()
+                            Return s = "1" OrElse s = "true"
+                        End If
+                        Return System.Convert.ToBoolean(v)
+                    Case SqlKind.Real
+                        Return If(s IsNot Nothing, Single.Parse(s.Trim(), NumberStyles.Any, Invariant), System.Convert.ToSingle(v))
+                    Case SqlKind.Float
+                        Return If(s IsNot Nothing, Double.Parse(s.Trim(), NumberStyles.Any, Invariant), System.Convert.ToDouble(v))
+                    Case SqlKind.Decimal, SqlKind.Money, SqlKind.SmallMoney
+                        Return If(s IsNot Nothing, Decimal.Parse(s.Trim(), NumberStyles.Any, Invariant), System.Convert.ToDecimal(v))
+                    Case SqlKind.DateTime, SqlKind.SmallDateTime, SqlKind.Date, SqlKind.DateTime2
+                        If s IsNot Nothing Then Return Date.Parse(s.Trim(), Invariant)
+                        Return CDate(v)
+                    Case SqlKind.Guid
+                        If TypeOf v Is Guid Then Return v
+                        Return New Guid(Text(v).Trim())
+                    Case Else
+                        If TypeOf v Is Byte() Then Return v
+                        If s IsNot Nothing Then Return System.Text.Encoding.Unicode.GetBytes(s)
+                        Return Nothing
+                End Select
+            Catch ex As Exception
+                Return Nothing
+            End Try
+        End Function
+
+        ''' <summary>The type a column is returned in: the declared one, else one that holds the types of its values.</summary>
+        Private Function ColumnType(ByVal t As Table, ByVal c As Column, ByVal rows As List(Of Dictionary(Of String, Cell))) As SqlType
+            If c.Type IsNot Nothing Then Return c.Type.Copy()
+            Dim types As New List(Of SqlType)
+            For Each source As List(Of Dictionary(Of String, Cell)) In {rows, t.Rows}
+                For Each r As Dictionary(Of String, Cell) In source
+                    Dim cell As Cell = Nothing
+                    If r.TryGetValue(c.Name, cell) AndAlso cell.Type IsNot Nothing Then types.Add(cell.Type)
+                Next
+                If types.Count > 0 Then Exit For
+            Next
+            If types.Count = 0 Then Return If(c.Seen, New SqlType(SqlKind.NVarChar)).Copy()
+            Dim first As SqlType = types(0)
+            If types.TrueForAll(Function(x) x.Kind = first.Kind) Then
+                Dim result As SqlType = first.Copy()
+                If result.Kind = SqlKind.Decimal Then result.Precision = 38 : result.Scale = CByte(types.Max(Function(x) CInt(x.Scale)))
+                Return result
+            End If
+            If types.TrueForAll(Function(x) x.IsString) Then
+                If types.Exists(Function(x) x.IsUnicode) Then Return New SqlType(SqlKind.NVarChar)
+                Return New SqlType(SqlKind.VarChar)
+            End If
+            If types.TrueForAll(Function(x) x.IsInteger) Then Return New SqlType(types.Max(Function(x) x.Kind))
+            If types.TrueForAll(Function(x) x.IsNumber) Then
+                If types.Exists(Function(x) x.Kind = SqlKind.Real OrElse x.Kind = SqlKind.Float) Then Return New SqlType(SqlKind.Float)
+                If types.Exists(Function(x) x.Kind = SqlKind.Decimal) Then
+                    Return New SqlType(SqlKind.Decimal, 0, 38, CByte(Math.Max(4, types.Max(Function(x) CInt(x.Scale)))))
+                End If
+                If types.Exists(Function(x) x.Kind = SqlKind.Money OrElse x.Kind = SqlKind.SmallMoney) Then Return New SqlType(SqlKind.Money)
+                Return New SqlType(SqlKind.BigInt)
+            End If
+            If types.TrueForAll(Function(x) x.IsDate) Then Return New SqlType(SqlKind.DateTime)
+            Return New SqlType(SqlKind.NVarChar)
+        End Function
+
+        ''' <summary>A result set of the rows: every column under its name, then each column that a parameter
+        ''' made also under its name without a known prefix, where that name is taken by no other column.</summary>
+        Private Sub AddSet(ByVal o As Outcome, ByVal t As Table, ByVal rows As List(Of Dictionary(Of String, Cell)))
+            If t.Columns.Count = 0 Then Return
+            Dim rs As New ResultSet
+            Dim sources As New List(Of Column)
+            Dim taken As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+            Dim aliasCount As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
+            For Each c As Column In t.Columns
+                rs.Names.Add(c.Name) : rs.Types.Add(ColumnType(t, c, rows)) : sources.Add(c)
+                taken.Add(c.Name)
+                Dim s As String = AliasOf(c.Name)
+                If c.Type Is Nothing AndAlso s IsNot Nothing Then aliasCount(s) = If(aliasCount.ContainsKey(s), aliasCount(s), 0) + 1
+            Next
+            For i As Integer = 0 To t.Columns.Count - 1
+                Dim s As String = AliasOf(t.Columns(i).Name)
+                If t.Columns(i).Type Is Nothing AndAlso s IsNot Nothing AndAlso aliasCount(s) = 1 AndAlso Not taken.Contains(s) Then
+                    rs.Names.Add(s) : rs.Types.Add(rs.Types(i)) : sources.Add(t.Columns(i))
+                End If
+            Next
+            For Each r As Dictionary(Of String, Cell) In rows
+                Dim values(sources.Count - 1) As Object
+                For i As Integer = 0 To sources.Count - 1
+                    Dim cell As Cell = Nothing
+                    If r.TryGetValue(sources(i).Name, cell) Then values(i) = Convert(cell.Value, rs.Types(i))
+                Next
+                rs.Rows.Add(values)
+            Next
+            o.Sets.Add(rs)
+        End Sub
+
+        ''' <summary>A text command (SQL batch or sp_executesql). Only the syscolumns query of SearchEngine is
+        ''' answered; any other text gets no rows and 0 rows affected.</summary>
+        Public Function RunText(ByVal sql As String, ByVal params As List(Of Param)) As Outcome
+            Dim o As New Outcome With {.RowsAffected = 0, .Note = "text, empty answer"}
+            Dim m As Match = Regex.Match(sql, "from\s+syscolumns\s.*object_id\s*\(\s*(@\w+)\s*\)", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+            If Not m.Success Then Return o
+            Dim p As Param = params.Find(Function(x) Same(x.Name, m.Groups(1).Value))
+            Dim rs As New ResultSet
+            rs.Names.AddRange({"name", "type", "length"})
+            rs.Types.AddRange({New SqlType(SqlKind.NVarChar, 256), New SqlType(SqlKind.TinyInt), New SqlType(SqlKind.SmallInt)})
+            Dim r As Route = Nothing
+            SyncLock Gate
+                If p IsNot Nothing AndAlso p.Value IsNot Nothing AndAlso Routes.TryGetValue(PlainName(Text(p.Value)), r) Then
+                    For Each kv As KeyValuePair(Of String, Integer) In r.Params
+                        rs.Rows.Add(New Object() {kv.Key, CByte(39), CShort(kv.Value)})
+                    Next
+                End If
+            End SyncLock
+            o.Sets.Add(rs)
+            o.RowsAffected = -1
+            o.Note = "syscolumns: " & rs.Rows.Count & " parameter(s)"
+            Return o
+        End Function
+
+        Public Sub Rollback(ByVal tx As Transaction)
+            SyncLock Gate
+                For i As Integer = tx.Undo.Count - 1 To 0 Step -1
+                    tx.Undo(i)()
+                Next
+                tx.Undo.Clear()
+            End SyncLock
+        End Sub
+    End Module
+End Namespace
