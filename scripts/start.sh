@@ -5,9 +5,9 @@
 set -euo pipefail
 ROOT="$(cd "$(dirname "$0")/.." && pwd)"
 RUN="$ROOT/.run"
-SQL_PORT=14330
-FCGI_PORT=9123
-HTTP_PORT=8080
+SQL_PORT=${DRAVANIX_SQL_PORT:-14330}
+FCGI_PORT=${DRAVANIX_FCGI_PORT:-9123}
+HTTP_PORT=${DRAVANIX_HTTP_PORT:-8080}
 export MONO_IOMAP=all
 
 "$ROOT/scripts/stop.sh"

@@ -7,7 +7,8 @@ Imports System.Text.RegularExpressions
 ''' session) and posts a page's form back with its hidden state and the given fields.
 ''' </summary>
 Public Class WebPage
-    Public Const Site As String = "http://127.0.0.1:8080"
+    ''' <summary>The site of scripts/start.sh (port 8080 unless DRAVANIX_HTTP_PORT says otherwise).</summary>
+    Public Shared ReadOnly Site As String = "http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("DRAVANIX_HTTP_PORT"), "8080")
     Private ReadOnly _cookies As New CookieContainer()
 
     Public Property Url As String

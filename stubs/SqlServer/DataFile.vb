@@ -52,8 +52,9 @@ Namespace SqlServerStandIn
                             Engine.FillIdentities(table, row)
                             table.Rows.Add(row)
                         Case "proc"
-                            Dim ok As Boolean = args.Length = 1 OrElse args.Length = 3 OrElse (args.Length = 2 AndAlso args(1).ToLowerInvariant() = "none")
-                            If Not ok Then Throw New FormatException("proc <name> [<operation> <table>] (none takes no table)")
+                            Dim isMax As Boolean = args.Length >= 2 AndAlso args(1).ToLowerInvariant() = "max"
+                            Dim ok As Boolean = args.Length = 1 OrElse (args.Length = 3 AndAlso Not isMax) OrElse (args.Length = 2 AndAlso args(1).ToLowerInvariant() = "none") OrElse (isMax AndAlso args.Length = 6 AndAlso args(4).ToLowerInvariant() = "as")
+                            If Not ok Then Throw New FormatException("proc <name> [<operation> <table>] (none takes no table; max <table> <column> as <result>)")
                             Dim name As String = Engine.PlainName(args(0))
                             If Not Engine.Routes.TryGetValue(name, route) Then
                                 route = New Route
@@ -61,7 +62,8 @@ Namespace SqlServerStandIn
                             End If
                             If args.Length > 1 Then
                                 route.Op = CType([Enum].Parse(GetType(Operation), args(1), True), Operation)
-                                route.Table = If(args.Length = 3, args(2), "")
+                                route.Table = If(args.Length >= 3, args(2), "")
+                                If isMax Then route.Column = args(3) : route.ResultName = args(5)
                             End If
                             table = Nothing
                         Case "param"

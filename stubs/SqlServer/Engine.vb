@@ -138,12 +138,14 @@ Namespace SqlServerStandIn
         SelectAll
         [Select]
         Search
+        Max
     End Enum
 
     Public Class Route
         Public Op As Operation
         Public Table As String
         Public Params As New List(Of KeyValuePair(Of String, Integer))   ' for the syscolumns query
+        Public Column As String, ResultName As String                      ' max: the column and its result name
     End Class
 
     ''' <summary>An error the server reports with an ERROR token (number as SQL Server gives it).</summary>
@@ -189,7 +191,7 @@ Namespace SqlServerStandIn
                 table = r.Table
                 Return r.Op
             End If
-            Dim m As Match = Regex.Match(proc, "^sp[a-z]+_([^_]+)_(.+)$", RegexOptions.IgnoreCase)
+            Dim m As Match = Regex.Match(proc, "^sp[a-z]+_(.+?)_((?:insert|update|delete|select|get).*)$", RegexOptions.IgnoreCase)
             If Not m.Success Then Return Operation.None
             table = m.Groups(1).Value
             Dim op As String = m.Groups(2).Value.ToLowerInvariant()
@@ -233,15 +235,27 @@ Namespace SqlServerStandIn
             Return String.Equals(a, b, StringComparison.OrdinalIgnoreCase)
         End Function
 
-        Public Function FindColumn(ByVal t As Table, ByVal paramName As String) As Column
+        Public Function FindColumn(ByVal t As Table, ByVal paramName As String, Optional ByVal taken As HashSet(Of Column) = Nothing) As Column
             Dim name As String = paramName.TrimStart("@"c)
             Dim best As Column = Nothing
             Dim bestLevel As Integer = 4
             For Each c As Column In t.Columns
+                If taken IsNot Nothing AndAlso taken.Contains(c) Then Continue For
                 Dim level As Integer = MatchLevel(name, c.Name)
                 If level >= 0 AndAlso level < bestLevel Then best = c : bestLevel = level
             Next
             Return best
+        End Function
+
+        ''' <summary>The columns that a parameter of the request names exactly: no other parameter of it is
+        ''' stored there (@bppn and @fppn are two columns, not one).</summary>
+        Private Function ColumnsNamedExactly(ByVal t As Table, ByVal params As List(Of Param)) As HashSet(Of Column)
+            Dim taken As New HashSet(Of Column)
+            For Each p As Param In params
+                Dim c As Column = t.Columns.Find(Function(x) Same(x.Name, p.Name.TrimStart("@"c)))
+                If c IsNot Nothing Then taken.Add(c)
+            Next
+            Return taken
         End Function
 
         Private Function FindParam(ByVal params As List(Of Param), ByVal column As String) As Param
@@ -289,6 +303,8 @@ Namespace SqlServerStandIn
                         Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) Matches(t, r, inputs, True))
                         AddSet(o, t, rows)
                         SetRecCount(params, rows.Count)
+                    Case Operation.Max
+                        AddMax(o, t, Routes(proc), t.Rows.FindAll(Function(r) Matches(t, r, inputs, False)))
                 End Select
                 o.Note = op.ToString().ToLowerInvariant() & " " & t.Name & ": " & If(o.Sets.Count > 0, o.Sets(0).Rows.Count, o.RowsAffected).ToString() & " row(s)"
             End SyncLock
@@ -303,9 +319,12 @@ Namespace SqlServerStandIn
 
         Private Function Insert(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction) As Long
             Dim row As New Dictionary(Of String, Cell)(StringComparer.OrdinalIgnoreCase)
+            Dim taken As HashSet(Of Column) = ColumnsNamedExactly(t, params)
             For Each p As Param In params
-                Dim c As Column = FindColumn(t, p.Name)
+                Dim c As Column = t.Columns.Find(Function(x) Same(x.Name, p.Name.TrimStart("@"c)))
+                If c Is Nothing Then c = FindColumn(t, p.Name, taken)
                 If c Is Nothing Then c = t.AddColumn(p.Name.TrimStart("@"c))
+                taken.Add(c)
                 If p.Output Then p.Value = Convert(NewValue(t, c.Name, p.Type), p.Type)
                 row(c.Name) = New Cell With {.Type = p.Type, .Value = p.Value}
                 If c.Seen Is Nothing Then c.Seen = p.Type
@@ -388,10 +407,13 @@ Namespace SqlServerStandIn
                                     Next
                                 End Sub)
                 End If
+                Dim taken As HashSet(Of Column) = ColumnsNamedExactly(t, params)
                 For Each p As Param In params
                     If keys.ContainsKey(p) Then Continue For
-                    Dim c As Column = FindColumn(t, p.Name)
+                    Dim c As Column = t.Columns.Find(Function(x) Same(x.Name, p.Name.TrimStart("@"c)))
+                    If c Is Nothing Then c = FindColumn(t, p.Name, taken)
                     If c Is Nothing Then c = t.AddColumn(p.Name.TrimStart("@"c))
+                    taken.Add(c)
                     row(c.Name) = New Cell With {.Type = p.Type, .Value = p.Value}
                     If c.Seen Is Nothing Then c.Seen = p.Type
                 Next
@@ -545,6 +567,27 @@ Namespace SqlServerStandIn
 
         ''' <summary>A result set of the rows: every column under its name, then each column that a parameter
         ''' made also under its name without a known prefix, where that name is taken by no other column.</summary>
+        ''' <summary>max route: one row, one column (the route's result name) with the largest value of the
+        ''' route's column among the rows (NULL when there is none).</summary>
+        Private Sub AddMax(ByVal o As Outcome, ByVal t As Table, ByVal route As Route, ByVal rows As List(Of Dictionary(Of String, Cell)))
+            Dim best As Cell = Nothing
+            For Each r As Dictionary(Of String, Cell) In rows
+                Dim c As Cell = Nothing
+                If r.TryGetValue(route.Column, c) AndAlso c.Value IsNot Nothing AndAlso (best Is Nothing OrElse Compare(c.Value, best.Value) > 0) Then best = c
+            Next
+            Dim rs As New ResultSet
+            rs.Names.Add(route.ResultName)
+            rs.Types.Add(If(best Is Nothing, New SqlType(SqlKind.NVarChar, 50), best.Type))
+            rs.Rows.Add(New Object() {If(best Is Nothing, Nothing, best.Value)})
+            o.Sets.Add(rs)
+        End Sub
+
+        Private Function Compare(ByVal a As Object, ByVal b As Object) As Integer
+            If IsNumber(a) AndAlso IsNumber(b) Then Return CDec(a).CompareTo(CDec(b))
+            If TypeOf a Is DateTime AndAlso TypeOf b Is DateTime Then Return CDate(a).CompareTo(CDate(b))
+            Return String.Compare(Text(a).TrimEnd(), Text(b).TrimEnd(), StringComparison.OrdinalIgnoreCase)
+        End Function
+
         Private Sub AddSet(ByVal o As Outcome, ByVal t As Table, ByVal rows As List(Of Dictionary(Of String, Cell)))
             If t.Columns.Count = 0 Then Return
             Dim rs As New ResultSet

@@ -9,7 +9,8 @@
 ' Procedures. A name is taken without schema and brackets (dbo.[x], [dbo].[x] -> x) and, like every
 ' table, column and string comparison, without regard to case; strings also compare without trailing
 ' spaces. The data file can route a procedure to a table and an operation; else a name
-' sp<module>_<Entity>_<Operation> works on table <Entity>:
+' sp<module>_<Entity>_<Operation> works on table <Entity>, where <Operation> is the first part (after the
+' module) that begins with Insert, Update, Delete, Select or Get (sprj_Tarif_Obat_SelectOne: Tarif_Obat):
 '   Insert...   adds a row of the parameters. An output parameter gets a new value that is stored in the
 '               row and returned: a new GUID for uniqueidentifier, else one more than the largest number
 '               in its column. A column declared "identity" that gets no value is filled the same way. A
@@ -23,6 +24,8 @@
 '   SelectAll   returns every row.
 '   Select... / Get...   returns the rows whose columns equal the parameters given; a parameter that names
 '               no column, or is NULL, is ignored.
+'   max (by route only)   one row with the largest value of the route's column among the rows that match
+'               as a select does, under the route's result name (GetMaxNo... procedures).
 '   search (by route only)   like Select, but string parameters match as a prefix with * and % as
 '               wildcards (empty matches all); the output parameter @recCount gets the number of rows.
 '   Anything else, an unknown procedure or a missing table answers with no result set and no error
@@ -35,7 +38,9 @@
 ' Columns. A parameter names a column when both names are equal (case aside) once a known type prefix,
 ' written in lowercase, is removed from either or both: guid cur str int mny bln da dc dt s f b d g i (so
 ' @skdGudang, @kdGudang and kdGudang are one column, and @discpasien still finds discpasien). The closest
-' match wins: same name, then parameter without prefix, then column without prefix, then both. A
+' match wins: same name, then parameter without prefix, then column without prefix, then both. An Insert
+' or Update stores each parameter in a column of its own: a column that another of its parameters names
+' exactly, or that an earlier one took, is not matched loosely (@bppn and @fppn stay two columns). A
 ' parameter that names no column makes a new column named as the parameter without "@".
 ' Values keep the type they came with (the parameter's TDS type); a column declared in the data file is
 ' returned in its declared type, any other in the type of its values (a mix becomes a wider type or
