@@ -175,6 +175,34 @@ Public Class CoverageInstansi
 
     End Function
 
+    ''' <summary>
+    ''' Loads the row of the current KdInstansi, KdItem and App into the fields. Returns the table,
+    ''' empty when no row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("sprs_CoverageInstansi_SelectOne", _
+            New SqlParameter("@kdinstansi", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdInstansi), _
+            New SqlParameter("@kditem", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdItem), _
+            New SqlParameter("@App", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _app))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kdInstansi")) Then _kdInstansi = CStr(.Item("kdInstansi"))
+                If Not IsDBNull(.Item("app")) Then _app = CStr(.Item("app"))
+                If Not IsDBNull(.Item("kdItem")) Then _kdItem = CStr(.Item("kdItem"))
+                If Not IsDBNull(.Item("usrInsert")) Then _usrInsert = CStr(.Item("usrInsert"))
+                If Not IsDBNull(.Item("usrUpdate")) Then _usrUpdate = CStr(.Item("usrUpdate"))
+                If Not IsDBNull(.Item("nilaiPc")) Then _nilaiPc = CDec(.Item("nilaiPc"))
+                If Not IsDBNull(.Item("nilaiRp1")) Then _nilaiRp1 = CDec(.Item("nilaiRp1"))
+                If Not IsDBNull(.Item("nilaiRp2")) Then _nilaiRp2 = CDec(.Item("nilaiRp2"))
+                If Not IsDBNull(.Item("nilaiRp3")) Then _nilaiRp3 = CDec(.Item("nilaiRp3"))
+                If Not IsDBNull(.Item("nilaiRp4")) Then _nilaiRp4 = CDec(.Item("nilaiRp4"))
+                If Not IsDBNull(.Item("include")) Then _include = CBool(.Item("include"))
+                If Not IsDBNull(.Item("fPersen")) Then _fPersen = CBool(.Item("fPersen"))
+            End With
+        End If
+        Return table
+    End Function
+
 #End Region
 
 End Class

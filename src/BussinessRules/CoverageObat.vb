@@ -142,6 +142,27 @@ Public Class CoverageObat
     End Function
 
     ''' <summary>
+    ''' Loads the row of the current KdInstansi and KdBarang into the fields. Returns the table,
+    ''' empty when no row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_CoverageObat_SelectOne", _
+            New SqlParameter("@skdinstansi", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, String.Empty, DataRowVersion.Proposed, _kdinstansi), _
+            New SqlParameter("@skdbarang", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, String.Empty, DataRowVersion.Proposed, _kdbarang))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kdinstansi")) Then _kdinstansi = CStr(.Item("kdinstansi"))
+                If Not IsDBNull(.Item("kdbarang")) Then _kdbarang = CStr(.Item("kdbarang"))
+                If Not IsDBNull(.Item("diskon")) Then _diskonPersen = CDbl(.Item("diskon"))
+                If Not IsDBNull(.Item("ddiskon")) Then _diskonAmount = CDec(.Item("ddiskon"))
+                If Not IsDBNull(.Item("persendisc")) Then _PersenDisc = CBool(.Item("persendisc"))
+                If Not IsDBNull(.Item("amountdisc")) Then _AmountDisc = CBool(.Item("amountdisc"))
+            End With
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
     ''' Needs KdInstansi to be set. On failure it returns Nothing rather than an empty table, so
     ''' callers should check the result before reading rows.
     ''' </summary>

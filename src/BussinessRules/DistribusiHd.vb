@@ -157,6 +157,32 @@ Public Class DistribusiHd
             sqlDataAdapter.Dispose()
         End Try
     End Function
+
+    ''' <summary>
+    ''' Loads the row of the current nodistribusi into the fields. Returns the table, empty when no
+    ''' row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_DistribusiHD_SelectOne", New SqlParameter("@snodistribusi", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _nodistribusi))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("nodistribusi")) Then _nodistribusi = CStr(.Item("nodistribusi"))
+                If Not IsDBNull(.Item("tgldistribusi")) Then _tgldistribusi = CDate(.Item("tgldistribusi"))
+                If Not IsDBNull(.Item("tipe")) Then _tipe = CStr(.Item("tipe"))
+                If Not IsDBNull(.Item("keterangan")) Then _keterangan = CStr(.Item("keterangan"))
+                If Not IsDBNull(.Item("gudangid")) Then _gudangid = CStr(.Item("gudangid"))
+                If Not IsDBNull(.Item("lokasiid")) Then _lokasiid = CStr(.Item("lokasiid"))
+                If Not IsDBNull(.Item("gudangid2")) Then _gudangid2 = CStr(.Item("gudangid2"))
+                If Not IsDBNull(.Item("lokasiid2")) Then _lokasiid2 = CStr(.Item("lokasiid2"))
+                If Not IsDBNull(.Item("lupdate1")) Then _lupdate1 = CDate(.Item("lupdate1"))
+                If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                If Not IsDBNull(.Item("fppn")) Then _fppn = CDbl(.Item("fppn"))
+                If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+            End With
+        End If
+        Return table
+    End Function
+
     ''' <summary>
     ''' Lists request documents not yet posted, in the same table shape as SelectAll. It returns
     ''' Nothing on failure.

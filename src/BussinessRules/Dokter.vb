@@ -33,6 +33,24 @@ Public Class Dokter
     End Sub
 
 #End Region
+
+    ''' <summary>
+    ''' Loads the row of the current Kode into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("sprs_Dokter_SelectOne", New SqlParameter("@kode", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kode))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kode")) Then _kode = CStr(.Item("kode"))
+                If Not IsDBNull(.Item("nama")) Then _nama = CStr(.Item("nama"))
+                If Not IsDBNull(.Item("aktif")) Then _aktif = CBool(.Item("aktif"))
+                If Not IsDBNull(.Item("DokKdSMF")) Then _DokKdSMF = CStr(.Item("DokKdSMF"))
+            End With
+        End If
+        Return table
+    End Function
+
     ''' <summary>
     ''' Code and name reject SqlString.Null. An empty string is still accepted.
     ''' </summary>

@@ -288,6 +288,26 @@ Inherits BRInteractionBase
 
     End Function
 
+    ''' <summary>
+    ''' Loads the row of the current KdBarang and Satuanalt into the fields. Returns the table,
+    ''' empty when no row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_Faktor_SelectOne", _
+            New SqlParameter("@skdBarang", _kdBarang), _
+            New SqlParameter("@ssatuanalt", _satuanalt))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kdBarang")) Then _kdBarang = CStr(.Item("kdBarang"))
+                If Not IsDBNull(.Item("satuanalt")) Then _satuanalt = CStr(.Item("satuanalt"))
+                If Not IsDBNull(.Item("kdProduksi")) Then _kdProduksi = CStr(.Item("kdProduksi"))
+                If Not IsDBNull(.Item("faktor")) Then _faktor = CDbl(.Item("faktor"))
+                If Not IsDBNull(.Item("isActive")) Then _isActive = CBool(.Item("isActive"))
+            End With
+        End If
+        Return table
+    End Function
+
 
     ''' <summary>
     ''' Returns the first column of the first row the procedure gives for the user code. If there

@@ -427,6 +427,82 @@ Namespace BussinessRules
         End Function
 
         ''' <summary>
+        ''' Loads the row of the current Kdinstansi into the fields. Returns the table, empty when
+        ''' no row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("dbo.[sprs_instansi_SelectOne]", New SqlParameter("@skdinstansi", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _kdinstansi))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("kdinstansi")) Then _kdinstansi = CStr(.Item("kdinstansi"))
+                    If Not IsDBNull(.Item("nminstansi")) Then _nminstansi = CStr(.Item("nminstansi"))
+                    If Not IsDBNull(.Item("kdtipe")) Then _kdtipe = CStr(.Item("kdtipe"))
+                    If Not IsDBNull(.Item("kdofficer")) Then _kdofficer = CStr(.Item("kdofficer"))
+                    If Not IsDBNull(.Item("contactperson")) Then _contactperson = CStr(.Item("contactperson"))
+                    If Not IsDBNull(.Item("nohpcperson")) Then _nohpcperson = CStr(.Item("nohpcperson"))
+                    If Not IsDBNull(.Item("almtinstansi")) Then _almtinstansi = CStr(.Item("almtinstansi"))
+                    If Not IsDBNull(.Item("notelp")) Then _notelp = CStr(.Item("notelp"))
+                    If Not IsDBNull(.Item("nofax")) Then _nofax = CStr(.Item("nofax"))
+                    If Not IsDBNull(.Item("jatahkls")) Then _jatahkls = CBool(.Item("jatahkls"))
+                    If Not IsDBNull(.Item("tglmulai")) Then _tglmulai = CDate(.Item("tglmulai"))
+                    If Not IsDBNull(.Item("tglakhir")) Then _tglakhir = CDate(.Item("tglakhir"))
+                    If Not IsDBNull(.Item("keterangan")) Then _keterangan = CStr(.Item("keterangan"))
+                    If Not IsDBNull(.Item("kdaccount")) Then _kdaccount = CStr(.Item("kdaccount"))
+                    If Not IsDBNull(.Item("ringkasan")) Then _ringkasan = CStr(.Item("ringkasan"))
+                    If Not IsDBNull(.Item("nokontrak")) Then _nokontrak = CStr(.Item("nokontrak"))
+                    If Not IsDBNull(.Item("IsBiayaAdm")) Then _isBiayaAdm = CBool(.Item("IsBiayaAdm"))
+                    If Not IsDBNull(.Item("IsAdmGlobal")) Then _isAdmGlobal = CBool(.Item("IsAdmGlobal"))
+                    If Not IsDBNull(.Item("IsAdmPersen")) Then _isAdmPersen = CBool(.Item("IsAdmPersen"))
+                    If Not IsDBNull(.Item("persenadm")) Then _persenadm = CDbl(.Item("persenadm"))
+                    If Not IsDBNull(.Item("amountadm")) Then _amountadm = CDec(.Item("amountadm"))
+                    If Not IsDBNull(.Item("aktif")) Then _aktif = CBool(.Item("aktif"))
+                    If Not IsDBNull(.Item("markuprj")) Then _markuprj = CDbl(.Item("markuprj"))
+                    If Not IsDBNull(.Item("markupri")) Then _markupri = CDbl(.Item("markupri"))
+                    If Not IsDBNull(.Item("markuprd")) Then _markuprd = CDbl(.Item("markuprd"))
+                    If Not IsDBNull(.Item("markupBbs")) Then _markupbbs = CDbl(.Item("markupBbs"))
+                    If Not IsDBNull(.Item("kdpos")) Then _kdpos = CStr(.Item("kdpos"))
+                    If Not IsDBNull(.Item("kelurahan")) Then _kelurahan = CStr(.Item("kelurahan"))
+                    If Not IsDBNull(.Item("kecamatan")) Then _kecamatan = CStr(.Item("kecamatan"))
+                    If Not IsDBNull(.Item("dati2")) Then _dati2 = CStr(.Item("dati2"))
+                    If Not IsDBNull(.Item("AfterDisc")) Then _afterDisc = CBool(.Item("AfterDisc"))
+                    If Not IsDBNull(.Item("jaminobat")) Then _jaminobat = CBool(.Item("jaminobat"))
+                    If Not IsDBNull(.Item("jaminselisih")) Then _jaminselisih = CBool(.Item("jaminselisih"))
+                    If Not IsDBNull(.Item("amountdisc")) Then _amountdisc = CDec(.Item("amountdisc"))
+                    If Not IsDBNull(.Item("persendisc")) Then _persendisc = CDbl(.Item("persendisc"))
+                    If Not IsDBNull(.Item("contactperson2")) Then _contactperson2 = CStr(.Item("contactperson2"))
+                    If Not IsDBNull(.Item("almtinstansi2")) Then _almtinstansi2 = CStr(.Item("almtinstansi2"))
+                    If Not IsDBNull(.Item("discall")) Then _discall = CBool(.Item("discall"))
+                    If Not IsDBNull(.Item("jmdiscobat")) Then _jmdiscobat = CDbl(.Item("jmdiscobat"))
+                    If Not IsDBNull(.Item("tipetr")) Then _tipetr = CStr(.Item("tipetr"))
+                    If Not IsDBNull(.Item("kontrakRI")) Then _kontrakRI = CBool(.Item("kontrakRI"))
+                    If Not IsDBNull(.Item("blacklist")) Then _blacklist = CBool(.Item("blacklist"))
+                    If Not IsDBNull(.Item("jaminobatrj")) Then _jaminobatrj = CBool(.Item("jaminobatrj"))
+                    If Not IsDBNull(.Item("jaminobatrd")) Then _jaminobatrd = CBool(.Item("jaminobatrd"))
+                    If Not IsDBNull(.Item("jmdiscobatrj")) Then _jmdiscobatrj = CDbl(.Item("jmdiscobatrj"))
+                    If Not IsDBNull(.Item("jmdiscobatrd")) Then _jmdiscobatrd = CDbl(.Item("jmdiscobatrd"))
+                    If Not IsDBNull(.Item("kontrakRJ")) Then _kontrakRJ = CBool(.Item("kontrakRJ"))
+                    If Not IsDBNull(.Item("kontrakRD")) Then _kontrakRD = CBool(.Item("kontrakRD"))
+                    If Not IsDBNull(.Item("kontrakMCU")) Then _kontrakMCU = CBool(.Item("kontrakMCU"))
+                    If Not IsDBNull(.Item("kontrakBersalin")) Then _kontrakBersalin = CBool(.Item("kontrakBersalin"))
+                    If Not IsDBNull(.Item("kdjntarif")) Then _kdjntarif = CStr(.Item("kdjntarif"))
+                    If Not IsDBNull(.Item("tglupdate")) Then _tglupdate = CDate(.Item("tglupdate"))
+                    If Not IsDBNull(.Item("usrupdate")) Then _usrupdate = CStr(.Item("usrupdate"))
+                    If Not IsDBNull(.Item("tagihanminrj")) Then _tagihanminrj = CDec(.Item("tagihanminrj"))
+                    If Not IsDBNull(.Item("tagihanminri")) Then _tagihanminri = CDec(.Item("tagihanminri"))
+                    If Not IsDBNull(.Item("tagihanminrd")) Then _tagihanminrd = CDec(.Item("tagihanminrd"))
+                    If Not IsDBNull(.Item("kontrakGigi")) Then _kontrakGigi = CBool(.Item("kontrakGigi"))
+                    If Not IsDBNull(.Item("JaminRI")) Then _jaminRI = CBool(.Item("JaminRI"))
+                    If Not IsDBNull(.Item("JaminRJ")) Then _jaminRJ = CBool(.Item("JaminRJ"))
+                    If Not IsDBNull(.Item("JaminRD")) Then _jaminRd = CBool(.Item("JaminRD"))
+                    If Not IsDBNull(.Item("kdmarkupRI")) Then _kdmarkupRI = CStr(.Item("kdmarkupRI"))
+                    If Not IsDBNull(.Item("kdmarkupRJ")) Then _kdmarkupRJ = CStr(.Item("kdmarkupRJ"))
+                    If Not IsDBNull(.Item("kdmarkupRD")) Then _kdmarkupRD = CStr(.Item("kdmarkupRD"))
+                End With
+            End If
+            Return table
+        End Function
+
+        ''' <summary>
         ''' Lists debt totals through spfm_Instansi_HutangTotal for the period Tglmulai to Tglakhir.
         ''' Both must be set first, or NULL is sent for the missing bound. Returns Nothing on
         ''' failure.

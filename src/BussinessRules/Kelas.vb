@@ -171,6 +171,23 @@ Public Class Kelas
 
     End Function
 
+    ''' <summary>
+    ''' Loads the row of the current KdKelas into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_Kelas_SelectOne", New SqlClient.SqlParameter("@skdKelas", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdKelas))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kdKelas")) Then _kdKelas = CStr(.Item("kdKelas"))
+                If Not IsDBNull(.Item("nmKelas")) Then _nmKelas = CStr(.Item("nmKelas"))
+                If Not IsDBNull(.Item("aktif")) Then _aktif = CBool(.Item("aktif"))
+                If Not IsDBNull(.Item("markup")) Then _markup = CDbl(.Item("markup"))
+            End With
+        End If
+        Return table
+    End Function
+
 #End Region
 
 #Region "Property"

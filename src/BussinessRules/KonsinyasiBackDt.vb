@@ -300,6 +300,32 @@ Namespace BussinessRules
         End Function
 
         ''' <summary>
+        ''' Loads the row of the current nokembali and Counter into the fields. Returns the table,
+        ''' empty when no row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_KonsinyasiBackDT_SelectOne", _
+                New SqlParameter("@snokembali", SqlDbType.Char, 10, ParameterDirection.Input, 0, 0, 0, "", DataRowVersion.Proposed, _nokembali), _
+                New SqlParameter("@guidcounter", SqlDbType.UniqueIdentifier, 16, ParameterDirection.Input, 0, 0, 0, "", DataRowVersion.Proposed, _counter))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("nokembali")) Then _nokembali = CStr(.Item("nokembali"))
+                    If Not IsDBNull(.Item("NoTerima")) Then _noterima = CStr(.Item("NoTerima"))
+                    If Not IsDBNull(.Item("counter")) Then _counter = CType(.Item("counter"), Guid)
+                    If Not IsDBNull(.Item("kdbarang")) Then _kdbarang = CStr(.Item("kdbarang"))
+                    If Not IsDBNull(.Item("satuan")) Then _satuan = CStr(.Item("satuan"))
+                    If Not IsDBNull(.Item("qtyback")) Then _qtyBack = CDbl(.Item("qtyback"))
+                    If Not IsDBNull(.Item("faktor")) Then _faktor = CDbl(.Item("faktor"))
+                    If Not IsDBNull(.Item("harga")) Then _harga = CDec(.Item("harga"))
+                    If Not IsDBNull(.Item("expired")) Then _expired = CStr(.Item("expired"))
+                    If Not IsDBNull(.Item("diskonpc")) Then _diskonpc = CDbl(.Item("diskonpc"))
+                    If Not IsDBNull(.Item("diskonrp")) Then _diskonrp = CDec(.Item("diskonrp"))
+                End With
+            End If
+            Return table
+        End Function
+
+        ''' <summary>
         ''' Assigning Null throws at once, so bad input is caught before any database call and is
         ''' not swallowed by Publish.
         ''' </summary>

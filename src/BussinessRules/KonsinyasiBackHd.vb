@@ -149,6 +149,31 @@ Public Class KonsinyasiBackHd
   End Function
 
   ''' <summary>
+  ''' Loads the row of the current nokembali into the fields. Returns the table, empty when no row
+  ''' matches, or Nothing when an error was published.
+  ''' </summary>
+  Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+    Dim table As DataTable = ExecuteTable("spfm_KonsinyasiBackHd_SelectOne", New SqlParameter("@snokembali", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _nokembali))
+    If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+      With table.Rows(0)
+        If Not IsDBNull(.Item("nokembali")) Then _nokembali = CStr(.Item("nokembali"))
+        If Not IsDBNull(.Item("kdsupplier")) Then _kdsupplier = CStr(.Item("kdsupplier"))
+        If Not IsDBNull(.Item("tgKembali")) Then _tgKembali = CDate(.Item("tgKembali"))
+        If Not IsDBNull(.Item("catatan")) Then _catatan = CStr(.Item("catatan"))
+        If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
+        If Not IsDBNull(.Item("kdlokasi")) Then _kdlokasi = CStr(.Item("kdlokasi"))
+        If Not IsDBNull(.Item("ppn")) Then _ppn = CBool(.Item("ppn"))
+        If Not IsDBNull(.Item("fppn")) Then _fppn = CDbl(.Item("fppn"))
+        If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+        If Not IsDBNull(.Item("bayar")) Then _bayar = CBool(.Item("bayar"))
+        If Not IsDBNull(.Item("lupdate1")) Then _lupdate1 = CDate(.Item("lupdate1"))
+        If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+      End With
+    End If
+    Return table
+  End Function
+
+  ''' <summary>
   ''' Builds "KK", then the two-digit year of tglTrans, then a six-digit sequence. Example: a 2024
   ''' date with the highest number ending in "000123" gives "KK24000124". With no prior number it
   ''' gives "KK24000001".

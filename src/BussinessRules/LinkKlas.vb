@@ -621,6 +621,23 @@ Namespace BussinessRules
          End Try
       End Function
 
+      ''' <summary>
+      ''' Loads the row of the current kdIndikasi into the fields. Returns the table, empty when no
+      ''' row matches, or Nothing when an error was published.
+      ''' </summary>
+      Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+         Dim table As DataTable = ExecuteTable("spfm_Indikasi_SelectOne", New SqlParameter("@kdIndikasi", SqlDbType.Char, 6, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdIndikasi))
+         If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+               If Not IsDBNull(.Item("kdIndikasi")) Then _kdIndikasi = CStr(.Item("kdIndikasi"))
+               If Not IsDBNull(.Item("nmIndikasi")) Then _nmIndikasi = CStr(.Item("nmIndikasi"))
+               If Not IsDBNull(.Item("aktif")) Then _aktif = CBool(.Item("aktif"))
+               If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+            End With
+         End If
+         Return table
+      End Function
+
       Public Property kdIndikasi() As SqlTypes.SqlString
          Get
             Return _kdIndikasi

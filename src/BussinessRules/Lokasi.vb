@@ -219,6 +219,32 @@ Namespace BussinessRules
                 da.Dispose()
             End Try
         End Function
+
+        ''' <summary>
+        ''' Loads the row of the current KdGudang and KdLokasi into the fields. Returns the table,
+        ''' empty when no row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_Lokasi_SelectOne", _
+                New SqlParameter("@skdGudang", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdGudang), _
+                New SqlParameter("@skdLokasi", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdLokasi))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("kdGudang")) Then _kdGudang = CStr(.Item("kdGudang"))
+                    If Not IsDBNull(.Item("kdLokasi")) Then _kdLokasi = CStr(.Item("kdLokasi"))
+                    If Not IsDBNull(.Item("nmLokasi")) Then _nmLokasi = CStr(.Item("nmLokasi"))
+                    If Not IsDBNull(.Item("tglMulai")) Then _tglMulai = CDate(.Item("tglMulai"))
+                    If Not IsDBNull(.Item("kdStatus")) Then _kdStatus = CStr(.Item("kdStatus"))
+                    If Not IsDBNull(.Item("konsinyasi")) Then _konsinyasi = CBool(.Item("konsinyasi"))
+                    If Not IsDBNull(.Item("temporari")) Then _temporari = CBool(.Item("temporari"))
+                    If Not IsDBNull(.Item("discontinue")) Then _discontinue = CBool(.Item("discontinue"))
+                    If Not IsDBNull(.Item("leadtime")) Then _leadtime = CDbl(.Item("leadtime"))
+                    If Not IsDBNull(.Item("leadtimemax")) Then _leadtimemax = CDbl(.Item("leadtimemax"))
+                End With
+            End If
+            Return table
+        End Function
+
         Public Function SelectByKdGudang() As DataTable
             Dim cmdToExecute As SqlCommand = New SqlCommand
             cmdToExecute.CommandText = "spfm_Lokasi_SelectByKdGudang"
@@ -569,6 +595,27 @@ Namespace BussinessRules
                 da.Dispose()
             End Try
         End Function
+
+        ''' <summary>
+        ''' Loads the row of the current Kdmarkup, Min_ and Max_ into the fields. Returns the table,
+        ''' empty when no row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_MarkUpDT_SelectOne", _
+                New SqlParameter("@skdmarkup", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdmarkup), _
+                New SqlParameter("@curmin_", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, _min_), _
+                New SqlParameter("@curmax_", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, _max_))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("kdmarkup")) Then _kdmarkup = CStr(.Item("kdmarkup"))
+                    If Not IsDBNull(.Item("min_")) Then _min_ = CDec(.Item("min_"))
+                    If Not IsDBNull(.Item("max_")) Then _max_ = CDec(.Item("max_"))
+                    If Not IsDBNull(.Item("markup")) Then _markup = CDbl(.Item("markup"))
+                End With
+            End If
+            Return table
+        End Function
+
         Public Function SelectByKdMarkUp() As DataTable
             Dim cmdToExecute As SqlCommand = New SqlCommand
             cmdToExecute.CommandText = "spfm_MarkUpDT_SelectByKdMarkUp"

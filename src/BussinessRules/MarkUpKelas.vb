@@ -130,6 +130,23 @@ Public Class MarkUpKelas
         End Try
     End Function
 
+    ''' <summary>
+    ''' Loads the row of the current KdKelas into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_MarkUpKelas_SelectOne", New SqlClient.SqlParameter("@skdkelas", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdkelas))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kdkelas")) Then _kdkelas = CStr(.Item("kdkelas"))
+                If Not IsDBNull(.Item("nmkelas")) Then _nmkelas = CStr(.Item("nmkelas"))
+                If Not IsDBNull(.Item("aktif")) Then _aktif = CBool(.Item("aktif"))
+                If Not IsDBNull(.Item("markup")) Then _markup = CDbl(.Item("markup"))
+            End With
+        End If
+        Return table
+    End Function
+
 
 #End Region
 

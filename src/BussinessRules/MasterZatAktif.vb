@@ -152,6 +152,24 @@ Public Class masterzataktif
     End Function
 
     ''' <summary>
+    ''' Loads the row of the current kdZatAktif into the fields. Returns the table, empty when no
+    ''' row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_MasterZatAktif_SelectOne", New SqlClient.SqlParameter("@kdZatAktif", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdZatAktif))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kdZatAktif")) Then _kdZatAktif = CStr(.Item("kdZatAktif"))
+                If Not IsDBNull(.Item("nmZatAktif")) Then _nmZatAktif = CStr(.Item("nmZatAktif"))
+                If Not IsDBNull(.Item("aktif")) Then _aktif = CBool(.Item("aktif"))
+                If Not IsDBNull(.Item("lupdate")) Then _lupdate = CDate(.Item("lupdate"))
+                If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+            End With
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
     ''' Builds the next active substance code from the last one the database returns, padded to at
     ''' least five digits by "0####". Example: "00041" gives 41 + 1 = 42, formatted as "00042".
     ''' </summary>

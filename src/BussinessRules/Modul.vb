@@ -150,6 +150,26 @@ Public Class pasienri
             adapter.Dispose() 
         End Try
 	End Function
+
+    ''' <summary>
+    ''' Loads the row of the current nocm into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_pasienri_SelectOne", New SqlParameter("@nocm", SqlDbType.Char, 9, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, CType(_nocm, SqlString)))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("nocm")) Then _nocm = CStr(.Item("nocm"))
+                If Not IsDBNull(.Item("nama")) Then _nama = CStr(.Item("nama"))
+                If Not IsDBNull(.Item("marga")) Then _marga = CStr(.Item("marga"))
+                If Not IsDBNull(.Item("kdseks")) Then _kdseks = CStr(.Item("kdseks"))
+                If Not IsDBNull(.Item("tgllahir")) Then _tgllahir = CDate(.Item("tgllahir"))
+                If Not IsDBNull(.Item("alamat")) Then _alamat = CStr(.Item("alamat"))
+                If Not IsDBNull(.Item("notelp")) Then _notelp = CStr(.Item("notelp"))
+            End With
+        End If
+        Return table
+    End Function
 	
     ''' <summary>
     ''' Only SQL null is refused; an empty or blank string passes this check. The other setters
@@ -377,6 +397,29 @@ Public Class pasienrj
             adapter.Dispose() 
         End Try
 	End Function
+
+    ''' <summary>
+    ''' Loads the row of the current nocm and tahun into the fields. Returns the table, empty when
+    ''' no row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_pasienrj_SelectOne", _
+            New SqlParameter("@nocm", SqlDbType.Char, 9, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, CType(_nocm, SqlString)), _
+            New SqlParameter("@tahun", SqlDbType.Char, 4, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, CType(_tahun, SqlString)))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("nocm")) Then _nocm = CStr(.Item("nocm"))
+                If Not IsDBNull(.Item("tahun")) Then _tahun = CStr(.Item("tahun"))
+                If Not IsDBNull(.Item("nama")) Then _nama = CStr(.Item("nama"))
+                If Not IsDBNull(.Item("marga")) Then _marga = CStr(.Item("marga"))
+                If Not IsDBNull(.Item("kdseks")) Then _kdseks = CStr(.Item("kdseks"))
+                If Not IsDBNull(.Item("tgllahir")) Then _tgllahir = CDate(.Item("tgllahir"))
+                If Not IsDBNull(.Item("alamat")) Then _alamat = CStr(.Item("alamat"))
+                If Not IsDBNull(.Item("notelp")) Then _notelp = CStr(.Item("notelp"))
+            End With
+        End If
+        Return table
+    End Function
 	
     Property nocm() As SqlString
         Get

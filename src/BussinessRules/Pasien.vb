@@ -51,6 +51,37 @@ Namespace BussinessRules
         Public Sub New(ByVal strConnectionString As String)
             ConnectionString = strConnectionString
         End Sub
+
+        ''' <summary>
+        ''' Loads the row of the current Norm into the fields. Returns the table, empty when no row
+        ''' matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("sprs_Pasien_SelectOne", New SqlClient.SqlParameter("@norm", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _norm))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("norm")) Then _norm = CStr(.Item("norm"))
+                    If Not IsDBNull(.Item("nama")) Then _nama = CStr(.Item("nama"))
+                    If Not IsDBNull(.Item("marga")) Then _marga = CStr(.Item("marga"))
+                    If Not IsDBNull(.Item("kdseks")) Then _kdseks = CStr(.Item("kdseks"))
+                    If Not IsDBNull(.Item("notelepon")) Then _notelepon = CStr(.Item("notelepon"))
+                    If Not IsDBNull(.Item("jalan")) Then _jalan = CStr(.Item("jalan"))
+                    If Not IsDBNull(.Item("gang")) Then _gang = CStr(.Item("gang"))
+                    If Not IsDBNull(.Item("Alergi")) Then _Alergi = CStr(.Item("Alergi"))
+                    If Not IsDBNull(.Item("StatusPasien")) Then _StatusPasien = CStr(.Item("StatusPasien"))
+                    If Not IsDBNull(.Item("jeniskelamin")) Then _jeniskelamin = CStr(.Item("jeniskelamin"))
+                    If Not IsDBNull(.Item("tgllahir")) Then _tgllahir = CDate(.Item("tgllahir"))
+                    If Not IsDBNull(.Item("umurtahun")) Then _umurtahun = CInt(.Item("umurtahun"))
+                    If Not IsDBNull(.Item("umurbulan")) Then _umurbulan = CInt(.Item("umurbulan"))
+                    If Not IsDBNull(.Item("umurhari")) Then _umurhari = CInt(.Item("umurhari"))
+                    If Not IsDBNull(.Item("kddokter")) Then _kddokter = CStr(.Item("kddokter"))
+                    If Not IsDBNull(.Item("catatan")) Then _catatan = CStr(.Item("catatan"))
+                    If Not IsDBNull(.Item("nmfile")) Then _nmfile = CStr(.Item("nmfile"))
+                End With
+            End If
+            Return table
+        End Function
+
         Public Property StatusPasien() As SqlString
 
             Get

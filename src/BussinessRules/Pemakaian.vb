@@ -327,6 +327,39 @@ Namespace BussinessRules
 
 		End Function
 
+		''' <summary>
+		''' Loads the row of the current kdBarang, KdGudang, KdLokasi, bulan and tahun into the
+		''' fields. Returns the table, empty when no row matches, or Nothing when an error was
+		''' published.
+		''' </summary>
+		Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+			Dim table As DataTable = ExecuteTable("spfm_Pemakaian_SelectOne", _
+				New SqlParameter("@kdBarang", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdBarang), _
+				New SqlParameter("@kdgudang", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdgudang), _
+				New SqlParameter("@kdlokasi", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdlokasi), _
+				New SqlParameter("@bulan", SqlDbType.VarChar, 2, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _bulan), _
+				New SqlParameter("@tahun", SqlDbType.VarChar, 4, ParameterDirection.Input, False, 1, 0, "", DataRowVersion.Proposed, _tahun))
+			If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+				With table.Rows(0)
+					If Not IsDBNull(.Item("kdBarang")) Then _kdBarang = CStr(.Item("kdBarang"))
+					If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
+					If Not IsDBNull(.Item("kdlokasi")) Then _kdlokasi = CStr(.Item("kdlokasi"))
+					If Not IsDBNull(.Item("bulan")) Then _bulan = CStr(.Item("bulan"))
+					If Not IsDBNull(.Item("tahun")) Then _tahun = CStr(.Item("tahun"))
+					If Not IsDBNull(.Item("pemakaian")) Then _pemakaian = CDbl(.Item("pemakaian"))
+					If Not IsDBNull(.Item("QtyAwal")) Then _QtyAwal = CDbl(.Item("QtyAwal"))
+					If Not IsDBNull(.Item("QtyMasuk")) Then _QtyMasuk = CDbl(.Item("QtyMasuk"))
+					If Not IsDBNull(.Item("QtyKeluar")) Then _QtyKeluar = CDbl(.Item("QtyKeluar"))
+					If Not IsDBNull(.Item("QtyAkhir")) Then _QtyAkhir = CDbl(.Item("QtyAkhir"))
+					If Not IsDBNull(.Item("hpr")) Then _Hpr = CDec(.Item("hpr"))
+					If Not IsDBNull(.Item("hargadsr")) Then _Hargadsr = CDec(.Item("hargadsr"))
+					If Not IsDBNull(.Item("lupdate")) Then _lupdate = CDate(.Item("lupdate"))
+					If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+				End With
+			End If
+			Return table
+		End Function
+
         ''' <summary>
         ''' Rebuilds one month of usage history in a single transaction. Set YearMonth, DayLength,
         ''' Lupdate and updater first. Every row returned by spfm_Pemakaian_GetAllInfo is either

@@ -443,6 +443,47 @@ Namespace BussinessRules
 		End Function
 
 		''' <summary>
+		''' Loads the row of the current Noterima into the fields. Returns the table, empty when no
+		''' row matches, or Nothing when an error was published.
+		''' </summary>
+		Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+			Dim table As DataTable = ExecuteTable("spfm_PenerimaanHd_SelectOne", New SqlClient.SqlParameter("@snoterima", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noterima))
+			If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+				With table.Rows(0)
+					If Not IsDBNull(.Item("noterima")) Then _noterima = CStr(.Item("noterima"))
+					If Not IsDBNull(.Item("nokirim")) Then _nokirim = CStr(.Item("nokirim"))
+					If Not IsDBNull(.Item("kdsupplier")) Then _kdsupplier = CStr(.Item("kdsupplier"))
+					If Not IsDBNull(.Item("tgterima")) Then _tgterima = CDate(.Item("tgterima"))
+					If Not IsDBNull(.Item("tgjttempo")) Then _tgjttempo = CDate(.Item("tgjttempo"))
+					If Not IsDBNull(.Item("catatan")) Then _catatan = CStr(.Item("catatan"))
+					If Not IsDBNull(.Item("penerima")) Then _penerima = CStr(.Item("penerima"))
+					If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
+					If Not IsDBNull(.Item("kdlokasi")) Then _kdlokasi = CStr(.Item("kdlokasi"))
+					If Not IsDBNull(.Item("diskonpc")) Then _diskonpc = CDbl(.Item("diskonpc"))
+					If Not IsDBNull(.Item("diskonrp")) Then _diskonrp = CDec(.Item("diskonrp"))
+					If Not IsDBNull(.Item("ppn")) Then _ppn = CBool(.Item("ppn"))
+					If Not IsDBNull(.Item("fppn")) Then _fppn = CDbl(.Item("fppn"))
+					If Not IsDBNull(.Item("ongkos")) Then _ongkos = CDec(.Item("ongkos"))
+					If Not IsDBNull(.Item("uangmuka")) Then _uangmuka = CDec(.Item("uangmuka"))
+					If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+					If Not IsDBNull(.Item("bayar")) Then _bayar = CBool(.Item("bayar"))
+					If Not IsDBNull(.Item("validasi")) Then _validasi = CBool(.Item("validasi"))
+					If Not IsDBNull(.Item("meterai")) Then _meterai = CDbl(.Item("meterai"))
+					If Not IsDBNull(.Item("lupdate1")) Then _lupdate1 = CDate(.Item("lupdate1"))
+					If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+					If Not IsDBNull(.Item("nofpajak")) Then _nofpajak = CStr(.Item("nofpajak"))
+					If Not IsDBNull(.Item("tglfpajak")) Then _tglfpajak = CStr(.Item("tglfpajak"))
+					If Not IsDBNull(.Item("jnbayar")) Then _jnbayar = CStr(.Item("jnbayar"))
+					If Not IsDBNull(.Item("notaretur")) Then _notaretur = CBool(.Item("notaretur"))
+					If Not IsDBNull(.Item("matauang")) Then _matauang = CStr(.Item("matauang"))
+					If Not IsDBNull(.Item("kurs")) Then _kurs = CDec(.Item("kurs"))
+					If Not IsDBNull(.Item("tglfakturSupplier")) Then _tglfaktur = CDate(.Item("tglfakturSupplier"))
+				End With
+			End If
+			Return table
+		End Function
+
+		''' <summary>
 		''' Searches by NoPesan. NoPesan accepts Null, and an unset value is sent to the procedure
 		''' as NULL.
 		''' </summary>

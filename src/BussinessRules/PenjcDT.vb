@@ -152,6 +152,27 @@ Namespace BussinessRules
 		End Function
 
 		''' <summary>
+		''' Loads the row of the current Counter into the fields. Returns the table, empty when no
+		''' row matches, or Nothing when an error was published.
+		''' </summary>
+		Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+			Dim table As DataTable = ExecuteTable("dbo.[spfm_dtpenjc_SelectOne]", New SqlParameter("@counter", SqlDbType.UniqueIdentifier, 16, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _counter))
+			If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+				With table.Rows(0)
+					If Not IsDBNull(.Item("counter")) Then _counter = CType(.Item("counter"), Guid)
+					If Not IsDBNull(.Item("nobukti")) Then _nobukti = CStr(.Item("nobukti"))
+					If Not IsDBNull(.Item("kdBarang")) Then _kdBarang = CStr(.Item("kdBarang"))
+					If Not IsDBNull(.Item("satuan")) Then _satuan = CStr(.Item("satuan"))
+					If Not IsDBNull(.Item("faktor")) Then _faktor = CDbl(.Item("faktor"))
+					If Not IsDBNull(.Item("harga")) Then _harga = CDec(.Item("harga"))
+					If Not IsDBNull(.Item("qty")) Then _qty = CDbl(.Item("qty"))
+					If Not IsDBNull(.Item("diskon")) Then _diskon = CDbl(.Item("diskon"))
+				End With
+			End If
+			Return table
+		End Function
+
+		''' <summary>
 		''' Filters on the Nobukti property, so set it first. Like SelectAll, this returns Nothing
 		''' on failure.
 		''' </summary>

@@ -454,6 +454,29 @@ Namespace BussinessRules
             End Try
         End Function
 
+        ''' <summary>
+        ''' Loads the row of the current nominta and Counter into the fields. Returns the table,
+        ''' empty when no row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_PermintaanBarangDT_SelectOne", _
+                New SqlClient.SqlParameter("@nominta", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _nominta), _
+                New SqlClient.SqlParameter("@counter", SqlDbType.UniqueIdentifier, 16, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _counter))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("nominta")) Then _nominta = CStr(.Item("nominta"))
+                    If Not IsDBNull(.Item("kdline")) Then _kdline = CStr(.Item("kdline"))
+                    If Not IsDBNull(.Item("kdbarang")) Then _kdbarang = CStr(.Item("kdbarang"))
+                    If Not IsDBNull(.Item("qty")) Then _qtyminta = CDbl(.Item("qty"))
+                    If Not IsDBNull(.Item("satuan")) Then _satuan = CStr(.Item("satuan"))
+                    If Not IsDBNull(.Item("faktor")) Then _faktor = CDbl(.Item("faktor"))
+                    If Not IsDBNull(.Item("user")) Then _user = CStr(.Item("user"))
+                    If Not IsDBNull(.Item("counter")) Then _counter = CType(.Item("counter"), Guid)
+                End With
+            End If
+            Return table
+        End Function
+
         Public Function SelectForKontrol(ByVal bolSelectAll As Boolean) As DataTable
             Dim dt As New DataTable("fm_permintaandt")
             Dim cmdToExecute As SqlClient.SqlCommand = New SqlClient.SqlCommand

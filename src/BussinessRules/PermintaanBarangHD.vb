@@ -182,6 +182,28 @@ Namespace BussinessRules
             End Try
         End Function
 
+        ''' <summary>
+        ''' Loads the row of the current nominta into the fields. Returns the table, empty when no
+        ''' row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_PermintaanBarangHD_SelectOne", New SqlParameter("@nominta", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _nominta))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("nominta")) Then _nominta = CStr(.Item("nominta"))
+                    If Not IsDBNull(.Item("tglminta")) Then _tglminta = CDate(.Item("tglminta"))
+                    If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
+                    If Not IsDBNull(.Item("kdlokasi")) Then _kdlokasi = CStr(.Item("kdlokasi"))
+                    If Not IsDBNull(.Item("keterangan")) Then _keterangan = CStr(.Item("keterangan"))
+                    If Not IsDBNull(.Item("kdpemakai")) Then _kdpemakai = CStr(.Item("kdpemakai"))
+                    If Not IsDBNull(.Item("kdDeskripsi")) Then _kdDeskripsi = CStr(.Item("kdDeskripsi"))
+                    If Not IsDBNull(.Item("user")) Then _user = CStr(.Item("user"))
+                    If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                End With
+            End If
+            Return table
+        End Function
+
 #End Region
 
 #Region "New Transaction Number"

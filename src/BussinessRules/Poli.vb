@@ -45,6 +45,21 @@ Namespace BussinessRules
             End Try
         End Function
 
+        ''' <summary>
+        ''' Loads the row of the current kdpoli into the fields. Returns the table, empty when no
+        ''' row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_Poliklinik_SelectOne", New SqlParameter("@kdpoli", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdpoli))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("kdpoli")) Then _kdpoli = CStr(.Item("kdpoli"))
+                    If Not IsDBNull(.Item("nmpoli")) Then _nmpoli = CStr(.Item("nmpoli"))
+                End With
+            End If
+            Return table
+        End Function
+
         Public Property kdpoli() As SqlString
             Get
                 Return _kdpoli

@@ -50,6 +50,46 @@ Namespace BussinessRules
         End Sub
 
         ''' <summary>
+        ''' Loads the row of the current noreg into the fields. Returns the table, empty when no row
+        ''' matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("sprj_Registrasi_SelectOne", New SqlClient.SqlParameter("@noreg", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noreg))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("noreg")) Then _noreg = CStr(.Item("noreg"))
+                    If Not IsDBNull(.Item("kdtipevisit")) Then _kdtipevisit = CStr(.Item("kdtipevisit"))
+                    If Not IsDBNull(.Item("norm")) Then _norm = CStr(.Item("norm"))
+                    If Not IsDBNull(.Item("nama")) Then _nama = CStr(.Item("nama"))
+                    If Not IsDBNull(.Item("marga")) Then _marga = CStr(.Item("marga"))
+                    If Not IsDBNull(.Item("kdseks")) Then _kdseks = CStr(.Item("kdseks"))
+                    If Not IsDBNull(.Item("nminstansi")) Then _nminstansi = CStr(.Item("nminstansi"))
+                    If Not IsDBNull(.Item("alamat")) Then _alamat = CStr(.Item("alamat"))
+                    If Not IsDBNull(.Item("notelepon")) Then _notelepon = CStr(.Item("notelepon"))
+                    If Not IsDBNull(.Item("tipekunjungan")) Then _tipekunjungan = CStr(.Item("tipekunjungan"))
+                    If Not IsDBNull(.Item("kdperusahaan")) Then _kdperusahaan = CStr(.Item("kdperusahaan"))
+                    If Not IsDBNull(.Item("kddokter")) Then _kddokter = CStr(.Item("kddokter"))
+                    If Not IsDBNull(.Item("kdpoli")) Then _kdpoli = CStr(.Item("kdpoli"))
+                    If Not IsDBNull(.Item("nmdokter")) Then _nmdokter = CStr(.Item("nmdokter"))
+                    If Not IsDBNull(.Item("kdjmbayar")) Then _kdjmbayar = CStr(.Item("kdjmbayar"))
+                    If Not IsDBNull(.Item("nmjmbayar")) Then _nmjmbayar = CStr(.Item("nmjmbayar"))
+                    If Not IsDBNull(.Item("tgllahir")) Then _tgllahir = CDate(.Item("tgllahir"))
+                    If Not IsDBNull(.Item("tglReg")) Then _tglReg = CDate(.Item("tglReg"))
+                    If Not IsDBNull(.Item("tglTransaksi")) Then _tglTransaksi = CDate(.Item("tglTransaksi"))
+                    If Not IsDBNull(.Item("brscetakan")) Then _brscetakan = CShort(.Item("brscetakan"))
+                    If Not IsDBNull(.Item("halcetakan")) Then _halcetakan = CShort(.Item("halcetakan"))
+                    If Not IsDBNull(.Item("nomember")) Then _nomember = CStr(.Item("nomember"))
+                    If Not IsDBNull(.Item("StatusPasien")) Then _StatusPasien = CStr(.Item("StatusPasien"))
+                    If Not IsDBNull(.Item("Alergi")) Then _Alergi = CStr(.Item("Alergi"))
+                    If Not IsDBNull(.Item("jamReg")) Then _jamReg = CStr(.Item("jamReg"))
+                    If Not IsDBNull(.Item("kdPengirim")) Then _kdPengirim = CStr(.Item("kdPengirim"))
+                    If Not IsDBNull(.Item("noPengirim")) Then _noPengirim = CStr(.Item("noPengirim"))
+                End With
+            End If
+            Return table
+        End Function
+
+        ''' <summary>
         ''' On any failure this returns Nothing, not an empty table. The error goes to
         ''' ExceptionManager and is not rethrown, so callers must check for Nothing. Every lookup
         ''' below follows the same pattern.

@@ -658,6 +658,63 @@ Namespace BussinessRules
                 da.Dispose()
             End Try
         End Function
+
+        ''' <summary>
+        ''' Loads the row of the current Noresep and Counter into the fields. Returns the table,
+        ''' empty when no row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_ResepRiDT_SelectOne", _
+                New SqlParameter("@snoresep", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noresep), _
+                New SqlParameter("@guidcounter", SqlDbType.UniqueIdentifier, 16, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _counter))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("noresep")) Then _noresep = CStr(.Item("noresep"))
+                    If Not IsDBNull(.Item("nomorfm")) Then _nomorfm = CStr(.Item("nomorfm"))
+                    If Not IsDBNull(.Item("kdlokasi")) Then _kdlokasi = CStr(.Item("kdlokasi"))
+                    If Not IsDBNull(.Item("jenis")) Then _jenis = CBool(.Item("jenis"))
+                    If Not IsDBNull(.Item("kdbarang")) Then _kdbarang = CStr(.Item("kdbarang"))
+                    If Not IsDBNull(.Item("tipe")) Then _tipe = CDbl(.Item("tipe"))
+                    If Not IsDBNull(.Item("qtysatuan")) Then _qtysatuan = CStr(.Item("qtysatuan"))
+                    If Not IsDBNull(.Item("satobat")) Then _satobat = CStr(.Item("satobat"))
+                    If Not IsDBNull(.Item("qtyresep")) Then _qtyresep = CDbl(.Item("qtyresep"))
+                    If Not IsDBNull(.Item("satresep")) Then _satresep = CStr(.Item("satresep"))
+                    If Not IsDBNull(.Item("hasil")) Then _hasil = CDbl(.Item("hasil"))
+                    If Not IsDBNull(.Item("diskonpc")) Then _diskonpc = CDbl(.Item("diskonpc"))
+                    If Not IsDBNull(.Item("hargajual")) Then _hargajual = CDbl(.Item("hargajual"))
+                    If Not IsDBNull(.Item("selisih")) Then _selisih = CDbl(.Item("selisih"))
+                    If Not IsDBNull(.Item("expired")) Then _expired = CDate(.Item("expired"))
+                    If Not IsDBNull(.Item("aturan")) Then _aturan = CStr(.Item("aturan"))
+                    If Not IsDBNull(.Item("racikan")) Then _racikan = CBool(.Item("racikan"))
+                    If Not IsDBNull(.Item("jamin")) Then _jamin = CBool(.Item("jamin"))
+                    If Not IsDBNull(.Item("embalace")) Then _embalace = CDbl(.Item("embalace"))
+                    If Not IsDBNull(.Item("embalaceO")) Then _embalaceO = CDbl(.Item("embalaceO"))
+                    If Not IsDBNull(.Item("kemas")) Then _kemas = CStr(.Item("kemas"))
+                    If Not IsDBNull(.Item("qtykemasO")) Then _qtykemasO = CDbl(.Item("qtykemasO"))
+                    If Not IsDBNull(.Item("kemasO")) Then _kemasO = CStr(.Item("kemasO"))
+                    If Not IsDBNull(.Item("qtyditagih")) Then _qtyditagih = CDbl(.Item("qtyditagih"))
+                    If Not IsDBNull(.Item("lupdate")) Then _lupdate = CDate(.Item("lupdate"))
+                    If Not IsDBNull(.Item("ikutobat")) Then _ikutobat = CType(.Item("ikutobat"), Guid)
+                    If Not IsDBNull(.Item("hpr")) Then _hpr = CDec(.Item("hpr"))
+                    If Not IsDBNull(.Item("hargadsr")) Then _hargadsr = CDec(.Item("hargadsr"))
+                    If Not IsDBNull(.Item("markup")) Then _markup = CDec(.Item("markup"))
+                    If Not IsDBNull(.Item("coverage")) Then _coverage = CDec(.Item("coverage"))
+                    If Not IsDBNull(.Item("jumlah")) Then _jumlah = CDbl(.Item("jumlah"))
+                    If Not IsDBNull(.Item("diskon")) Then _diskon = CDbl(.Item("diskon"))
+                    If Not IsDBNull(.Item("kduangr")) Then _kduangr = CStr(.Item("kduangr"))
+                    If Not IsDBNull(.Item("uangr")) Then _uangr = CDbl(.Item("uangr"))
+                    If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                    If Not IsDBNull(.Item("cito")) Then _cito = CBool(.Item("cito"))
+                    If Not IsDBNull(.Item("tambahan")) Then _tambahan = CBool(.Item("tambahan"))
+                    If Not IsDBNull(.Item("aturanPakaiLain")) Then _aturanPakaiLain = CStr(.Item("aturanPakaiLain"))
+                    If Not IsDBNull(.Item("ObatDalam")) Then _ObatDalam = CBool(.Item("ObatDalam"))
+                    If Not IsDBNull(.Item("counter")) Then _counter = CType(.Item("counter"), Guid)
+                    If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                End With
+            End If
+            Return table
+        End Function
+
         ''' <summary>
         ''' Returns the rows the ddlRacikan procedure gives for Noresep, or Nothing on failure.
         ''' </summary>

@@ -382,6 +382,53 @@ Public Class ResepRiHd
             da.Dispose()
         End Try
     End Function
+
+    ''' <summary>
+    ''' Loads the row of the current Noresep into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_ResepRiHD_SelectOne", New SqlParameter("@snoresep", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noresep))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("noresep")) Then _noresep = CStr(.Item("noresep"))
+                If Not IsDBNull(.Item("tglresep")) Then _tglresep = CDate(.Item("tglresep"))
+                If Not IsDBNull(.Item("jamresep")) Then _jamresep = CStr(.Item("jamresep"))
+                If Not IsDBNull(.Item("nobuktiri")) Then _nobuktiri = CStr(.Item("nobuktiri"))
+                If Not IsDBNull(.Item("noresepo")) Then _noresepo = CStr(.Item("noresepo"))
+                If Not IsDBNull(.Item("shift")) Then _shift = CStr(.Item("shift"))
+                If Not IsDBNull(.Item("noreg")) Then _noreg = CStr(.Item("noreg"))
+                If Not IsDBNull(.Item("kdruang")) Then _kdruang = CStr(.Item("kdruang"))
+                If Not IsDBNull(.Item("kdkelas")) Then _kdkelas = CStr(.Item("kdkelas"))
+                If Not IsDBNull(.Item("nott")) Then _nott = CStr(.Item("nott"))
+                If Not IsDBNull(.Item("dokter")) Then _dokter = CStr(.Item("dokter"))
+                If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
+                If Not IsDBNull(.Item("ppn")) Then _ppn = CBool(.Item("ppn"))
+                If Not IsDBNull(.Item("fppn")) Then _fppn = CDbl(.Item("fppn"))
+                If Not IsDBNull(.Item("tipe")) Then _tipe = CStr(.Item("tipe"))
+                If Not IsDBNull(.Item("lupdate1")) Then _lupdate1 = CDate(.Item("lupdate1"))
+                If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                If Not IsDBNull(.Item("jnjual")) Then _jnjual = CStr(.Item("jnjual"))
+                If Not IsDBNull(.Item("tipepasien")) Then _tipepasien = CStr(.Item("tipepasien"))
+                If Not IsDBNull(.Item("byrfm")) Then _byrfm = CBool(.Item("byrfm"))
+                If Not IsDBNull(.Item("kdjmbayar")) Then _kdjmbayar = CStr(.Item("kdjmbayar"))
+                If Not IsDBNull(.Item("kdinstansi")) Then _kdinstansi = CStr(.Item("kdinstansi"))
+                If Not IsDBNull(.Item("kdjtkelas")) Then _kdjtkelas = CStr(.Item("kdjtkelas"))
+                If Not IsDBNull(.Item("nocm")) Then _nocm = CStr(.Item("nocm"))
+                If Not IsDBNull(.Item("tipepenjualanresep")) Then _TipePenjualanResep = CStr(.Item("tipepenjualanresep"))
+                If Not IsDBNull(.Item("NoBuktiMD")) Then _NoBuktiMD = CStr(.Item("NoBuktiMD"))
+                If Not IsDBNull(.Item("KdPMedis")) Then _KdPMedis = CStr(.Item("KdPMedis"))
+                If Not IsDBNull(.Item("isreseptunai")) Then _isreseptunai = CBool(.Item("isreseptunai"))
+                If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                If Not IsDBNull(.Item("nminstansi")) Then _nminstansi = CStr(.Item("nminstansi"))
+                If Not IsDBNull(.Item("batal")) Then _batal = CBool(.Item("batal"))
+                If Not IsDBNull(.Item("catatanklinis")) Then _catatanklinis = CStr(.Item("catatanklinis"))
+                If Not IsDBNull(.Item("NoJO")) Then _NoJO = CStr(.Item("NoJO"))
+            End With
+        End If
+        Return table
+    End Function
+
     ''' <summary>
     ''' Filters by Noreg, which must be set first. An unset Noreg is sent as SQL NULL.
     ''' </summary>

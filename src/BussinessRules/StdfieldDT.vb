@@ -194,6 +194,26 @@ Namespace BussinessRules
         End Function
 
         ''' <summary>
+        ''' Loads the row of the current KdField and KdUser into the fields. Returns the table,
+        ''' empty when no row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("sprs_StdField_Detil_SelectOne", _
+                New SqlParameter("@kdfield", _kdfield), _
+                New SqlParameter("@kduser", _kduser))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("kdfield")) Then _kdfield = CStr(.Item("kdfield"))
+                    If Not IsDBNull(.Item("kduser")) Then _kduser = CStr(.Item("kduser"))
+                    If Not IsDBNull(.Item("nmkduser")) Then _nmkduser = CStr(.Item("nmkduser"))
+                    If Not IsDBNull(.Item("keterangan")) Then _keterangan = CStr(.Item("keterangan"))
+                    If Not IsDBNull(.Item("aktif")) Then _aktif = CBool(.Item("aktif"))
+                End With
+            End If
+            Return table
+        End Function
+
+        ''' <summary>
         ''' Same as SelectAll but filtered by KdField. Only the field code needs to be set.
         ''' </summary>
         Public Function SelectByKdField() As DataTable

@@ -229,6 +229,26 @@ Public Class Tarif_Obat
         End Try
 
     End Function
+
+    ''' <summary>
+    ''' Loads the row of the current KdLayan and KdItem into the fields. Returns the table, empty
+    ''' when no row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("sprj_Tarif_Obat_SelectOne", _
+            New SqlParameter("@skdLayan", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdLayan), _
+            New SqlParameter("@skdItem", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdItem))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kdLayan")) Then _kdLayan = CStr(.Item("kdLayan"))
+                If Not IsDBNull(.Item("kdItem")) Then _kdItem = CStr(.Item("kdItem"))
+                If Not IsDBNull(.Item("Qty")) Then _qty = CDbl(.Item("Qty"))
+                If Not IsDBNull(.Item("Satuan")) Then _satuan = CStr(.Item("Satuan"))
+            End With
+        End If
+        Return table
+    End Function
+
 #End Region
 
 #Region "Property"

@@ -34,6 +34,25 @@ Public Class Tarif_Pelayanan
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' Loads the row of the current Kdlayan into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("sprj_Tarif_Pelayanan_SelectOne", New SqlParameter("@kdlayan", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdlayan))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kdgroup")) Then _kdgroup = CStr(.Item("kdgroup"))
+                If Not IsDBNull(.Item("kdlayan")) Then _kdlayan = CStr(.Item("kdlayan"))
+                If Not IsDBNull(.Item("nmlayan")) Then _nmlayan = CStr(.Item("nmlayan"))
+                If Not IsDBNull(.Item("pILIH")) Then _pILIH = CBool(.Item("pILIH"))
+                If Not IsDBNull(.Item("gD")) Then _gD = CBool(.Item("gD"))
+                If Not IsDBNull(.Item("pAKET")) Then _pAKET = CBool(.Item("pAKET"))
+            End With
+        End If
+        Return table
+    End Function
+
 
 #Region "Property"
 

@@ -118,6 +118,25 @@ Public Class TherapiDT
     End Function
 
     ''' <summary>
+    ''' Loads the row of the current kdTherapi and kdDTTherapi into the fields. Returns the table,
+    ''' empty when no row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_TherapiDT_SelectOne", _
+            New SqlParameter("@kdTherapi", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, String.Empty, DataRowVersion.Proposed, _kdTherapi), _
+            New SqlParameter("@kdDTTherapi", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, String.Empty, DataRowVersion.Proposed, _kdDTTherapi))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kdTherapi")) Then _kdTherapi = CStr(.Item("kdTherapi"))
+                If Not IsDBNull(.Item("kdDTTherapi")) Then _kdDTTherapi = CStr(.Item("kdDTTherapi"))
+                If Not IsDBNull(.Item("nmDTTherapi")) Then _nmDTTherapi = CStr(.Item("nmDTTherapi"))
+                If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+            End With
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
     ''' Sends only the header code, so the procedure is given every entry under that kdTherapi.
     ''' </summary>
     Public Function DeleteByKdTherapi() As Boolean

@@ -132,6 +132,23 @@ Public Class TherapiHD
         End Try
     End Function
 
+    ''' <summary>
+    ''' Loads the row of the current kdTherapi into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_TherapiHD_SelectOne", New SqlParameter("@kdTherapi", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, String.Empty, DataRowVersion.Proposed, _kdTherapi))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kdTherapi")) Then _kdTherapi = CStr(.Item("kdTherapi"))
+                If Not IsDBNull(.Item("nmTherapi")) Then _nmTherapi = CStr(.Item("nmTherapi"))
+                If Not IsDBNull(.Item("aktif")) Then _aktif = CBool(.Item("aktif"))
+                If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+            End With
+        End If
+        Return table
+    End Function
+
 #Region "Public Variable"
 
     Private _kdTherapi As SqlTypes.SqlString

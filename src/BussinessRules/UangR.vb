@@ -206,6 +206,24 @@ Namespace BussinessRules
             End Try
         End Function
 
+        ''' <summary>
+        ''' Loads the row of the current KdKemasan and KdInstansi into the fields. Returns the
+        ''' table, empty when no row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_UangRHD_SelectOne", _
+                New SqlClient.SqlParameter("@skdkemas", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdkemasan), _
+                New SqlClient.SqlParameter("@skdinstansi", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdinstansi))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("kdkemas")) Then _kdkemasan = CStr(.Item("kdkemas"))
+                    If Not IsDBNull(.Item("kdinstansi")) Then _kdinstansi = CStr(.Item("kdinstansi"))
+                    If Not IsDBNull(.Item("uangr")) Then _UangR = CDec(.Item("uangr"))
+                End With
+            End If
+            Return table
+        End Function
+
 
 #End Region
 

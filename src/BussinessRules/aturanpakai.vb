@@ -172,6 +172,24 @@ Public Class aturanpakai
 
     End Function
 
+    ''' <summary>
+    ''' Loads the row of the current kdAturan into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_Aturan_SelectOne", New SqlParameter("@kdAturan", SqlDbType.VarChar, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdAturan))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kdAturan")) Then _kdAturan = CStr(.Item("kdAturan"))
+                If Not IsDBNull(.Item("nmAturan")) Then _nmAturan = CStr(.Item("nmAturan"))
+                If Not IsDBNull(.Item("ketAturan")) Then _ketAturan = CStr(.Item("ketAturan"))
+                If Not IsDBNull(.Item("lupdate")) Then _lupdate = CDate(.Item("lupdate"))
+                If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+            End With
+        End If
+        Return table
+    End Function
+
     Public Property kdAturan() As SqlString
         Get
             Return _kdAturan

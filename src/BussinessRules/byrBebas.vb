@@ -669,6 +669,60 @@ Namespace BussinessRules
         End Function
 
         ''' <summary>
+        ''' Loads the row of the current NoBayar into the fields. Returns the table, empty when no
+        ''' row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_BayarBebas_SelectOne", New SqlParameter("@nobayar", SqlDbType.Char, 16, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _nobayar))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("nobayar")) Then _nobayar = CStr(.Item("nobayar"))
+                    If Not IsDBNull(.Item("kdresep")) Then _kdresep = CStr(.Item("kdresep"))
+                    If Not IsDBNull(.Item("noresep")) Then _noresep = CStr(.Item("noresep"))
+                    If Not IsDBNull(.Item("tglbayar")) Then _tglbayar = CDate(.Item("tglbayar"))
+                    If Not IsDBNull(.Item("bayar1")) Then _bayar1 = CDec(.Item("bayar1"))
+                    If Not IsDBNull(.Item("kartu1")) Then _kartu1 = CStr(.Item("kartu1"))
+                    If Not IsDBNull(.Item("feekartu1")) Then _FeeKartu1 = CDec(.Item("feekartu1"))
+                    If Not IsDBNull(.Item("bank1")) Then _bank1 = CStr(.Item("bank1"))
+                    If Not IsDBNull(.Item("nokartu1")) Then _nokartu1 = CStr(.Item("nokartu1"))
+                    If Not IsDBNull(.Item("tglkartu1")) Then _tglkartu1 = CDate(.Item("tglkartu1"))
+                    If Not IsDBNull(.Item("bayar2")) Then _bayar2 = CDec(.Item("bayar2"))
+                    If Not IsDBNull(.Item("kartu2")) Then _kartu2 = CStr(.Item("kartu2"))
+                    If Not IsDBNull(.Item("feekartu2")) Then _FeeKartu2 = CDec(.Item("feekartu2"))
+                    If Not IsDBNull(.Item("bank2")) Then _bank2 = CStr(.Item("bank2"))
+                    If Not IsDBNull(.Item("nokartu2")) Then _nokartu2 = CStr(.Item("nokartu2"))
+                    If Not IsDBNull(.Item("tglkartu2")) Then _tglkartu2 = CDate(.Item("tglkartu2"))
+                    If Not IsDBNull(.Item("bayar3")) Then _bayar3 = CDec(.Item("bayar3"))
+                    If Not IsDBNull(.Item("kartu3")) Then _kartu3 = CStr(.Item("kartu3"))
+                    If Not IsDBNull(.Item("feekartu3")) Then _FeeKartu3 = CDec(.Item("feekartu3"))
+                    If Not IsDBNull(.Item("bank3")) Then _bank3 = CStr(.Item("bank3"))
+                    If Not IsDBNull(.Item("nokartu3")) Then _nokartu3 = CStr(.Item("nokartu3"))
+                    If Not IsDBNull(.Item("tglkartu3")) Then _tglkartu3 = CDate(.Item("tglkartu3"))
+                    If Not IsDBNull(.Item("bayar4")) Then _bayar4 = CDec(.Item("bayar4"))
+                    If Not IsDBNull(.Item("kartu4")) Then _kartu4 = CStr(.Item("kartu4"))
+                    If Not IsDBNull(.Item("feekartu4")) Then _FeeKartu4 = CDec(.Item("feekartu4"))
+                    If Not IsDBNull(.Item("bank4")) Then _bank4 = CStr(.Item("bank4"))
+                    If Not IsDBNull(.Item("nokartu4")) Then _nokartu4 = CStr(.Item("nokartu4"))
+                    If Not IsDBNull(.Item("bayar5")) Then _bayar5 = CDec(.Item("bayar5"))
+                    If Not IsDBNull(.Item("diskon")) Then _diskon = CDec(.Item("diskon"))
+                    If Not IsDBNull(.Item("keterangan")) Then _keterangan = CStr(.Item("keterangan"))
+                    If Not IsDBNull(.Item("lupdate1")) Then _lupdate = CDate(.Item("lupdate1"))
+                    If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                    If Not IsDBNull(.Item("batal")) Then _batal = CBool(.Item("batal"))
+                    If Not IsDBNull(.Item("pembayar")) Then _pembayar = CStr(.Item("pembayar"))
+                    If Not IsDBNull(.Item("kdtrans")) Then _kdtrans = CStr(.Item("kdtrans"))
+                    If Not IsDBNull(.Item("kdinstansi")) Then _kdperusahaan = CStr(.Item("kdinstansi"))
+                    If Not IsDBNull(.Item("selisih")) Then _selisih = CDec(.Item("selisih"))
+                    If Not IsDBNull(.Item("voucher")) Then _voucher = CDec(.Item("voucher"))
+                    If Not IsDBNull(.Item("gratisvoucher")) Then _gratisvoucher = CDec(.Item("gratisvoucher"))
+                    If Not IsDBNull(.Item("pembulatan")) Then _pembulatan = CDec(.Item("pembulatan"))
+                    If Not IsDBNull(.Item("tipepasien")) Then _tipepasien = CStr(.Item("tipepasien"))
+                End With
+            End If
+            Return table
+        End Function
+
+        ''' <summary>
         ''' Filters by Noresep. Like SelectAll, it returns Nothing when the query fails.
         ''' </summary>
         Public Function SelectByNoResep() As DataTable

@@ -250,6 +250,32 @@ Namespace BussinessRules
 		End Function
 
 		''' <summary>
+		''' Loads the row of the current Nobukti and Counter into the fields. Returns the table,
+		''' empty when no row matches, or Nothing when an error was published.
+		''' </summary>
+		Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+			Dim table As DataTable = ExecuteTable("spfm_PembCashDT_SelectOne", _
+				New SqlParameter("@snobukti", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, String.Empty, DataRowVersion.Proposed, _nobukti), _
+				New SqlParameter("@guidcounter", SqlDbType.UniqueIdentifier, 16, ParameterDirection.Input, False, 0, 0, String.Empty, DataRowVersion.Proposed, _counter))
+			If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+				With table.Rows(0)
+					If Not IsDBNull(.Item("nobukti")) Then _nobukti = CStr(.Item("nobukti"))
+					If Not IsDBNull(.Item("kdbarang")) Then _kdbarang = CStr(.Item("kdbarang"))
+					If Not IsDBNull(.Item("satuan")) Then _satuan = CStr(.Item("satuan"))
+					If Not IsDBNull(.Item("faktor")) Then _faktor = CDbl(.Item("faktor"))
+					If Not IsDBNull(.Item("harga")) Then _harga = CDec(.Item("harga"))
+					If Not IsDBNull(.Item("qty")) Then _qty = CDbl(.Item("qty"))
+					If Not IsDBNull(.Item("diskon")) Then _diskon = CDbl(.Item("diskon"))
+					If Not IsDBNull(.Item("ppn")) Then _ppn = CBool(.Item("ppn"))
+					If Not IsDBNull(.Item("expired")) Then _expired = CDate(.Item("expired"))
+					If Not IsDBNull(.Item("counter")) Then _counter = CType(.Item("counter"), Guid)
+					If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+				End With
+			End If
+			Return table
+		End Function
+
+		''' <summary>
 		''' Lists lines for copying a purchase, filtered by Nobukti, which must be set first. On
 		''' failure it returns Nothing.
 		''' </summary>

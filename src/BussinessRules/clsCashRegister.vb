@@ -205,6 +205,34 @@ Public Class cashHd
         End With
     End Function
 
+    ''' <summary>
+    ''' Loads the row of the current Nobukti into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_PembCashHD_SelectOne", New SqlParameter("@snobukti", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _nobukti))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("nobukti")) Then _nobukti = CStr(.Item("nobukti"))
+                If Not IsDBNull(.Item("tgl")) Then _tgl = CDate(.Item("tgl"))
+                If Not IsDBNull(.Item("jam")) Then _jam = CStr(.Item("jam"))
+                If Not IsDBNull(.Item("kdsupplier")) Then _kdsupplier = CStr(.Item("kdsupplier"))
+                If Not IsDBNull(.Item("nofpajak")) Then _nofpajak = CStr(.Item("nofpajak"))
+                If Not IsDBNull(.Item("tglfpajak")) Then _tglfpajak = CStr(.Item("tglfpajak"))
+                If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
+                If Not IsDBNull(.Item("kdlokasi")) Then _kdlokasi = CStr(.Item("kdlokasi"))
+                If Not IsDBNull(.Item("ppn")) Then _ppn = CBool(.Item("ppn"))
+                If Not IsDBNull(.Item("fppn")) Then _fppn = CDbl(.Item("fppn"))
+                If Not IsDBNull(.Item("ket")) Then _ket = CStr(.Item("ket"))
+                If Not IsDBNull(.Item("lupdate1")) Then _lupdate1 = CDate(.Item("lupdate1"))
+                If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                If Not IsDBNull(.Item("batal")) Then _batal = CBool(.Item("batal"))
+            End With
+        End If
+        Return table
+    End Function
+
 
     Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As DateTime) As SqlString
         Get

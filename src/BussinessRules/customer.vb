@@ -73,6 +73,34 @@ Public Class customer
         End Try
     End Function
 
+    ''' <summary>
+    ''' Loads the row of the current kdcustomer into the fields. Returns the table, empty when no
+    ''' row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("sprs_customer_SelectOne", New SqlParameter("@kdcustomer", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdcustomer))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kdcustomer")) Then _kdcustomer = CStr(.Item("kdcustomer"))
+                If Not IsDBNull(.Item("nmcustomer")) Then _nmcustomer = CStr(.Item("nmcustomer"))
+                If Not IsDBNull(.Item("type")) Then _type = CStr(.Item("type"))
+                If Not IsDBNull(.Item("direktur")) Then _direktur = CStr(.Item("direktur"))
+                If Not IsDBNull(.Item("cperson")) Then _cperson = CStr(.Item("cperson"))
+                If Not IsDBNull(.Item("alamat")) Then _alamat = CStr(.Item("alamat"))
+                If Not IsDBNull(.Item("kota")) Then _kota = CStr(.Item("kota"))
+                If Not IsDBNull(.Item("kodepos")) Then _kodepos = CStr(.Item("kodepos"))
+                If Not IsDBNull(.Item("telepon")) Then _telepon = CStr(.Item("telepon"))
+                If Not IsDBNull(.Item("faximili")) Then _faximili = CStr(.Item("faximili"))
+                If Not IsDBNull(.Item("kdmarkupfm")) Then _kdmarkupfm = CStr(.Item("kdmarkupfm"))
+                If Not IsDBNull(.Item("markupfm")) Then _markupfm = CDbl(.Item("markupfm"))
+                If Not IsDBNull(.Item("kdmarkuplg")) Then _kdmarkuplg = CStr(.Item("kdmarkuplg"))
+                If Not IsDBNull(.Item("markuplg")) Then _markuplg = CDbl(.Item("markuplg"))
+                If Not IsDBNull(.Item("disctn")) Then _disctn = CBool(.Item("disctn"))
+            End With
+        End If
+        Return table
+    End Function
+
 
 #End Region
 

@@ -167,6 +167,27 @@ Namespace BussinessRules
 			End Try
 
 		End Function
+
+		''' <summary>
+		''' Loads the row of the current KdSupplier and KdBarang into the fields. Returns the table,
+		''' empty when no row matches, or Nothing when an error was published.
+		''' </summary>
+		Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+			Dim table As DataTable = ExecuteTable("spfm_DiskonSupplier_SelectOne", _
+				New SqlParameter("@KdSupplier", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _KdSupplier), _
+				New SqlParameter("@kdbarang", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _kdbarang))
+			If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+				With table.Rows(0)
+					If Not IsDBNull(.Item("KdSupplier")) Then _KdSupplier = CStr(.Item("KdSupplier"))
+					If Not IsDBNull(.Item("kdbarang")) Then _kdbarang = CStr(.Item("kdbarang"))
+					If Not IsDBNull(.Item("diskon")) Then _diskon = CDbl(.Item("diskon"))
+					If Not IsDBNull(.Item("lupdate1")) Then _lupdate1 = CDate(.Item("lupdate1"))
+					If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+				End With
+			End If
+			Return table
+		End Function
+
 		''' <summary>
 		''' Sends no parameters, so the current field values do not affect which rows come back.
 		''' </summary>

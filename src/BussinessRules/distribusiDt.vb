@@ -285,6 +285,29 @@ Public Class distribusiDt
         End With
     End Function
 
+    ''' <summary>
+    ''' Loads the row of the current nodistribusi and Counter into the fields. Returns the table,
+    ''' empty when no row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_DistribusiDT_SelectOne", _
+            New SqlClient.SqlParameter("@snodistribusi", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _nodistribusi), _
+            New SqlClient.SqlParameter("@guidCounter", SqlDbType.UniqueIdentifier, 16, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _counter))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("nodistribusi")) Then _nodistribusi = CStr(.Item("nodistribusi"))
+                If Not IsDBNull(.Item("kdBarang")) Then _kdBarang = CStr(.Item("kdBarang"))
+                If Not IsDBNull(.Item("qty")) Then _qty = CDbl(.Item("qty"))
+                If Not IsDBNull(.Item("qtyminta")) Then _qtyminta = CDbl(.Item("qtyminta"))
+                If Not IsDBNull(.Item("faktor")) Then _faktor = CDbl(.Item("faktor"))
+                If Not IsDBNull(.Item("satuan")) Then _satuan = CStr(.Item("satuan"))
+                If Not IsDBNull(.Item("expired")) Then _expired = CStr(.Item("expired"))
+                If Not IsDBNull(.Item("Counter")) Then _counter = CType(.Item("Counter"), Guid)
+            End With
+        End If
+        Return table
+    End Function
+
 #Region " Class Property Declarations "
 	Public Property nodistribusi() As SqlTypes.SqlString
 		Get

@@ -183,6 +183,24 @@ Namespace BussinessRules
             Return _result
         End Function
 
+        ''' <summary>
+        ''' Loads the row of the current KdFormula and KdBarang into the fields. Returns the table,
+        ''' empty when no row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_FormulaDT_SelectOne", _
+                New SqlParameter("@skdFormula", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdFormula), _
+                New SqlParameter("@skdBarang", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdBarang))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("kdFormula")) Then _kdFormula = CStr(.Item("kdFormula"))
+                    If Not IsDBNull(.Item("kdBarang")) Then _kdBarang = CStr(.Item("kdBarang"))
+                    If Not IsDBNull(.Item("qtypakai")) Then _qtypakai = CDbl(.Item("qtypakai"))
+                End With
+            End If
+            Return table
+        End Function
+
         Public Property KdFormula() As SqlString
             Get
                 Return Me._kdFormula

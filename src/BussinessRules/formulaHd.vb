@@ -134,6 +134,23 @@ Namespace BussinessRules
             Return _result
         End Function
 
+        ''' <summary>
+        ''' Loads the row of the current KdFormula into the fields. Returns the table, empty when no
+        ''' row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_FormulaHD_SelectOne", New SqlParameter("@skdFormula", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdFormula))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("kdFormula")) Then _kdFormula = CStr(.Item("kdFormula"))
+                    If Not IsDBNull(.Item("keterangan")) Then _keterangan = CStr(.Item("keterangan"))
+                    If Not IsDBNull(.Item("fcost")) Then _fcost = CDbl(.Item("fcost"))
+                    If Not IsDBNull(.Item("persen")) Then _persen = CBool(.Item("persen"))
+                End With
+            End If
+            Return table
+        End Function
+
         Public Property KdFormula() As SqlString
             Get
                 Return Me._kdFormula

@@ -192,6 +192,26 @@ Public Class gudang
 		End Try
 	End Function
 
+	''' <summary>
+	''' Loads the row of the current KdGudang into the fields. Returns the table, empty when no row
+	''' matches, or Nothing when an error was published.
+	''' </summary>
+	Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+		Dim table As DataTable = ExecuteTable("spfm_Gudang_SelectOne", New SqlParameter("@skdGudang", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdGudang))
+		If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+			With table.Rows(0)
+				If Not IsDBNull(.Item("kdGudang")) Then _kdGudang = CStr(.Item("kdGudang"))
+				If Not IsDBNull(.Item("nmGudang")) Then _nmGudang = CStr(.Item("nmGudang"))
+				If Not IsDBNull(.Item("alamat")) Then _alamat = CStr(.Item("alamat"))
+				If Not IsDBNull(.Item("telepon")) Then _telepon = CStr(.Item("telepon"))
+				If Not IsDBNull(.Item("accGudang")) Then _accGudang = CStr(.Item("accGudang"))
+				If Not IsDBNull(.Item("ammGudang")) Then _ammGudang = CDec(.Item("ammGudang"))
+				If Not IsDBNull(.Item("discontinue")) Then _discontinue = CBool(.Item("discontinue"))
+			End With
+		End If
+		Return table
+	End Function
+
 #End Region
 
     ''' <summary>

@@ -701,6 +701,80 @@ Public Class inventoryItem
 
     End Function
 
+    ''' <summary>
+    ''' Loads the row of the current KdBarang into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_InventoryItem_SelectOne", New SqlParameter("@skdBarang", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, String.Empty, DataRowVersion.Proposed, _kdBarang))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kdBarang")) Then _kdBarang = CStr(.Item("kdBarang"))
+                If Not IsDBNull(.Item("kdLine")) Then _kdLine = CStr(.Item("kdLine"))
+                If Not IsDBNull(.Item("nmdesc1")) Then _nmdesc1 = CStr(.Item("nmdesc1"))
+                If Not IsDBNull(.Item("nmdesc2")) Then _nmdesc2 = CStr(.Item("nmdesc2"))
+                If Not IsDBNull(.Item("barcodeID")) Then _BarcodeID = CStr(.Item("barcodeID"))
+                If Not IsDBNull(.Item("satuankc")) Then _satuankc = CStr(.Item("satuankc"))
+                If Not IsDBNull(.Item("satuanbs")) Then _satuanbs = CStr(.Item("satuanbs"))
+                If Not IsDBNull(.Item("kadar")) Then _kadar = CDbl(.Item("kadar"))
+                If Not IsDBNull(.Item("kdsatuan")) Then _kdsatuan = CStr(.Item("kdsatuan"))
+                If Not IsDBNull(.Item("kdgroup")) Then _kdgroup = CStr(.Item("kdgroup"))
+                If Not IsDBNull(.Item("kelompok")) Then _kelompok = CStr(.Item("kelompok"))
+                If Not IsDBNull(.Item("kdtype")) Then _kdtype = CStr(.Item("kdtype"))
+                If Not IsDBNull(.Item("disctn")) Then _disctn = CBool(.Item("disctn"))
+                If Not IsDBNull(.Item("fdiskontrans")) Then _fdiskontrans = CBool(.Item("fdiskontrans"))
+                If Not IsDBNull(.Item("kdsupplier1")) Then _kdsupplier1 = CStr(.Item("kdsupplier1"))
+                If Not IsDBNull(.Item("kdsupplier2")) Then _kdsupplier2 = CStr(.Item("kdsupplier2"))
+                If Not IsDBNull(.Item("kdsupplier3")) Then _kdsupplier3 = CStr(.Item("kdsupplier3"))
+                If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
+                If Not IsDBNull(.Item("kdlokasi")) Then _kdlokasi = CStr(.Item("kdlokasi"))
+                If Not IsDBNull(.Item("tlrqty")) Then _tlrqty = CDbl(.Item("tlrqty"))
+                If Not IsDBNull(.Item("tlramount")) Then _tlramount = CDbl(.Item("tlramount"))
+                If Not IsDBNull(.Item("kdmarkup")) Then _kdmarkup = CStr(.Item("kdmarkup"))
+                If Not IsDBNull(.Item("leadtime")) Then _leadtime = CDbl(.Item("leadtime"))
+                If Not IsDBNull(.Item("safetystock")) Then _safetystock = CDbl(.Item("safetystock"))
+                If Not IsDBNull(.Item("safetytime")) Then _safetytime = CShort(.Item("safetytime"))
+                If Not IsDBNull(.Item("ppn")) Then _ppn = CBool(.Item("ppn"))
+                If Not IsDBNull(.Item("qtyoo")) Then _qtyoo = CDbl(.Item("qtyoo"))
+                If Not IsDBNull(.Item("cekexpired")) Then _cekexpired = CBool(.Item("cekexpired"))
+                If Not IsDBNull(.Item("discount")) Then _discount = CDbl(.Item("discount"))
+                If Not IsDBNull(.Item("discpasien")) Then _discpasien = CDbl(.Item("discpasien"))
+                If Not IsDBNull(.Item("jenis")) Then _jenis = CDbl(.Item("jenis"))
+                If Not IsDBNull(.Item("gol")) Then _gol = CDbl(.Item("gol"))
+                If Not IsDBNull(.Item("hrgjual")) Then _hrgjual = CDbl(.Item("hrgjual"))
+                If Not IsDBNull(.Item("markup")) Then _markup = CDbl(.Item("markup"))
+                If Not IsDBNull(.Item("nonstock")) Then _nonstock = CBool(.Item("nonstock"))
+                If Not IsDBNull(.Item("potong")) Then _potong = CDbl(.Item("potong"))
+                If Not IsDBNull(.Item("label1")) Then _label1 = CStr(.Item("label1"))
+                If Not IsDBNull(.Item("label2")) Then _label2 = CStr(.Item("label2"))
+                If Not IsDBNull(.Item("label3")) Then _label3 = CStr(.Item("label3"))
+                If Not IsDBNull(.Item("label4")) Then _label4 = CStr(.Item("label4"))
+                If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                If Not IsDBNull(.Item("VEN")) Then _VEN = CStr(.Item("VEN"))
+                If Not IsDBNull(.Item("srop")) Then _srop = CBool(.Item("srop"))
+                If Not IsDBNull(.Item("tender")) Then _tender = CStr(.Item("tender"))
+                If Not IsDBNull(.Item("hrgTender")) Then _hrgtender = CDec(.Item("hrgTender"))
+                If Not IsDBNull(.Item("discTender")) Then _discTender = CDbl(.Item("discTender"))
+                If Not IsDBNull(.Item("formalium")) Then _formalium = CBool(.Item("formalium"))
+                If Not IsDBNull(.Item("kdTherapi")) Then _kdTherapi = CStr(.Item("kdTherapi"))
+                If Not IsDBNull(.Item("kdDTTherapi")) Then _kdDTTherapi = CStr(.Item("kdDTTherapi"))
+                If Not IsDBNull(.Item("het")) Then _het = CDec(.Item("het"))
+                If Not IsDBNull(.Item("voucher")) Then _voucher = CBool(.Item("voucher"))
+                If Not IsDBNull(.Item("discountvoucher")) Then _discountvoucher = CBool(.Item("discountvoucher"))
+                If Not IsDBNull(.Item("pakai")) Then _pakai = CShort(.Item("pakai"))
+                If Not IsDBNull(.Item("backwardDays")) Then _backwardDays = CInt(.Item("backwardDays"))
+                If Not IsDBNull(.Item("forwardDays")) Then _forwardDays = CInt(.Item("forwardDays"))
+                If Not IsDBNull(.Item("approval")) Then _isApproval = CBool(.Item("approval"))
+                If Not IsDBNull(.Item("hargadsr")) Then _hargadsr = CDec(.Item("hargadsr"))
+                If Not IsDBNull(.Item("hargadsrb")) Then _hargadsrb = CDec(.Item("hargadsrb"))
+                If Not IsDBNull(.Item("label")) Then _label = CStr(.Item("label"))
+                If Not IsDBNull(.Item("hargastock")) Then _hargastock = CDec(.Item("hargastock"))
+                If Not IsDBNull(.Item("hargaakh")) Then _hargaakh = CDec(.Item("hargaakh"))
+            End With
+        End If
+        Return table
+    End Function
+
     Public Function SelectForROP() As DataTable
         Dim cmdToExecute As SqlCommand = New SqlCommand
         cmdToExecute.CommandText = "spfm_Item_CheckROP"

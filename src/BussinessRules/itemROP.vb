@@ -354,6 +354,27 @@ Public Class itemROP
     End Function
 
     ''' <summary>
+    ''' Loads the row of the current KdBarang, KdGudang and KdLokasi into the fields. Returns the
+    ''' table, empty when no row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_ItemROP_SelectOne", _
+            New SqlParameter("@skdBarang", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdBarang), _
+            New SqlParameter("@skdGudang", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdGudang), _
+            New SqlParameter("@skdLokasi", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdLokasi))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kdBarang")) Then _kdBarang = CStr(.Item("kdBarang"))
+                If Not IsDBNull(.Item("kdGudang")) Then _kdGudang = CStr(.Item("kdGudang"))
+                If Not IsDBNull(.Item("kdLokasi")) Then _kdLokasi = CStr(.Item("kdLokasi"))
+                If Not IsDBNull(.Item("stokmin")) Then _stokmin = CDec(.Item("stokmin"))
+                If Not IsDBNull(.Item("stokmax")) Then _stokmax = CDec(.Item("stokmax"))
+            End With
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
     ''' All five properties refuse NULL with ArgumentOutOfRangeException and keep their previous
     ''' value.
     ''' </summary>

@@ -216,6 +216,27 @@ Public Class kemasanDt
 
     Return toReturn
   End Function
+
+  ''' <summary>
+  ''' Loads the row of the current KdKemas, Min and Max into the fields. Returns the table, empty
+  ''' when no row matches, or Nothing when an error was published.
+  ''' </summary>
+  Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+    Dim table As DataTable = ExecuteTable("spfm_KemasanDT_SelectOne", _
+      New SqlParameter("@skdkemas", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdkemas), _
+      New SqlParameter("@fjumlah1", SqlDbType.Float, 8, ParameterDirection.Input, False, 38, 0, "", DataRowVersion.Proposed, _min), _
+      New SqlParameter("@fjumlah2", SqlDbType.Float, 8, ParameterDirection.Input, False, 38, 0, "", DataRowVersion.Proposed, _max))
+    If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+      With table.Rows(0)
+        If Not IsDBNull(.Item("kdkemas")) Then _kdkemas = CStr(.Item("kdkemas"))
+        If Not IsDBNull(.Item("jumlah1")) Then _min = CDbl(.Item("jumlah1"))
+        If Not IsDBNull(.Item("jumlah2")) Then _max = CDbl(.Item("jumlah2"))
+        If Not IsDBNull(.Item("harga")) Then _harga = CDec(.Item("harga"))
+      End With
+    End If
+    Return table
+  End Function
+
 #End Region
 
 #Region " Property "

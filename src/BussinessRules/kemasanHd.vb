@@ -194,6 +194,27 @@ Public Class kemasanHd
 
     Return toReturn
   End Function
+
+  ''' <summary>
+  ''' Loads the row of the current KdKemasan into the fields. Returns the table, empty when no row
+  ''' matches, or Nothing when an error was published.
+  ''' </summary>
+  Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+    Dim table As DataTable = ExecuteTable("spfm_KemasanHD_SelectOne", New SqlParameter("@skdkemas", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdkemasan))
+    If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+      With table.Rows(0)
+        If Not IsDBNull(.Item("kdkemas")) Then _kdkemasan = CStr(.Item("kdkemas"))
+        If Not IsDBNull(.Item("nmkemas")) Then _nmkemasan = CStr(.Item("nmkemas"))
+        If Not IsDBNull(.Item("inisial")) Then _inisial = CStr(.Item("inisial"))
+        If Not IsDBNull(.Item("kdbarang")) Then _kdbarang = CStr(.Item("kdbarang"))
+        If Not IsDBNull(.Item("jenisharga")) Then _jenisharga = CStr(.Item("jenisharga"))
+        If Not IsDBNull(.Item("harga")) Then _hargasatuan = CDec(.Item("harga"))
+        If Not IsDBNull(.Item("klip")) Then _klip = CBool(.Item("klip"))
+      End With
+    End If
+    Return table
+  End Function
+
 #End Region
 
 #Region " Property "

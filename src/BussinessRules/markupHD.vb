@@ -128,6 +128,21 @@ Public Class markupHD
         End Try
     End Function
 
+    ''' <summary>
+    ''' Loads the row of the current Kdmarkup into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_MarkUpHD_SelectOne", New SqlClient.SqlParameter("@skdmarkup", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdmarkup))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kdmarkup")) Then _kdmarkup = CStr(.Item("kdmarkup"))
+                If Not IsDBNull(.Item("nmmarkup")) Then _nmmarkup = CStr(.Item("nmmarkup"))
+            End With
+        End If
+        Return table
+    End Function
+
 
 #End Region
 

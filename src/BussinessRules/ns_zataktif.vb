@@ -480,6 +480,25 @@ Namespace BussinessRules
 
         End Function
 
+        ''' <summary>
+        ''' Loads the row of the current kdItem and kdZatAktif into the fields. Returns the table,
+        ''' empty when no row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_ItemZatAktifDEM_SelectOne", _
+                New SqlParameter("@kdItem", SqlDbType.Char, 10, ParameterDirection.Input, False, Nothing, Nothing, "", DataRowVersion.Proposed, _kdItem), _
+                New SqlParameter("@kdZatAktif", SqlDbType.Char, 5, ParameterDirection.Input, False, Nothing, Nothing, "", DataRowVersion.Proposed, _kdZatAktif))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("kdItem")) Then _kdItem = CStr(.Item("kdItem"))
+                    If Not IsDBNull(.Item("kdZatAktif")) Then _kdZatAktif = CStr(.Item("kdZatAktif"))
+                    If Not IsDBNull(.Item("lupdate")) Then _lupdate = CDate(.Item("lupdate"))
+                    If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                End With
+            End If
+            Return table
+        End Function
+
 #End Region
 
 #Region "Properties"

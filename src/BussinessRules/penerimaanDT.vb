@@ -520,6 +520,40 @@ Public Class penerimaanDT
     End Function
 
     ''' <summary>
+    ''' Loads the row of the current Noterima and CounterTerima into the fields. Returns the table,
+    ''' empty when no row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_PenerimaanDt_SelectOne", _
+            New SqlParameter("@snoterima", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noterima), _
+            New SqlParameter("@guidcounterterima", SqlDbType.UniqueIdentifier, 16, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _counterterima))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("noterima")) Then _noterima = CStr(.Item("noterima"))
+                If Not IsDBNull(.Item("counter")) Then _counter = CType(.Item("counter"), Guid)
+                If Not IsDBNull(.Item("kdbarang")) Then _kdbarang = CStr(.Item("kdbarang"))
+                If Not IsDBNull(.Item("satuan")) Then _satuan = CStr(.Item("satuan"))
+                If Not IsDBNull(.Item("qtyterima")) Then _qtyterima = CDbl(.Item("qtyterima"))
+                If Not IsDBNull(.Item("faktor")) Then _faktor = CDbl(.Item("faktor"))
+                If Not IsDBNull(.Item("harga")) Then _harga = CDec(.Item("harga"))
+                If Not IsDBNull(.Item("expired")) Then _expired = CStr(.Item("expired"))
+                If Not IsDBNull(.Item("diskonpc")) Then _diskonpc = CDbl(.Item("diskonpc"))
+                If Not IsDBNull(.Item("diskonrp")) Then _diskonrp = CDec(.Item("diskonrp"))
+                If Not IsDBNull(.Item("diskonpc2")) Then _diskonpc2 = CDbl(.Item("diskonpc2"))
+                If Not IsDBNull(.Item("diskonrp2")) Then _diskonrp2 = CDec(.Item("diskonrp2"))
+                If Not IsDBNull(.Item("nobatch")) Then _nobatch = CStr(.Item("nobatch"))
+                If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                If Not IsDBNull(.Item("lebih")) Then _lebih = CDbl(.Item("lebih"))
+                If Not IsDBNull(.Item("nopesan")) Then _nopesan = CStr(.Item("nopesan"))
+                If Not IsDBNull(.Item("bonus")) Then _bonus = CBool(.Item("bonus"))
+                If Not IsDBNull(.Item("harga2")) Then _harga2 = CDec(.Item("harga2"))
+                If Not IsDBNull(.Item("counterterima")) Then _counterterima = CType(.Item("counterterima"), Guid)
+            End With
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
     ''' Runs an update procedure through a data adapter. Fill executes it and returns whatever
     ''' result set it produces, which may be a table with no rows or columns. Success is not
     ''' reported separately, and only Nothing signals a failure.

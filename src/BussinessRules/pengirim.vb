@@ -28,6 +28,26 @@ Namespace BussinessRules
          ConnectionString = strConnectionString
       End Sub
 
+      ''' <summary>
+      ''' Loads the row of the current kdPengirim and noPengirim into the fields. Returns the table,
+      ''' empty when no row matches, or Nothing when an error was published.
+      ''' </summary>
+      Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+         Dim table As DataTable = ExecuteTable("sprs_Pengirim_SelectOne", _
+            New SqlParameter("@kdpengirim", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdpengirim), _
+            New SqlParameter("@nopengirim", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _nopengirim))
+         If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+               If Not IsDBNull(.Item("kdpengirim")) Then _kdpengirim = CStr(.Item("kdpengirim"))
+               If Not IsDBNull(.Item("nopengirim")) Then _nopengirim = CStr(.Item("nopengirim"))
+               If Not IsDBNull(.Item("nmpengirim")) Then _nmpengirim = CStr(.Item("nmpengirim"))
+               If Not IsDBNull(.Item("alamat")) Then _alamat = CStr(.Item("alamat"))
+               If Not IsDBNull(.Item("aktif")) Then _aktif = CBool(.Item("aktif"))
+            End With
+         End If
+         Return table
+      End Function
+
       Public Property kdPengirim() As SqlString
          Get
             Return _kdpengirim

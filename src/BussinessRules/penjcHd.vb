@@ -196,6 +196,34 @@ Public Class penjcHd
         End Try
     End Function
 
+    ''' <summary>
+    ''' Loads the row of the current Nobukti into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("dbo.[spfm_hdpenjc_SelectOne]", New SqlClient.SqlParameter("@nobukti", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _nobukti))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("nofpajak")) Then _nofpajak = CStr(.Item("nofpajak"))
+                If Not IsDBNull(.Item("tglfpajak")) Then _tglfpajak = CDate(.Item("tglfpajak"))
+                If Not IsDBNull(.Item("ppn")) Then _ppn = CDbl(.Item("ppn"))
+                If Not IsDBNull(.Item("keterangan")) Then _keterangan = CStr(.Item("keterangan"))
+                If Not IsDBNull(.Item("lupdate1")) Then _lupdate1 = CDate(.Item("lupdate1"))
+                If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                If Not IsDBNull(.Item("batal")) Then _batal = CBool(.Item("batal"))
+                If Not IsDBNull(.Item("nobukti")) Then _nobukti = CStr(.Item("nobukti"))
+                If Not IsDBNull(.Item("tgl")) Then _tgl = CDate(.Item("tgl"))
+                If Not IsDBNull(.Item("kdCustomer")) Then _kdCustomer = CStr(.Item("kdCustomer"))
+                If Not IsDBNull(.Item("kdLokasi")) Then _kdLokasi = CStr(.Item("kdLokasi"))
+                If Not IsDBNull(.Item("kdGudang")) Then _kdGudang = CStr(.Item("kdGudang"))
+                If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                If Not IsDBNull(.Item("fppn")) Then _fppn = CBool(.Item("fppn"))
+                If Not IsDBNull(.Item("nosp")) Then _nosp = CStr(.Item("nosp"))
+            End With
+        End If
+        Return table
+    End Function
+
     '================================================================================
     ' Properties
     '================================================================================

@@ -449,6 +449,39 @@ Inherits BRInteractionBase
             adapter.Dispose()
         End Try
     End Function
+
+    ''' <summary>
+    ''' Loads the row of the current NoAdjust into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_Adjustment_SelectOne", New SqlClient.SqlParameter("@snoadjust", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noadjust))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("noadjust")) Then _noadjust = CStr(.Item("noadjust"))
+                If Not IsDBNull(.Item("tgadjust")) Then _tgadjust = CDate(.Item("tgadjust"))
+                If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
+                If Not IsDBNull(.Item("kdlokasi")) Then _kdlokasi = CStr(.Item("kdlokasi"))
+                If Not IsDBNull(.Item("kdbarang")) Then _kdbarang = CStr(.Item("kdbarang"))
+                If Not IsDBNull(.Item("qtyadjust")) Then _qtyadjust = CDbl(.Item("qtyadjust"))
+                If Not IsDBNull(.Item("satadjust")) Then _satadjust = CStr(.Item("satadjust"))
+                If Not IsDBNull(.Item("expired")) Then _expired = CStr(.Item("expired"))
+                If Not IsDBNull(.Item("ketadjust")) Then _ketadjust = CStr(.Item("ketadjust"))
+                If Not IsDBNull(.Item("ketopname")) Then _ketopname = CStr(.Item("ketopname"))
+                If Not IsDBNull(.Item("status")) Then _status = CStr(.Item("status"))
+                If Not IsDBNull(.Item("lupdate1")) Then _lupdate1 = CDate(.Item("lupdate1"))
+                If Not IsDBNull(.Item("stopname")) Then _stopname = CBool(.Item("stopname"))
+                If Not IsDBNull(.Item("qtynow")) Then _qtynow = CDbl(.Item("qtynow"))
+                If Not IsDBNull(.Item("satnow")) Then _satnow = CStr(.Item("satnow"))
+                If Not IsDBNull(.Item("harganow")) Then _harganow = CDbl(.Item("harganow"))
+                If Not IsDBNull(.Item("catatan")) Then _catatan = CStr(.Item("catatan"))
+                If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+            End With
+        End If
+        Return table
+    End Function
+
     'Notes: tambah tanggal
     Public Function SelectByGudangLokasiTglNotPosted() As DataTable
         Dim command As New SqlClient.SqlCommand

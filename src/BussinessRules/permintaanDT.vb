@@ -253,6 +253,34 @@ Public Class permintaanDT
             adapter.Dispose()
         End Try
     End Function
+
+    ''' <summary>
+    ''' Loads the row of the current nominta and Counter into the fields. Returns the table, empty
+    ''' when no row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_PermintaanDt_SelectOne", _
+            New SqlParameter("@nominta", _nominta), _
+            New SqlParameter("@guidcounter", _counter))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("nominta")) Then _nominta = CStr(.Item("nominta"))
+                If Not IsDBNull(.Item("kdsupplier")) Then _kdsupplier = CStr(.Item("kdsupplier"))
+                If Not IsDBNull(.Item("kdbarang")) Then _kdbarang = CStr(.Item("kdbarang"))
+                If Not IsDBNull(.Item("satuan")) Then _satuan = CStr(.Item("satuan"))
+                If Not IsDBNull(.Item("faktor")) Then _faktor = CDbl(.Item("faktor"))
+                If Not IsDBNull(.Item("harga")) Then _harga = CDec(.Item("harga"))
+                If Not IsDBNull(.Item("qtyminta")) Then _qtyminta = CDbl(.Item("qtyminta"))
+                If Not IsDBNull(.Item("diskonpc")) Then _diskonpc = CDbl(.Item("diskonpc"))
+                If Not IsDBNull(.Item("deactivate")) Then _deactivate = CBool(.Item("deactivate"))
+                If Not IsDBNull(.Item("approval")) Then _approval = CBool(.Item("approval"))
+                If Not IsDBNull(.Item("usrupdate")) Then _usrupdate = CStr(.Item("usrupdate"))
+                If Not IsDBNull(.Item("counter")) Then _counter = CType(.Item("counter"), Guid)
+            End With
+        End If
+        Return table
+    End Function
+
     ''' <summary>
     ''' Replaces the whole planning temp table with the rows of detilRow in one transaction. Either
     ''' every row lands or the previous contents stay. Each row needs the columns kdbarang, pesan,

@@ -171,6 +171,28 @@ Public Class permintaanHD
     End Function
 
     ''' <summary>
+    ''' Loads the row of the current nominta into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_PermintaanHD_SelectOne", New SqlParameter("@nominta", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _nominta))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("nominta")) Then _nominta = CStr(.Item("nominta"))
+                If Not IsDBNull(.Item("tglminta")) Then _tglminta = CDate(.Item("tglminta"))
+                If Not IsDBNull(.Item("jamminta")) Then _jamminta = CStr(.Item("jamminta"))
+                If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
+                If Not IsDBNull(.Item("kdlokasi")) Then _kdlokasi = CStr(.Item("kdlokasi"))
+                If Not IsDBNull(.Item("lupdate1")) Then _lupdate1 = CDate(.Item("lupdate1"))
+                If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                If Not IsDBNull(.Item("keterangan")) Then _keterangan = CStr(.Item("keterangan"))
+            End With
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
     ''' Marks the detail rows of request nominta as posted, through the detail procedure
     ''' spfm_PermintaanDT_UpdatePosting. The header's posting field is not sent here, so set nominta
     ''' before calling.

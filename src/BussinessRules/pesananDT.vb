@@ -336,6 +336,42 @@ Public Class pesananDT
     End Function
 
     ''' <summary>
+    ''' Loads the row of the current Nopesan and Counter into the fields. Returns the table, empty
+    ''' when no row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_PesananDt_SelectOne", _
+            New SqlClient.SqlParameter("@snopesan", _nopesan), _
+            New SqlClient.SqlParameter("@guidcounter", _counter))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("nopesan")) Then _nopesan = CStr(.Item("nopesan"))
+                If Not IsDBNull(.Item("kdbarang")) Then _kdbarang = CStr(.Item("kdbarang"))
+                If Not IsDBNull(.Item("satuan")) Then _satuan = CStr(.Item("satuan"))
+                If Not IsDBNull(.Item("faktor")) Then _faktor = CDbl(.Item("faktor"))
+                If Not IsDBNull(.Item("harga")) Then _harga = CDec(.Item("harga"))
+                If Not IsDBNull(.Item("qtypesan")) Then _qtypesan = CDbl(.Item("qtypesan"))
+                If Not IsDBNull(.Item("catatan")) Then _catatan = CStr(.Item("catatan"))
+                If Not IsDBNull(.Item("spesifikasi")) Then _Spesifikasi = CStr(.Item("spesifikasi"))
+                If Not IsDBNull(.Item("diskonpc")) Then _diskonpc = CDbl(.Item("diskonpc"))
+                If Not IsDBNull(.Item("diskonpc2")) Then _diskonpc2 = CDbl(.Item("diskonpc2"))
+                If Not IsDBNull(.Item("ppn")) Then _ppn = CBool(.Item("ppn"))
+                If Not IsDBNull(.Item("bonus")) Then _bonus = CBool(.Item("bonus"))
+                If Not IsDBNull(.Item("nominta")) Then _nominta = CStr(.Item("nominta"))
+                If Not IsDBNull(.Item("harga2")) Then _harga2 = CDec(.Item("harga2"))
+                If Not IsDBNull(.Item("hargaawal")) Then _hargaawal = CDec(.Item("hargaawal"))
+                If Not IsDBNull(.Item("qtyawal")) Then _qtyawal = CDbl(.Item("qtyawal"))
+                If Not IsDBNull(.Item("diskonpc1awal")) Then _diskonpc1awal = CDec(.Item("diskonpc1awal"))
+                If Not IsDBNull(.Item("diskonpc2awal")) Then _diskonpc2awal = CDec(.Item("diskonpc2awal"))
+                If Not IsDBNull(.Item("IsApprove")) Then _IsApprove = CBool(.Item("IsApprove"))
+                If Not IsDBNull(.Item("counter")) Then _counter = CType(.Item("counter"), Guid)
+                If Not IsDBNull(.Item("deactivate")) Then _deactivate = CBool(.Item("deactivate"))
+            End With
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
     ''' Lists earlier order lines for copying into a new order. Only KdSupplier is sent, so it must
     ''' be set first.
     ''' </summary>

@@ -251,6 +251,42 @@ Public Class pesananHD
         End Try
     End Function
 
+    ''' <summary>
+    ''' Loads the row of the current Nopesan into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_PesananHD_SelectOne", New SqlParameter("@snopesan", _nopesan))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("nopesan")) Then _nopesan = CStr(.Item("nopesan"))
+                If Not IsDBNull(.Item("kdsupplier")) Then _kdsupplier = CStr(.Item("kdsupplier"))
+                If Not IsDBNull(.Item("tglpesan")) Then _tglpesan = CDate(.Item("tglpesan"))
+                If Not IsDBNull(.Item("tglkirim")) Then _tglkirim = CDate(.Item("tglkirim"))
+                If Not IsDBNull(.Item("tglexpired")) Then _tglExpired = CDate(.Item("tglexpired"))
+                If Not IsDBNull(.Item("kdStatusPO")) Then _kdStatusPO = CStr(.Item("kdStatusPO"))
+                If Not IsDBNull(.Item("kdpesan")) Then _kdpesan = CStr(.Item("kdpesan"))
+                If Not IsDBNull(.Item("tofpay")) Then _tofpay = CStr(.Item("tofpay"))
+                If Not IsDBNull(.Item("catatan")) Then _catatan = CStr(.Item("catatan"))
+                If Not IsDBNull(.Item("ppn")) Then _ppn = CBool(.Item("ppn"))
+                If Not IsDBNull(.Item("fppn")) Then _fppn = CDbl(.Item("fppn"))
+                If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                If Not IsDBNull(.Item("postingtrm")) Then _postingtrm = CBool(.Item("postingtrm"))
+                If Not IsDBNull(.Item("fob")) Then _fob = CStr(.Item("fob"))
+                If Not IsDBNull(.Item("lupdate1")) Then _lupdate1 = CDate(.Item("lupdate1"))
+                If Not IsDBNull(.Item("lupdate2")) Then _lupdate2 = CStr(.Item("lupdate2"))
+                If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                If Not IsDBNull(.Item("uangmuka")) Then _uangmuka = CDec(.Item("uangmuka"))
+                If Not IsDBNull(.Item("diskonpc")) Then _diskonpc = CDbl(.Item("diskonpc"))
+                If Not IsDBNull(.Item("diskonrp")) Then _diskonrp = CDec(.Item("diskonrp"))
+                If Not IsDBNull(.Item("syaratbayar")) Then _syaratbayar = CStr(.Item("syaratbayar"))
+                If Not IsDBNull(.Item("matauang")) Then _matauang = CStr(.Item("matauang"))
+                If Not IsDBNull(.Item("kurs")) Then _kurs = CDec(.Item("kurs"))
+            End With
+        End If
+        Return table
+    End Function
+
     Public Overloads Function SelectByNoVoucher() As DataTable
         Dim cmdToExecute As SqlCommand = New SqlCommand
         ' nama stored procedurenya

@@ -190,6 +190,30 @@ Namespace BussinessRules
         End Function
 
         ''' <summary>
+        ''' Loads the row of the current KdpMedis into the fields. Returns the table, empty when no
+        ''' row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spmd_pnjmedis_selectone", New SqlParameter("@kdpmedis", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdpmedis))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("kdpmedis")) Then _kdpmedis = CStr(.Item("kdpmedis"))
+                    If Not IsDBNull(.Item("nmpmedis")) Then _nmpmedis = CStr(.Item("nmpmedis"))
+                    If Not IsDBNull(.Item("inisial")) Then _inisial = CStr(.Item("inisial"))
+                    If Not IsDBNull(.Item("aktif")) Then _aktif = CBool(.Item("aktif"))
+                    If Not IsDBNull(.Item("kdaccount")) Then _kdaccount = CStr(.Item("kdaccount"))
+                    If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
+                    If Not IsDBNull(.Item("kdlokasi")) Then _kdlokasi = CStr(.Item("kdlokasi"))
+                    If Not IsDBNull(.Item("kdgudanglg")) Then _kdgudanglg = CStr(.Item("kdgudanglg"))
+                    If Not IsDBNull(.Item("kdlokasilg")) Then _kdlokasilg = CStr(.Item("kdlokasilg"))
+                    If Not IsDBNull(.Item("kdgedung")) Then _kdgedung = CStr(.Item("kdgedung"))
+                    If Not IsDBNull(.Item("kdlantai")) Then _kdlantai = CStr(.Item("kdlantai"))
+                End With
+            End If
+            Return table
+        End Function
+
+        ''' <summary>
         ''' Takes no parameter, so all filtering happens in the procedure. On failure it returns
         ''' Nothing, as SelectAll does.
         ''' </summary>

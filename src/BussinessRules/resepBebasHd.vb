@@ -471,6 +471,54 @@ Namespace BussinessRules
         End Function
 
         ''' <summary>
+        ''' Loads the row of the current Noresep into the fields. Returns the table, empty when no
+        ''' row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_ResepBebasHD_SelectOne", New SqlClient.SqlParameter("@snoresep", SqlDbType.Char, 15, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _noresep))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("noresep")) Then _noresep = CStr(.Item("noresep"))
+                    If Not IsDBNull(.Item("tglresep")) Then _tglresep = CDate(.Item("tglresep"))
+                    If Not IsDBNull(.Item("jamresep")) Then _jamresep = CStr(.Item("jamresep"))
+                    If Not IsDBNull(.Item("shift")) Then _shift = CStr(.Item("shift"))
+                    If Not IsDBNull(.Item("obatbebas")) Then _obatbebas = CBool(.Item("obatbebas"))
+                    If Not IsDBNull(.Item("gratis")) Then _gratis = CBool(.Item("gratis"))
+                    If Not IsDBNull(.Item("nopegawai")) Then _nopegawai = CStr(.Item("nopegawai"))
+                    If Not IsDBNull(.Item("hubungan")) Then _hubungan = CStr(.Item("hubungan"))
+                    If Not IsDBNull(.Item("jnsdiskon")) Then _jnsdiskon = CStr(.Item("jnsdiskon"))
+                    If Not IsDBNull(.Item("nama")) Then _nama = CStr(.Item("nama"))
+                    If Not IsDBNull(.Item("alamat")) Then _alamat = CStr(.Item("alamat"))
+                    If Not IsDBNull(.Item("tgllahir")) Then _tgllahir = CDate(.Item("tgllahir"))
+                    If Not IsDBNull(.Item("umurtahun")) Then _umurtahun = CShort(.Item("umurtahun"))
+                    If Not IsDBNull(.Item("umurbulan")) Then _umurbulan = CShort(.Item("umurbulan"))
+                    If Not IsDBNull(.Item("umurhari")) Then _umurhari = CShort(.Item("umurhari"))
+                    If Not IsDBNull(.Item("kdseks")) Then _kdseks = CStr(.Item("kdseks"))
+                    If Not IsDBNull(.Item("dokter")) Then _dokter = CStr(.Item("dokter"))
+                    If Not IsDBNull(.Item("dokterluar")) Then _dokterluar = CStr(.Item("dokterluar"))
+                    If Not IsDBNull(.Item("lupdate1")) Then _lupdate1 = CDate(.Item("lupdate1"))
+                    If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                    If Not IsDBNull(.Item("tiperesep")) Then _tiperesep = CStr(.Item("tiperesep"))
+                    If Not IsDBNull(.Item("ppn")) Then _ppn = CBool(.Item("ppn"))
+                    If Not IsDBNull(.Item("fppn")) Then _fppn = CDbl(.Item("fppn"))
+                    If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
+                    If Not IsDBNull(.Item("tipepasien")) Then _tipepasien = CStr(.Item("tipepasien"))
+                    If Not IsDBNull(.Item("jnjual")) Then _jnjual = CStr(.Item("jnjual"))
+                    If Not IsDBNull(.Item("byrfm")) Then _byrfm = CBool(.Item("byrfm"))
+                    If Not IsDBNull(.Item("keterangan")) Then _keterangan = CStr(.Item("keterangan"))
+                    If Not IsDBNull(.Item("kdinstansi")) Then _kdinstansi = CStr(.Item("kdinstansi"))
+                    If Not IsDBNull(.Item("tipepenjualanresep")) Then _TipePenjualanResep = CStr(.Item("tipepenjualanresep"))
+                    If Not IsDBNull(.Item("selesai")) Then _selesai = CBool(.Item("selesai"))
+                    If Not IsDBNull(.Item("norm")) Then _norm = CStr(.Item("norm"))
+                    If Not IsDBNull(.Item("batal")) Then _batal = CBool(.Item("batal"))
+                    If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                    If Not IsDBNull(.Item("jeniskelamin")) Then _jeniskelamin = CStr(.Item("jeniskelamin"))
+                End With
+            End If
+            Return table
+        End Function
+
+        ''' <summary>
         ''' A receipt counts as paid when spfm_isBayarResepBebas returns at least one row. The
         ''' content of that row is never read.
         ''' </summary>

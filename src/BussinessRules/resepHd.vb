@@ -667,6 +667,47 @@ Public Class resepHd
         End Try
     End Function
 
+    ''' <summary>
+    ''' Loads the row of the current Noresep into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_ResepHD_SelectOne", New SqlParameter("@snoresep", SqlDbType.Char, 15, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _noresep))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("noresep")) Then _noresep = CStr(.Item("noresep"))
+                If Not IsDBNull(.Item("tglresep")) Then _tglresep = CDate(.Item("tglresep"))
+                If Not IsDBNull(.Item("jamresep")) Then _jamresep = CStr(.Item("jamresep"))
+                If Not IsDBNull(.Item("shift")) Then _shift = CStr(.Item("shift"))
+                If Not IsDBNull(.Item("NobuktiRj")) Then _NoBuktiRJ = CStr(.Item("NobuktiRj"))
+                If Not IsDBNull(.Item("NobuktiMD")) Then _NoBuktiMD = CStr(.Item("NobuktiMD"))
+                If Not IsDBNull(.Item("noreg")) Then _noreg = CStr(.Item("noreg"))
+                If Not IsDBNull(.Item("tglreg")) Then _tglreg = CDate(.Item("tglreg"))
+                If Not IsDBNull(.Item("dokter")) Then _dokter = CStr(.Item("dokter"))
+                If Not IsDBNull(.Item("lupdate1")) Then _lupdate1 = CDate(.Item("lupdate1"))
+                If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                If Not IsDBNull(.Item("kdpoli")) Then _kdpoli = CStr(.Item("kdpoli"))
+                If Not IsDBNull(.Item("kdpmedis")) Then _kdpmedis = CStr(.Item("kdpmedis"))
+                If Not IsDBNull(.Item("tiperesep")) Then _tiperesep = CStr(.Item("tiperesep"))
+                If Not IsDBNull(.Item("ppn")) Then _ppn = CBool(.Item("ppn"))
+                If Not IsDBNull(.Item("fppn")) Then _fppn = CDbl(.Item("fppn"))
+                If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
+                If Not IsDBNull(.Item("tipepasien")) Then _tipepasien = CStr(.Item("tipepasien"))
+                If Not IsDBNull(.Item("jnjual")) Then _jnjual = CStr(.Item("jnjual"))
+                If Not IsDBNull(.Item("nocm")) Then _nocm = CStr(.Item("nocm"))
+                If Not IsDBNull(.Item("kdjmbayar")) Then _kdjmbayar = CStr(.Item("kdjmbayar"))
+                If Not IsDBNull(.Item("kdinstansi")) Then _kdinstansi = CStr(.Item("kdinstansi"))
+                If Not IsDBNull(.Item("tipepenjualanresep")) Then _TipePenjualanResep = CStr(.Item("tipepenjualanresep"))
+                If Not IsDBNull(.Item("selesai")) Then _selesai = CBool(.Item("selesai"))
+                If Not IsDBNull(.Item("batal")) Then _batal = CBool(.Item("batal"))
+                If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                If Not IsDBNull(.Item("catatanKlinis")) Then _catatanKlinis = CStr(.Item("catatanKlinis"))
+                If Not IsDBNull(.Item("NoJO")) Then _NoJO = CStr(.Item("NoJO"))
+            End With
+        End If
+        Return table
+    End Function
+
     Public Function SelectAll_byNoreg() As DataTable
         Dim CmdHdResep As New SqlCommand
         Dim tableResepHD As New DataTable("fm_hdresep")

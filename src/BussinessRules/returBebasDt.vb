@@ -229,6 +229,43 @@ Public Class returBebasDt
             adapter.Dispose()
         End Try
     End Function
+
+    ''' <summary>
+    ''' Loads the row of the current Nobukti and Counter into the fields. Returns the table, empty
+    ''' when no row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_ReturBebasDt_SelectOne", _
+            New SqlParameter("@snobukti", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _nobukti), _
+            New SqlParameter("@guidcounter", SqlDbType.UniqueIdentifier, 16, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _counter))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("nobukti")) Then _nobukti = CStr(.Item("nobukti"))
+                If Not IsDBNull(.Item("kdbarang")) Then _kdbarang = CStr(.Item("kdbarang"))
+                If Not IsDBNull(.Item("qtysatuan")) Then _qtysatuan = CDbl(.Item("qtysatuan"))
+                If Not IsDBNull(.Item("satuan")) Then _satuan = CStr(.Item("satuan"))
+                If Not IsDBNull(.Item("hargajual")) Then _hargajual = CDec(.Item("hargajual"))
+                If Not IsDBNull(.Item("selisih")) Then _selisih = CDec(.Item("selisih"))
+                If Not IsDBNull(.Item("diskonpc")) Then _diskonpc = CDbl(.Item("diskonpc"))
+                If Not IsDBNull(.Item("diskonrp")) Then _diskonrp = CDbl(.Item("diskonrp"))
+                If Not IsDBNull(.Item("expired")) Then _expired = CDate(.Item("expired"))
+                If Not IsDBNull(.Item("buktirsp")) Then _buktirsp = CStr(.Item("buktirsp"))
+                If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                If Not IsDBNull(.Item("qtykemasr")) Then _qtykemasR = CDbl(.Item("qtykemasr"))
+                If Not IsDBNull(.Item("embalacer")) Then _embalaceR = CDbl(.Item("embalacer"))
+                If Not IsDBNull(.Item("kemasr")) Then _kemasR = CStr(.Item("kemasr"))
+                If Not IsDBNull(.Item("qtykemaso")) Then _qtykemasO = CDbl(.Item("qtykemaso"))
+                If Not IsDBNull(.Item("embalaceo")) Then _embalaceO = CDbl(.Item("embalaceo"))
+                If Not IsDBNull(.Item("kemaso")) Then _kemasO = CStr(.Item("kemaso"))
+                If Not IsDBNull(.Item("uangr")) Then _uangR = CDbl(.Item("uangr"))
+                If Not IsDBNull(.Item("kduangr")) Then _kduangR = CStr(.Item("kduangr"))
+                If Not IsDBNull(.Item("jumlah")) Then _jumlah = CDec(.Item("jumlah"))
+                If Not IsDBNull(.Item("counter")) Then _counter = CType(.Item("counter"), Guid)
+            End With
+        End If
+        Return table
+    End Function
+
     ''' <summary>
     ''' Voucher number shared by every line of one return. The required fields all refuse Null in
     ''' their setters, while Counter, Expired and Posting accept it.

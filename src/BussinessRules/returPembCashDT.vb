@@ -212,6 +212,37 @@ Public Class returPembCashDT
     End Function
 
     ''' <summary>
+    ''' Loads the row of the current noRetur and Counter into the fields. Returns the table, empty
+    ''' when no row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_ReturCashDT_SelectOne", _
+            New SqlClient.SqlParameter("@snoretur", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noretur), _
+            New SqlClient.SqlParameter("@guidcounter", SqlDbType.UniqueIdentifier, 16, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _counter))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("noretur")) Then _noretur = CStr(.Item("noretur"))
+                If Not IsDBNull(.Item("counter")) Then _counter = CType(.Item("counter"), Guid)
+                If Not IsDBNull(.Item("kdbarang")) Then _kdbarang = CStr(.Item("kdbarang"))
+                If Not IsDBNull(.Item("nmbarang")) Then _nmbarang = CStr(.Item("nmbarang"))
+                If Not IsDBNull(.Item("satuan")) Then _satuan = CStr(.Item("satuan"))
+                If Not IsDBNull(.Item("qty")) Then _qty = CDbl(.Item("qty"))
+                If Not IsDBNull(.Item("faktor")) Then _faktor = CDbl(.Item("faktor"))
+                If Not IsDBNull(.Item("diskon")) Then _diskon = CDbl(.Item("diskon"))
+                If Not IsDBNull(.Item("harga")) Then _harga = CDec(.Item("harga"))
+                If Not IsDBNull(.Item("expired")) Then _expired = CDate(.Item("expired"))
+                If Not IsDBNull(.Item("nobatch")) Then _nobatch = CStr(.Item("nobatch"))
+                If Not IsDBNull(.Item("ganti")) Then _ganti = CBool(.Item("ganti"))
+                If Not IsDBNull(.Item("cnote")) Then _cnote = CStr(.Item("cnote"))
+                If Not IsDBNull(.Item("nonmaster")) Then _nonmaster = CBool(.Item("nonmaster"))
+                If Not IsDBNull(.Item("usrinsert")) Then _usrinsert = CStr(.Item("usrinsert"))
+                If Not IsDBNull(.Item("usrupdate")) Then _usrupdate = CStr(.Item("usrupdate"))
+            End With
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
     ''' Removes every line of the return in _noretur at once; Counter is not sent.
     ''' </summary>
     Public Function DeleteByNoRetur() As Boolean

@@ -130,6 +130,34 @@ Namespace BussinessRules
             End Try
 
         End Function
+
+        ''' <summary>
+        ''' Loads the row of the current noRetur into the fields. Returns the table, empty when no
+        ''' row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_ReturCashHD_SelectOne", New SqlClient.SqlParameter("@noretur", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _noretur))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("noretur")) Then _noretur = CStr(.Item("noretur"))
+                    If Not IsDBNull(.Item("kdsupplier")) Then _kdsupplier = CStr(.Item("kdsupplier"))
+                    If Not IsDBNull(.Item("tglretur")) Then _tglretur = CDate(.Item("tglretur"))
+                    If Not IsDBNull(.Item("nobpb")) Then _nobpb = CStr(.Item("nobpb"))
+                    If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
+                    If Not IsDBNull(.Item("kdlokasi")) Then _kdlokasi = CStr(.Item("kdlokasi"))
+                    If Not IsDBNull(.Item("catatan")) Then _catatan = CStr(.Item("catatan"))
+                    If Not IsDBNull(.Item("ppn")) Then _ppn = CBool(.Item("ppn"))
+                    If Not IsDBNull(.Item("fppn")) Then _fppn = CDbl(.Item("fppn"))
+                    If Not IsDBNull(.Item("deal")) Then _deal = CStr(.Item("deal"))
+                    If Not IsDBNull(.Item("usrinsert")) Then _usrinsert = CStr(.Item("usrinsert"))
+                    If Not IsDBNull(.Item("usrupdate")) Then _usrupdate = CStr(.Item("usrupdate"))
+                    If Not IsDBNull(.Item("postingtrm")) Then _postingtrm = CBool(.Item("postingtrm"))
+                    If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                End With
+            End If
+            Return table
+        End Function
+
         ''' <summary>
         ''' Builds the next return number as "RT", then the two-digit year of tglTrans, then a
         ''' six-digit running count. Example: if the stored maximum ends in 000041, the result is

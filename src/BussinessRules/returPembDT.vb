@@ -400,6 +400,38 @@ Public Class returPembDT
         End Try
     End Function
 
+    ''' <summary>
+    ''' Loads the row of the current NoRetur, Counter, KdBarang and NoBatch into the fields. Returns
+    ''' the table, empty when no row matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_ReturPembDT_SelectOne", _
+            New SqlParameter("@snoretur", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noretur), _
+            New SqlParameter("@guidcounter", SqlDbType.UniqueIdentifier, 16, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _counter), _
+            New SqlParameter("@skdbarang", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdbarang), _
+            New SqlParameter("@snobatch", SqlDbType.Char, 20, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _nobatch))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("noretur")) Then _noretur = CStr(.Item("noretur"))
+                If Not IsDBNull(.Item("counter")) Then _counter = CType(.Item("counter"), Guid)
+                If Not IsDBNull(.Item("kdbarang")) Then _kdbarang = CStr(.Item("kdbarang"))
+                If Not IsDBNull(.Item("satuan")) Then _satuan = CStr(.Item("satuan"))
+                If Not IsDBNull(.Item("qty")) Then _qty = CDbl(.Item("qty"))
+                If Not IsDBNull(.Item("faktor")) Then _faktor = CDbl(.Item("faktor"))
+                If Not IsDBNull(.Item("diskonpc")) Then _diskonpc = CDbl(.Item("diskonpc"))
+                If Not IsDBNull(.Item("diskonrp")) Then _diskonrp = CDec(.Item("diskonrp"))
+                If Not IsDBNull(.Item("diskonpc2")) Then _diskonpc2 = CDbl(.Item("diskonpc2"))
+                If Not IsDBNull(.Item("diskonrp2")) Then _diskonrp2 = CDec(.Item("diskonrp2"))
+                If Not IsDBNull(.Item("harga")) Then _harga = CDec(.Item("harga"))
+                If Not IsDBNull(.Item("expired")) Then _expired = CStr(.Item("expired"))
+                If Not IsDBNull(.Item("nobatch")) Then _nobatch = CStr(.Item("nobatch"))
+                If Not IsDBNull(.Item("ganti")) Then _ganti = CBool(.Item("ganti"))
+                If Not IsDBNull(.Item("cnote")) Then _cnote = CStr(.Item("cnote"))
+            End With
+        End If
+        Return table
+    End Function
+
     Public Property NoRetur() As SqlTypes.SqlString
         Get
             Return _noretur

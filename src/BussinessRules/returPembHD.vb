@@ -242,6 +242,35 @@ Namespace BussinessRules
         End Function
 
         ''' <summary>
+        ''' Loads the row of the current NoRetur into the fields. Returns the table, empty when no
+        ''' row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_ReturPembHD_SelectOne", New SqlParameter("@snoretur", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noretur))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("noretur")) Then _noretur = CStr(.Item("noretur"))
+                    If Not IsDBNull(.Item("kdsupplier")) Then _kdsupplier = CStr(.Item("kdsupplier"))
+                    If Not IsDBNull(.Item("tgretur")) Then _tgretur = CDate(.Item("tgretur"))
+                    If Not IsDBNull(.Item("nobpb")) Then _nobpb = CStr(.Item("nobpb"))
+                    If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
+                    If Not IsDBNull(.Item("kdlokasi")) Then _kdlokasi = CStr(.Item("kdlokasi"))
+                    If Not IsDBNull(.Item("catatan")) Then _catatan = CStr(.Item("catatan"))
+                    If Not IsDBNull(.Item("diskonpc")) Then _diskonpc = CDbl(.Item("diskonpc"))
+                    If Not IsDBNull(.Item("diskonrp")) Then _diskonrp = CDec(.Item("diskonrp"))
+                    If Not IsDBNull(.Item("ppn")) Then _ppn = CBool(.Item("ppn"))
+                    If Not IsDBNull(.Item("fppn")) Then _fppn = CDbl(.Item("fppn"))
+                    If Not IsDBNull(.Item("deal")) Then _deal = CStr(.Item("deal"))
+                    If Not IsDBNull(.Item("lupdate1")) Then _lupdate1 = CDate(.Item("lupdate1"))
+                    If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                    If Not IsDBNull(.Item("postingtrm")) Then _postingtrm = CBool(.Item("postingtrm"))
+                    If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                End With
+            End If
+            Return table
+        End Function
+
+        ''' <summary>
         ''' Gives the next return number for the year of tglTrans, built from the highest number the
         ''' procedure reports. If the procedure returns no row, or any step fails, no value is
         ''' returned and the property gives a Null SqlString instead of a number. Callers must check

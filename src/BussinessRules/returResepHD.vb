@@ -181,6 +181,32 @@ Namespace BussinessRules
             Return dataSet
         End Function
 
+        ''' <summary>
+        ''' Loads the row of the current Nobukti into the fields. Returns the table, empty when no
+        ''' row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_ReturResepHd_SelectOne", New SqlParameter("@snobukti", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _nobukti))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("nobukti")) Then _nobukti = CStr(.Item("nobukti"))
+                    If Not IsDBNull(.Item("tgtrans")) Then _tgtrans = CDate(.Item("tgtrans"))
+                    If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
+                    If Not IsDBNull(.Item("kdlokasi")) Then _kdlokasi = CStr(.Item("kdlokasi"))
+                    If Not IsDBNull(.Item("tipe")) Then _tipe = CStr(.Item("tipe"))
+                    If Not IsDBNull(.Item("buktirsp")) Then _buktirsp = CStr(.Item("buktirsp"))
+                    If Not IsDBNull(.Item("ppn")) Then _ppn = CBool(.Item("ppn"))
+                    If Not IsDBNull(.Item("fppn")) Then _fppn = CDbl(.Item("fppn"))
+                    If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                    If Not IsDBNull(.Item("lupdate1")) Then _lupdate1 = CDate(.Item("lupdate1"))
+                    If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                    If Not IsDBNull(.Item("kdalsretur")) Then _kdalsretur = CStr(.Item("kdalsretur"))
+                    If Not IsDBNull(.Item("kdjenisretur")) Then _kdjenisretur = CStr(.Item("kdjenisretur"))
+                End With
+            End If
+            Return table
+        End Function
+
         Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As Date) As SqlString
             Get
                 Dim nextNo As String = ""

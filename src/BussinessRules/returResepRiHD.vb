@@ -228,6 +228,36 @@ Public Class returResepRiHD
     End Function
 
     ''' <summary>
+    ''' Loads the row of the current Nobukti into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_ReturResepRiHd_SelectOne", New SqlParameter("@snobukti", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, String.Empty, DataRowVersion.Proposed, _nobukti))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("nobukti")) Then _nobukti = CStr(.Item("nobukti"))
+                If Not IsDBNull(.Item("tgtrans")) Then _tgtrans = CDate(.Item("tgtrans"))
+                If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
+                If Not IsDBNull(.Item("kdlokasi")) Then _kdlokasi = CStr(.Item("kdlokasi"))
+                If Not IsDBNull(.Item("tipe")) Then _tipe = CStr(.Item("tipe"))
+                If Not IsDBNull(.Item("buktirsp")) Then _buktirsp = CStr(.Item("buktirsp"))
+                If Not IsDBNull(.Item("noreg")) Then _noreg = CStr(.Item("noreg"))
+                If Not IsDBNull(.Item("ppn")) Then _ppn = CBool(.Item("ppn"))
+                If Not IsDBNull(.Item("fppn")) Then _fppn = CDbl(.Item("fppn"))
+                If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                If Not IsDBNull(.Item("lupdate1")) Then _lupdate1 = CDate(.Item("lupdate1"))
+                If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                If Not IsDBNull(.Item("byrfm")) Then _byrfm = CBool(.Item("byrfm"))
+                If Not IsDBNull(.Item("kdalsretur")) Then _kdalsretur = CStr(.Item("kdalsretur"))
+                If Not IsDBNull(.Item("kdjenisretur")) Then _kdjenisretur = CStr(.Item("kdjenisretur"))
+                If Not IsDBNull(.Item("NoJO")) Then _NoJO = CStr(.Item("NoJO"))
+                If Not IsDBNull(.Item("NoBuktiRI")) Then _NoBuktiRI = CStr(.Item("NoBuktiRI"))
+            End With
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
     ''' After trimming, jn picks the procedure. "0" uses the _BelumVerifikasi one, "1" the
     ''' _SudahVerifikasi one and "2" the plain byPeriode one. Any other value leaves CommandText
     ''' empty, so Fill fails, the error is published and Nothing is returned. A Nothing jn throws

@@ -137,6 +137,23 @@ Public Class ruang
 
     End Function
 
+    ''' <summary>
+    ''' Loads the row of the current kdruang into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_ruang_SelectOne", New SqlParameter("@kdruang", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, String.Empty, DataRowVersion.Proposed, _kdruang))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("kdruang")) Then _kdruang = CStr(.Item("kdruang"))
+                If Not IsDBNull(.Item("nmruang")) Then _nmruang = CStr(.Item("nmruang"))
+                If Not IsDBNull(.Item("aktif")) Then _aktif = CBool(.Item("aktif"))
+                If Not IsDBNull(.Item("markup")) Then _markup = CDbl(.Item("markup"))
+            End With
+        End If
+        Return table
+    End Function
+
 #End Region
 
 #Region "ReadOnly Properties"

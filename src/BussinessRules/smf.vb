@@ -98,6 +98,22 @@ Namespace BussinessRules
             End Try
 
         End Function
+
+        ''' <summary>
+        ''' Loads the row of the current KdSMF into the fields. Returns the table, empty when no row
+        ''' matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("sprs_smf_selectone", New SqlClient.SqlParameter("@kode", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdsmf))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("kode")) Then _kdsmf = CStr(.Item("kode"))
+                    If Not IsDBNull(.Item("nmsmf")) Then _nmsmf = CStr(.Item("nmsmf"))
+                End With
+            End If
+            Return table
+        End Function
+
 #End Region
 
 #Region "Public Properties"

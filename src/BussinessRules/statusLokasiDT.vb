@@ -226,6 +226,25 @@ Namespace BussinessRules
                 da.Dispose()
             End Try
         End Function
+
+        ''' <summary>
+        ''' Loads the row of the current KdStatus and KdTrans into the fields. Returns the table,
+        ''' empty when no row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_StatusLokasiDt_SelectOne", _
+                New SqlClient.SqlParameter("@skdStatus", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdStatus), _
+                New SqlClient.SqlParameter("@skdTrans", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdTrans))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("kdStatus")) Then _kdStatus = CStr(.Item("kdStatus"))
+                    If Not IsDBNull(.Item("kdTrans")) Then _kdTrans = CStr(.Item("kdTrans"))
+                    If Not IsDBNull(.Item("nmTrans")) Then _nmTrans = CStr(.Item("nmTrans"))
+                End With
+            End If
+            Return table
+        End Function
+
 #End Region
 
 #Region "Public Properties"

@@ -97,6 +97,40 @@ Namespace BussinessRules
 		End Function
 
 		''' <summary>
+		''' Loads the row of the current KdSupplier into the fields. Returns the table, empty when
+		''' no row matches, or Nothing when an error was published.
+		''' </summary>
+		Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+			Dim table As DataTable = ExecuteTable("sprs_Supplier_SelectOne", New SqlParameter("@kdsupplier", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdSupplier))
+			If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+				With table.Rows(0)
+					If Not IsDBNull(.Item("kdSupplier")) Then _kdSupplier = CStr(.Item("kdSupplier"))
+					If Not IsDBNull(.Item("type")) Then _type = CStr(.Item("type"))
+					If Not IsDBNull(.Item("jenis")) Then _jenis = CDbl(.Item("jenis"))
+					If Not IsDBNull(.Item("namaSupplier")) Then _namaSupplier = CStr(.Item("namaSupplier"))
+					If Not IsDBNull(.Item("direktur")) Then _direktur = CStr(.Item("direktur"))
+					If Not IsDBNull(.Item("cperson")) Then _cperson = CStr(.Item("cperson"))
+					If Not IsDBNull(.Item("alamat")) Then _alamat = CStr(.Item("alamat"))
+					If Not IsDBNull(.Item("kota")) Then _kota = CStr(.Item("kota"))
+					If Not IsDBNull(.Item("kodepos")) Then _kodepos = CStr(.Item("kodepos"))
+					If Not IsDBNull(.Item("telepon")) Then _telepon = CStr(.Item("telepon"))
+					If Not IsDBNull(.Item("faximili")) Then _faximili = CStr(.Item("faximili"))
+					If Not IsDBNull(.Item("ppn")) Then _ppn = CBool(.Item("ppn"))
+					If Not IsDBNull(.Item("npwp")) Then _npwp = CStr(.Item("npwp"))
+					If Not IsDBNull(.Item("kdBank")) Then _kdBank = CStr(.Item("kdBank"))
+					If Not IsDBNull(.Item("accbank")) Then _accbank = CStr(.Item("accbank"))
+					If Not IsDBNull(.Item("accap")) Then _accap = CStr(.Item("accap"))
+					If Not IsDBNull(.Item("term")) Then _term = CDbl(.Item("term"))
+					If Not IsDBNull(.Item("disctn")) Then _disctn = CBool(.Item("disctn"))
+					If Not IsDBNull(.Item("accname")) Then _accname = CStr(.Item("accname"))
+					If Not IsDBNull(.Item("accno")) Then _accno = CStr(.Item("accno"))
+					If Not IsDBNull(.Item("minimumPemesanan")) Then _minimumPemesanan = CDec(.Item("minimumPemesanan"))
+				End With
+			End If
+			Return table
+		End Function
+
+		''' <summary>
 		''' Lists the suppliers for the item in kdBarang. It fails the same way as SelectAll: the
 		''' exception is published and Nothing is returned.
 		''' </summary>

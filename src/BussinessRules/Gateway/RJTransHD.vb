@@ -163,6 +163,30 @@ Namespace BussinessRules.Gateway
         End Function
 
         ''' <summary>
+        ''' Loads the row of the current Nobukti and Noreg into the fields. Returns the table, empty
+        ''' when no row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("sprj_transhd_SelectOne", _
+                New SqlClient.SqlParameter("@snobukti", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _nobukti), _
+                New SqlClient.SqlParameter("@snoreg", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noreg))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("nobukti")) Then _nobukti = CStr(.Item("nobukti"))
+                    If Not IsDBNull(.Item("noreg")) Then _noreg = CStr(.Item("noreg"))
+                    If Not IsDBNull(.Item("tgltrans")) Then _tgltrans = CStr(.Item("tgltrans"))
+                    If Not IsDBNull(.Item("kdpoli")) Then _kdpoli = CStr(.Item("kdpoli"))
+                    If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                    If Not IsDBNull(.Item("nobill")) Then _nobill = CStr(.Item("nobill"))
+                    If Not IsDBNull(.Item("noresep")) Then _noresep = CStr(.Item("noresep"))
+                    If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
+                    If Not IsDBNull(.Item("tglUpdate")) Then _tglUpdate = CDate(.Item("tglUpdate"))
+                End With
+            End If
+            Return table
+        End Function
+
+        ''' <summary>
         ''' Noreg must be set first. Returns Nothing when the query fails.
         ''' </summary>
         Public Function SelectAllBynoreg() As DataTable

@@ -161,6 +161,25 @@ Namespace BussinessRules.Gateway
         End Function
 
         ''' <summary>
+        ''' Loads the row of the current IDPakaiObat and KDBarang into the fields. Returns the
+        ''' table, empty when no row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("sprj_pakaiObatDT_SelectOne", _
+                New SqlParameter("@dcIDPakaiObat", SqlDbType.Decimal, 9, ParameterDirection.Input, False, 18, 0, "", DataRowVersion.Proposed, _iDPakaiObat), _
+                New SqlParameter("@sKDBarang", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kDBarang))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("IDPakaiObat")) Then _iDPakaiObat = CDec(.Item("IDPakaiObat"))
+                    If Not IsDBNull(.Item("KDBarang")) Then _kDBarang = CStr(.Item("KDBarang"))
+                    If Not IsDBNull(.Item("Qty")) Then _qty = CDbl(.Item("Qty"))
+                    If Not IsDBNull(.Item("Satuan")) Then _satuan = CStr(.Item("Satuan"))
+                End With
+            End If
+            Return table
+        End Function
+
+        ''' <summary>
         ''' Set both filters first, because an unset filter goes as database NULL. Returns Nothing,
         ''' not an empty table, on failure.
         ''' </summary>

@@ -50,6 +50,80 @@ Public Class Registrasi
 
 #End Region
 
+    ''' <summary>
+    ''' Loads the row of the current Noreg into the fields. Returns the table, empty when no row
+    ''' matches, or Nothing when an error was published.
+    ''' </summary>
+    Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spri_Registrasi_SelectOne", New SqlParameter("@noreg", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noreg))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("tglrawatri")) Then _tglrawatri = CDate(.Item("tglrawatri"))
+                If Not IsDBNull(.Item("rawatrike")) Then _rawatrike = CShort(.Item("rawatrike"))
+                If Not IsDBNull(.Item("tglmasuk")) Then _tglmasuk = CDate(.Item("tglmasuk"))
+                If Not IsDBNull(.Item("kdinstansi")) Then _kdinstansi = CStr(.Item("kdinstansi"))
+                If Not IsDBNull(.Item("nminstansi")) Then _nminstansi = CStr(.Item("nminstansi"))
+                If Not IsDBNull(.Item("kdplafon")) Then _kdplafon = CStr(.Item("kdplafon"))
+                If Not IsDBNull(.Item("noreg")) Then _noreg = CStr(.Item("noreg"))
+                If Not IsDBNull(.Item("noregrj")) Then _noregrj = CStr(.Item("noregrj"))
+                If Not IsDBNull(.Item("noregrd")) Then _noregrd = CStr(.Item("noregrd"))
+                If Not IsDBNull(.Item("norm")) Then _norm = CStr(.Item("norm"))
+                If Not IsDBNull(.Item("nores")) Then _nores = CStr(.Item("nores"))
+                If Not IsDBNull(.Item("kdmasukrs")) Then _kdmasukrs = CStr(.Item("kdmasukrs"))
+                If Not IsDBNull(.Item("kdpengirim")) Then _kdpengirim = CStr(.Item("kdpengirim"))
+                If Not IsDBNull(.Item("nopengirim")) Then _nopengirim = CStr(.Item("nopengirim"))
+                If Not IsDBNull(.Item("jammasuk")) Then _jammasuk = CStr(.Item("jammasuk"))
+                If Not IsDBNull(.Item("rawatke")) Then _rawatke = CDec(.Item("rawatke"))
+                If Not IsDBNull(.Item("kdcharge")) Then _kdcharge = CStr(.Item("kdcharge"))
+                If Not IsDBNull(.Item("kdruang")) Then _kdruang = CStr(.Item("kdruang"))
+                If Not IsDBNull(.Item("kdkelas")) Then _kdkelas = CStr(.Item("kdkelas"))
+                If Not IsDBNull(.Item("nott")) Then _nott = CStr(.Item("nott"))
+                If Not IsDBNull(.Item("kdsmf")) Then _kdsmf = CStr(.Item("kdsmf"))
+                If Not IsDBNull(.Item("kdruangasal")) Then _kdruangasal = CStr(.Item("kdruangasal"))
+                If Not IsDBNull(.Item("kdkelasasal")) Then _kdkelasasal = CStr(.Item("kdkelasasal"))
+                If Not IsDBNull(.Item("nottasal")) Then _nottasal = CStr(.Item("nottasal"))
+                If Not IsDBNull(.Item("kdsmfasal")) Then _kdsmfasal = CStr(.Item("kdsmfasal"))
+                If Not IsDBNull(.Item("kdjmbayar")) Then _kdjmbayar = CStr(.Item("kdjmbayar"))
+                If Not IsDBNull(.Item("partus")) Then _partus = CBool(.Item("partus"))
+                If Not IsDBNull(.Item("keluar")) Then _keluar = CBool(.Item("keluar"))
+                If Not IsDBNull(.Item("tglmutasi")) Then _tglmutasi = CDate(.Item("tglmutasi"))
+                If Not IsDBNull(.Item("tglkeluar")) Then _tglkeluar = CDate(.Item("tglkeluar"))
+                If Not IsDBNull(.Item("jamkeluar")) Then _jamkeluar = CStr(.Item("jamkeluar"))
+                If Not IsDBNull(.Item("kdkeadaankeluar")) Then _kdkeadaankeluar = CStr(.Item("kdkeadaankeluar"))
+                If Not IsDBNull(.Item("kdcarakeluar")) Then _kdcarakeluar = CStr(.Item("kdcarakeluar"))
+                If Not IsDBNull(.Item("kdstatuspsn")) Then _kdstatuspsn = CStr(.Item("kdstatuspsn"))
+                If Not IsDBNull(.Item("tutup")) Then _tutup = CBool(.Item("tutup"))
+                If Not IsDBNull(.Item("tgltutup")) Then _tgltutup = CDate(.Item("tgltutup"))
+                If Not IsDBNull(.Item("member")) Then _member = CBool(.Item("member"))
+                If Not IsDBNull(.Item("nomember")) Then _nomember = CStr(.Item("nomember"))
+                If Not IsDBNull(.Item("bayi")) Then _bayi = CBool(.Item("bayi"))
+                If Not IsDBNull(.Item("kdkelaspermintaan")) Then _kdkelaspermintaan = CStr(.Item("kdkelaspermintaan"))
+                If Not IsDBNull(.Item("batal")) Then _batal = CBool(.Item("batal"))
+                If Not IsDBNull(.Item("tglbatal")) Then _tglbatal = CDate(.Item("tglbatal"))
+                If Not IsDBNull(.Item("usrbatal")) Then _usrbatal = CStr(.Item("usrbatal"))
+                If Not IsDBNull(.Item("petugas")) Then _petugas = CStr(.Item("petugas"))
+                If Not IsDBNull(.Item("petugaskeluar")) Then _petugaskeluar = CStr(.Item("petugaskeluar"))
+                If Not IsDBNull(.Item("pilihby")) Then _pilihby = CBool(.Item("pilihby"))
+                If Not IsDBNull(.Item("meterai")) Then _meterai = CDec(.Item("meterai"))
+                If Not IsDBNull(.Item("tglcetak")) Then _tglcetak = CDate(.Item("tglcetak"))
+                If Not IsDBNull(.Item("kddokter")) Then _kddokter = CStr(.Item("kddokter"))
+                If Not IsDBNull(.Item("jmlumuka")) Then _jmlumuka = CDec(.Item("jmlumuka"))
+                If Not IsDBNull(.Item("notagih")) Then _notagih = CStr(.Item("notagih"))
+                If Not IsDBNull(.Item("biayakartu")) Then _biayakartu = CBool(.Item("biayakartu"))
+                If Not IsDBNull(.Item("pasienkhusus")) Then _pasienkhusus = CBool(.Item("pasienkhusus"))
+                If Not IsDBNull(.Item("nobayaradm")) Then _nobayaradm = CStr(.Item("nobayaradm"))
+                If Not IsDBNull(.Item("nobayarkartu")) Then _nobayarkartu = CStr(.Item("nobayarkartu"))
+                If Not IsDBNull(.Item("tglupdate")) Then _tglupdate = CDate(.Item("tglupdate"))
+                If Not IsDBNull(.Item("tglinsert")) Then _tglinsert = CDate(.Item("tglinsert"))
+                If Not IsDBNull(.Item("usrupdate")) Then _usrupdate = CStr(.Item("usrupdate"))
+                If Not IsDBNull(.Item("usrinsert")) Then _usrinsert = CStr(.Item("usrinsert"))
+                If Not IsDBNull(.Item("keterangan")) Then _keterangan = CStr(.Item("keterangan"))
+                If Not IsDBNull(.Item("nobukti")) Then _nobukti = CStr(.Item("nobukti"))
+            End With
+        End If
+        Return table
+    End Function
+
 #Region " Class Property Declarations "
 
     ''' <summary>
