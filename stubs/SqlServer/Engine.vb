@@ -593,17 +593,15 @@ Namespace SqlServerStandIn
             Dim rs As New ResultSet
             Dim sources As New List(Of Column)
             Dim taken As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
-            Dim aliasCount As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
             For Each c As Column In t.Columns
                 rs.Names.Add(c.Name) : rs.Types.Add(ColumnType(t, c, rows)) : sources.Add(c)
                 taken.Add(c.Name)
-                Dim s As String = AliasOf(c.Name)
-                If c.Type Is Nothing AndAlso s IsNot Nothing Then aliasCount(s) = If(aliasCount.ContainsKey(s), aliasCount(s), 0) + 1
             Next
             For i As Integer = 0 To t.Columns.Count - 1
                 Dim s As String = AliasOf(t.Columns(i).Name)
-                If t.Columns(i).Type Is Nothing AndAlso s IsNot Nothing AndAlso aliasCount(s) = 1 AndAlso Not taken.Contains(s) Then
+                If t.Columns(i).Type Is Nothing AndAlso s IsNot Nothing AndAlso Not taken.Contains(s) Then
                     rs.Names.Add(s) : rs.Types.Add(rs.Types(i)) : sources.Add(t.Columns(i))
+                    taken.Add(s)
                 End If
             Next
             For Each r As Dictionary(Of String, Cell) In rows

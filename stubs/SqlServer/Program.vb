@@ -48,7 +48,8 @@
 ' A result set has the table's columns in their order. After them, each column that a parameter made
 ' (not one the data file declares) comes once more under its name without the longest prefix that the
 ' code's parameters use (guid cur da dc s f b d g i; so skdGudang is read as kdGudang too, datglupdate as
-' tglupdate, @dtgldistribusi as tgldistribusi), when no other column has or would get that name. A column
+' tglupdate, @dtgldistribusi as tgldistribusi), when no other column has that name or an earlier column
+' took it (@bppn before @fppn: bppn is read as ppn too, fppn only as fppn). A column
 ' without such a prefix that starts with one of those letters gets a harmless extra name (discpasien
 ' also as iscpasien); declaring the table in the data file avoids both.
 '
