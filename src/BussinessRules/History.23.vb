@@ -344,11 +344,11 @@ Partial Public Class History
     End Sub
 
     Public Sub writeToRI_Rekal(ByVal cn As SqlClient.SqlConnection, ByVal trans As SqlClient.SqlTransaction)
-        writeToRI(cn, trans)
+        writeToPnjMedisRI(cn, trans)
     End Sub
 
     Public Sub writeTopmedisRi_ri_retur_Rekal(ByVal cn As SqlClient.SqlConnection, ByVal trans As SqlClient.SqlTransaction)
-        writeTopmedisRi_ri_retur(cn, trans)
+        writeToPnjRi_ri_retur(cn, trans)
     End Sub
 
     ''' <summary>

@@ -38,84 +38,123 @@ Partial Public Class History
     ''' Each getter returns .Value, which throws SqlNullValueException while the field is still
     ''' Null.
     ''' </summary>
-    Public ReadOnly Property nomorRegistrasi As String
+    Public Property nomorRegistrasi As String
         Get
             Return _noReg.Value
         End Get
+        Set(ByVal value As String)
+            _noReg = value
+        End Set
     End Property
 
-    Public ReadOnly Property nomorBill As String
+    Public Property nomorBill As String
         Get
             Return _noBill.Value
         End Get
+        Set(ByVal value As String)
+            _noBill = value
+        End Set
     End Property
 
-    Public ReadOnly Property tglTransaksi As DateTime
+    Public Property tglTransaksi As DateTime
         Get
             Return _tglTransaksi.Value
         End Get
+        Set(ByVal value As DateTime)
+            _tglTransaksi = value
+        End Set
     End Property
 
-    Public ReadOnly Property JamTransaksi As String
+    Public Property JamTransaksi As String
         Get
             Return _JamTransaksi.Value
         End Get
+        Set(ByVal value As String)
+            _JamTransaksi = value
+        End Set
     End Property
 
 
-    Public ReadOnly Property kdruang() As String
+    Public Property kdruang() As String
         Get
             Return _kdruang.Value
         End Get
+        Set(ByVal value As String)
+            _kdruang = value
+        End Set
     End Property
 
-    Public ReadOnly Property kdkelas() As String
+    Public Property kdkelas() As String
         Get
             Return _kdkelas.Value
         End Get
+        Set(ByVal value As String)
+            _kdkelas = value
+        End Set
     End Property
 
-    Public ReadOnly Property kdcharge() As String
+    Public Property kdcharge() As String
         Get
             Return _kdcharge.Value
         End Get
+        Set(ByVal value As String)
+            _kdcharge = value
+        End Set
     End Property
 
-    Public ReadOnly Property updater As String
+    Public Property updater As String
         Get
             Return _updater.Value
         End Get
+        Set(ByVal value As String)
+            _updater = value
+        End Set
     End Property
 
-    Public ReadOnly Property kdGudang As String
+    Public Property kdGudang As String
         Get
             Return _kdGudang.Value
         End Get
+        Set(ByVal value As String)
+            _kdGudang = value
+        End Set
     End Property
 
-    Public ReadOnly Property kdLokasi As String
+    Public Property kdLokasi As String
         Get
             Return _kdLokasi.Value
         End Get
+        Set(ByVal value As String)
+            _kdLokasi = value
+        End Set
     End Property
 
-    Public ReadOnly Property KdDokter As String
+    Public Property KdDokter As String
         Get
             Return _kddokter.Value
         End Get
+        Set(ByVal value As String)
+            _kddokter = value
+        End Set
     End Property
 
-    Public ReadOnly Property KdPoli As String
+    Public Property KdPoli As String
         Get
             Return _kdpoli.Value
         End Get
+        Set(ByVal value As String)
+            _kdpoli = value
+        End Set
     End Property
 
     'Jenis pembayaran
-    Public ReadOnly Property KdJmBayar As String
+    Public Property KdJmBayar As String
         Get
             Return _kdjmbayar.Value
         End Get
+        Set(ByVal value As String)
+            _kdjmbayar = value
+        End Set
     End Property
 
     Public ReadOnly Property kdSupplier As String
@@ -131,40 +170,58 @@ Partial Public Class History
         End Get
     End Property
 
-    Public ReadOnly Property KdPenjualan As String
+    Public Property KdPenjualan As String
         Get
             Return _kdpenjualan.Value
         End Get
+        Set(ByVal value As String)
+            _kdpenjualan = value
+        End Set
     End Property
 
-    Public ReadOnly Property MasukPembayaran As Boolean
+    Public Property MasukPembayaran As Boolean
         Get
             Return _masukpembayaran.Value
         End Get
+        Set(ByVal value As Boolean)
+            _masukpembayaran = value
+        End Set
     End Property
 
-    Public ReadOnly Property noTransaksi As String
+    Public Property noTransaksi As String
         Get
             Return _noTransaksi.Value
         End Get
+        Set(ByVal value As String)
+            _noTransaksi = value
+        End Set
     End Property
 
-    Public ReadOnly Property noBuktiRi As String
+    Public Property noBuktiRi As String
         Get
             Return _nobuktiri.Value
         End Get
+        Set(ByVal value As String)
+            _nobuktiri = value
+        End Set
     End Property
 
-    Public ReadOnly Property NomorFm As String
+    Public Property NomorFm As String
         Get
             Return _nomorfm.Value
         End Get
+        Set(ByVal value As String)
+            _nomorfm = value
+        End Set
     End Property
 
-    Public ReadOnly Property Tambahan As Boolean
+    Public Property Tambahan As Boolean
         Get
             Return _tambahan.Value
         End Get
+        Set(ByVal value As Boolean)
+            _tambahan = value
+        End Set
     End Property
 
     Public ReadOnly Property nobukti As String

@@ -5,9 +5,10 @@ Imports DRAVANIX.Medinfras.SystemFrameWork.Component
 
 Namespace BussinessRules
 ''' <summary>
-''' Every member carries an explicit, distinct code, so reordering members leaves the values
-''' unchanged. A new member needs an unused code, because Visual Basic accepts duplicate enum values
-''' without error.
+''' Every member carries an explicit code, so reordering members leaves the values unchanged. The
+''' code is the transaction code of the stock history and of the location status (e.g. 1027 for an
+''' inpatient return), so a new kind needs an unused code; the names at the end are other names
+''' the pages use for kinds above and carry the same code.
 ''' </summary>
 Public Enum transType
     penerimaanBarang = 1001
@@ -58,6 +59,17 @@ Public Enum transType
     unpostingReturRI = 1107
     unpostingReturRJ = 1108
     unpostingReturBebas = 1109
+
+    txDistribusi = distribusi
+    farReturPembelian = returPembCash
+    returPemb = returpembelian
+    MPL = adjustment
+    ResepRuangPasien = penjualanResepRI
+    PostingResepRI = penjualanResepRI
+    BillingResepBebas = penjualanbebas
+    postingResepRd = penjualanResepRd
+    REJ_RJ = penjualanResepRJ
+    PostingReturRadjualRsp = returresep
 
 End Enum
 End Namespace

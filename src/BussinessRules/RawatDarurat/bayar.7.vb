@@ -244,7 +244,7 @@ Namespace BussinessRules.RawatDarurat
         ''' commit and False after a rolled-back failure.
         ''' </summary>
         Public Function UpdateBatalKW() As Boolean
-            Dim conn As SqlClient.SqlConnection = New SqlClient.SqlConnection(BussinessRules.BRInteractionBase.ConnectionString)
+            Dim conn As SqlClient.SqlConnection = New SqlClient.SqlConnection(MyBase.ConnectionString)
             Dim objSqlDataAdapter As SqlDataAdapter
 
             Dim sqlTrans As SqlClient.SqlTransaction

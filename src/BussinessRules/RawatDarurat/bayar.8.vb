@@ -407,9 +407,9 @@ Namespace BussinessRules.RawatDarurat
         ''' Computes the next receipt number for a prefix. The result is two-digit current year plus
         ''' a six-digit counter, eight characters, without the prefix itself. Every read runs a
         ''' database query. Returns Nothing when the query gives no row or when any exception is
-        ''' caught.
+        ''' caught. It is the default member, so the payment routines read it as Me(prefix).
         ''' </summary>
-        Public ReadOnly Property GetNewKwitansi(ByVal prefix As String) As String
+        Default Public ReadOnly Property GetNewKwitansi(ByVal prefix As String) As String
             Get
 
                 Dim cmdToExecute As SqlCommand
@@ -490,6 +490,12 @@ Namespace BussinessRules.RawatDarurat
 
         End Property
 
+        ''' <summary>
+        ''' The next receipt number for a prefix, the same as Me(prefix).
+        ''' </summary>
+        Public Function GetNomor(ByVal prefix As String) As String
+            Return Me(prefix)
+        End Function
 
 #End Region
 
