@@ -366,6 +366,24 @@ Namespace BussinessRules
             End With
         End Function
 
+        ''' <summary>
+        ''' Copies the first row of a select into the fields; False when the table has no row.
+        ''' </summary>
+        Private Function SetProperties(ByVal table As DataTable) As Boolean
+            If table.Rows.Count = 0 Then Return False
+            Dim row As DataRow = table.Rows(0)
+            _norm = New SqlString(ProcessNull.GetString(row("norm")))
+            _KdInstansi = New SqlString(ProcessNull.GetString(row("KdInstansi")))
+            _NoAnggotaInst = New SqlString(ProcessNull.GetString(row("NoAnggotaInst")))
+            _ParentNoAnggota = New SqlString(ProcessNull.GetString(row("ParentNoAnggota")))
+            _StatusHubungan = New SqlString(ProcessNull.GetString(row("StatusHubungan")))
+            _Keterangan = New SqlString(ProcessNull.GetString(row("Keterangan")))
+            _noMembership = New SqlString(ProcessNull.GetString(row("NoMembership")))
+            _namaAnggota = New SqlString(ProcessNull.GetString(row("NamaAnggota")))
+            _aktif = New SqlBoolean(ProcessNull.GetBoolean(row("Aktif")))
+            _tglExpired = If(IsDBNull(row("TglExpired")), SqlDateTime.Null, New SqlDateTime(CDate(row("TglExpired"))))
+            Return True
+        End Function
 #End Region
 
 #Region "Public Instance Properties"

@@ -187,7 +187,7 @@ Public Class DistribusiHd
     ''' For example, if the stored maximum is "MT24000123" and tglTrans falls in 2024, the result is
     ''' "MT24000124". With no row or on an error, no value is returned.
     ''' </summary>
-    Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As Date) As SqlString
+    Default Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As Date) As SqlString
         Get
             Dim sqlCommand As New SqlCommand
             sqlCommand.CommandText = "spfm_DistribusiHD_GetMaxNoDistribusi"

@@ -187,6 +187,20 @@ Partial Public Class Pembulatan
 
     End Function
 
+    ''' <summary>
+    ''' Copies the first row of a select into the fields; False when the table has no row.
+    ''' </summary>
+    Private Function SetProperties(ByVal table As DataTable) As Boolean
+        If table.Rows.Count = 0 Then Return False
+        Dim row As DataRow = table.Rows(0)
+        _counter = New SqlDecimal(ProcessNull.GetDecimal(row("counter")))
+        _upTo = New SqlMoney(ProcessNull.GetDecimal(row("UpTo")))
+        _nominal = New SqlMoney(ProcessNull.GetDecimal(row("Nominal")))
+        _usrInsert = New SqlString(ProcessNull.GetString(row("UsrInsert")))
+        _usrUpdate = New SqlString(ProcessNull.GetString(row("UsrUpdate")))
+        Return True
+    End Function
+
     Public Property Counter() As SqlTypes.SqlDecimal
         Get
             Return _counter

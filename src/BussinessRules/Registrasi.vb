@@ -265,6 +265,58 @@ Namespace BussinessRules
         End Function
 
         ''' <summary>
+        ''' The registration noreg with its patient, doctor and payer details; the first row fills the
+        ''' properties. Returns Nothing on failure.
+        ''' </summary>
+        Public Function SelectForInfoReg(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim myDataTable As DataTable = ExecuteTable("sprj_Registrasi_SelectForInfoReg", New SqlClient.SqlParameter("@noreg", _noreg))
+            If myDataTable IsNot Nothing AndAlso myDataTable.Rows.Count > 0 Then
+                Dim row As DataRow = myDataTable.Rows(0)
+                _norm = ProcessNull.GetString(row("norm"))
+                _nama = ProcessNull.GetString(row("nama"))
+                _marga = ProcessNull.GetString(row("marga"))
+                _kdseks = ProcessNull.GetString(row("kdseks"))
+                _tgllahir = If(IsDBNull(row("tgllahir")), SqlTypes.SqlDateTime.Null, New SqlTypes.SqlDateTime(CDate(row("tgllahir"))))
+                _alamat = ProcessNull.GetString(row("alamat"))
+                _notelepon = ProcessNull.GetString(row("notelepon"))
+                _tglReg = If(IsDBNull(row("tglreg")), SqlTypes.SqlDateTime.Null, New SqlTypes.SqlDateTime(CDate(row("tglreg"))))
+                _kdtipevisit = ProcessNull.GetString(row("kdtipevisit"))
+                _tipekunjungan = ProcessNull.GetString(row("tipekunjungan"))
+                _kdpoli = ProcessNull.GetString(row("kdpoli"))
+                _kddokter = ProcessNull.GetString(row("kddokter"))
+                _nmdokter = ProcessNull.GetString(row("nmdokter"))
+                _kdjmbayar = ProcessNull.GetString(row("kdjmbayar"))
+                _nmjmbayar = ProcessNull.GetString(row("nmjmbayar"))
+                _kdperusahaan = ProcessNull.GetString(row("kdperusahaan"))
+                _nminstansi = ProcessNull.GetString(row("nminstansi"))
+                _nomember = ProcessNull.GetString(row("nomember"))
+            End If
+            Return myDataTable
+        End Function
+
+        ''' <summary>
+        ''' A row when registration noreg is still open for posting (neither void nor paid).
+        ''' </summary>
+        Public Function SelectForValidationBayar() As DataTable
+            Return ExecuteTable("sprj_Registrasi_SelectForValidationBayar", New SqlClient.SqlParameter("@noreg", _noreg))
+        End Function
+
+        ''' <summary>
+        ''' The printing position of the inpatient drug card of registration noreg (the counterpart of
+        ''' UpdateCetakKartuObatRI): fills BrsCetakan, HalCetakan and TglReg from the first row.
+        ''' </summary>
+        Public Function SelectForCetakKartuObatRI() As DataTable
+            Dim myDataTable As DataTable = ExecuteTable("spri_registrasi_SelectCetakKartuObat", New SqlClient.SqlParameter("@noreg", _noreg))
+            If myDataTable IsNot Nothing AndAlso myDataTable.Rows.Count > 0 Then
+                Dim row As DataRow = myDataTable.Rows(0)
+                _brscetakan = New SqlTypes.SqlInt16(ProcessNull.GetInt16(row("brscetakan")))
+                _halcetakan = New SqlTypes.SqlInt16(ProcessNull.GetInt16(row("halcetakan")))
+                _tglReg = If(IsDBNull(row("tglreg")), SqlTypes.SqlDateTime.Null, New SqlTypes.SqlDateTime(CDate(row("tglreg"))))
+            End If
+            Return myDataTable
+        End Function
+
+        ''' <summary>
         ''' Unlike most properties here, this one accepts NULL. So do Alergi, JamReg, KdPengirim and
         ''' NoPengirim.
         ''' </summary>

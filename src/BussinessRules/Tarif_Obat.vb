@@ -22,6 +22,7 @@ Public Class Tarif_Obat
     Private _kdLayan As SqlTypes.SqlString
     Private _satuan As SqlTypes.SqlString
     Private _qty As SqlTypes.SqlDouble
+    Private _errorCode As SqlTypes.SqlInt32
 #End Region
 
 #Region "Constructor"

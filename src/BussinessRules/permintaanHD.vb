@@ -196,7 +196,7 @@ Public Class permintaanHD
         End Try
     End Function
 
-    Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As DateTime) As SqlString
+    Default Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As DateTime) As SqlString
         Get
             Dim sqlCmd As New SqlCommand
             Dim strValue As String

@@ -322,7 +322,7 @@ Public Class pesananHD
     ''' Builds the next order number as "PS", then the two-digit year of tglTrans, then a sequence
     ''' of at least six digits. Each read of this property queries the database again.
     ''' </summary>
-    Public Overloads ReadOnly Property NewTransactionNumber(ByVal tglTrans As DateTime) As SqlString
+    Default Public Overloads ReadOnly Property NewTransactionNumber(ByVal tglTrans As DateTime) As SqlString
         Get
             Dim cmdToExecute As SqlCommand = New SqlCommand
             Dim nom As String

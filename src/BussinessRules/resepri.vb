@@ -183,6 +183,67 @@ Public Class resepri
     End Function
 
 
+    ''' <summary>
+    ''' The open inpatient registration <paramref name="noreg"/> with its patient, ward, class and
+    ''' payer; the first row fills the properties. No row means the registration is closed or
+    ''' unknown. Returns Nothing after a published error.
+    ''' </summary>
+    Public Function GetPatientRIDataByNoreg(ByVal noreg As String) As DataTable
+        Return FillPatient(ExecuteTable("spfm_RegistrasiRI_SelectByNoreg", New SqlParameter("@noreg", noreg)))
+    End Function
+
+    ''' <summary>
+    ''' As GetPatientRIDataByNoreg, for the registration whatever its state.
+    ''' </summary>
+    Public Function GetPatientRIDataByNoregAll(ByVal noreg As String) As DataTable
+        Return FillPatient(ExecuteTable("spfm_RegistrasiRI_SelectByNoregAll", New SqlParameter("@noreg", noreg)))
+    End Function
+
+    ''' <summary>
+    ''' The final (settlement) payments of inpatient registration <paramref name="noreg"/>; a row
+    ''' means the stay has been settled.
+    ''' </summary>
+    Public Function IsHasFinalPaymentRIByNoreg(ByVal noreg As String) As DataTable
+        Return ExecuteTable("spri_Bayar_SelectPelunasanByNoreg", New SqlParameter("@noreg", noreg))
+    End Function
+
+    Private Function FillPatient(ByVal dtbResult As DataTable) As DataTable
+        If dtbResult Is Nothing OrElse dtbResult.Rows.Count = 0 Then Return dtbResult
+        Dim row As DataRow = dtbResult.Rows(0)
+        _noreg = ProcessNull.GetString(row("noreg"))
+        _norm = ProcessNull.GetString(row("norm"))
+        _nama = ProcessNull.GetString(row("nama"))
+        _marga = ProcessNull.GetString(row("marga"))
+        _alamat = ProcessNull.GetString(row("alamat"))
+        _Alergi = ProcessNull.GetString(row("alergi"))
+        _StatusPasien = ProcessNull.GetString(row("statuspasien"))
+        _kdtelp = ProcessNull.GetString(row("kdtelp"))
+        _telp = ProcessNull.GetString(row("telp"))
+        _umur = ProcessNull.GetString(row("umur"))
+        _kdruang = ProcessNull.GetString(row("kdruang"))
+        _nmruang = ProcessNull.GetString(row("nmruang"))
+        _kddokter = ProcessNull.GetString(row("kddokter"))
+        _nmdokter = ProcessNull.GetString(row("nmdokter"))
+        _nott = ProcessNull.GetString(row("nott"))
+        _kdseks = ProcessNull.GetString(row("kdseks"))
+        _kdkelas = ProcessNull.GetString(row("kdkelas"))
+        _nmkelas = ProcessNull.GetString(row("nmkelas"))
+        _kdjtkelas = ProcessNull.GetString(row("kdjtkelas"))
+        _kdjmbayar = ProcessNull.GetString(row("kdjmbayar"))
+        _nmjmbayar = ProcessNull.GetString(row("nmjmbayar"))
+        _kdperusahaan = ProcessNull.GetString(row("kdperusahaan"))
+        _nmperusahaan = ProcessNull.GetString(row("nmperusahaan"))
+        _kdcharge = ProcessNull.GetString(row("kdcharge"))
+        _nmcharge = ProcessNull.GetString(row("nmcharge"))
+        _tglahir = If(IsDBNull(row("tglahir")), SqlDateTime.Null, New SqlDateTime(CDate(row("tglahir"))))
+        _tglmasuk = If(IsDBNull(row("tglmasuk")), SqlDateTime.Null, New SqlDateTime(CDate(row("tglmasuk"))))
+        _Tutup = ProcessNull.GetBoolean(row("tutup"))
+        _Batal = ProcessNull.GetBoolean(row("batal"))
+        _statusVoid = ProcessNull.GetBoolean(row("statusvoid"))
+        _keluar = ProcessNull.GetBoolean(row("keluar"))
+        Return dtbResult
+    End Function
+
 #Region " Property Declarations "
     ''' <summary>
     ''' Plain holders. Unlike resepOdcHd, no setter in this region rejects Null.

@@ -181,7 +181,7 @@ Namespace BussinessRules
             Return dataSet
         End Function
 
-        Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As Date) As SqlString
+        Default Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As Date) As SqlString
             Get
                 Dim nextNo As String = ""
                 Try

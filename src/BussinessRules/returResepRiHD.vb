@@ -283,7 +283,7 @@ Public Class returResepRiHD
     ''' not null, so the Nobukti setter would accept it, and callers must check for empty
     ''' themselves.
     ''' </summary>
-    Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As DateTime) As SqlTypes.SqlString
+    Default Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As DateTime) As SqlTypes.SqlString
         Get
             Dim result As String = ""
             Try

@@ -10,6 +10,7 @@ Namespace BussinessRules
         Private _available As SqlTypes.SqlBoolean
         Private _kdStatus As SqlTypes.SqlString
         Private _nmStatus As SqlTypes.SqlString
+        Private _errorCode As SqlTypes.SqlInt32
 #End Region
 
         Sub New()

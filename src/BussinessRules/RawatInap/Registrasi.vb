@@ -91,6 +91,15 @@ Public Class Registrasi
     End Function
 
     ''' <summary>
+    ''' The admission that job-order receipt Nobukti belongs to; the first row fills Noreg.
+    ''' </summary>
+    Public Function SelectNoBukti() As DataTable
+        Dim MyData As DataTable = ExecuteTable("spri_Registrasi_SelectNoBukti", New SqlParameter("@nobukti", _nobukti))
+        If MyData IsNot Nothing AndAlso MyData.Rows.Count > 0 Then _noreg = ProcessNull.GetString(MyData.Rows(0)("noreg"))
+        Return MyData
+    End Function
+
+    ''' <summary>
     ''' Looks up days in care for _noreg, so Noreg must be set first. Returns the result table, or
     ''' Nothing after a published exception.
     ''' </summary>
@@ -211,13 +220,16 @@ Public Class Registrasi
     End Property
 
     ''' <summary>
-    ''' Read-only here. NewNoReg and SelectNoBuktiJobOrder both read this date, and both need it to
-    ''' be non-null to give a useful result.
+    ''' NewNoReg and SelectNoBuktiJobOrder both read this date, and both need it to be non-null to
+    ''' give a useful result.
     ''' </summary>
-    Public ReadOnly Property TglMasuk() As SqlDateTime
+    Public Property TglMasuk() As SqlDateTime
         Get
             Return _tglmasuk
         End Get
+        Set(ByVal Value As SqlDateTime)
+            _tglmasuk = Value
+        End Set
     End Property
 
     Public Property KdInstansi() As SqlString
