@@ -72,6 +72,39 @@ Namespace BussinessRules
             End Try
         End Function
 
+        ''' <summary>
+        ''' Runs a stored procedure once for each row of <paramref name="rows"/>, all in one
+        ''' transaction on this object's connection. Each call gets the row's columns as parameters
+        ''' @column and the given parameters, which take the place of a column of the same name.
+        ''' Returns True after the commit, or False after the error is published and every call is
+        ''' rolled back.
+        ''' </summary>
+        Protected Function ExecuteEachRow(ByVal procName As String, ByVal rows As DataTable, ByVal ParamArray parameters() As SqlParameter) As Boolean
+            Try
+                Begintrans()
+                For Each row As DataRow In rows.Rows
+                    Dim command As New SqlCommand(procName, _mainConnection, _transaction)
+                    command.CommandType = CommandType.StoredProcedure
+                    For Each column As DataColumn In rows.Columns
+                        Dim name As String = "@" & column.ColumnName
+                        If Array.Find(parameters, Function(p) String.Equals(p.ParameterName, name, StringComparison.OrdinalIgnoreCase)) Is Nothing Then command.Parameters.AddWithValue(name, row(column))
+                    Next
+                    For Each p As SqlParameter In parameters
+                        command.Parameters.AddWithValue(p.ParameterName, If(p.Value, DBNull.Value))
+                    Next
+                    command.ExecuteNonQuery()
+                Next
+                CommitTrans()
+                Return True
+            Catch ex As Exception
+                RollBackTrans()
+                ExceptionManager.Publish(ex)
+                Return False
+            Finally
+                _mainConnection.Close()
+            End Try
+        End Function
+
         Public Overridable Function Insert() As Boolean Implements ICommonDBAccess.Insert
             Return False
         End Function

@@ -33,6 +33,16 @@ Public Class CoverageInstansi
     Private _fPersen As SqlBoolean
 #End Region
 
+    ''' <summary>
+    ''' Whether the coverage list of institution KdInstansi for App includes or excludes its items:
+    ''' the first row fills Include.
+    ''' </summary>
+    Public Function GetStatusCoverage() As DataTable
+        Dim table As DataTable = ExecuteTable("sprs_CoverageInstansi_GetStatusCoverage", New SqlParameter("@kdinstansi", _kdInstansi), New SqlParameter("@App", _app))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then _include = ProcessNull.GetBoolean(table.Rows(0)("include"))
+        Return table
+    End Function
+
 #Region " Class Property Declarations "
 
     Public Property App() As SqlString

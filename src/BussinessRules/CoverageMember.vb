@@ -165,6 +165,26 @@ Public Class CoverageMember
 
 #End Region
 
+    ''' <summary>
+    ''' The discount of item KdItem in member package KdPaket for App; the first row fills
+    ''' Counter, FPersen, DiskonPersen and DiskonNilai to DiskonNilai4.
+    ''' </summary>
+    Public Function SelectByKdPaketKdItem() As DataTable
+        Dim table As DataTable = ExecuteTable("sprs_CoverageMember_SelectByKdPaketKdItem", New SqlParameter("@kdpaket", _kdpaket), New SqlParameter("@kditem", _kditem), New SqlParameter("@App", _app))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                _counter = ProcessNull.GetDecimal(.Item("counter"))
+                _fpersen = ProcessNull.GetBoolean(.Item("fpersen"))
+                _diskonpersen = ProcessNull.GetDecimal(.Item("diskonpersen"))
+                _diskonnilai = ProcessNull.GetDecimal(.Item("diskonnilai"))
+                _diskonnilai2 = ProcessNull.GetDecimal(.Item("diskonnilai2"))
+                _diskonnilai3 = ProcessNull.GetDecimal(.Item("diskonnilai3"))
+                _diskonnilai4 = ProcessNull.GetDecimal(.Item("diskonnilai4"))
+            End With
+        End If
+        Return table
+    End Function
+
 #Region "Class Property Declarations"
     ''' <summary>
     ''' Every setter in this class rejects Null with ArgumentOutOfRangeException, so an assigned

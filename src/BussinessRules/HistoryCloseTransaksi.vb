@@ -80,6 +80,23 @@ Public Class HistoryCloseTransaksi
         End Try
     End Function
 
+    ''' <summary>
+    ''' The closing of transaction KdTransaksi for TglProses; the first row fills Posting, Counter,
+    ''' Usrupdate and TglUpdate.
+    ''' </summary>
+    Public Function SelectByKdTransaksiTglProses() As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_HistoryCloseTransaksi_SelectByKdTransaksiTglProses", New SqlParameter("@kdtransaksi", _kdtransaksi), New SqlParameter("@tglproses", _tglproses))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                _posting = ProcessNull.GetBoolean(.Item("posting"))
+                _Counter = ProcessNull.GetDecimal(.Item("counter"))
+                _usrupdate = ProcessNull.GetString(.Item("usrupdate"))
+                If Not IsDBNull(.Item("tglupdate")) Then _tglupdate = CDate(.Item("tglupdate"))
+            End With
+        End If
+        Return table
+    End Function
+
     Public Property KdTransaksi() As SqlTypes.SqlString
         Get
             Return _kdtransaksi

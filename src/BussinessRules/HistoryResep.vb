@@ -203,6 +203,14 @@ Namespace BussinessRules
         End Function
 #End Region
 
+        ''' <summary>
+        ''' The posted sale KdResep / NoResep in the prescription history; no row means it is not
+        ''' posted yet.
+        ''' </summary>
+        Public Function SelectByKdResepNoResep() As DataTable
+            Return ExecuteTable("spfm_HistoryResep_SelectByKdResepNoResep", New SqlParameter("@skdresep", _kdresep), New SqlParameter("@snoresep", _noresep))
+        End Function
+
 #Region " Class Property Declarations "
         ''' <summary>
         ''' Counter, KdResep, NoResep, KdGudang, NmGudang and Updater reject null in their setters,

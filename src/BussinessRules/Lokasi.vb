@@ -592,6 +592,22 @@ Namespace BussinessRules
                 da.Dispose()
             End Try
         End Function
+        ''' <summary>
+        ''' The band of markup code Kdmarkup whose min_ to max_ range (both inclusive) holds Nilai,
+        ''' read from SelectByKdMarkUp; the first such band fills Markup. An empty table means no
+        ''' band holds the value.
+        ''' </summary>
+        Public Function CekRange() As DataTable
+            Dim bands As DataTable = SelectByKdMarkUp()
+            If bands Is Nothing Then Return Nothing
+            Dim inRange As DataTable = bands.Clone()
+            For Each row As DataRow In bands.Rows
+                If _nilai.Value >= ProcessNull.GetDecimal(row("min_")) AndAlso _nilai.Value <= ProcessNull.GetDecimal(row("max_")) Then inRange.ImportRow(row)
+            Next
+            If inRange.Rows.Count > 0 Then _markup = ProcessNull.GetDouble(inRange.Rows(0)("markup"))
+            Return inRange
+        End Function
+
         Public Property Kdmarkup() As SqlString
             Get
                 Kdmarkup = _kdmarkup

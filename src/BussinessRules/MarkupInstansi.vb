@@ -119,6 +119,26 @@ Public Class MarkupInstansi
 
 #Region "Public Properties"
 
+    ''' <summary>
+    ''' The markup of item KdItem for institution KdInstansi and App; the first row fills Counter,
+    ''' FPersen, MarkupPersen and MarkupNilai1 to MarkupNilai4.
+    ''' </summary>
+    Public Function SelectByKdInstansiKdItem() As DataTable
+        Dim table As DataTable = ExecuteTable("sprs_MarkupInstansi_SelectByKdInstansiKdItem", New SqlClient.SqlParameter("@kdinstansi", _kdinstansi), New SqlClient.SqlParameter("@kditem", _kditem), New SqlClient.SqlParameter("@App", _app))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                _counter = ProcessNull.GetDecimal(.Item("counter"))
+                _fpersen = ProcessNull.GetBoolean(.Item("fpersen"))
+                _Markuppersen = ProcessNull.GetDecimal(.Item("markuppersen"))
+                _Markupnilai1 = ProcessNull.GetDecimal(.Item("markupnilai1"))
+                _Markupnilai2 = ProcessNull.GetDecimal(.Item("markupnilai2"))
+                _Markupnilai3 = ProcessNull.GetDecimal(.Item("markupnilai3"))
+                _Markupnilai4 = ProcessNull.GetDecimal(.Item("markupnilai4"))
+            End With
+        End If
+        Return table
+    End Function
+
     Public Property Counter() As SqlTypes.SqlDecimal
         Get
             Return _counter

@@ -594,22 +594,41 @@ Public Class cashHd
 End Class
 
 ''' <summary>
-''' Plain holder of three closing flags, one each for pharmacy, outpatient and inpatient
-''' bookkeeping. It does no database work of its own. The setters accept Null, and a flag never set
-''' stays Null rather than False.
+''' The three closing flags of a date, one each for pharmacy, outpatient and inpatient
+''' bookkeeping, read by SelectClosingDate. The setters accept Null, and a flag never set stays Null
+''' rather than False.
 ''' </summary>
 Public Class Closing
+    Inherits BRInteractionBase
     Private _tgltrans As SqlDateTime
     Private _tutup_fm, _tutup_rj, _tutup_ri As SqlBoolean
     Public Sub New()
 
     End Sub
 
-    Public ReadOnly Property TglTrans() As SqlDateTime
+    Public Property TglTrans() As SqlDateTime
         Get
             Return _tgltrans
         End Get
+        Set(ByVal Value As SqlDateTime)
+            _tgltrans = Value
+        End Set
     End Property
+
+    ''' <summary>
+    ''' The closing of TglTrans; the first row fills Tutup_FM, Tutup_RJ and Tutup_RI.
+    ''' </summary>
+    Public Function SelectClosingDate() As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_Closing_SelectClosingDate", New SqlParameter("@tgltrans", _tgltrans))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                _tutup_fm = ProcessNull.GetBoolean(.Item("tutup_fm"))
+                _tutup_rj = ProcessNull.GetBoolean(.Item("tutup_rj"))
+                _tutup_ri = ProcessNull.GetBoolean(.Item("tutup_ri"))
+            End With
+        End If
+        Return table
+    End Function
     Public Property Tutup_FM() As SqlBoolean
         Get
             Return _tutup_fm

@@ -1057,6 +1057,107 @@ Public Class inventoryItem
 
 #End Region
 
+#Region "Lookups used by the pages"
+    ''' <summary>
+    ''' The item KdBarang with its group; the first row fills Kdgroup and Nmdesc1.
+    ''' </summary>
+    Public Function SelectForDataItem() As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_Item_SelectForDataItem", New SqlParameter("@skdBarang", _kdBarang))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                _kdgroup = ProcessNull.GetString(.Item("kdgroup"))
+                _nmdesc1 = ProcessNull.GetString(.Item("nmdesc1"))
+            End With
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
+    ''' The stock of item <paramref name="kdBarang"/> at one warehouse and location, from the same
+    ''' balance procedure the postings check: the first row fills Saldo (and Nmdesc1 when the row
+    ''' carries the name). No row means the item is not held there.
+    ''' </summary>
+    Public Function CountSaldoByGdLokasi(ByVal kdBarang As String, ByVal kdGudang As String, ByVal kdLokasi As String) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_SaldoInventoryByGdLokasi", New SqlParameter("@skdBarang", kdBarang), New SqlParameter("@skdgudang", kdGudang), New SqlParameter("@skdlokasi", kdLokasi))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            _saldo = ProcessNull.GetDouble(table.Rows(0)("saldo"))
+            If table.Columns.Contains("nmdesc1") Then _nmdesc1 = ProcessNull.GetString(table.Rows(0)("nmdesc1"))
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
+    ''' The stock of item <paramref name="kdBarang"/> over every warehouse and location: one row per
+    ''' place, whose saldo column is added up into Saldo.
+    ''' </summary>
+    Public Function CountSaldo(ByVal kdBarang As String) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_SaldoInventory_SelectByKdBarang", New SqlParameter("@skdBarang", kdBarang))
+        If table IsNot Nothing Then
+            Dim total As Double = 0
+            For Each row As DataRow In table.Rows
+                total += ProcessNull.GetDouble(row("saldo"))
+            Next
+            _saldo = total
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
+    ''' The items held at one warehouse and location whose name starts with
+    ''' <paramref name="nmBarang"/>, with their stock, as SelectInventoryAll lists them for every
+    ''' place.
+    ''' </summary>
+    Public Function SelectInventoryByGdLokasiAll(ByVal kdGudang As String, ByVal kdLokasi As String, ByVal nmBarang As String) As DataTable
+        Return ExecuteTable("spfm_SaldoInventoryByGdLokasiAll", New SqlParameter("@skdgudang", kdGudang), New SqlParameter("@skdlokasi", kdLokasi), New SqlParameter("@snama", nmBarang))
+    End Function
+
+    ''' <summary>
+    ''' The item master record for the item page: CurrentRecord reads KdBarang, NextRecord and
+    ''' PreviousRecord first move KdBarang to the neighbouring code. The fields are filled by
+    ''' SelectOne.
+    ''' </summary>
+    Public Function SelectOne_MasterItem(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        If recStatus = DRAVANIXRecStatus.NextRecord OrElse recStatus = DRAVANIXRecStatus.PreviousRecord Then
+            Dim table As DataTable = ExecuteTable(If(recStatus = DRAVANIXRecStatus.NextRecord, "spfm_InventoryItem_SelectNext", "spfm_InventoryItem_SelectPrev"), New SqlParameter("@skdBarang", _kdBarang))
+            If table Is Nothing OrElse table.Rows.Count = 0 Then Return table
+            _kdBarang = ProcessNull.GetString(table.Rows(0)("kdbarang"))
+        End If
+        Return SelectOne(DRAVANIXRecStatus.CurrentRecord)
+    End Function
+
+    ''' <summary>
+    ''' The stock of item KdBarang; the first row fills QtySaldo.
+    ''' </summary>
+    Public Function SelectQtyByKdBarang() As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_InventoryItem_SelectQtyByKdBarang", New SqlParameter("@skdBarang", _kdBarang))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then _qtySaldo = ProcessNull.GetDouble(table.Rows(0)("qtysaldo"))
+        Return table
+    End Function
+
+    ''' <summary>
+    ''' The code a new item of this name gets, the same as NewItemNumber.
+    ''' </summary>
+    Public Function NewNoBarang(ByVal nmItem As String) As SqlString
+        Return NewItemNumber(nmItem)
+    End Function
+
+    ''' <summary>
+    ''' The items with their stock between the given warehouse, location and item codes (each pair
+    ''' a from and a to), for a therapy class and an active substance.
+    ''' </summary>
+    Public Function SelectForInformasiItem(ByVal kdGudangA As String, ByVal kdGudangB As String, ByVal kdLokasiA As String, ByVal kdLokasiB As String, ByVal kdBarangA As String, ByVal kdBarangB As String, ByVal kdTherapi As String, ByVal kdZatAktif As String) As DataTable
+        Return ExecuteTable("spfm_InventoryItem_SelectForInformasiItem", New SqlParameter("@kdgudanga", kdGudangA), New SqlParameter("@kdgudangb", kdGudangB), New SqlParameter("@kdlokasia", kdLokasiA), New SqlParameter("@kdlokasib", kdLokasiB), New SqlParameter("@kdbaranga", kdBarangA), New SqlParameter("@kdbarangb", kdBarangB), New SqlParameter("@kdtherapi", kdTherapi), New SqlParameter("@kdzataktif", kdZatAktif))
+    End Function
+
+    ''' <summary>
+    ''' Confirms the price rises listed in <paramref name="rows"/> (kdbarang, hargaterima) under the
+    ''' user in updater, all in one transaction.
+    ''' </summary>
+    Public Function UpdateKonfirmasiKenaikanHarga(ByVal rows As DataTable) As Boolean
+        Return ExecuteEachRow("spfm_InventoryItem_UpdateKonfirmasiKenaikanHarga", rows, New SqlParameter("@updater", _updater))
+    End Function
+#End Region
+
 #Region "Other Methods"
 
     ''' <summary>

@@ -314,6 +314,33 @@ Namespace BussinessRules
         End Function
 
         ''' <summary>
+        ''' Sends the item and substance pair with the change time and user; the pair identifies the
+        ''' row. Returns False after publishing any failure.
+        ''' </summary>
+        Public Overrides Function Update() As Boolean
+            Dim cmdToExecute As SqlCommand = New SqlCommand
+            cmdToExecute.CommandText = "spfm_ItemZatAktifDEM_Update"
+            cmdToExecute.CommandType = CommandType.StoredProcedure
+            cmdToExecute.Connection = _mainConnection
+            Try
+                With cmdToExecute.Parameters
+                    .Add(New SqlParameter("@kdItem", SqlDbType.Char, 10, ParameterDirection.Input, False, Nothing, Nothing, "", DataRowVersion.Proposed, _kdItem))
+                    .Add(New SqlParameter("@kdZatAktif", SqlDbType.Char, 5, ParameterDirection.Input, False, Nothing, Nothing, "", DataRowVersion.Proposed, _kdZatAktif))
+                    .Add(New SqlParameter("@lupdate", SqlDbType.DateTime, 8, ParameterDirection.Input, False, Nothing, Nothing, "", DataRowVersion.Proposed, _lupdate))
+                    .Add(New SqlParameter("@updater", SqlDbType.VarChar, 15, ParameterDirection.Input, False, Nothing, Nothing, "", DataRowVersion.Proposed, _updater))
+                End With
+                _mainConnection.Open()
+                cmdToExecute.ExecuteNonQuery()
+                Return True
+            Catch ex As Exception
+                ExceptionManager.Publish(ex)
+            Finally
+                _mainConnection.Close()
+                cmdToExecute.Dispose()
+            End Try
+        End Function
+
+        ''' <summary>
         ''' Sends the same seven values as InsertDEM. The item and substance codes identify the row,
         ''' and the procedure decides how they are matched.
         ''' </summary>

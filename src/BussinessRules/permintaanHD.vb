@@ -196,6 +196,13 @@ Public Class permintaanHD
         End Try
     End Function
 
+    ''' <summary>
+    ''' The next request number for tglTrans, the same as Me(tglTrans).
+    ''' </summary>
+    Public Function SNoPermintaan(ByVal tglTrans As DateTime) As SqlString
+        Return NewTransactionNumber(tglTrans)
+    End Function
+
     Default Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As DateTime) As SqlString
         Get
             Dim sqlCmd As New SqlCommand

@@ -319,6 +319,13 @@ Public Class pesananHD
     End Function
 
     ''' <summary>
+    ''' The next order number for tglTrans, the same as Me(tglTrans).
+    ''' </summary>
+    Public Function SNoPesan(ByVal tglTrans As DateTime) As SqlString
+        Return NewTransactionNumber(tglTrans)
+    End Function
+
+    ''' <summary>
     ''' Builds the next order number as "PS", then the two-digit year of tglTrans, then a sequence
     ''' of at least six digits. Each read of this property queries the database again.
     ''' </summary>

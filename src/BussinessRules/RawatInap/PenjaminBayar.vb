@@ -457,6 +457,24 @@ Namespace BussinessRules.RawatInap
         End Function
 #End Region
 
+        ''' <summary>
+        ''' The payer of registration Noreg; the first row fills Counter, Kdinstansi, Kdhubinst,
+        ''' Kdkelas and Kdplafon.
+        ''' </summary>
+        Public Function SelectByNoReg() As DataTable
+            Dim table As DataTable = ExecuteTable("spri_penjaminbayar_selectbynoreg", New SqlParameter("@noreg", _noreg))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    _counter = ProcessNull.GetDecimal(.Item("counter"))
+                    _kdinstansi = ProcessNull.GetString(.Item("kdinstansi"))
+                    _kdhubinst = ProcessNull.GetString(.Item("kdhubinst"))
+                    _kdkelas = ProcessNull.GetString(.Item("kdkelas"))
+                    _kdplafon = ProcessNull.GetString(.Item("kdplafon"))
+                End With
+            End If
+            Return table
+        End Function
+
 #Region " Property "
         ''' <summary>
         ''' Every setter in this region throws ArgumentOutOfRangeException on Null and stores any
