@@ -245,6 +245,21 @@ Public Class DistribusiHd
         End Get
     End Property
 
+    ''' <summary>
+    ''' The items of distribution nodistribusi that have no unit conversion factor; the first fills
+    ''' kdbarang and nmbarang.
+    ''' </summary>
+    Public Function SelectItemTanpaFaktor() As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_DistribusiHD_SelectItemTanpaFaktor", New SqlParameter("@snodistribusi", _nodistribusi))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                _kdbarang = ProcessNull.GetString(.Item("kdbarang"))
+                _nmbarang = ProcessNull.GetString(.Item("nmbarang"))
+            End With
+        End If
+        Return table
+    End Function
+
 #Region "/// Public Propetries ///"
     ''' <summary>
     ''' Required fields reject SqlString.Null with ArgumentOutOfRangeException. A field that was

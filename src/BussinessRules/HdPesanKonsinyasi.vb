@@ -272,6 +272,15 @@ Namespace BussinessRules
 
 #End Region
 
+        ''' <summary>
+        ''' The consignment order that return ReferenceNo was made for; the first row fills Nopesan.
+        ''' </summary>
+        Public Function GetPesanKonsinyasiPerNoRetur() As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_PesanKonsinyasiHD_GetByNoRetur", New SqlParameter("@referenceno", _referenceNo))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then _nopesan = ProcessNull.GetString(table.Rows(0)("nopesan"))
+            Return table
+        End Function
+
 #Region "Class Property Declarations"
 
         Public Property Counterdt() As SqlTypes.SqlGuid

@@ -234,6 +234,13 @@ Public Class IndikasiItem : Inherits BRInteractionBase
 
 #End Region
 
+    ''' <summary>
+    ''' The indication kdIndikasi of item kdItem; no row when the item does not have it.
+    ''' </summary>
+    Public Function SelectByKdIndikasi() As DataTable
+        Return ExecuteTable("spfm_IndikasiItem_SelectByKdIndikasi", New SqlParameter("@kdItem", _kdItem), New SqlParameter("@kdIndikasi", _kdIndikasi))
+    End Function
+
 #Region " Class Property Declarations "
 
     Public Property kdItem() As SqlString

@@ -198,6 +198,13 @@ Public Class KonsinyasiBackHd
     End Get
   End Property
 
+  ''' <summary>
+  ''' The next return number for tglTrans, the same as NewTransactionNumber.
+  ''' </summary>
+  Public Function GetNewID(ByVal tglTrans As Date) As SqlString
+    Return NewTransactionNumber(tglTrans)
+  End Function
+
 #Region "Properties"
   ''' <summary>
   ''' Setters in this region throw ArgumentOutOfRangeException on Null. A field never set keeps its

@@ -258,6 +258,16 @@ Public Class PakaiDt
 
 #End Region
 
+    ''' <summary>
+    ''' The usage price of <paramref name="qty"/> of item <paramref name="kdBarang"/>; the first
+    ''' row fills Harga.
+    ''' </summary>
+    Public Function HitungHargaPemakaian(ByVal kdBarang As String, ByVal qty As Double) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_PemakaianDT_HitungHargaPemakaian", New SqlClient.SqlParameter("@skdbarang", kdBarang), New SqlClient.SqlParameter("@fqty", qty))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then _harga = ProcessNull.GetDecimal(table.Rows(0)("harga"))
+        Return table
+    End Function
+
 #Region "Implementation"
 
     ''' <summary>

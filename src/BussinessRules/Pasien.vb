@@ -258,5 +258,27 @@ Namespace BussinessRules
                 _nmfile = Value
             End Set
         End Property
+        ''' <summary>
+        ''' Patient Norm with the age and doctor of the last outpatient visit; the first row fills
+        ''' the name, address, sex, birth date, UmurTahun, UmurBulan, UmurHari and KdDokter.
+        ''' </summary>
+        Public Function SelectOneWithLastVisitToRJ() As DataTable
+            Dim table As DataTable = ExecuteTable("sprs_Pasien_SelectOneWithLastVisitToRJ", New SqlClient.SqlParameter("@norm", _norm))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    _nama = ProcessNull.GetString(.Item("nama"))
+                    _marga = ProcessNull.GetString(.Item("marga"))
+                    _jalan = ProcessNull.GetString(.Item("jalan"))
+                    _kdseks = ProcessNull.GetString(.Item("kdseks"))
+                    If Not IsDBNull(.Item("tgllahir")) Then _tgllahir = CDate(.Item("tgllahir"))
+                    _umurtahun = ProcessNull.GetInt32(.Item("umurtahun"))
+                    _umurbulan = ProcessNull.GetInt32(.Item("umurbulan"))
+                    _umurhari = ProcessNull.GetInt32(.Item("umurhari"))
+                    _kddokter = ProcessNull.GetString(.Item("kddokter"))
+                End With
+            End If
+            Return table
+        End Function
+
     End Class
 End Namespace

@@ -504,6 +504,25 @@ Namespace BussinessRules
             End Try
         End Function
 
+        ''' <summary>
+        ''' The first and last year-month (yyyyMM) of the usage history into YearMonthMin and
+        ''' YearMonthMax; False when there is none.
+        ''' </summary>
+        Public Function GetYearMonthFromPemakaian() As Boolean
+            Dim table As DataTable = ExecuteTable("spfm_Pemakaian_GetYearMonth")
+            If table Is Nothing OrElse table.Rows.Count = 0 Then Return False
+            _YearMonthMin = ProcessNull.GetString(table.Rows(0)("yearmonthmin"))
+            _YearMonthMax = ProcessNull.GetString(table.Rows(0)("yearmonthmax"))
+            Return True
+        End Function
+
+        ''' <summary>
+        ''' The monthly usage of item kdBarang at warehouse KdGudang, location KdLokasi.
+        ''' </summary>
+        Public Function SelectByKdGudangKdLokasiKdBarang() As DataTable
+            Return ExecuteTable("spfm_Pemakaian_SelectByKdGudangKdLokasiKdBarang", New SqlParameter("@kdBarang", _kdBarang), New SqlParameter("@kdgudang", _kdgudang), New SqlParameter("@kdlokasi", _kdlokasi))
+        End Function
+
 		''' <summary>
 		''' Reorder list for one warehouse and location, limited to kdgroup. The period runs from
 		''' YearMonthMin to YearMonthMax, each sent as six characters.

@@ -507,6 +507,37 @@ Namespace BussinessRules
 			End Try
 		End Function
 
+        ''' <summary>
+        ''' The next receipt number for tglTrans, the same as NewTransactionNumber.
+        ''' </summary>
+        Public Function GenerateNoPenerimaan(ByVal tglTrans As Date) As SqlTypes.SqlString
+            Return NewTransactionNumber(tglTrans)
+        End Function
+
+        ''' <summary>
+        ''' A line of receipt Noterima: CurrentRecord reads line Counterdt, NextRecord and
+        ''' PreviousRecord the neighbouring line. The first row fills Counterdt, Kdbarangdt,
+        ''' Nmdesc1, the units, Faktordt, Qtydt and Hargadt.
+        ''' </summary>
+        Public Function SelectByCounter(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable(If(recStatus = DRAVANIXRecStatus.NextRecord, "spfm_PenerimaanHd_SelectNextByCounter", If(recStatus = DRAVANIXRecStatus.PreviousRecord, "spfm_PenerimaanHd_SelectPrevByCounter", "spfm_PenerimaanHd_SelectByCounter")), _
+                New SqlClient.SqlParameter("@snoterima", _noterima), New SqlClient.SqlParameter("@guidcounterdt", _counterdt))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("counterdt")) Then _counterdt = New SqlTypes.SqlGuid(CType(.Item("counterdt"), Guid))
+                    _kdbarangdt = ProcessNull.GetString(.Item("kdbarangdt"))
+                    _nmdesc1 = ProcessNull.GetString(.Item("nmdesc1"))
+                    _satuankc = ProcessNull.GetString(.Item("satuankc"))
+                    _satuanbs = ProcessNull.GetString(.Item("satuanbs"))
+                    _satuandt = ProcessNull.GetString(.Item("satuandt"))
+                    _faktordt = ProcessNull.GetDouble(.Item("faktordt"))
+                    _qtydt = ProcessNull.GetDouble(.Item("qtydt"))
+                    _hargadt = ProcessNull.GetDecimal(.Item("hargadt"))
+                End With
+            End If
+            Return table
+        End Function
+
 		Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As Date) As SqlTypes.SqlString
 			Get
                 Dim strMaxNumber As String

@@ -352,6 +352,13 @@ Namespace BussinessRules
 
 #End Region
 
+        ''' <summary>
+        ''' The next request number for tglTrans, the same as Me(tglTrans).
+        ''' </summary>
+        Public Function SetnoPBRG(ByVal tglTrans As DateTime) As SqlString
+            Return NewTransactionNumber(tglTrans)
+        End Function
+
     End Class
 
 End Namespace

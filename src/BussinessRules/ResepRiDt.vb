@@ -728,6 +728,83 @@ Namespace BussinessRules
                 da.Dispose()
             End Try
         End Function
+#Region "Lookups used by the pages"
+        ''' <summary>
+        ''' The lines of prescription Noresep; the first line fills Nomorfm and Posting.
+        ''' </summary>
+        Public Function SelectByNoResep(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Return FillFromFirstLine(ExecuteTable("spfm_ResepRiDT_SelectByNoResep", New SqlClient.SqlParameter("@snoresep", _noresep)))
+        End Function
+
+        ''' <summary>
+        ''' The lines of prescription Noresep under FM slip Nomorfm; the first line fills Nomorfm and
+        ''' Posting.
+        ''' </summary>
+        Public Function SelectByNoResepNomorFM() As DataTable
+            Return FillFromFirstLine(ExecuteTable("spfm_ResepRiDT_SelectByNoResepNomorFM", New SqlClient.SqlParameter("@snoresep", _noresep), New SqlClient.SqlParameter("@snomorfm", _nomorfm)))
+        End Function
+
+        ''' <summary>
+        ''' The main (first) FM slip of prescription Noresep; its line fills Nomorfm.
+        ''' </summary>
+        Public Function SelectNomorfmUtama_ByNoResep() As DataTable
+            Return FillFromFirstLine(ExecuteTable("spfm_ResepRiDT_SelectNomorfmUtama_ByNoResep", New SqlClient.SqlParameter("@snoresep", _noresep)))
+        End Function
+
+        ''' <summary>
+        ''' The lines of prescription Noresep as the payment receipt prints them.
+        ''' </summary>
+        Public Function SelectByNoResep_ForStruk(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Return ExecuteTable("spfm_ResepRiDT_SelectByNoResep_ForStruk", New SqlClient.SqlParameter("@snoresep", _noresep))
+        End Function
+
+        ''' <summary>
+        ''' The lines of item Kdbarang in prescription Noresep.
+        ''' </summary>
+        Public Function SelectByNoResepKdBarang() As DataTable
+            Return ExecuteTable("spfm_ResepRiDT_SelectByNoResepKdBarang", New SqlClient.SqlParameter("@snoresep", _noresep), New SqlClient.SqlParameter("@skdbarang", _kdbarang))
+        End Function
+
+        ''' <summary>
+        ''' The line Counter; it fills Noresep, Kdbarang, QtyDitagih, Nomorfm and Posting.
+        ''' </summary>
+        Public Function SelectOneByCounter() As DataTable
+            Dim table As DataTable = FillFromFirstLine(ExecuteTable("spfm_ResepRiDT_SelectOneByCounter", New SqlClient.SqlParameter("@guidcounter", _counter)))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    _noresep = ProcessNull.GetString(.Item("noresep"))
+                    _kdbarang = ProcessNull.GetString(.Item("kdbarang"))
+                    _qtyditagih = ProcessNull.GetDouble(.Item("qtyditagih"))
+                End With
+            End If
+            Return table
+        End Function
+
+        Private Function FillFromFirstLine(ByVal table As DataTable) As DataTable
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    _nomorfm = ProcessNull.GetString(.Item("nomorfm"))
+                    _posting = ProcessNull.GetBoolean(.Item("posting"))
+                End With
+            End If
+            Return table
+        End Function
+
+        ''' <summary>
+        ''' The next FM slip number for tglTrans and prefix, the same as Me(tglTrans, prefix).
+        ''' </summary>
+        Public Function GetNomorFM(ByVal tglTrans As DateTime, ByVal prefix As String) As SqlTypes.SqlString
+            Return NewTransactionNumber(tglTrans, prefix)
+        End Function
+
+        ''' <summary>
+        ''' The next FM slip number for tglTrans and prefix, the same as Me(tglTrans, prefix).
+        ''' </summary>
+        Public Function GetIncrement(ByVal tglTrans As DateTime, ByVal prefix As String) As SqlTypes.SqlString
+            Return NewTransactionNumber(tglTrans, prefix)
+        End Function
+#End Region
+
         ''' <summary>
         ''' Default parameterised property that builds the next prescription number from the largest
         ''' number the procedure returns for tglTrans. The year written into the result, and the

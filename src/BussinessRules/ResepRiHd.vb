@@ -643,6 +643,61 @@ Public Class ResepRiHd
         End Try
     End Function
 
+#Region " Lookups used by the pages "
+    ''' <summary>
+    ''' The prescription of inpatient voucher NoBuktiRI, read into the fields by SelectOne.
+    ''' </summary>
+    Public Function SelectOne_ByNobuktiRi() As DataTable
+        Return SelectOneByKey("spfm_ResepRiHD_SelectOneByNobuktiRI", New SqlParameter("@snobuktiri", _nobuktiri))
+    End Function
+
+    ''' <summary>
+    ''' The same lookup as SelectOne_ByNobuktiRi.
+    ''' </summary>
+    Public Function SelectOneByNobuktiRI() As DataTable
+        Return SelectOne_ByNobuktiRi()
+    End Function
+
+    ''' <summary>
+    ''' The prescription of support-service voucher NoBuktiMD, read into the fields by SelectOne.
+    ''' </summary>
+    Public Function SelectOneByNobuktiMD() As DataTable
+        Return SelectOneByKey("spfm_ResepRiHD_SelectOneByNobuktiMD", New SqlParameter("@snobuktimd", _NoBuktiMD))
+    End Function
+
+    ''' <summary>
+    ''' The prescription of registration Noreg, read into the fields by SelectOne.
+    ''' </summary>
+    Public Function SelectOneByNoreg(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Return SelectOneByKey("spfm_ResepRiHD_SelectOneByNoreg", New SqlParameter("@snoreg", _noreg))
+    End Function
+
+    ''' <summary>
+    ''' Finds the prescription number through another key and then reads that prescription with
+    ''' SelectOne; no row leaves the fields as they were.
+    ''' </summary>
+    Private Function SelectOneByKey(ByVal procName As String, ByVal key As SqlParameter) As DataTable
+        Dim table As DataTable = ExecuteTable(procName, key)
+        If table Is Nothing OrElse table.Rows.Count = 0 Then Return table
+        _noresep = ProcessNull.GetString(table.Rows(0)("noresep"))
+        Return SelectOne(DRAVANIXRecStatus.CurrentRecord)
+    End Function
+
+    ''' <summary>
+    ''' The next prescription number for tglTrans and prefix, the same as Me(tglTrans, prefix).
+    ''' </summary>
+    Public Function GetNoResepRI(ByVal tglTrans As Date, ByVal prefix As String) As SqlString
+        Return NewTransactionNumber(tglTrans, prefix)
+    End Function
+
+    ''' <summary>
+    ''' The next prescription number for tglTrans and prefix, the same as Me(tglTrans, prefix).
+    ''' </summary>
+    Public Function GetIncrement(ByVal tglTrans As Date, ByVal prefix As String) As SqlString
+        Return NewTransactionNumber(tglTrans, prefix)
+    End Function
+#End Region
+
 #Region " Class Property Declarations "
 
     ''' <summary>

@@ -535,6 +535,16 @@ Inherits BRInteractionBase
     End Function
 
     ''' <summary>
+    ''' The highest adjustment number starting with NoAdjust (e.g. "AD%") for stock-opname flag
+    ''' StOpname; the first row fills NoAdjust.
+    ''' </summary>
+    Public Function GetMaxNoAdjust(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_Adjustment_GetMaxNoAdjust", New SqlParameter("@bstopname", _stopname), New SqlParameter("@snoadjust", _noadjust))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then _noadjust = ProcessNull.GetString(table.Rows(0)("noAdjustMax"))
+        Return table
+    End Function
+
+    ''' <summary>
     ''' This takes no inputs and returns Nothing on failure.
     ''' </summary>
     Public Function SelectForSearchList() As DataTable

@@ -740,6 +740,16 @@ Namespace BussinessRules
         End Property
 
         ''' <summary>
+        ''' The posted over-the-counter sale Noresep that a return can be made against, read into
+        ''' the fields by SelectOne; no row when there is none.
+        ''' </summary>
+        Public Function SelectOne_ForRetur(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_ResepBebasHD_SelectOne_ForRetur", New SqlClient.SqlParameter("@snoresep", _noresep))
+            If table Is Nothing OrElse table.Rows.Count = 0 Then Return table
+            Return SelectOne(recStatus)
+        End Function
+
+        ''' <summary>
         ''' Noresep is the key for every command in this class. A SQL null is rejected with
         ''' ArgumentOutOfRangeException, not ArgumentNullException, so a handler for the latter will
         ''' not catch it.

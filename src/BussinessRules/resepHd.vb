@@ -756,6 +756,31 @@ Public Class resepHd
         End Try
     End Function
 
+    ''' <summary>
+    ''' The prescription of outpatient voucher NobuktiRj, read into the fields by SelectOne.
+    ''' </summary>
+    Public Function SelectOneByNobukti() As DataTable
+        Return SelectOneByKey("spfm_ResepHD_SelectOneByNobukti", New SqlParameter("@snobuktirj", _NoBuktiRJ))
+    End Function
+
+    ''' <summary>
+    ''' The prescription of support-service voucher NobuktiMD, read into the fields by SelectOne.
+    ''' </summary>
+    Public Function SelectOneByNobuktiMD() As DataTable
+        Return SelectOneByKey("spfm_ResepHD_SelectOneByNobuktiMD", New SqlParameter("@snobuktimd", _NoBuktiMD))
+    End Function
+
+    ''' <summary>
+    ''' Finds the prescription number through a voucher and then reads that prescription with
+    ''' SelectOne; no row leaves the fields as they were.
+    ''' </summary>
+    Private Function SelectOneByKey(ByVal procName As String, ByVal key As SqlParameter) As DataTable
+        Dim table As DataTable = ExecuteTable(procName, key)
+        If table Is Nothing OrElse table.Rows.Count = 0 Then Return table
+        _noresep = ProcessNull.GetString(table.Rows(0)("noresep"))
+        Return SelectOne(DRAVANIXRecStatus.CurrentRecord)
+    End Function
+
     Public Function IsBayar(ByVal noresep As String) As Boolean
         Dim cmd As New SqlCommand
         Dim tbl As New DataTable("IsBayar")

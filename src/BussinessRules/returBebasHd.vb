@@ -191,6 +191,13 @@ Namespace BussinessRules
 			End Get
 			
         End Property
+        ''' <summary>
+        ''' The next return number for tglTrans, the same as NewTransactionNumber.
+        ''' </summary>
+        Public Function GenerateNumber(ByVal tglTrans As Date) As SqlString
+            Return NewTransactionNumber(tglTrans)
+        End Function
+
         Public Property Nobukti() As SqlString
             Get
                 Return _nobukti

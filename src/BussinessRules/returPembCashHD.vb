@@ -191,6 +191,13 @@ Namespace BussinessRules
                 End Try
             End Get
         End Property
+        ''' <summary>
+        ''' The next return number for tglTrans, the same as Me(tglTrans).
+        ''' </summary>
+        Public Function GenerateRetur(ByVal tglTrans As DateTime) As SqlTypes.SqlString
+            Return NewTransactionNumber(tglTrans)
+        End Function
+
         Public Property noRetur() As SqlTypes.SqlString
             Get
                 Return _noretur

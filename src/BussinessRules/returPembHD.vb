@@ -307,6 +307,13 @@ Namespace BussinessRules
             End Get
         End Property
 
+        ''' <summary>
+        ''' The next return number for tglTrans, the same as NewTransactionNumber.
+        ''' </summary>
+        Public Function CreateID(ByVal tglTrans As DateTime) As SqlString
+            Return NewTransactionNumber(tglTrans)
+        End Function
+
         Public Property NoRetur() As SqlString
             Get
                 Return _noretur

@@ -11,6 +11,31 @@ Public Class resepHd
     Inherits BRInteractionBase
 
     ' ============================
+    ''' <summary>
+    ''' The prescription of emergency voucher NoBuktiRd, read into the fields by SelectOne.
+    ''' </summary>
+    Public Function SelectOneByNobukti() As DataTable
+        Return SelectOneByKey("spfm_ResepRdHD_SelectOneByNobukti", New SqlClient.SqlParameter("@snobuktird", _NobuktiRd))
+    End Function
+
+    ''' <summary>
+    ''' The prescription of support-service voucher NoBuktiMD, read into the fields by SelectOne.
+    ''' </summary>
+    Public Function SelectOneByNobuktiMD() As DataTable
+        Return SelectOneByKey("spfm_ResepRdHD_SelectOneByNobuktiMD", New SqlClient.SqlParameter("@snobuktimd", _NoBuktiMD))
+    End Function
+
+    ''' <summary>
+    ''' Finds the prescription number through a voucher and then reads that prescription with
+    ''' SelectOne; no row leaves the fields as they were.
+    ''' </summary>
+    Private Function SelectOneByKey(ByVal procName As String, ByVal key As SqlClient.SqlParameter) As DataTable
+        Dim table As DataTable = ExecuteTable(procName, key)
+        If table Is Nothing OrElse table.Rows.Count = 0 Then Return table
+        _noresep = ProcessNull.GetString(table.Rows(0)("noresep"))
+        Return SelectOne(DRAVANIXRecStatus.CurrentRecord)
+    End Function
+
     Public Property NoBuktiRd() As SqlTypes.SqlString
         Get
             Return _NobuktiRd
