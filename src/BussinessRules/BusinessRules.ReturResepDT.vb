@@ -529,5 +529,13 @@ Namespace BussinessRules
             End Set
         End Property
 
+        ''' <summary>
+        ''' Saves the prescription lines in <paramref name="rows"/> as lines of return
+        ''' <paramref name="nobukti"/>, all in one transaction.
+        ''' </summary>
+        Public Function InsertSalinRetur(ByVal rows As DataTable, ByVal tgl As Date, ByVal user As String, ByVal nobukti As String) As Boolean
+            Return ExecuteEachRow("spfm_ReturResepDt_InsertSalinRetur", rows, New SqlClient.SqlParameter("@nobukti", nobukti), New SqlClient.SqlParameter("@lupdate1", tgl), New SqlClient.SqlParameter("@updater", user))
+        End Function
+
     End Class
 End Namespace

@@ -446,5 +446,13 @@ Namespace BussinessRules
                 _diskonrp = Value
             End Set
         End Property
+        ''' <summary>
+        ''' Saves the consignment lines in <paramref name="rows"/> as lines of return
+        ''' <paramref name="nokembali"/>, dated <paramref name="tgl"/>, all in one transaction.
+        ''' </summary>
+        Public Function InsertPengembalianBarangKonsinyasi(ByVal rows As DataTable, ByVal tgl As Date, ByVal user As String, ByVal nokembali As String) As Boolean
+            Return ExecuteEachRow("spfm_KonsinyasiBackDT_InsertPengembalianBarangKonsinyasi", rows, New SqlParameter("@nokembali", nokembali), New SqlParameter("@lupdate1", tgl), New SqlParameter("@updater", user))
+        End Function
+
     End Class
 End Namespace

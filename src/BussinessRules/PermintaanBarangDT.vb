@@ -608,6 +608,22 @@ Namespace BussinessRules
 
 #End Region
 
+        ''' <summary>
+        ''' Saves the lines in <paramref name="rows"/> as lines of request <paramref name="nominta"/>
+        ''' under User, all in one transaction.
+        ''' </summary>
+        Public Function InsertPermintaan(ByVal rows As DataTable, ByVal nominta As String) As Boolean
+            Return ExecuteEachRow("spfm_PermintaanBarangDT_InsertPermintaan", rows, New SqlClient.SqlParameter("@nominta", nominta), New SqlClient.SqlParameter("@user", _user))
+        End Function
+
+        ''' <summary>
+        ''' Approves or closes the request lines in <paramref name="rows"/> under User, all in one
+        ''' transaction.
+        ''' </summary>
+        Public Function UpdateStatusPermintaan_ApprovalDeactive(ByVal rows As DataTable) As Boolean
+            Return ExecuteEachRow("spfm_PermintaanBarangDT_UpdateStatusPermintaan_ApprovalDeactive", rows, New SqlClient.SqlParameter("@user", _user))
+        End Function
+
 #Region " Class Property Declarations "
         ''' <summary>
         ''' Counter is the GUID key of one line. Update, UpdateBatal, UpdateProses, UpdatePosting

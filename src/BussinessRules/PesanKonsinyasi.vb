@@ -337,6 +337,33 @@ Namespace BussinessRules
 
         End Sub
 
+        ''' <summary>
+        ''' The written prescription (Resep) of outpatient transaction nobukti of registration noreg.
+        ''' </summary>
+        Public Function SelectOneRJ() As DataTable
+            Return SelectResep("sprj_dttransaksiFM_SelectOne")
+        End Function
+
+        ''' <summary>
+        ''' The written prescription (Resep) of emergency transaction nobukti of registration noreg.
+        ''' </summary>
+        Public Function SelectOneRD() As DataTable
+            Return SelectResep("sprd_dttransaksiFM_SelectOne")
+        End Function
+
+        ''' <summary>
+        ''' The written prescription (Resep) of inpatient transaction nobukti of registration noreg.
+        ''' </summary>
+        Public Function SelectOneRI() As DataTable
+            Return SelectResep("spri_dttransaksiFM_SelectOne")
+        End Function
+
+        Private Function SelectResep(ByVal procName As String) As DataTable
+            Dim table As DataTable = ExecuteTable(procName, New SqlParameter("@nobukti", _nobukti), New SqlParameter("@noreg", _noreg))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then _Resep = ProcessNull.GetString(table.Rows(0)("resep"))
+            Return table
+        End Function
+
         Public Property Resep() As SqlString
             Get
                 Return _Resep

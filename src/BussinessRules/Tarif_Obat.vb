@@ -277,5 +277,13 @@ Public Class Tarif_Obat
 #End Region
 
 
+    ''' <summary>
+    ''' Saves the service tariff rows in <paramref name="rows"/> (item, service, unit, quantity),
+    ''' all in one transaction.
+    ''' </summary>
+    Public Function InsertCheckTarifObat(ByVal rows As DataTable) As Boolean
+        Return ExecuteEachRow("sprj_Tarif_Obat_InsertCheckTarifObat", rows)
+    End Function
+
 End Class
 End Namespace

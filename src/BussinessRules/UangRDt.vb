@@ -197,6 +197,22 @@ Namespace BussinessRules
 
 #End Region
 
+        ''' <summary>
+        ''' The fee rows of packaging KdKemasan for institution KdInstansi; the first row fills
+        ''' Komulatif, Satuan and Harga.
+        ''' </summary>
+        Public Function SelectByKdKemasNKdInstansi() As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_UangRDT_SelectByKdKemasNKdInstansi", New SqlClient.SqlParameter("@skdkemas", _kdkemas), New SqlClient.SqlParameter("@skdinstansi", _kdinstansi))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    _komulatif = ProcessNull.GetBoolean(.Item("komulatif"))
+                    _satuan = ProcessNull.GetBoolean(.Item("satuan"))
+                    _harga = ProcessNull.GetDecimal(.Item("harga"))
+                End With
+            End If
+            Return table
+        End Function
+
 #Region " Interaction Methods and Overrides "
 
 

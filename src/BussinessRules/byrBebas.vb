@@ -912,6 +912,51 @@ Namespace BussinessRules
         End Function
 
 
+        ''' <summary>
+        ''' The payment of prescription Noresep that is not void, read into the fields by SelectOne;
+        ''' no row when it has none.
+        ''' </summary>
+        Public Function SelectNotVoid() As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_BayarBebas_SelectNotVoid", New SqlParameter("@noresep", _noresep))
+            If table Is Nothing OrElse table.Rows.Count = 0 Then Return table
+            _nobayar = ProcessNull.GetString(table.Rows(0)("nobayar"))
+            _nmperusahaan = ProcessNull.GetString(table.Rows(0)("nmperusahaan"))
+            SelectOne(DRAVANIXRecStatus.CurrentRecord)
+            Return table
+        End Function
+
+        ''' <summary>
+        ''' The bill of prescription Noresep to be paid: the first row fills nama, jnresep,
+        ''' TipePasien, kdperusahaan, NmPerusahaan, amount, AmountInstansi, PembayaranPasien and
+        ''' PembayaranInstansi.
+        ''' </summary>
+        Public Function SelectOne_ForBayarBebas() As DataTable
+            Dim table As DataTable = ExecuteTable("spfm_BayarBebas_SelectOne_ForBayarBebas", New SqlParameter("@noresep", _noresep))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    _nama = ProcessNull.GetString(.Item("nama"))
+                    _jnresep = ProcessNull.GetString(.Item("jnresep"))
+                    _tipepasien = ProcessNull.GetString(.Item("tipepasien"))
+                    _kdperusahaan = ProcessNull.GetString(.Item("kdperusahaan"))
+                    _nmperusahaan = ProcessNull.GetString(.Item("nmperusahaan"))
+                    _amount = ProcessNull.GetDecimal(.Item("amount"))
+                    _amountInstansi = ProcessNull.GetDecimal(.Item("amountinstansi"))
+                    _pembayaranPasien = ProcessNull.GetDecimal(.Item("pembayaranpasien"))
+                    _pembayaranInstansi = ProcessNull.GetDecimal(.Item("pembayaraninstansi"))
+                End With
+            End If
+            Return table
+        End Function
+
+        ''' <summary>
+        ''' The free voucher amount that prescription Noresep earns; 0 when it earns none.
+        ''' </summary>
+        Public Function GetVoucher() As SqlMoney
+            Dim table As DataTable = ExecuteTable("spfm_BayarBebas_GetVoucher", New SqlParameter("@noresep", _noresep))
+            If table Is Nothing OrElse table.Rows.Count = 0 Then Return New SqlMoney(0)
+            Return New SqlMoney(ProcessNull.GetDecimal(table.Rows(0)("voucher")))
+        End Function
+
 #Region "Autonumber"
         ''' <summary>
         ''' As the Default property, it can be read as obj(a, b, c). The number is generated from

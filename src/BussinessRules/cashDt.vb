@@ -289,6 +289,20 @@ Namespace BussinessRules
 
 #End Region
 
+		''' <summary>
+		''' The lines of cash purchase Nobukti; the first line fills Counter and Kdbarang.
+		''' </summary>
+		Public Function SelectByNoBukti(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+			Dim table As DataTable = ExecuteTable("spfm_PembCashDT_SelectByNoBukti", New SqlClient.SqlParameter("@snobukti", _nobukti))
+			If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+				With table.Rows(0)
+					If Not IsDBNull(.Item("counter")) Then _counter = New SqlTypes.SqlGuid(CType(.Item("counter"), Guid))
+					_kdbarang = ProcessNull.GetString(.Item("kdbarang"))
+				End With
+			End If
+			Return table
+		End Function
+
 #Region " Class Property Declarations "
 		Public Property Nobukti() As SqlTypes.SqlString
 			Get

@@ -591,6 +591,28 @@ Public Class cashHd
             End If
         End Set
     End Property
+    ''' <summary>
+    ''' A line of cash purchase Nobukti: CurrentRecord reads line CounterDt, NextRecord and
+    ''' PreviousRecord the neighbouring line. The first row fills CounterDt, kdBarangDt, the units,
+    ''' FaktorDt and HargaDt.
+    ''' </summary>
+    Public Function SelectByCounter(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable(If(recStatus = DRAVANIXRecStatus.NextRecord, "spfm_PembCashHD_SelectNextByCounter", If(recStatus = DRAVANIXRecStatus.PreviousRecord, "spfm_PembCashHD_SelectPrevByCounter", "spfm_PembCashHD_SelectByCounter")), _
+            New SqlParameter("@snobukti", _nobukti), New SqlParameter("@guidcounterdt", _counterdt))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("counterdt")) Then _counterdt = New SqlGuid(CType(.Item("counterdt"), Guid))
+                _kdbarangdt = ProcessNull.GetString(.Item("kdbarangdt"))
+                _satuankc = ProcessNull.GetString(.Item("satuankc"))
+                _satuanbs = ProcessNull.GetString(.Item("satuanbs"))
+                _satuandt = ProcessNull.GetString(.Item("satuandt"))
+                _faktordt = ProcessNull.GetDouble(.Item("faktordt"))
+                _hargadt = ProcessNull.GetDecimal(.Item("hargadt"))
+            End With
+        End If
+        Return table
+    End Function
+
 End Class
 
 ''' <summary>

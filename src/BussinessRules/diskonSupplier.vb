@@ -251,5 +251,13 @@ Namespace BussinessRules
 			End Set
 		End Property
 
+		''' <summary>
+		''' Confirms the discount rises in <paramref name="rows"/> (kdsupplier, kdbarang,
+		''' diskonterima) under the user in updater, all in one transaction.
+		''' </summary>
+		Public Function UpdateKonfirmasiDiskon(ByVal rows As DataTable) As Boolean
+			Return ExecuteEachRow("spfm_DiskonSupplier_UpdateKonfirmasiDiskon", rows, New SqlParameter("@updater", _updater))
+		End Function
+
 	End Class
 End Namespace

@@ -437,5 +437,29 @@ Public Class distribusiDt
 
 #End Region
 
+    ''' <summary>
+    ''' The prices of <paramref name="qty"/> of an item at a warehouse and location; the first row
+    ''' fills Harga, HargaDsr and HargaStock.
+    ''' </summary>
+    Public Function HitungHargaDistribusi(ByVal kdGudang As String, ByVal kdLokasi As String, ByVal kdBarang As String, ByVal qty As Double) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_DistribusiDT_HitungHargaDistribusi", New SqlClient.SqlParameter("@skdgudang", kdGudang), New SqlClient.SqlParameter("@skdlokasi", kdLokasi), New SqlClient.SqlParameter("@skdBarang", kdBarang), New SqlClient.SqlParameter("@fqty", qty))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                _harga = ProcessNull.GetDecimal(.Item("harga"))
+                _hargadsr = ProcessNull.GetDecimal(.Item("hargadsr"))
+                _hargastock = ProcessNull.GetDecimal(.Item("hargastock"))
+            End With
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
+    ''' Saves the lines in <paramref name="rows"/> (kdbarang, qty, satuan) as lines of distribution
+    ''' <paramref name="nodistribusi"/>, all in one transaction.
+    ''' </summary>
+    Public Function InsertDistribusi(ByVal rows As DataTable, ByVal nodistribusi As String) As Boolean
+        Return ExecuteEachRow("spfm_DistribusiDT_InsertDistribusi", rows, New SqlClient.SqlParameter("@nodistribusi", nodistribusi))
+    End Function
+
 End Class
 End Namespace

@@ -221,5 +221,12 @@ Namespace BussinessRules
                 End If
             End Set
         End Property
+        ''' <summary>
+        ''' The raw materials of formula KdFormula.
+        ''' </summary>
+        Public Function SelectByKdFormula(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Return ExecuteTable("spfm_FormulaDT_SelectByKdFormula", New SqlParameter("@skdFormula", _kdFormula))
+        End Function
+
     End Class
 End Namespace

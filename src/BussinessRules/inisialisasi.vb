@@ -603,6 +603,14 @@ Namespace BussinessRules
 
 #End Region
 
+        ''' <summary>
+        ''' Saves the opening stock rows in <paramref name="rows"/> dated <paramref name="tgl"/>
+        ''' under <paramref name="user"/>, all in one transaction.
+        ''' </summary>
+        Public Function InsertInisialisasi(ByVal rows As DataTable, ByVal tgl As Date, ByVal user As String) As Boolean
+            Return ExecuteEachRow("spfm_Inisialisasi_InsertInisialisasi", rows, New SqlParameter("@lupdate1", tgl), New SqlParameter("@updater", user))
+        End Function
+
 #Region " Properties "
         Public Property KdGudang() As SqlString
             Get

@@ -427,5 +427,12 @@ Public Class itemROP
         End Set
     End Property
 #End Region
+    ''' <summary>
+    ''' Saves the reorder-point rows in <paramref name="rows"/>, all in one transaction.
+    ''' </summary>
+    Public Function InsertCheckRop(ByVal rows As DataTable) As Boolean
+        Return ExecuteEachRow("spfm_ItemROP_InsertCheckRop", rows)
+    End Function
+
 End Class
 End Namespace

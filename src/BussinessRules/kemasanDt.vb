@@ -295,5 +295,27 @@ Public Class kemasanDt
 
 #End Region
 
+  ''' <summary>
+  ''' The price bands of packaging KdKemas.
+  ''' </summary>
+  Public Function SelectByKdKemas() As DataTable
+    Return ExecuteTable("spfm_KemasanDT_SelectByKdKemas", New SqlParameter("@skdkemas", _kdkemas))
+  End Function
+
+  ''' <summary>
+  ''' The price band of packaging KdKemas that holds Jumlah (between its min and max, both
+  ''' inclusive), read from SelectByKdKemas; the first such band fills Harga.
+  ''' </summary>
+  Public Function SelectForHarga() As DataTable
+    Dim bands As DataTable = SelectByKdKemas()
+    If bands Is Nothing Then Return Nothing
+    Dim inBand As DataTable = bands.Clone()
+    For Each row As DataRow In bands.Rows
+      If _jumlah.Value >= ProcessNull.GetDouble(row("min")) AndAlso _jumlah.Value <= ProcessNull.GetDouble(row("max")) Then inBand.ImportRow(row)
+    Next
+    If inBand.Rows.Count > 0 Then _harga = ProcessNull.GetDecimal(inBand.Rows(0)("harga"))
+    Return inBand
+  End Function
+
 End Class
 End Namespace

@@ -232,6 +232,26 @@ Namespace BussinessRules
             End Try
         End Function
 
+        ''' <summary>
+        ''' Makes a usage document dated <paramref name="tgl"/> under <paramref name="user"/> from
+        ''' the summed request lines in <paramref name="rows"/> (warehouse and user unit from the
+        ''' first line): a new number in NewPemakaianNumber, the header, then its lines in one
+        ''' transaction. False when the header or the lines could not be saved.
+        ''' </summary>
+        Public Function InsertFromKontrol(ByVal rows As DataTable, ByVal tgl As Date, ByVal user As String) As Boolean
+            If rows.Rows.Count = 0 Then Return False
+            _NewPemakaianNumber = Me(tgl).Value
+            _nopakai = _NewPemakaianNumber
+            _tgpakai = tgl
+            _kdgudang = ProcessNull.GetString(rows.Rows(0)("kdgudang"))
+            _kdpemakai = ProcessNull.GetString(rows.Rows(0)("kdpemakai"))
+            _keterangan = String.Empty
+            _lupdate1 = Date.Now
+            _updater = user
+            If Not Insert() Then Return False
+            Return ExecuteEachRow("spfm_PemakaianDT_InsertFromKontrol", rows, New SqlParameter("@nopakai", _nopakai), New SqlParameter("@updater", user))
+        End Function
+
         Public ReadOnly Property NewPemakaianNumber() As String
 
             Get

@@ -142,6 +142,27 @@ Namespace BussinessRules
         Dim _nmkelas As SqlString
 #End Region
 
+        ''' <summary>
+        ''' The header data of employee Nopegawai (name with titles, rank, position); the first
+        ''' row fills the name parts, the titles, Kdgolongan and the display names.
+        ''' </summary>
+        Public Function SelectforHeader() As DataTable
+            Dim table As DataTable = ExecuteTable("sppg_pegawai_SelectforHeader", New SqlClient.SqlParameter("@nopegawai", _nopegawai))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    _nama1 = ProcessNull.GetString(.Item("nama1"))
+                    _nama2 = ProcessNull.GetString(.Item("nama2"))
+                    _nama3 = ProcessNull.GetString(.Item("nama3"))
+                    _gelardepan = ProcessNull.GetString(.Item("gelardepan"))
+                    _gelarbelakang = ProcessNull.GetString(.Item("gelarbelakang"))
+                    _kdgolongan = ProcessNull.GetString(.Item("kdgolongan"))
+                    _kdjabatan = ProcessNull.GetString(.Item("kdjabatan"))
+                    _kdbagian = ProcessNull.GetString(.Item("kdbagian"))
+                End With
+            End If
+            Return table
+        End Function
+
 #Region "Property Get,Set"
 
         ''' <summary>

@@ -574,6 +574,87 @@ Public Class penerimaanDT
         End Try
     End Function
 
+    ''' <summary>
+    ''' The lines of receipt Noterima; the first line fills Counter and Kdbarang.
+    ''' </summary>
+    Public Function SelectByNoTerima(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_PenerimaanDt_SelectByNoTerima", New SqlParameter("@snoterima", _noterima))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                If Not IsDBNull(.Item("counter")) Then _counter = New SqlGuid(CType(.Item("counter"), Guid))
+                _kdbarang = ProcessNull.GetString(.Item("kdbarang"))
+            End With
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
+    ''' The line of item Kdbarang in receipt Noterima; the first row fills Satuan, Qtyterima and
+    ''' Faktor.
+    ''' </summary>
+    Public Function SelectByKdBarang() As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_PenerimaanDt_SelectByKdBarang", New SqlParameter("@snoterima", _noterima), New SqlParameter("@skdbarang", _kdbarang))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                _satuan = ProcessNull.GetString(.Item("satuan"))
+                _qtyterima = ProcessNull.GetDouble(.Item("qtyterima"))
+                _faktor = ProcessNull.GetDouble(.Item("faktor"))
+            End With
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
+    ''' The quantity of item Kdbarang received in Noterima that a purchase return may take back,
+    ''' into Qtyterima and Faktor.
+    ''' </summary>
+    Public Function SelectQtyForReturByKdBarang() As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_PenerimaanDt_SelectQtyForReturByKdBarang", New SqlParameter("@snoterima", _noterima), New SqlParameter("@skdbarang", _kdbarang))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                _qtyterima = ProcessNull.GetDouble(.Item("qtyterima"))
+                _faktor = ProcessNull.GetDouble(.Item("faktor"))
+            End With
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
+    ''' The price, quantity and tender confirmations of receipt Noterima: the first row fills the
+    ''' six fKonfirm flags (each pair is "differs" and "not yet confirmed").
+    ''' </summary>
+    Public Function SelectForValidatePenerimaan() As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_PenerimaanDt_SelectForValidatePenerimaan", New SqlParameter("@snoterima", _noterima))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                _fKonfirmHarga = ProcessNull.GetBoolean(.Item("fkonfirmharga"))
+                _fKonfirmHarga1 = ProcessNull.GetBoolean(.Item("fkonfirmharga1"))
+                _fKonfirmQtyLebih = ProcessNull.GetBoolean(.Item("fkonfirmqtylebih"))
+                _fKonfirmQtyLebih1 = ProcessNull.GetBoolean(.Item("fkonfirmqtylebih1"))
+                _fKonfirmTender = ProcessNull.GetBoolean(.Item("fkonfirmtender"))
+                _fKonfirmTender1 = ProcessNull.GetBoolean(.Item("fkonfirmtender1"))
+            End With
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
+    ''' Copies the order lines in <paramref name="rows"/> into receipt <paramref name="noterima"/>,
+    ''' all in one transaction.
+    ''' </summary>
+    Public Function InsertSalinPesanan(ByVal rows As DataTable, ByVal tgl As Date, ByVal user As String, ByVal noterima As String) As Boolean
+        Return ExecuteEachRow("spfm_PenerimaanDt_InsertSalinPesanan", rows, New SqlParameter("@noterima", noterima), New SqlParameter("@lupdate1", tgl), New SqlParameter("@updater", user))
+    End Function
+
+    ''' <summary>
+    ''' Cancels the order lines in <paramref name="rows"/> (nopesan, counter, kdbarang) in one
+    ''' transaction; Nopesan is left at the order of the last line.
+    ''' </summary>
+    Public Function UpdateStatusPesanan(ByVal rows As DataTable) As Boolean
+        If rows.Rows.Count > 0 Then _nopesan = ProcessNull.GetString(rows.Rows(rows.Rows.Count - 1)("nopesan"))
+        Return ExecuteEachRow("spfm_PesananDt_UpdateStatusPesanan", rows)
+    End Function
+
 #Region "class properties"
 
     ''' <summary>

@@ -587,6 +587,29 @@ Public Class permintaanDT
             Me._usrupdate = Value
         End Set
     End Property
+    ''' <summary>
+    ''' The lines of purchase request nominta.
+    ''' </summary>
+    Public Function SelectByNoMinta(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Return ExecuteTable("spfm_PermintaanDt_SelectByNoMinta", New SqlParameter("@nominta", _nominta))
+    End Function
+
+    ''' <summary>
+    ''' Closes the request lines in <paramref name="rows"/> under UsrUpdate, all in one
+    ''' transaction.
+    ''' </summary>
+    Public Function UpdateStatusPermintaan(ByVal rows As DataTable) As Boolean
+        Return ExecuteEachRow("spfm_PermintaanDt_UpdateStatusPermintaan", rows, New SqlParameter("@usrupdate", _usrupdate))
+    End Function
+
+    ''' <summary>
+    ''' Approves or deactivates the request lines in <paramref name="rows"/> under UsrUpdate, all
+    ''' in one transaction.
+    ''' </summary>
+    Public Function UpdateStatusPermintaan_ApprovalDeactive(ByVal rows As DataTable) As Boolean
+        Return ExecuteEachRow("spfm_PermintaanDt_UpdateStatusPermintaan_ApprovalDeactive", rows, New SqlParameter("@usrupdate", _usrupdate))
+    End Function
+
 End Class
 
 End Namespace

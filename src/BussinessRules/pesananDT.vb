@@ -464,6 +464,29 @@ Public Class pesananDT
         Return returnValue
     End Function
 
+    ''' <summary>
+    ''' The lines of purchase order Nopesan.
+    ''' </summary>
+    Public Function SelectByNoPesan(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Return ExecuteTable("spfm_PesananDt_SelectByNoPesan", New SqlClient.SqlParameter("@snopesan", _nopesan))
+    End Function
+
+    ''' <summary>
+    ''' The order line Counter with the request (nominta) it came from.
+    ''' </summary>
+    Public Function SelectByNoPesan_Nominta(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Return ExecuteTable("spfm_PesananDt_SelectByNoPesan_Nominta", New SqlClient.SqlParameter("@guidcounter", _counter))
+    End Function
+
+    ''' <summary>
+    ''' The order lines made from purchase request nominta; the first fills Nopesan.
+    ''' </summary>
+    Public Function SelectByNominta(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_PesananDt_SelectByNominta", New SqlClient.SqlParameter("@nominta", _nominta))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then _nopesan = ProcessNull.GetString(table.Rows(0)("nopesan"))
+        Return table
+    End Function
+
 #Region "Property"
     Public Property Nopesan() As SqlTypes.SqlString
         Get

@@ -739,5 +739,48 @@ Public Class pesananHD
 			_kurs = Value
 		End Set
     End Property
+    ''' <summary>
+    ''' An order line: CurrentRecord reads line Counterdt, NextRecord and PreviousRecord the
+    ''' neighbouring line. The first row fills Nopesan, Counterdt, Kdbarangdt, Nmdesc1, the units,
+    ''' Faktordt, Hargadt, Qtysisa, Diskonpcdt and Bonusdt.
+    ''' </summary>
+    Public Function SelectByCounter(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable(If(recStatus = DRAVANIXRecStatus.NextRecord, "spfm_PesananHD_SelectNextByCounter", If(recStatus = DRAVANIXRecStatus.PreviousRecord, "spfm_PesananHD_SelectPrevByCounter", "spfm_PesananHD_SelectByCounter")), New SqlParameter("@guidcounterdt", _counterdt))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                _nopesan = ProcessNull.GetString(.Item("nopesan"))
+                If Not IsDBNull(.Item("counterdt")) Then _counterdt = New SqlGuid(CType(.Item("counterdt"), Guid))
+                _kdbarangdt = ProcessNull.GetString(.Item("kdbarangdt"))
+                _nmdesc1 = ProcessNull.GetString(.Item("nmdesc1"))
+                _satuankc = ProcessNull.GetString(.Item("satuankc"))
+                _satuanbs = ProcessNull.GetString(.Item("satuanbs"))
+                _satuandt = ProcessNull.GetString(.Item("satuandt"))
+                _faktordt = ProcessNull.GetDouble(.Item("faktordt"))
+                _hargadt = ProcessNull.GetDecimal(.Item("hargadt"))
+                _qtysisa = ProcessNull.GetDouble(.Item("qtysisa"))
+                _diskonpcdt = ProcessNull.GetDouble(.Item("diskonpcdt"))
+                _bonusdt = ProcessNull.GetBoolean(.Item("bonusdt"))
+            End With
+        End If
+        Return table
+    End Function
+
+    ''' <summary>
+    ''' The orders of supplier Kdsupplier with receipt flag Postingtrm; the first fills
+    ''' Namasupplier.
+    ''' </summary>
+    Public Function SelectByKdSupplier(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_PesananHD_SelectByKdSupplier", New SqlParameter("@skdsupplier", _kdsupplier), New SqlParameter("@bpostingtrm", _postingtrm))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then _namasupplier = ProcessNull.GetString(table.Rows(0)("namasupplier"))
+        Return table
+    End Function
+
+    ''' <summary>
+    ''' Approves the order lines in <paramref name="rows"/>, all in one transaction.
+    ''' </summary>
+    Public Function UpdateApprovalPemesanan(ByVal rows As DataTable) As Boolean
+        Return ExecuteEachRow("spfm_PesananHD_UpdateApprovalPemesanan", rows)
+    End Function
+
 End Class
 End Namespace

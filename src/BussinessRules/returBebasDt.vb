@@ -482,6 +482,14 @@ Public Class returBebasDt
     End Property
 
     '
+    ''' <summary>
+    ''' Saves the sale lines in <paramref name="rows"/> as lines of return <paramref name="nobukti"/>,
+    ''' all in one transaction.
+    ''' </summary>
+    Public Function InsertSalinRetur(ByVal rows As DataTable, ByVal tgl As Date, ByVal user As String, ByVal nobukti As String) As Boolean
+        Return ExecuteEachRow("spfm_ReturBebasDt_InsertSalinRetur", rows, New SqlParameter("@nobukti", nobukti), New SqlParameter("@lupdate1", tgl), New SqlParameter("@updater", user))
+    End Function
+
 End Class
 '
 End Namespace

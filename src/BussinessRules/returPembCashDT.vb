@@ -276,6 +276,14 @@ Public Class returPembCashDT
     End Function
 
 
+        ''' <summary>
+        ''' Saves the cash-purchase lines in <paramref name="rows"/> as lines of return
+        ''' <paramref name="noretur"/>, all in one transaction.
+        ''' </summary>
+        Public Function InsertSalinPembelian(ByVal rows As DataTable, ByVal tgl As Date, ByVal user As String, ByVal noretur As String) As Boolean
+            Return ExecuteEachRow("spfm_ReturCashDT_InsertSalinPembelian", rows, New SqlClient.SqlParameter("@noretur", noretur), New SqlClient.SqlParameter("@lupdate1", tgl), New SqlClient.SqlParameter("@usrinsert", user))
+        End Function
+
 #Region "Class Property Declarations"
     Public Property noRetur() As SqlTypes.SqlString
         Get

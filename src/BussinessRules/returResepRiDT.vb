@@ -681,6 +681,14 @@ Public Class returResepRiDT
     End Property
 
 
+    ''' <summary>
+    ''' Saves the prescription lines in <paramref name="rows"/> as lines of return
+    ''' <paramref name="nobukti"/>, all in one transaction.
+    ''' </summary>
+    Public Function InsertSalinRetur(ByVal rows As DataTable, ByVal tgl As Date, ByVal user As String, ByVal nobukti As String) As Boolean
+        Return ExecuteEachRow("spfm_ReturResepRiDt_InsertSalinRetur", rows, New SqlParameter("@nobukti", nobukti), New SqlParameter("@lupdate1", tgl), New SqlParameter("@updater", user))
+    End Function
+
 #Region " History "
     ''' <summary>
     ''' These fields are read only by UpdateRekal, where each one must be non-Null.

@@ -129,6 +129,30 @@ Namespace BussinessRules
 			Return dtbResult
 		End Function
 
+		''' <summary>
+		''' The supplier with the highest discount for item kdBarang in the supplier-item matrix;
+		''' the first row fills KdSupplier and NamaSupplier.
+		''' </summary>
+		Public Function SelectForMatriksItemMaxDiskon() As DataTable
+			Return FillSupplier(ExecuteTable("spfm_supplier_SelectForMatriksItemMaxDiskon", New SqlParameter("@kdbarang", _kdbarang)))
+		End Function
+
+		''' <summary>
+		''' A supplier of item <paramref name="kdBarang"/> from the item master; the first row fills
+		''' KdSupplier and NamaSupplier.
+		''' </summary>
+		Public Function SelectOneByItem(ByVal kdBarang As String) As DataTable
+			Return FillSupplier(ExecuteTable("sprs_Supplier_SelectOneByItem", New SqlParameter("@kdbarang", kdBarang)))
+		End Function
+
+		Private Function FillSupplier(ByVal table As DataTable) As DataTable
+			If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+				_kdSupplier = ProcessNull.GetString(table.Rows(0)("kdsupplier"))
+				_namaSupplier = ProcessNull.GetString(table.Rows(0)("namasupplier"))
+			End If
+			Return table
+		End Function
+
 		#Region " Property Validations "
 
 		''' <summary>
