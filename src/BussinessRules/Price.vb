@@ -3,9 +3,9 @@ Imports System.Data.SqlClient
 
 Namespace BussinessRules
     ''' <summary>
-    ''' Holds price components in memory only and never touches the database. Nothing checks ranges,
-    ''' so negative values or values over 100 are kept as given. Every component is 0 until it is
-    ''' set.
+    ''' Holds price components in memory; GetItemPrice fills one from the price procedure. Nothing
+    ''' checks ranges, so negative values or values over 100 are kept as given. Every component is 0
+    ''' until it is set.
     ''' </summary>
     Public NotInheritable Class Price
         Dim _komptr1 As Decimal
@@ -18,6 +18,18 @@ Namespace BussinessRules
 
         Public Sub New()
         End Sub
+
+        ''' <summary>
+        ''' The price of item <paramref name="itemID"/> for a registration (or prescription) of
+        ''' application <paramref name="appID"/>, unit group and unit, class and business partner on
+        ''' <paramref name="transactionDate"/>, from the GetItemPrice procedure as
+        ''' CommonFunction_.GetItemPrice1 reads it (Price into komptr1, DeductiblePrice into
+        ''' komptr1sl, BasePrice into dkomptr1, Discount into komptr1bb). The last three arguments
+        ''' are not used by this lookup.
+        ''' </summary>
+        Public Shared Function GetItemPrice(ByVal registrationNo As String, ByVal appID As String, ByVal itemID As String, ByVal unitGroupID As String, ByVal unitID As String, ByVal classID As String, ByVal businessPartnerID As String, ByVal transactionDate As Date, ByVal reserved1 As String, ByVal reserved2 As String, ByVal reserved3 As String) As Price
+            Return CommonFunction_.GetItemPrice1(registrationNo, appID, itemID, unitGroupID, unitID, classID, businessPartnerID, transactionDate)
+        End Function
 
         ''' <summary>
         ''' Stored exactly as given, with no rounding or limits.

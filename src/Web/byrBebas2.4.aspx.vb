@@ -242,7 +242,7 @@ Partial Public Class byrBebas2
         End If
     End Sub
     Private Sub lBtnRePrintKwitansiDet_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lBtnRePrintKwitansiDet.Click
-        Dim dravanix As BussinessRules.MyReport = New BussinessRules.MyReport
+        Dim dravanix As DRAVANIX.Common.BussinessRules.MyReport = New DRAVANIX.Common.BussinessRules.MyReport
         With dravanix
             .ReportCode = "89038"
             .AddParameters(txtNobayar.Text.Trim, False)
@@ -254,7 +254,7 @@ Partial Public Class byrBebas2
     End Sub
 
     Private Sub lBtnRePrintKwitansiDetE_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lBtnRePrintKwitansiDetE.Click
-        Dim dravanix As BussinessRules.MyReport = New BussinessRules.MyReport
+        Dim dravanix As DRAVANIX.Common.BussinessRules.MyReport = New DRAVANIX.Common.BussinessRules.MyReport
         With dravanix
             .ReportCode = "89038"
             .AddParameters(txtNobayar.Text.Trim, False)

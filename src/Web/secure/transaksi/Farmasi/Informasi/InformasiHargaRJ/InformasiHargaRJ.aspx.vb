@@ -117,7 +117,7 @@ Public Partial Class InformasiHargaRJ
                     .KdBarang = Trim(currentKdBarang)
                     ' The outpatient price is looked up only when the item record exists.
                     If .SelectOne.Rows.Count > 0 Then
-                        Dim itemPriceRJ As Common.BussinessRules.Price = Common.BussinessRules.Price.GetItemPrice("", "FM_", _
+                        Dim itemPriceRJ As DRAVANIX.BussinessRules.Price = DRAVANIX.BussinessRules.Price.GetItemPrice("", "FM_", _
                                                                                                                   currentKdBarang, _
                                                                                                                   "FM_", _
                                                                                                                   GetSettingParameter("kdpnjfarmasi", "RS_"), _
@@ -270,7 +270,7 @@ Public Partial Class InformasiHargaRJ
                 hargaRAD = hrgRAD * (1 + (SetVar_PPn / 100))
 
                 'Mengisi Rawat Jalan
-                Dim itemPriceRJ As Common.BussinessRules.Price = Common.BussinessRules.Price.GetItemPrice("", "FM_", _
+                Dim itemPriceRJ As DRAVANIX.BussinessRules.Price = DRAVANIX.BussinessRules.Price.GetItemPrice("", "FM_", _
                                                                                                                   txtKodeItem.Text.Trim, _
                                                                                                                   "FM_", _
                                                                                                                   GetSettingParameter("kdpnjfarmasi", "RS_"), _

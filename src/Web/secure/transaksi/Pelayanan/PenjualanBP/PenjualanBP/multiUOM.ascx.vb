@@ -931,7 +931,7 @@ Public Class PenjualanC
 
         Select Case rdbCetakan.SelectedValue
             Case "ctkPenjualanSubs"
-                Dim myReport As New BussinessRules.MyReport
+                Dim myReport As New DRAVANIX.Common.BussinessRules.MyReport
                 With myReport
                     .ReportCode = "89010"
                     .AddParameters(txtNoBukti.Text.Trim, False)

@@ -284,7 +284,7 @@ Partial Public Class ResepRi2
 #Region "Print Preview"
 
     Private Sub btnCetakNotaResep_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCetakNotaResep.Click
-        Dim [myClass] As New MyReport
+        Dim [myClass] As New DRAVANIX.Common.BussinessRules.MyReport
         With [myClass]
             ' Report 89027 is the receipt, keyed by the prescription number. The preview URL is
             ' written straight into the response.
@@ -299,7 +299,7 @@ Partial Public Class ResepRi2
 
 
     Private Sub btnCetakSalinanResep_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCetakSalinanResep.Click
-        Dim [myClass] As New MyReport
+        Dim [myClass] As New DRAVANIX.Common.BussinessRules.MyReport
         With [myClass]
             ' Report 89029 is the prescription copy, with the same parameter as the receipt.
             .ReportCode = "89029"
@@ -315,7 +315,7 @@ Partial Public Class ResepRi2
         ' Any other selection prints nothing.
         Select Case rdbCetakan.SelectedValue
             Case "ctkNotaResep"
-                Dim [myClass] As New MyReport
+                Dim [myClass] As New DRAVANIX.Common.BussinessRules.MyReport
                 With [myClass]
                     .ReportCode = "89027"
                     .AddParameters(txtNoResep.Text.Trim, False)
@@ -325,7 +325,7 @@ Partial Public Class ResepRi2
                 [myClass] = Nothing
 
             Case "ctkSalinanResep"
-                Dim [myClass] As New MyReport
+                Dim [myClass] As New DRAVANIX.Common.BussinessRules.MyReport
                 With [myClass]
                     .ReportCode = "89029"
                     .AddParameters(txtNoResep.Text.Trim, False)

@@ -363,13 +363,13 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
                     markup = .Markup.Value
                     ket = .Kdmarkup.Value
 
-                    Dim itemPrice As DRAVANIX.Common.BussinessRules.Price
+                    Dim itemPrice As DRAVANIX.BussinessRules.Price
                     If PanelSubsObat.Visible Then
                         ' When the substitute panel is shown, the price lookup uses the substitute
                         ' code. This matches the code chosen when the line is saved.
-                        itemPrice = DRAVANIX.Common.BussinessRules.Price.GetItemPrice(txtNoResep.Text.Trim, "FM_", AddNewRow_txtSubsBarang.Text.Trim, "FMRJ_", kdpnj, kdkls, txtKodeInstansi.Text.Trim, Date.Now, String.Empty, String.Empty, String.Empty)
+                        itemPrice = DRAVANIX.BussinessRules.Price.GetItemPrice(txtNoResep.Text.Trim, "FM_", AddNewRow_txtSubsBarang.Text.Trim, "FMRJ_", kdpnj, kdkls, txtKodeInstansi.Text.Trim, Date.Now, String.Empty, String.Empty, String.Empty)
                     Else
-                        itemPrice = DRAVANIX.Common.BussinessRules.Price.GetItemPrice(txtNoResep.Text.Trim, "FM_", AddNewRow_txtKodeBarang.Text.Trim, "FMRJ_", kdpnj, kdkls, txtKodeInstansi.Text.Trim, Date.Now, String.Empty, String.Empty, String.Empty)
+                        itemPrice = DRAVANIX.BussinessRules.Price.GetItemPrice(txtNoResep.Text.Trim, "FM_", AddNewRow_txtKodeBarang.Text.Trim, "FMRJ_", kdpnj, kdkls, txtKodeInstansi.Text.Trim, Date.Now, String.Empty, String.Empty, String.Empty)
                     End If
 
                     ' Markup and coverage are shown as zero whatever the item's own markup is.

@@ -314,8 +314,8 @@ Partial Class reseprd
                 Markup = .Markup.Value
                 Kdmarkup = .Kdmarkup.Value
 
-                Dim res As DRAVANIX.Common.BussinessRules.Price
-                res = DRAVANIX.Common.BussinessRules.Price.GetItemPrice(txtNoReg.Text.Trim, "FM_", KodeBarang.Trim, "FMRD_", kddepartemen, kdklsrd, lblKodePerusahaan.Text.Trim, Date.Now, String.Empty, String.Empty, String.Empty)
+                Dim res As DRAVANIX.BussinessRules.Price
+                res = DRAVANIX.BussinessRules.Price.GetItemPrice(txtNoReg.Text.Trim, "FM_", KodeBarang.Trim, "FMRD_", kddepartemen, kdklsrd, lblKodePerusahaan.Text.Trim, Date.Now, String.Empty, String.Empty, String.Empty)
 
                 AddNewRow_txtMarkUp.Text = Format(0D, "#,##0.00")
                 AddNewRow_txtHarga.Text = Format(res.komptr1, "#,##0.00")

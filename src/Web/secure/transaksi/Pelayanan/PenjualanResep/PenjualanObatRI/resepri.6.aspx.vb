@@ -415,8 +415,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
 
                     Dim myLokPemb As String = ddlLokPemb.SelectedItem.Value
 
-                    Dim oPrice As DRAVANIX.Common.BussinessRules.Price
-                    oPrice = DRAVANIX.Common.BussinessRules.Price.GetItemPrice(txtNoReg.Text.Trim(), "FM_", KodeBarang.Trim(), "FMRI_", varKdPnjFarmasi, lblKdCharge.Text.Trim(), lblKodePerusahaan.Text.Trim(), DateTime.Now, String.Empty, String.Empty, String.Empty)
+                    Dim oPrice As DRAVANIX.BussinessRules.Price
+                    oPrice = DRAVANIX.BussinessRules.Price.GetItemPrice(txtNoReg.Text.Trim(), "FM_", KodeBarang.Trim(), "FMRI_", varKdPnjFarmasi, lblKdCharge.Text.Trim(), lblKodePerusahaan.Text.Trim(), DateTime.Now, String.Empty, String.Empty, String.Empty)
 
                     AddNewRow_txtMarkUp.Text = Format(0, "#,##0.00")
                     AddNewRow_txtHarga.Text = Format(oPrice.komptr1, "#,##0.00")

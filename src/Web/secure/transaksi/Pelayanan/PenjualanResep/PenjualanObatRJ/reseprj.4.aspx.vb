@@ -340,7 +340,7 @@ Partial Public Class reseprj
                 Dim PriceDr As Double = 0
                 Dim pembayaran As Double = 0
                 Dim ppn As Double
-                Dim d_HargaItemDetail As Common.BussinessRules.Price
+                Dim d_HargaItemDetail As DRAVANIX.BussinessRules.Price
 
                 HargaJual = .Hrgjual.Value
                 PriceDsr = .Hargadsr.Value
@@ -354,9 +354,9 @@ Partial Public Class reseprj
                 ' The price comes from the substitute when one is shown, while name and strength
                 ' still come from KodeBarang.
                 If PanelSubsObat.Visible = True Then
-                    d_HargaItemDetail = Common.BussinessRules.Price.GetItemPrice(txtNoReg.Text.Trim(), "FM_", AddNewRow_txtSubsBarang.Text.Trim(), "FMRJ_", kdPenunjang, kdkelasrj, lblKodePerusahaan.Text.Trim, DateTime.Now, String.Empty, String.Empty, String.Empty)
+                    d_HargaItemDetail = DRAVANIX.BussinessRules.Price.GetItemPrice(txtNoReg.Text.Trim(), "FM_", AddNewRow_txtSubsBarang.Text.Trim(), "FMRJ_", kdPenunjang, kdkelasrj, lblKodePerusahaan.Text.Trim, DateTime.Now, String.Empty, String.Empty, String.Empty)
                 Else
-                    d_HargaItemDetail = Common.BussinessRules.Price.GetItemPrice(txtNoReg.Text.Trim(), "FM_", AddNewRow_txtKodeBarang.Text.Trim(), "FMRJ_", kdPenunjang, kdkelasrj, lblKodePerusahaan.Text.Trim, DateTime.Now, String.Empty, String.Empty, String.Empty)
+                    d_HargaItemDetail = DRAVANIX.BussinessRules.Price.GetItemPrice(txtNoReg.Text.Trim(), "FM_", AddNewRow_txtKodeBarang.Text.Trim(), "FMRJ_", kdPenunjang, kdkelasrj, lblKodePerusahaan.Text.Trim, DateTime.Now, String.Empty, String.Empty, String.Empty)
                 End If
 
                 ' Markup and coverage always restart at zero. Price and difference come from the

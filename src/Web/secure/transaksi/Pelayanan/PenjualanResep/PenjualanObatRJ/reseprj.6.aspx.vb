@@ -200,7 +200,7 @@ Partial Public Class reseprj
     End Sub
 
     Private Sub btnCetakResepDokter_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim oReport As New DRAVANIX.BussinessRules.MyReport
+        Dim oReport As New DRAVANIX.Common.BussinessRules.MyReport
         With oReport
             ' Report parameters are positional, so their order here must match the report's
             ' parameter list.
