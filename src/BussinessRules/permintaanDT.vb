@@ -588,6 +588,21 @@ Public Class permintaanDT
         End Set
     End Property
     ''' <summary>
+    ''' Sets the processed quantity of every request line in <paramref name="rows"/> (nominta,
+    ''' kdbarang, qtyproses) through UpdateQtyProses; False when any of them fails.
+    ''' </summary>
+    Public Function UpdateQtyProses(ByVal rows As DataTable) As Boolean
+        Dim allDone As Boolean = True
+        For Each row As DataRow In rows.Rows
+            _nominta = ProcessNull.GetString(row("nominta"))
+            _kdbarang = ProcessNull.GetString(row("kdbarang"))
+            _qtyproses = ProcessNull.GetDouble(row("qtyproses"))
+            allDone = UpdateQtyProses() And allDone
+        Next
+        Return allDone
+    End Function
+
+    ''' <summary>
     ''' The lines of purchase request nominta.
     ''' </summary>
     Public Function SelectByNoMinta(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
