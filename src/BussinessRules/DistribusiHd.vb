@@ -213,7 +213,7 @@ Public Class DistribusiHd
     ''' For example, if the stored maximum is "MT24000123" and tglTrans falls in 2024, the result is
     ''' "MT24000124". With no row or on an error, no value is returned.
     ''' </summary>
-    Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As Date) As SqlString
+    Default Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As Date) As SqlString
         Get
             Dim sqlCommand As New SqlCommand
             sqlCommand.CommandText = "spfm_DistribusiHD_GetMaxNoDistribusi"
@@ -270,6 +270,21 @@ Public Class DistribusiHd
 
         End Get
     End Property
+
+    ''' <summary>
+    ''' The items of distribution nodistribusi that have no unit conversion factor; the first fills
+    ''' kdbarang and nmbarang.
+    ''' </summary>
+    Public Function SelectItemTanpaFaktor() As DataTable
+        Dim table As DataTable = ExecuteTable("spfm_DistribusiHD_SelectItemTanpaFaktor", New SqlParameter("@snodistribusi", _nodistribusi))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+            With table.Rows(0)
+                _kdbarang = ProcessNull.GetString(.Item("kdbarang"))
+                _nmbarang = ProcessNull.GetString(.Item("nmbarang"))
+            End With
+        End If
+        Return table
+    End Function
 
 #Region "/// Public Propetries ///"
     ''' <summary>

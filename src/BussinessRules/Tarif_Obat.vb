@@ -22,6 +22,7 @@ Public Class Tarif_Obat
     Private _kdLayan As SqlTypes.SqlString
     Private _satuan As SqlTypes.SqlString
     Private _qty As SqlTypes.SqlDouble
+    Private _errorCode As SqlTypes.SqlInt32
 #End Region
 
 #Region "Constructor"
@@ -295,6 +296,14 @@ Public Class Tarif_Obat
     End Property
 #End Region
 
+
+    ''' <summary>
+    ''' Saves the service tariff rows in <paramref name="rows"/> (item, service, unit, quantity),
+    ''' all in one transaction.
+    ''' </summary>
+    Public Function InsertCheckTarifObat(ByVal rows As DataTable) As Boolean
+        Return ExecuteEachRow("sprj_Tarif_Obat_InsertCheckTarifObat", rows)
+    End Function
 
 End Class
 End Namespace

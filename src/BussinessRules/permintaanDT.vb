@@ -615,6 +615,44 @@ Public Class permintaanDT
             Me._usrupdate = Value
         End Set
     End Property
+    ''' <summary>
+    ''' Sets the processed quantity of every request line in <paramref name="rows"/> (nominta,
+    ''' kdbarang, qtyproses) through UpdateQtyProses; False when any of them fails.
+    ''' </summary>
+    Public Function UpdateQtyProses(ByVal rows As DataTable) As Boolean
+        Dim allDone As Boolean = True
+        For Each row As DataRow In rows.Rows
+            _nominta = ProcessNull.GetString(row("nominta"))
+            _kdbarang = ProcessNull.GetString(row("kdbarang"))
+            _qtyproses = ProcessNull.GetDouble(row("qtyproses"))
+            allDone = UpdateQtyProses() And allDone
+        Next
+        Return allDone
+    End Function
+
+    ''' <summary>
+    ''' The lines of purchase request nominta.
+    ''' </summary>
+    Public Function SelectByNoMinta(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+        Return ExecuteTable("spfm_PermintaanDt_SelectByNoMinta", New SqlParameter("@nominta", _nominta))
+    End Function
+
+    ''' <summary>
+    ''' Closes the request lines in <paramref name="rows"/> under UsrUpdate, all in one
+    ''' transaction.
+    ''' </summary>
+    Public Function UpdateStatusPermintaan(ByVal rows As DataTable) As Boolean
+        Return ExecuteEachRow("spfm_PermintaanDt_UpdateStatusPermintaan", rows, New SqlParameter("@usrupdate", _usrupdate))
+    End Function
+
+    ''' <summary>
+    ''' Approves or deactivates the request lines in <paramref name="rows"/> under UsrUpdate, all
+    ''' in one transaction.
+    ''' </summary>
+    Public Function UpdateStatusPermintaan_ApprovalDeactive(ByVal rows As DataTable) As Boolean
+        Return ExecuteEachRow("spfm_PermintaanDt_UpdateStatusPermintaan_ApprovalDeactive", rows, New SqlParameter("@usrupdate", _usrupdate))
+    End Function
+
 End Class
 
 End Namespace

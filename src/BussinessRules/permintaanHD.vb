@@ -218,7 +218,14 @@ Public Class permintaanHD
         End Try
     End Function
 
-    Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As DateTime) As SqlString
+    ''' <summary>
+    ''' The next request number for tglTrans, the same as Me(tglTrans).
+    ''' </summary>
+    Public Function SNoPermintaan(ByVal tglTrans As DateTime) As SqlString
+        Return NewTransactionNumber(tglTrans)
+    End Function
+
+    Default Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As DateTime) As SqlString
         Get
             Dim sqlCmd As New SqlCommand
             Dim strValue As String

@@ -207,7 +207,7 @@ Namespace BussinessRules
             Return table
         End Function
 
-        Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As Date) As SqlString
+        Default Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As Date) As SqlString
             Get
                 Dim nextNo As String = ""
                 Try
