@@ -1,0 +1,43 @@
+Imports Xunit
+
+''' <summary>
+''' The start of the program (issue 2): the login page keeps a known user, Main.aspx shows the menu of
+''' the user's group, and the page access check refuses a page outside the group's rights.
+''' </summary>
+Public Class StartTests
+    Private Shared Function LogIn(ByVal userID As String) As WebPage
+        Dim page As New WebPage()
+        page.Open("/Web/Login.aspx")
+        page.PostBack("txtUserID", userID, "btnLogin", "Login")
+        Return page
+    End Function
+
+    <Fact>
+    Public Sub KnownUserOpensMainWithTheMenuOfTheGroup()
+        Dim page As WebPage = LogIn("admin")
+        Assert.EndsWith("/Web/Main.aspx", page.Url)
+        Assert.Contains("href=""/Web/secure/master/GudangLokasi/gudang.aspx""", page.Html)
+        Assert.Contains("Gudang dan Lokasi", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub UnknownOrEmptyUserIDIsRefused()
+        Assert.Contains("User ID nobody tidak dikenal.", LogIn("nobody").Html)
+        Assert.Contains("User ID harus diisi.", LogIn("  ").Html)
+    End Sub
+
+    <Fact>
+    Public Sub PageOutsideTheGroupsRightsIsRefused()
+        Dim page As WebPage = LogIn("kasir")
+        Assert.DoesNotContain("gudang.aspx", page.Html)
+        page.Open("/Web/secure/master/GudangLokasi/gudang.aspx")
+        Assert.Contains("ACCESS DENIED", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub VisitorWhoIsNotLoggedOnIsSentToTheLoginPage()
+        Dim page As New WebPage()
+        page.Open("/Web/Main.aspx")
+        Assert.EndsWith("/Web/Login.aspx", page.Url)
+    End Sub
+End Class
