@@ -26,18 +26,24 @@ Namespace SqlServerStandIn
                             If args.Length <> 1 Then Throw New FormatException("table takes one name")
                             table = Engine.GetTable(args(0))
                             route = Nothing
-                        Case "key"
-                            If table Is Nothing Then Throw New FormatException("key outside a table section")
-                            table.Key.Clear()
-                            table.Key.AddRange(args)
                         Case "column"
                             If table Is Nothing Then Throw New FormatException("column outside a table section")
-                            Dim m As Match = Regex.Match(rest, "^(\S+)\s+(\S+?)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?(\s+identity)?$", RegexOptions.IgnoreCase)
-                            If Not m.Success Then Throw New FormatException("column <name> <type>[(size)] [identity]")
+                            Dim m As Match = Regex.Match(rest, "^(\S+)\s+(\S+?)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?(\s+identity)?(\s+default\s+(?<def>""[^""]*""|\S+))?(\s+from\s+(?<lt>[^.\s]+)\.(?<lc>\S+)(?<by>(\s+by\s+[^=\s]+(=\S+)?)+))?$", RegexOptions.IgnoreCase)
+                            If Not m.Success Then Throw New FormatException("column <name> <type>[(size)] [identity] [default <value>] [from <table>.<column> by <col>[=<col>] ...]")
                             Dim c As Column = table.Columns.Find(Function(x) String.Equals(x.Name, m.Groups(1).Value, StringComparison.OrdinalIgnoreCase))
                             If c Is Nothing Then c = table.AddColumn(m.Groups(1).Value)
                             c.Type = ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value)
                             c.Identity = m.Groups(7).Success
+                            If m.Groups("def").Success Then
+                                c.DefaultValue = If(m.Groups("def").Value.ToLowerInvariant() = "getdate()", Engine.GetDateDefault, Engine.Convert(m.Groups("def").Value.Trim(""""c), c.Type))
+                                If c.DefaultValue Is Nothing Then Throw New FormatException("default '" & m.Groups("def").Value & "' is no " & c.Type.Kind.ToString())
+                            End If
+                            If m.Groups("lt").Success Then
+                                c.Lookup = New Lookup With {.Table = m.Groups("lt").Value, .Column = m.Groups("lc").Value}
+                                For Each b As Match In Regex.Matches(m.Groups("by").Value, "by\s+([^=\s]+)(=(\S+))?", RegexOptions.IgnoreCase)
+                                    c.Lookup.Pairs.Add(New KeyValuePair(Of String, String)(b.Groups(1).Value, If(b.Groups(3).Success, b.Groups(3).Value, b.Groups(1).Value)))
+                                Next
+                            End If
                         Case "row"
                             If table Is Nothing Then Throw New FormatException("row outside a table section")
                             Dim values As List(Of String) = SplitValues(rest)
@@ -66,6 +72,25 @@ Namespace SqlServerStandIn
                                 If isMax Then route.Column = args(3) : route.ResultName = args(5)
                             End If
                             table = Nothing
+                        Case "key"
+                            If route IsNot Nothing Then
+                                route.Key = New List(Of String)(args)
+                                Continue For
+                            End If
+                            If table Is Nothing Then Throw New FormatException("key outside a table or proc section")
+                            table.Key.Clear()
+                            table.Key.AddRange(args)
+                        Case "where", "set"
+                            If route Is Nothing Then Throw New FormatException(word & " outside a proc section")
+                            Dim isWhere As Boolean = word.ToLowerInvariant() = "where"
+                            If args.Length < 1 OrElse args.Length > 2 OrElse (isWhere AndAlso args.Length <> 2) Then Throw New FormatException(If(isWhere, "where <column> <value>", "set <column> [<value>]"))
+                            Dim value As String = If(args.Length = 2, args(1), Nothing)
+                            If isWhere Then
+                                route.Where.Add(New KeyValuePair(Of String, String)(args(0), value))
+                            Else
+                                If route.SetColumns Is Nothing Then route.SetColumns = New List(Of KeyValuePair(Of String, String))
+                                route.SetColumns.Add(New KeyValuePair(Of String, String)(args(0), value))
+                            End If
                         Case "param"
                             If route Is Nothing Then Throw New FormatException("param outside a proc section")
                             If args.Length <> 2 OrElse Not args(0).StartsWith("@") Then Throw New FormatException("param @<name> <length>")

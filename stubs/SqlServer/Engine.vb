@@ -91,6 +91,16 @@ Namespace SqlServerStandIn
         Public Type As SqlType          ' Nothing when the column was made by a parameter
         Public Seen As SqlType          ' the type of the first value stored in it
         Public Identity As Boolean
+        Public DefaultValue As Object   ' given to a row that gets no value for it (data file: default)
+        Public Lookup As Lookup         ' read from a row of another table (data file: from ... by ...)
+    End Class
+
+    ''' <summary>A column read from another table: Column of the first row of Table whose columns
+    ''' (Pairs values) equal this row's columns (Pairs keys), as a view's join does.</summary>
+    Public Class Lookup
+        Public Table As String
+        Public Column As String
+        Public Pairs As New List(Of KeyValuePair(Of String, String))
     End Class
 
     Public Class Table
@@ -146,6 +156,9 @@ Namespace SqlServerStandIn
         Public Table As String
         Public Params As New List(Of KeyValuePair(Of String, Integer))   ' for the syscolumns query
         Public Column As String, ResultName As String                      ' max: the column and its result name
+        Public Where As New List(Of KeyValuePair(Of String, String))      ' select/search/max: fixed column values
+        Public SetColumns As List(Of KeyValuePair(Of String, String))     ' insert/update: the columns it writes (value Nothing: from the parameter)
+        Public Key As List(Of String)                                      ' update/delete: the columns that pick the rows (else the table's key)
     End Class
 
     ''' <summary>An error the server reports with an ERROR token (number as SQL Server gives it).</summary>
@@ -161,6 +174,8 @@ Namespace SqlServerStandIn
 
     Public Module Engine
         Public ReadOnly Gate As New Object
+        ''' <summary>The default value getdate(): the time of the insert.</summary>
+        Public ReadOnly GetDateDefault As New Object
         Public ReadOnly Tables As New Dictionary(Of String, Table)(StringComparer.OrdinalIgnoreCase)
         Public ReadOnly Routes As New Dictionary(Of String, Route)(StringComparer.OrdinalIgnoreCase)
         ' Type prefixes, written in lowercase, longest first. AliasPrefixes are those the code's parameters
@@ -279,6 +294,8 @@ Namespace SqlServerStandIn
                 Return o
             End If
             Dim inputs As List(Of Param) = params.FindAll(Function(p) Not p.Output)
+            Dim route As Route = Nothing
+            Routes.TryGetValue(proc, route)
             SyncLock Gate
                 Dim t As Table = Nothing
                 If op = Operation.Insert Then t = GetTable(tableName) Else Tables.TryGetValue(tableName, t)
@@ -290,21 +307,21 @@ Namespace SqlServerStandIn
                 End If
                 Select Case op
                     Case Operation.Insert
-                        o.RowsAffected = Insert(t, params, tx)
+                        o.RowsAffected = Insert(t, params, tx, route)
                     Case Operation.Update
-                        o.RowsAffected = Update(t, inputs, tx)
+                        o.RowsAffected = Update(t, inputs, tx, route)
                     Case Operation.Delete
-                        o.RowsAffected = Delete(t, inputs, tx)
+                        o.RowsAffected = Delete(t, inputs, tx, route)
                     Case Operation.SelectAll
                         AddSet(o, t, t.Rows)
                     Case Operation.Select
-                        AddSet(o, t, t.Rows.FindAll(Function(r) Matches(t, r, inputs, False)))
+                        AddSet(o, t, t.Rows.FindAll(Function(r) Matches(t, r, inputs, False) AndAlso Fixed(t, r, route)))
                     Case Operation.Search
-                        Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) Matches(t, r, inputs, True))
+                        Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) Matches(t, r, inputs, True) AndAlso Fixed(t, r, route))
                         AddSet(o, t, rows)
                         SetRecCount(params, rows.Count)
                     Case Operation.Max
-                        AddMax(o, t, Routes(proc), t.Rows.FindAll(Function(r) Matches(t, r, inputs, False)))
+                        AddMax(o, t, route, t.Rows.FindAll(Function(r) Matches(t, r, inputs, False) AndAlso Fixed(t, r, route)))
                 End Select
                 o.Note = op.ToString().ToLowerInvariant() & " " & t.Name & ": " & If(o.Sets.Count > 0, o.Sets(0).Rows.Count, o.RowsAffected).ToString() & " row(s)"
             End SyncLock
@@ -317,7 +334,7 @@ Namespace SqlServerStandIn
             Next
         End Sub
 
-        Private Function Insert(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction) As Long
+        Private Function Insert(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction, Optional ByVal route As Route = Nothing) As Long
             Dim row As New Dictionary(Of String, Cell)(StringComparer.OrdinalIgnoreCase)
             Dim taken As HashSet(Of Column) = ColumnsNamedExactly(t, params)
             For Each p As Param In params
@@ -329,6 +346,7 @@ Namespace SqlServerStandIn
                 row(c.Name) = New Cell With {.Type = p.Type, .Value = p.Value}
                 If c.Seen Is Nothing Then c.Seen = p.Type
             Next
+            If route IsNot Nothing AndAlso route.SetColumns IsNot Nothing Then SetListed(t, row, params, route.SetColumns)
             FillIdentities(t, row)
             If t.Key.Count > 0 AndAlso t.Key.TrueForAll(Function(k) row.ContainsKey(k) AndAlso row(k).Value IsNot Nothing) Then
                 For Each r As Dictionary(Of String, Cell) In t.Rows
@@ -342,11 +360,14 @@ Namespace SqlServerStandIn
             Return 1
         End Function
 
-        ''' <summary>Gives each identity column of the row that has no value a new one.</summary>
+        ''' <summary>Gives each identity column of the row that has no value a new one, and each column with a
+        ''' default that the row lacks its default.</summary>
         Public Sub FillIdentities(ByVal t As Table, ByVal row As Dictionary(Of String, Cell))
             For Each c As Column In t.Columns
                 If c.Identity AndAlso (Not row.ContainsKey(c.Name) OrElse row(c.Name).Value Is Nothing) Then
                     row(c.Name) = New Cell With {.Type = c.Type, .Value = Convert(NewValue(t, c.Name, c.Type), c.Type)}
+                ElseIf c.DefaultValue IsNot Nothing AndAlso Not row.ContainsKey(c.Name) Then
+                    row(c.Name) = New Cell With {.Type = c.Type, .Value = If(GetDateDefault.Equals(c.DefaultValue), Convert(Date.Now, c.Type), c.DefaultValue)}
                 End If
             Next
         End Sub
@@ -367,9 +388,9 @@ Namespace SqlServerStandIn
 
         ''' <summary>The parameters that pick the rows of an Update or Delete: the declared key columns that are
         ''' given; else, for Delete, every parameter that names a column and, for Update, the first parameter.</summary>
-        Private Function KeyParams(ByVal t As Table, ByVal params As List(Of Param), ByVal forDelete As Boolean) As Dictionary(Of Param, Column)
+        Private Function KeyParams(ByVal t As Table, ByVal params As List(Of Param), ByVal forDelete As Boolean, Optional ByVal route As Route = Nothing) As Dictionary(Of Param, Column)
             Dim keys As New Dictionary(Of Param, Column)
-            For Each k As String In t.Key
+            For Each k As String In If(route IsNot Nothing AndAlso route.Key IsNot Nothing, route.Key, t.Key)
                 Dim p As Param = FindParam(params, k)
                 If p IsNot Nothing Then keys(p) = t.Columns.Find(Function(c) Same(c.Name, k))
             Next
@@ -391,8 +412,8 @@ Namespace SqlServerStandIn
             Return True
         End Function
 
-        Private Function Update(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction) As Long
-            Dim keys As Dictionary(Of Param, Column) = KeyParams(t, params, False)
+        Private Function Update(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction, Optional ByVal route As Route = Nothing) As Long
+            Dim keys As Dictionary(Of Param, Column) = KeyParams(t, params, False, route)
             If keys.Count = 0 Then Return 0
             Dim count As Long = 0
             For Each row As Dictionary(Of String, Cell) In t.Rows
@@ -406,6 +427,11 @@ Namespace SqlServerStandIn
                                         target(kv.Key) = kv.Value
                                     Next
                                 End Sub)
+                End If
+                If route IsNot Nothing AndAlso route.SetColumns IsNot Nothing Then
+                    SetListed(t, row, params, route.SetColumns)
+                    count += 1
+                    Continue For
                 End If
                 Dim taken As HashSet(Of Column) = ColumnsNamedExactly(t, params)
                 For Each p As Param In params
@@ -422,8 +448,8 @@ Namespace SqlServerStandIn
             Return count
         End Function
 
-        Private Function Delete(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction) As Long
-            Dim keys As Dictionary(Of Param, Column) = KeyParams(t, params, True)
+        Private Function Delete(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction, Optional ByVal route As Route = Nothing) As Long
+            Dim keys As Dictionary(Of Param, Column) = KeyParams(t, params, True, route)
             If keys.Count = 0 AndAlso params.Count > 0 Then Return 0
             Dim count As Long = 0
             For i As Integer = t.Rows.Count - 1 To 0 Step -1
@@ -444,8 +470,7 @@ Namespace SqlServerStandIn
                 If p.Value Is Nothing Then Continue For
                 Dim c As Column = FindColumn(t, p.Name)
                 If c Is Nothing Then Continue For
-                Dim cell As Cell = Nothing
-                Dim value As Object = If(row.TryGetValue(c.Name, cell), cell.Value, Nothing)
+                Dim value As Object = CellValue(t, row, c)
                 If search AndAlso p.Type.IsString Then
                     Dim pattern As String = CStr(p.Value).Replace("*", "%").TrimEnd()
                     If pattern.Length = 0 Then Continue For
@@ -571,9 +596,11 @@ Namespace SqlServerStandIn
         ''' route's column among the rows (NULL when there is none).</summary>
         Private Sub AddMax(ByVal o As Outcome, ByVal t As Table, ByVal route As Route, ByVal rows As List(Of Dictionary(Of String, Cell)))
             Dim best As Cell = Nothing
+            Dim maxColumn As Column = t.Columns.Find(Function(x) Same(x.Name, route.Column))
             For Each r As Dictionary(Of String, Cell) In rows
                 Dim c As Cell = Nothing
-                If r.TryGetValue(route.Column, c) AndAlso c.Value IsNot Nothing AndAlso (best Is Nothing OrElse Compare(c.Value, best.Value) > 0) Then best = c
+                If maxColumn IsNot Nothing AndAlso maxColumn.Lookup IsNot Nothing Then c = New Cell With {.Type = maxColumn.Type, .Value = CellValue(t, r, maxColumn)} Else r.TryGetValue(route.Column, c)
+                If c IsNot Nothing AndAlso c.Value IsNot Nothing AndAlso (best Is Nothing OrElse Compare(c.Value, best.Value) > 0) Then best = c
             Next
             Dim rs As New ResultSet
             rs.Names.Add(route.ResultName)
@@ -607,8 +634,7 @@ Namespace SqlServerStandIn
             For Each r As Dictionary(Of String, Cell) In rows
                 Dim values(sources.Count - 1) As Object
                 For i As Integer = 0 To sources.Count - 1
-                    Dim cell As Cell = Nothing
-                    If r.TryGetValue(sources(i).Name, cell) Then values(i) = Convert(cell.Value, rs.Types(i))
+                    values(i) = Convert(CellValue(t, r, sources(i)), rs.Types(i))
                 Next
                 rs.Rows.Add(values)
             Next
@@ -638,6 +664,60 @@ Namespace SqlServerStandIn
             o.Note = "syscolumns: " & rs.Rows.Count & " parameter(s)"
             Return o
         End Function
+
+        ''' <summary>The value of a column of a row: the stored one, or for a lookup column the value in the
+        ''' row of the other table that it points at (NULL when there is none).</summary>
+        Public Function CellValue(ByVal t As Table, ByVal row As Dictionary(Of String, Cell), ByVal c As Column, Optional ByVal depth As Integer = 0) As Object
+            If c.Lookup Is Nothing OrElse depth > 8 Then
+                Dim cell As Cell = Nothing
+                Return If(row.TryGetValue(c.Name, cell), cell.Value, Nothing)
+            End If
+            Dim other As Table = Nothing
+            If Not Tables.TryGetValue(c.Lookup.Table, other) Then Return Nothing
+            Dim target As Column = other.Columns.Find(Function(x) Same(x.Name, c.Lookup.Column))
+            If target Is Nothing Then Return Nothing
+            For Each r As Dictionary(Of String, Cell) In other.Rows
+                Dim found As Boolean = True
+                For Each pair As KeyValuePair(Of String, String) In c.Lookup.Pairs
+                    Dim mine As Column = t.Columns.Find(Function(x) Same(x.Name, pair.Key))
+                    Dim theirs As Column = other.Columns.Find(Function(x) Same(x.Name, pair.Value))
+                    If mine Is Nothing OrElse theirs Is Nothing OrElse Not SameValue(CellValue(t, row, mine, depth + 1), CellValue(other, r, theirs, depth + 1)) Then found = False : Exit For
+                Next
+                If found Then Return CellValue(other, r, target, depth + 1)
+            Next
+            Return Nothing
+        End Function
+
+        ''' <summary>The fixed column values of a route (where): a row must have each of them.</summary>
+        Private Function Fixed(ByVal t As Table, ByVal row As Dictionary(Of String, Cell), ByVal route As Route) As Boolean
+            If route Is Nothing Then Return True
+            For Each w As KeyValuePair(Of String, String) In route.Where
+                Dim c As Column = t.Columns.Find(Function(x) Same(x.Name, w.Key))
+                If c Is Nothing Then Return False
+                Dim wanted As Object = If(c.Type IsNot Nothing, Convert(w.Value, c.Type), w.Value)
+                If Not SameValue(CellValue(t, row, c), wanted) Then Return False
+            Next
+            Return True
+        End Function
+
+        ''' <summary>A route's set list: each listed column gets its value, the value of the parameter @name
+        ''' given, or else the value of the parameter that names it (a column no parameter names keeps its value).</summary>
+        Private Sub SetListed(ByVal t As Table, ByVal row As Dictionary(Of String, Cell), ByVal params As List(Of Param), ByVal columns As List(Of KeyValuePair(Of String, String)))
+            For Each kv As KeyValuePair(Of String, String) In columns
+                Dim c As Column = t.Columns.Find(Function(x) Same(x.Name, kv.Key))
+                If c Is Nothing Then c = t.AddColumn(kv.Key)
+                If kv.Value IsNot Nothing AndAlso Not kv.Value.StartsWith("@") Then
+                    Dim type As SqlType = If(c.Type, New SqlType(SqlKind.NVarChar))
+                    row(c.Name) = New Cell With {.Type = type, .Value = Convert(kv.Value, type)}
+                Else
+                    Dim p As Param = If(kv.Value Is Nothing, FindParam(params, c.Name), params.Find(Function(x) Same(x.Name, kv.Value)))
+                    If p IsNot Nothing Then
+                        row(c.Name) = New Cell With {.Type = p.Type, .Value = p.Value}
+                        If c.Seen Is Nothing Then c.Seen = p.Type
+                    End If
+                End If
+            Next
+        End Sub
 
         Public Sub Rollback(ByVal tx As Transaction)
             SyncLock Gate

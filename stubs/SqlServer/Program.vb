@@ -28,6 +28,9 @@
 '               as a select does, under the route's result name (GetMaxNo... procedures).
 '   search (by route only)   like Select, but string parameters match as a prefix with * and % as
 '               wildcards (empty matches all); the output parameter @recCount gets the number of rows.
+'   A route may add fixed column values to a select, search or max (where) and give an update the list of
+'   columns it writes (set); a column may have a default and may be read from another table (from ... by
+'   ...), as the data file describes.
 '   Anything else, an unknown procedure or a missing table answers with no result set and no error
 '   (ExecuteScalar then gives Nothing). Key values that are NULL match no row. Output parameters that
 '   nothing sets come back with the value they were sent with. Every procedure returns status 0.
