@@ -79,9 +79,9 @@ Partial Public Class ApprovalPemesanan : Inherits PageBase
 
     Private Sub mdlToolbar_commandBarClick(ByVal sender As Object, ByVal e As CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
         Select Case e
-            Case CSSToolbarItem.tidPreview
+            Case CSSToolbarItem.tidNew
                 UpdateViewgridMaintSP()
-            Case CSSToolbarItem.tidConfirmation
+            Case CSSToolbarItem.tidSave
                 ' The panels switch only if UpdateSP returned without throwing.
                 UpdateSP()
                 CommonFunction.ShowPanel(Me.pnlApprovalList, False)

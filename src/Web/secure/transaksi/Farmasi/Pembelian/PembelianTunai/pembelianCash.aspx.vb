@@ -550,7 +550,7 @@ Public Class pembelianCash
                 .Nobukti = Trim(txtNoBukti.Text)
                 retVal = .SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0
                 If Len(Trim(txtNoBukti.Text)) = 0 Then
-                    informasi = .Nobukti(Now).ToString.Trim
+                    informasi = .NewTransactionNumber(Now).ToString.Trim
                     .Nobukti = Trim(informasi)
                 Else
                     .Nobukti = Trim(txtNoBukti.Text)

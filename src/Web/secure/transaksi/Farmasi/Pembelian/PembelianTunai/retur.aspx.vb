@@ -407,7 +407,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PembelianTunai
                     End If
                     _deleteNoRetur()
 
-                Case CSSToolbarItem.tidReset
+                Case CSSToolbarItem.tidNew
                     prepareScreen()
 
                 Case CSSToolbarItem.tidNext

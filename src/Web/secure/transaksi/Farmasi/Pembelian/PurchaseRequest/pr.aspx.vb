@@ -656,7 +656,7 @@ Public Class pr
                     .KdGudang = txtKodeGudang.Text.Trim
                     .KdLokasi = ddlLokasi.SelectedItem.Value
                     If .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
-                        Info_txtROP.Text = CStr(.Stokmin) & " - " & .Stokmax
+                        Info_txtROP.Text = CStr(.Stokmin) & " - " & CStr(.Stokmax)
 
                     Else
                         Info_txtROP.Text = String.Empty

@@ -1,0 +1,41 @@
+<%@ Page Language="vb" AutoEventWireup="false" Inherits="DRAVANIX.Web.secure.transaksi.Farmasi.Pembelian.PurchaseRequest.PermintaanPembelian" %>
+<%@ Register TagPrefix="uc" TagName="CSSToolbar" Src="~/CSSToolbar.ascx" %>
+<!DOCTYPE html>
+<html>
+<head><title>Permintaan Pembelian menjadi Pemesanan</title>
+<script type="text/javascript" src="<%= DRAVANIX.Web.PageBase.UrlBase %>/JSDLGGlobalVar.aspx"></script>
+<script type="text/javascript" src="<%= DRAVANIX.Web.PageBase.UrlBase %>/dravanix.js"></script>
+<script type="text/javascript">function konfirmasi() { return confirm('Buat PO dari item yang dipilih?'); }</script>
+</head>
+<body>
+<form id="Form1" runat="server">
+<uc:CSSToolbar ID="CSSToolbar" runat="server" />
+<h3>Permintaan Pembelian menjadi Pemesanan (PO)</h3>
+<asp:ValidationSummary ID="ValidationSummary" runat="server" />
+Tanggal <asp:Label ID="lblTgl" runat="server" />
+Gudang <asp:DropDownList ID="ddlGudang" runat="server" AutoPostBack="true" />
+<asp:Panel ID="pnlGrid" runat="server">
+<asp:DataGrid ID="gridPermintaanPembelian" runat="server" AutoGenerateColumns="false" AllowSorting="true">
+<Columns>
+<asp:TemplateColumn HeaderText="PO"><ItemTemplate><asp:CheckBox ID="_chkPO" runat="server" /></ItemTemplate></asp:TemplateColumn>
+<asp:TemplateColumn HeaderText="Tutup"><ItemTemplate><asp:CheckBox ID="_chkTutup" runat="server" /></ItemTemplate></asp:TemplateColumn>
+<asp:TemplateColumn HeaderText="No. PR" SortExpression="nominta"><ItemTemplate><asp:Label ID="_lblNoMinta" runat="server" Text='<%# DataBinder.Eval(Container.DataItem, "nominta") %>' /><asp:Label ID="_lblCounter" runat="server" Visible="false" Text='<%# DataBinder.Eval(Container.DataItem, "counter") %>' /></ItemTemplate></asp:TemplateColumn>
+<asp:TemplateColumn HeaderText="Kode Item" SortExpression="kdbarang"><ItemTemplate><asp:Label ID="_lblKdBarang" runat="server" Text='<%# DataBinder.Eval(Container.DataItem, "kdbarang") %>' /></ItemTemplate></asp:TemplateColumn>
+<asp:BoundColumn DataField="nmbarang" HeaderText="Nama Item" SortExpression="nmbarang" />
+<asp:TemplateColumn HeaderText="Qty Sisa"><ItemTemplate><asp:TextBox ID="txtQtyMinta" runat="server" Columns="8" Text='<%# DataBinder.Eval(Container.DataItem, "qtyminta") %>' /></ItemTemplate></asp:TemplateColumn>
+<asp:TemplateColumn HeaderText="Satuan"><ItemTemplate><asp:Label ID="_lblSatuan" runat="server" Text='<%# DataBinder.Eval(Container.DataItem, "satuan") %>' /></ItemTemplate></asp:TemplateColumn>
+<asp:TemplateColumn HeaderText="Faktor"><ItemTemplate><asp:Label ID="_lblfaktor" runat="server" Text='<%# DataBinder.Eval(Container.DataItem, "faktor") %>' /></ItemTemplate></asp:TemplateColumn>
+<asp:TemplateColumn HeaderText="Harga"><ItemTemplate><asp:Label ID="_lblHarga" runat="server" Text='<%# DataBinder.Eval(Container.DataItem, "harga", "{0:#,##0.00}") %>' /></ItemTemplate></asp:TemplateColumn>
+<asp:TemplateColumn HeaderText="Supplier"><ItemTemplate><asp:TextBox ID="TxtSupplier" runat="server" Columns="30" Text='<%# If(Convert.ToString(DataBinder.Eval(Container.DataItem, "kdsupplier")).Trim() = "", "UNDEFINED", Convert.ToString(DataBinder.Eval(Container.DataItem, "nmsupplier")).Trim()) & " [" & Convert.ToString(DataBinder.Eval(Container.DataItem, "kdsupplier")).Trim() & "]" %>' /></ItemTemplate></asp:TemplateColumn>
+</Columns>
+</asp:DataGrid>
+<asp:Button ID="btnGeneratedPO" runat="server" Text="Buat PO" />
+<asp:Button ID="btnCetak" runat="server" Text="Cetak" />
+</asp:Panel>
+<asp:Panel ID="pnlMessage" runat="server">
+<asp:Label ID="lblMessage" runat="server" />
+<br /><asp:Button ID="btnDone" runat="server" Text="Selesai" />
+</asp:Panel>
+</form>
+</body>
+</html>
