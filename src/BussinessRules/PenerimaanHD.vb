@@ -558,7 +558,8 @@ Namespace BussinessRules
         ''' <summary>
         ''' A line of receipt Noterima: CurrentRecord reads line Counterdt, NextRecord and
         ''' PreviousRecord the neighbouring line. The first row fills Counterdt, Kdbarangdt,
-        ''' Nmdesc1, the units, Faktordt, Qtydt and Hargadt.
+        ''' Nmdesc1, the units, Faktordt, Qtydt, Hargadt, the line's discounts (Diskonpc,
+        ''' Diskonpc2), Expireddt and NoBatchdt.
         ''' </summary>
         Public Function SelectByCounter(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
             Dim table As DataTable = ExecuteTable(If(recStatus = DRAVANIXRecStatus.NextRecord, "spfm_PenerimaanHd_SelectNextByCounter", If(recStatus = DRAVANIXRecStatus.PreviousRecord, "spfm_PenerimaanHd_SelectPrevByCounter", "spfm_PenerimaanHd_SelectByCounter")), _
@@ -574,6 +575,10 @@ Namespace BussinessRules
                     _faktordt = ProcessNull.GetDouble(.Item("faktordt"))
                     _qtydt = ProcessNull.GetDouble(.Item("qtydt"))
                     _hargadt = ProcessNull.GetDecimal(.Item("hargadt"))
+                    _diskonpc = ProcessNull.GetDouble(.Item("diskonpc"))
+                    _diskonpc2 = ProcessNull.GetDouble(.Item("diskonpc2"))
+                    _expireddt = ProcessNull.GetString(.Item("expireddt"))
+                    _nobatchdt = ProcessNull.GetString(.Item("nobatchdt"))
                 End With
             End If
             Return table

@@ -13,7 +13,7 @@ Public Class ProsesROP
         'openpo script
         Dim sb As StringBuilder = New StringBuilder
         sb.Append("<script language=JavaScript> function openpo(querystring){" & Environment.NewLine)
-        sb.Append("var url = '" & Me.UrlBase & "/secure/transaksi/po.aspx?id='+querystring;" & Environment.NewLine)
+        sb.Append("var url = '" & Me.UrlBase & "/secure/transaksi/Farmasi/Pembelian/PurchaseOrder/po.aspx?id='+querystring;" & Environment.NewLine)
         sb.Append("var hwnd = window.open(url, '_blank', 'status=yes,toolbar=no,menubar=no,location=no,resizable=yes,scrollbars=yes');}" & "<" & "/" & "script>")
         If Me.Page.IsClientScriptBlockRegistered("openpo") = False Then
             Me.Page.RegisterClientScriptBlock("openpo", sb.ToString)

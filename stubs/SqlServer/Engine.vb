@@ -361,12 +361,12 @@ Namespace SqlServerStandIn
         End Function
 
         ''' <summary>Gives each identity column of the row that has no value a new one, and each column with a
-        ''' default that the row lacks its default.</summary>
+        ''' default that has no value its default.</summary>
         Public Sub FillIdentities(ByVal t As Table, ByVal row As Dictionary(Of String, Cell))
             For Each c As Column In t.Columns
                 If c.Identity AndAlso (Not row.ContainsKey(c.Name) OrElse row(c.Name).Value Is Nothing) Then
                     row(c.Name) = New Cell With {.Type = c.Type, .Value = Convert(NewValue(t, c.Name, c.Type), c.Type)}
-                ElseIf c.DefaultValue IsNot Nothing AndAlso Not row.ContainsKey(c.Name) Then
+                ElseIf c.DefaultValue IsNot Nothing AndAlso (Not row.ContainsKey(c.Name) OrElse row(c.Name).Value Is Nothing) Then
                     row(c.Name) = New Cell With {.Type = c.Type, .Value = If(GetDateDefault.Equals(c.DefaultValue), Convert(Date.Now, c.Type), c.DefaultValue)}
                 End If
             Next

@@ -191,7 +191,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
             Me.lBtnKodeItem.Attributes.Add("OnClick", "ShowDialogItem('" & Me.Pemesanan_AddNewRow_txtKodeItem.ClientID & "');")
             Me.Pemesanan_AddNewRow_txtKodeItem.Attributes.Add("OnKeyDown", "HookKeyCode(urlbitem,document.getElementById('" + Me.Pemesanan_AddNewRow_txtKodeItem.ClientID + "').value,'" + Me.Pemesanan_AddNewRow_txtKodeItem.ClientID + "','Kode');")
 
-            Me.lbtnDaftarHargaBeliItem.Attributes.Add("OnClick", "javascript:hwnd=window.open('../../../../utilities/InformasiHargaBeli/Default.aspx?i=" + ScriptUrlValue(Me.Pemesanan_AddNewRow_txtKodeItem.Text.Trim) + "', '_infohargabeli', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
+            Me.lbtnDaftarHargaBeliItem.Attributes.Add("OnClick", "javascript:hwnd=window.open('../../../../InformasiHargaBeliItem.aspx?i=" + ScriptUrlValue(Me.Pemesanan_AddNewRow_txtKodeItem.Text.Trim) + "', '_infohargabeli', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
 
             btnUnposting.Attributes.Add("OnClick", "return dlgUnpostData();")
 
@@ -215,7 +215,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
 
             End If
 
-            Me.lbtnDaftarHargaBeliItem.Attributes.Add("OnClick", "javascript:hwnd=window.open('../../../../utilities/InformasiHargaBeli/Default.aspx?i=" + ScriptUrlValue(Me.Pemesanan_AddNewRow_txtKodeItem.Text.Trim) + "', '_infohargabeli', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
+            Me.lbtnDaftarHargaBeliItem.Attributes.Add("OnClick", "javascript:hwnd=window.open('../../../../InformasiHargaBeliItem.aspx?i=" + ScriptUrlValue(Me.Pemesanan_AddNewRow_txtKodeItem.Text.Trim) + "', '_infohargabeli', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
 
         End Sub
 
@@ -252,7 +252,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
                     Else
                         Me.Pemesanan_AddNewRow_chkPPN.Checked = False
                     End If
-                    Me.lbtnDaftarHargaBeliItem.Attributes.Add("OnClick", "javascript:hwnd=window.open('../../../../utilities/InformasiHargaBeli/Default.aspx?i=" + ScriptUrlValue(Me.Pemesanan_AddNewRow_txtKodeItem.Text.Trim) + "', '_infohargabeli', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
+                    Me.lbtnDaftarHargaBeliItem.Attributes.Add("OnClick", "javascript:hwnd=window.open('../../../../InformasiHargaBeliItem.aspx?i=" + ScriptUrlValue(Me.Pemesanan_AddNewRow_txtKodeItem.Text.Trim) + "', '_infohargabeli', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
 
                 Case "__delete"
                     myLabel = CType(e.Item.FindControl("_lblKodeItem"), Label)
