@@ -1,0 +1,335 @@
+Imports System.Net
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>
+''' Purchasing (issue 11): purchase requests, their approval and orders made from them, purchase
+''' orders with their approval, cash purchases and their returns, returns to suppliers, orders from
+''' reorder points, and an item's purchase prices, each driven over HTTP on the running site.
+''' </summary>
+Public Class PurchasingTests
+    Private Const Pembelian As String = "/Web/secure/transaksi/Farmasi/Pembelian/"
+
+    Private Shared Function LogIn() As WebPage
+        Dim page As New WebPage()
+        page.Open("/Web/Login.aspx")
+        page.PostBack("txtUserID", "admin", "btnLogin", "Login")
+        Return page
+    End Function
+
+    ''' <summary>Posts the whole form back as a browser does (its fields with their current values),
+    ''' with the given fields changed; "!target" clicks the link button or autopostback control target,
+    ''' "all:suffix" ticks every check box whose name ends with suffix.</summary>
+    Private Shared Function Post(ByVal page As WebPage, ByVal ParamArray changes() As String) As String
+        Dim values As New Dictionary(Of String, String) From {{"__EVENTTARGET", ""}, {"__EVENTARGUMENT", ""}}
+        For Each m As Match In Regex.Matches(page.Html, "<input([^>]*)>", RegexOptions.IgnoreCase)
+            Dim a As String = m.Groups(1).Value
+            Dim name As String = Attr(a, "name"), type As String = If(Attr(a, "type"), "text").ToLower()
+            If name Is Nothing OrElse name.StartsWith("__VIEWSTATE") OrElse name = "__EVENTVALIDATION" OrElse Regex.IsMatch(a, "\bdisabled\b") Then Continue For
+            If type = "submit" OrElse type = "image" OrElse type = "button" Then Continue For
+            If (type = "checkbox" OrElse type = "radio") AndAlso Not Regex.IsMatch(a, "\bchecked\b") Then Continue For
+            values(name) = If(Attr(a, "value"), If(type = "checkbox" OrElse type = "radio", "on", ""))
+        Next
+        For Each m As Match In Regex.Matches(page.Html, "<select([^>]*)>(.*?)</select>", RegexOptions.Singleline)
+            Dim options As MatchCollection = Regex.Matches(m.Groups(2).Value, "<option([^>]*)>")
+            If options.Count = 0 OrElse Regex.IsMatch(m.Groups(1).Value, "\bdisabled\b") Then Continue For
+            Dim chosen As String = Attr(options(0).Groups(1).Value, "value")
+            For Each o As Match In options
+                If o.Groups(1).Value.Contains("selected") Then chosen = Attr(o.Groups(1).Value, "value")
+            Next
+            values(Attr(m.Groups(1).Value, "name")) = chosen
+        Next
+        For i As Integer = 0 To changes.Length - 1
+            If changes(i).StartsWith("!") Then
+                values("__EVENTTARGET") = Target(page, changes(i).Substring(1))
+            ElseIf changes(i).StartsWith("all:") Then
+                For Each m As Match In Regex.Matches(page.Html, "name=""([^""]*" & Regex.Escape(changes(i).Substring(4)) & ")""")
+                    values(m.Groups(1).Value) = "on"
+                Next
+            Else
+                values(changes(i)) = changes(i + 1)
+                i += 1
+            End If
+        Next
+        Dim flat As New List(Of String)
+        For Each kv As KeyValuePair(Of String, String) In values
+            flat.Add(kv.Key) : flat.Add(kv.Value)
+        Next
+        Return page.PostBack(flat.ToArray())
+    End Function
+
+    Private Shared Function Attr(ByVal tag As String, ByVal name As String) As String
+        Dim m As Match = Regex.Match(tag, "\b" & name & "=""([^""]*)""", RegexOptions.IgnoreCase)
+        Return If(m.Success, WebUtility.HtmlDecode(m.Groups(1).Value), Nothing)
+    End Function
+
+    ''' <summary>The postback target of the page whose name ends with <paramref name="suffix"/>.</summary>
+    Private Shared Function Target(ByVal page As WebPage, ByVal suffix As String) As String
+        Dim m As Match = Regex.Match(page.Html, "__doPostBack\(&#39;([^&]*" & Regex.Escape(suffix) & ")&#39;")
+        Return If(m.Success, m.Groups(1).Value, suffix)
+    End Function
+
+    Private Shared Function Field(ByVal page As WebPage, ByVal name As String) As String
+        Return Attr(Regex.Match(page.Html, "<input[^>]*name=""" & Regex.Escape(name) & """[^>]*>").Value, "value")
+    End Function
+
+    ''' <summary>A request of PB001 (10 boxes) and PB002 (5 boxes) at warehouse G01, saved (posted).</summary>
+    Private Shared Function PostedRequest(ByVal page As WebPage) As String
+        page.Open(Pembelian & "PurchaseRequest/pr.aspx")
+        Post(page, "txtKodeGudang", "G01", "!txtKodeGudang")
+        Post(page, "!gridPermintaan$ctl00$__lbtnAddNewRow")
+        For Each line As String() In {New String() {"PB001", "10"}, New String() {"PB002", "5"}}
+            Post(page, "Permintaan_AddNewRow_txtKodeItem", line(0), "!Permintaan_AddNewRow_txtKodeItem")
+            Post(page, "Permintaan_AddNewRow_txtKuantitas", line(1), "Permintaan_btnAddNewRow", "Simpan Item")
+        Next
+        Post(page, "Permintaan_btnDone", "Selesai")
+        Post(page, "!CSSToolbar$lbtnSave")
+        Return Field(page, "txtNoBukti")
+    End Function
+
+    Private Shared Sub ApproveRequest(ByVal page As WebPage, ByVal noMinta As String)
+        page.Open(Pembelian & "PurchaseRequest/ApprovalPR.aspx")
+        Dim ticks As New List(Of String)
+        For Each m As Match In Regex.Matches(page.Html, "name=""(gridPermintaanPembelian\$ctl\d+\$)_chkApp""(?:(?!_chkApp"")[\s\S])*?>" & noMinta & "<")
+            ticks.Add(m.Groups(1).Value & "_chkApp") : ticks.Add("on")
+        Next
+        ticks.AddRange({"btnApprovalPR", "Simpan Approval"})
+        Post(page, ticks.ToArray())
+    End Sub
+
+    ''' <summary>An order from PBF01 of PB001 (20 boxes) and PB002 (3 boxes), saved and posted.</summary>
+    Private Shared Function PostedOrder(ByVal page As WebPage) As String
+        page.Open(Pembelian & "PurchaseOrder/po.aspx")
+        Post(page, "txtKodeSupplier", "PBF01", "!txtKodeSupplier")
+        Post(page, "!gridPemesanan$ctl00$__lbtnAddNewRow")
+        For Each line As String() In {New String() {"PB001", "20"}, New String() {"PB002", "3"}}
+            Post(page, "Pemesanan_AddNewRow_txtKodeItem", line(0), "!Pemesanan_AddNewRow_txtKodeItem")
+            Post(page, "Pemesanan_AddNewRow_txtKuantitas", line(1), "Pemesanan_btnAddNewRow", "Simpan Item")
+        Next
+        Post(page, "Pemesanan_btnDone", "Selesai")
+        Post(page, "!CSSToolbar$lbtnApprove")
+        Return Field(page, "txtNoBukti")
+    End Function
+
+    ''' <summary>A cash purchase from PBF02 of PB001 (2 boxes) and PB002 (1 box), saved and posted.</summary>
+    Private Shared Function PostedCashPurchase(ByVal page As WebPage) As String
+        page.Open(Pembelian & "PembelianTunai/pembelianCash.aspx")
+        Post(page, "txtKodeSupplier", "PBF02", "!txtKodeSupplier")
+        Post(page, "!gridPembBebas$ctl00$__lbtnAddNewRow")
+        For Each line As String() In {New String() {"PB001", "2"}, New String() {"PB002", "1"}}
+            Post(page, "PembBebas_AddNewRow_txtKodeItem", line(0), "!PembBebas_AddNewRow_txtKodeItem")
+            Post(page, "PembBebas_AddNewRow_txtKuantitas", line(1), "PembBebas_AddNewRow_txtExpired", "31-12-2027", "PembBebas_btnAddNewRow", "Simpan Item")
+        Next
+        Post(page, "PembBebas_btnDone", "Selesai")
+        Post(page, "!CSSToolbar$lbtnApprove")
+        Return Field(page, "txtNoBukti")
+    End Function
+
+    Private Shared Function IsPosted(ByVal page As WebPage) As Boolean
+        Return Regex.IsMatch(page.Html, "id=""chkPosting""[^>]*checked")
+    End Function
+
+    <Fact>
+    Public Sub EveryPurchasingPageOpensFromTheMenu()
+        Dim page As WebPage = LogIn()
+        Dim links As MatchCollection = Regex.Matches(page.Html, "href=""(/Web/secure/(?:transaksi/Farmasi/Pembelian/[^""]*|InformasiHargaBeliItem.aspx|\.\./ProsesROP.aspx|\.\./SalinPesanan.aspx))""")
+        Assert.Equal(11, links.Count)
+        For Each link As Match In links
+            page.Open(link.Groups(1).Value)
+            Assert.Equal(HttpStatusCode.OK, page.Status)
+            Assert.Contains("<form", page.Html)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub RequestOfTwoItemsIsEnteredAndPosted()
+        Dim page As WebPage = LogIn()
+        Dim noMinta As String = PostedRequest(page)
+        Assert.Matches("^PR\d{8}$", noMinta)
+        Assert.True(IsPosted(page))
+        Assert.Contains(">Parasetamol 500 mg tablet<", page.Html)
+        Assert.Contains(">Amoksisilin 500 mg kapsul<", page.Html)
+        Assert.Contains(">10.00<", page.Html)
+        Assert.Contains(">5.00<", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub RequestLinesAreApproved()
+        Dim page As WebPage = LogIn()
+        Dim noMinta As String = PostedRequest(page)
+        page.Open(Pembelian & "PurchaseRequest/ApprovalPR.aspx")
+        Assert.Contains(">" & noMinta & "<", page.Html)
+        ApproveRequest(page, noMinta)
+        Assert.DoesNotContain(">" & noMinta & "<", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub ApprovedRequestBecomesOrdersPerSupplier()
+        Dim page As WebPage = LogIn()
+        Dim noMinta As String = PostedRequest(page)
+        ApproveRequest(page, noMinta)
+        page.Open(Pembelian & "PurchaseRequest/PermintaanPembelian.aspx")
+        Dim ticks As New List(Of String)
+        For Each m As Match In Regex.Matches(page.Html, "name=""(gridPermintaanPembelian\$ctl\d+\$)_chkPO""(?:(?!_chkPO"")[\s\S])*?>" & noMinta & "<")
+            ticks.Add(m.Groups(1).Value & "_chkPO") : ticks.Add("on")
+        Next
+        ticks.AddRange({"btnGeneratedPO", "Buat PO"})
+        Post(page, ticks.ToArray())
+        Dim orders As MatchCollection = Regex.Matches(page.Html, "SupplierID: <b>(PBF0\d)</b> No. Bukti PO baru: <a href=JavaScript:openpo\('(PS\d{8})'\)")
+        Assert.Equal(2, orders.Count)
+        page.Open(Pembelian & "PurchaseOrder/po.aspx?id=" & orders(0).Groups(2).Value)
+        Assert.Equal(orders(0).Groups(1).Value, Field(page, "txtKodeSupplier"))
+        Assert.Contains(">" & noMinta & "<", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub OrderOfTwoLinesIsSavedPostedAndUnposted()
+        Dim page As WebPage = LogIn()
+        Dim noPesan As String = PostedOrder(page)
+        Assert.Matches("^PS\d{8}$", noPesan)
+        page.Open(Pembelian & "PurchaseOrder/po.aspx?id=" & noPesan)
+        Assert.True(IsPosted(page))
+        Assert.Equal("1,244,000.00", Field(page, "lblTotal"))
+        Post(page, "btnUnposting", "Unposting")
+        Assert.False(IsPosted(page))
+    End Sub
+
+    <Fact>
+    Public Sub PostedOrderIsApprovedAndPrinted()
+        Dim page As WebPage = LogIn()
+        Dim noPesan As String = PostedOrder(page)
+        page.Open(Pembelian & "ApprovalPemesanan.aspx")
+        Post(page, "btnPreview", "Tampilkan")
+        Assert.Equal(2, Regex.Matches(page.Html, ">" & noPesan & "<").Count)
+        Dim ticks As New List(Of String)
+        For Each m As Match In Regex.Matches(page.Html, "name=""(gridMaintSP\$ctl\d+\$)_chkPesan""(?:(?!_chkPesan"")[\s\S])*?>" & noPesan & "<")
+            ticks.Add(m.Groups(1).Value & "_chkPesan") : ticks.Add("on")
+        Next
+        ticks.Add("!CSSToolbar$lbtnSave")
+        Post(page, ticks.ToArray())
+        Assert.Contains(">1,244,000.00<", page.Html)
+        Post(page, "!grdApprovalConfirmation$ctl01$_lbtnCetakDenganHarga")
+        Assert.Contains("PrintPreview.aspx?rpt=89003&par=%27" & noPesan & "%27", page.Html)
+        page.Open(Pembelian & "ApprovalPemesanan.aspx")
+        Post(page, "btnPreview", "Tampilkan")
+        Assert.DoesNotContain(">" & noPesan & "<", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub SuppliersOrderIsChosenForCopying()
+        Dim page As WebPage = LogIn()
+        Dim noPesan As String = PostedOrder(page)
+        page.Open("/Web/SalinPesanan.aspx?i=PBF01")
+        Assert.Contains("PT Farma Sehat", page.Html)
+        Dim row As Match = Regex.Match(page.Html, "__doPostBack\(&#39;(gridSalinPesanan\$ctl\d+\$__lbtnEdit)&#39;(?:(?!__lbtnEdit)[\s\S])*?>" & noPesan & "<")
+        Post(page, "__EVENTTARGET", row.Groups(1).Value)
+        Assert.Contains(">Salin</a>", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub CashPurchaseIsSavedAndPosted()
+        Dim page As WebPage = LogIn()
+        Dim noBukti As String = PostedCashPurchase(page)
+        Assert.Matches("^PC\d{8}$", noBukti)
+        Assert.True(IsPosted(page))
+        Assert.Equal("200,000.00", Field(page, "lblTotal"))
+    End Sub
+
+    <Fact>
+    Public Sub CashPurchaseIsReturnedAndPosted()
+        Dim page As WebPage = LogIn()
+        Dim noBukti As String = PostedCashPurchase(page)
+        page.Open(Pembelian & "PembelianTunai/retur.aspx")
+        Post(page, "txtNoBPB", noBukti, "!txtNoBPB")
+        Assert.Equal("PBF02", Field(page, "txtKodeSupplier"))
+        Post(page, "btnSalinRetur", "Salin dari pembelian")
+        Post(page, "all:$_chkPesan", "gridSalinPembelian$ctl01$txtQtyRetur", "1", "gridSalinPembelian$ctl02$txtQtyRetur", "1", "btnSaveRetur", "Simpan retur")
+        Assert.Matches("^RT\d{8}$", Field(page, "txtNoRetur"))
+        Assert.Equal("148,000.00", Field(page, "lblTotal"))
+        Post(page, "!CSSToolbar$lbtnApprove")
+        Assert.True(IsPosted(page))
+    End Sub
+
+    <Fact>
+    Public Sub ReceivedGoodsAreReturnedToTheSupplier()
+        Dim page As WebPage = LogIn()
+        page.Open(Pembelian & "ReturPembelian/returPemb.aspx")
+        Post(page, "txtNoBPB", "BP25000040", "!txtNoBPB")
+        Assert.Equal("PBF01", Field(page, "txtKodeSupplier"))
+        Post(page, "!gridRetur$ctl00$__lbtnAddNewRow")
+        For Each item As String In {"PB001", "PB002"}
+            Post(page, "Retur_AddNewRow_txtKodeItem", item, "!Retur_AddNewRow_txtKodeItem")
+            Post(page, "Retur_AddNewRow_txtKuantitas", "20", "Retur_btnAddNewRow", "Simpan Item")
+        Next
+        Post(page, "Retur_btnDone", "Selesai")
+        Assert.Equal("30,000.00", Field(page, "lblTotal"))
+        Post(page, "!CSSToolbar$lbtnApprove")
+        Assert.Matches("^RT\d{8}$", Field(page, "txtNoRetur"))
+        Assert.True(IsPosted(page))
+    End Sub
+
+    <Fact>
+    Public Sub UsageOfLastMonthBecomesOrdersPerSupplier()
+        Dim page As WebPage = LogIn()
+        page.Open("/Web/ProsesROP.aspx")
+        Post(page, "btnProsesROP", "Proses ROP")
+        Post(page, "btnHitungReorder", "Hitung Reorder")
+        Assert.Equal("PT Farma Sehat [PBF01]", Field(page, "section1$gridReorderPO$ctl01$txtPBF"))
+        Post(page, "all:$_chkPesan", "btnGeneratedPO", "Buat PO")
+        Dim orders As MatchCollection = Regex.Matches(page.Html, "New PO number just created: <a href=JavaScript:openpo\('(PS\d{8})'\)")
+        Assert.Equal(2, orders.Count)
+        page.Open(Pembelian & "PurchaseOrder/po.aspx?id=" & orders(0).Groups(1).Value)
+        Assert.Contains(">Parasetamol 500 mg tablet<", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub PurchasePricesOfAnItemAreShown()
+        Dim page As WebPage = LogIn()
+        page.Open("/Web/secure/InformasiHargaBeliItem.aspx?i=PB001")
+        Assert.Contains("Parasetamol 500 mg tablet", page.Html)
+        Assert.Contains("48,000.00", page.Html)
+        Post(page, "txtKodeItem", "PB002", "!txtKodeItem")
+        Assert.Contains("95,000.00", page.Html)
+        Assert.DoesNotContain("48,000.00", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub OrderWithoutSupplierIsRefused()
+        Dim page As WebPage = LogIn()
+        Dim noMinta As String = PostedRequest(page)
+        ApproveRequest(page, noMinta)
+        page.Open(Pembelian & "PurchaseRequest/PermintaanPembelian.aspx")
+        Dim row As String = Regex.Match(page.Html, "name=""(gridPermintaanPembelian\$ctl\d+\$)_chkPO""(?:(?!_chkPO"")[\s\S])*?>" & noMinta & "<").Groups(1).Value
+        Post(page, row & "_chkPO", "on", row & "TxtSupplier", "UNDEFINED []", "btnGeneratedPO", "Buat PO")
+        Assert.Contains("Anda Belum memilih Supplier !", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub ZeroQuantityIsRefused()
+        Dim page As WebPage = LogIn()
+        Dim noMinta As String = PostedRequest(page)
+        page.Open(Pembelian & "PurchaseRequest/ApprovalPR.aspx")
+        Dim row As String = Regex.Match(page.Html, "name=""(gridPermintaanPembelian\$ctl\d+\$)_chkApp""(?:(?!_chkApp"")[\s\S])*?>" & noMinta & "<").Groups(1).Value
+        Post(page, row & "_chkApp", "on", row & "txtQtyMinta", "0", "btnApprovalPR", "Simpan Approval")
+        Assert.Contains("Qty. minta harus lebih dari 0 !", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub ReturnOfMoreThanWasReceivedIsRefused()
+        Dim page As WebPage = LogIn()
+        page.Open(Pembelian & "ReturPembelian/returPemb.aspx")
+        Post(page, "txtNoBPB", "BP25000040", "!txtNoBPB")
+        Post(page, "!gridRetur$ctl00$__lbtnAddNewRow")
+        Post(page, "Retur_AddNewRow_txtKodeItem", "PB002", "!Retur_AddNewRow_txtKodeItem")
+        Post(page, "Retur_AddNewRow_txtKuantitas", "101", "Retur_btnAddNewRow", "Simpan Item")
+        Assert.Contains("Jumlah Qty Retur tidak boleh lebih dari Qty Penerimaan !", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub PostedCashPurchaseCannotBeVoided()
+        Dim page As WebPage = LogIn()
+        PostedCashPurchase(page)
+        Post(page, "!CSSToolbar$lbtnVoid")
+        Assert.Contains("Tidak dapat melakukan void transaksi karena transaksi ini sudah diposting", page.Html)
+    End Sub
+End Class
