@@ -1,0 +1,64 @@
+Imports System.Data.SqlClient
+Imports DRAVANIX.BussinessRules
+Imports DRAVANIX.Common
+Imports Xunit
+
+''' <summary>
+''' Rules of the business-rule members added in issue 4, through the SQL Server stand-in: the
+''' posting dispatch of History, the billing voucher numbers and the item price lookup.
+''' </summary>
+Public Class BusinessRulesTests
+    Private Shared Sub Execute(ByVal procName As String, ByVal ParamArray parameters() As SqlParameter)
+        Using cn As New SqlConnection(HisConfiguration.ConnectionString), cmd As New SqlCommand(procName, cn)
+            cmd.CommandType = CommandType.StoredProcedure
+            cmd.Parameters.AddRange(parameters)
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Private Shared Function Rows(ByVal procName As String, ByVal ParamArray parameters() As SqlParameter) As DataTable
+        Dim table As New DataTable
+        Using cn As New SqlConnection(HisConfiguration.ConnectionString), cmd As New SqlCommand(procName, cn)
+            cmd.CommandType = CommandType.StoredProcedure
+            cmd.Parameters.AddRange(parameters)
+            Using adapter As New SqlDataAdapter(cmd)
+                adapter.Fill(table)
+            End Using
+        End Using
+        Return table
+    End Function
+
+    <Fact>
+    Public Sub PostingTypeOfTheReturnPageReachesThePrescriptionReturnPosting()
+        Dim noBukti As String = "RT" & DateTime.Now.ToString("HHmmssfff")
+        Using history As New History
+            Assert.True(history.DoPosting(transType.PostingReturRadjualRsp, noBukti))
+        End Using
+        Assert.Equal(1, Rows("spfm_History_ReturRsp_SelectByNoBukti", New SqlParameter("@snobukti", noBukti)).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub BillingVoucherNumbersOfOneDayFollowEachOther()
+        Using history As New History
+            history.tglTransaksi = New DateTime(2031, 1, 15)
+            Dim first As String = history("RD_").Value
+            Dim second As String = history("RD_").Value
+            Assert.StartsWith("402310115", first)
+            Assert.Equal("402310115" & (CInt(first.Substring(9)) + 1).ToString("0000"), second)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ItemPriceTakesEachComponentFromItsColumn()
+        Execute("sprs_ItemPrice_Insert", New SqlParameter("@itemID", "TPRICE01"), New SqlParameter("@unitGroupID", "FMRJ_"), _
+                New SqlParameter("@unitID", "FAR"), New SqlParameter("@businessPartnerID", "I01"), New SqlParameter("@classID", "K1"), _
+                New SqlParameter("@appID", "FM_"), New SqlParameter("@BasePrice", 1000D), New SqlParameter("@Price", 1250D), _
+                New SqlParameter("@DeductiblePrice", 50D), New SqlParameter("@Discount", 25D))
+        Dim itemPrice As Price = Price.GetItemPrice("", "FM_", "TPRICE01", "FMRJ_", "FAR", "K1", "I01", DateTime.Now, "", "", "")
+        Assert.Equal(1250D, itemPrice.komptr1)
+        Assert.Equal(50D, itemPrice.komptr1sl)
+        Assert.Equal(1000D, itemPrice.dkomptr1)
+        Assert.Equal(25D, itemPrice.komptr1bb)
+    End Sub
+End Class
