@@ -304,14 +304,15 @@ Public Class kemasanDt
 
   ''' <summary>
   ''' The price band of packaging KdKemas that holds Jumlah (between its min and max, both
-  ''' inclusive), read from SelectByKdKemas; the first such band fills Harga.
+  ''' inclusive; columns jumlah1 and jumlah2, as Insert writes Min and Max), read from SelectByKdKemas;
+  ''' the first such band fills Harga.
   ''' </summary>
   Public Function SelectForHarga() As DataTable
     Dim bands As DataTable = SelectByKdKemas()
     If bands Is Nothing Then Return Nothing
     Dim inBand As DataTable = bands.Clone()
     For Each row As DataRow In bands.Rows
-      If _jumlah.Value >= ProcessNull.GetDouble(row("min")) AndAlso _jumlah.Value <= ProcessNull.GetDouble(row("max")) Then inBand.ImportRow(row)
+      If _jumlah.Value >= ProcessNull.GetDouble(row("jumlah1")) AndAlso _jumlah.Value <= ProcessNull.GetDouble(row("jumlah2")) Then inBand.ImportRow(row)
     Next
     If inBand.Rows.Count > 0 Then _harga = ProcessNull.GetDecimal(inBand.Rows(0)("harga"))
     Return inBand
