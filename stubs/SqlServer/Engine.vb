@@ -247,6 +247,14 @@ Namespace SqlServerStandIn
             Return best
         End Function
 
+        ''' <summary>A new column for a parameter that names none: called as the declared key column the
+        ''' parameter names (key kdbarang, @skdBarang: kdbarang), else as the parameter without "@".</summary>
+        Private Function NewColumn(ByVal t As Table, ByVal paramName As String) As Column
+            Dim name As String = paramName.TrimStart("@"c)
+            Dim k As String = t.Key.Find(Function(x) MatchLevel(name, x) >= 0)
+            Return t.AddColumn(If(k, name))
+        End Function
+
         ''' <summary>The columns that a parameter of the request names exactly: no other parameter of it is
         ''' stored there (@bppn and @fppn are two columns, not one).</summary>
         Private Function ColumnsNamedExactly(ByVal t As Table, ByVal params As List(Of Param)) As HashSet(Of Column)
@@ -323,7 +331,7 @@ Namespace SqlServerStandIn
             For Each p As Param In params
                 Dim c As Column = t.Columns.Find(Function(x) Same(x.Name, p.Name.TrimStart("@"c)))
                 If c Is Nothing Then c = FindColumn(t, p.Name, taken)
-                If c Is Nothing Then c = t.AddColumn(p.Name.TrimStart("@"c))
+                If c Is Nothing Then c = NewColumn(t, p.Name)
                 taken.Add(c)
                 If p.Output Then p.Value = Convert(NewValue(t, c.Name, p.Type), p.Type)
                 row(c.Name) = New Cell With {.Type = p.Type, .Value = p.Value}
@@ -412,7 +420,7 @@ Namespace SqlServerStandIn
                     If keys.ContainsKey(p) Then Continue For
                     Dim c As Column = t.Columns.Find(Function(x) Same(x.Name, p.Name.TrimStart("@"c)))
                     If c Is Nothing Then c = FindColumn(t, p.Name, taken)
-                    If c Is Nothing Then c = t.AddColumn(p.Name.TrimStart("@"c))
+                    If c Is Nothing Then c = NewColumn(t, p.Name)
                     taken.Add(c)
                     row(c.Name) = New Cell With {.Type = p.Type, .Value = p.Value}
                     If c.Seen Is Nothing Then c.Seen = p.Type

@@ -41,7 +41,8 @@
 ' match wins: same name, then parameter without prefix, then column without prefix, then both. An Insert
 ' or Update stores each parameter in a column of its own: a column that another of its parameters names
 ' exactly, or that an earlier one took, is not matched loosely (@bppn and @fppn stay two columns). A
-' parameter that names no column makes a new column named as the parameter without "@".
+' parameter that names no column makes a new column named as the declared key column it names, else as
+' the parameter without "@".
 ' Values keep the type they came with (the parameter's TDS type); a column declared in the data file is
 ' returned in its declared type, any other in the type of its values (a mix becomes a wider type or
 ' nvarchar). Values are not padded to a char length. A row without a value for a column returns NULL.
