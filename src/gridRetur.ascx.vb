@@ -1,8 +1,9 @@
 ''' <summary>
-''' Page class with no behaviour of its own; its Init and Load handlers do nothing.
+''' User control of the return grid fragment, with no behaviour of its own; its Init and Load
+''' handlers do nothing.
 ''' </summary>
 Public Class gridRetur_Incl
-    Inherits System.Web.UI.Page
+    Inherits System.Web.UI.UserControl
 
 #Region " Web Form Designer Generated Code "
 

@@ -722,7 +722,13 @@ Public Class returResepRiDT
     ''' <paramref name="nobukti"/>, all in one transaction.
     ''' </summary>
     Public Function InsertSalinRetur(ByVal rows As DataTable, ByVal tgl As Date, ByVal user As String, ByVal nobukti As String) As Boolean
-        Return ExecuteEachRow("spfm_ReturResepRiDt_InsertSalinRetur", rows, New SqlParameter("@nobukti", nobukti), New SqlParameter("@lupdate1", tgl), New SqlParameter("@updater", user))
+        ' The lines go under the return line's own columns, as Insert writes them: the copy
+        ' grid's qty, harga and noresep are qtysatuan, hargajual and buktirsp here.
+        Dim lines As DataTable = rows.Copy()
+        lines.Columns("qty").ColumnName = "qtysatuan"
+        lines.Columns("harga").ColumnName = "hargajual"
+        lines.Columns("noresep").ColumnName = "buktirsp"
+        Return ExecuteEachRow("spfm_ReturResepRiDt_InsertSalinRetur", lines, New SqlParameter("@nobukti", nobukti), New SqlParameter("@lupdate1", tgl), New SqlParameter("@updater", user))
     End Function
 
 #Region " History "

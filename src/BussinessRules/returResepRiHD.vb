@@ -84,6 +84,7 @@ Public Class returResepRiHD
             ' @NoJO is added with only a name and value, so its SQL type and size are inferred
             ' from the SqlString rather than declared like the others.
             cmd.Parameters.Add("@NoJO", _NoJO)
+            cmd.Parameters.Add("@NoBuktiRI", _NoBuktiRI)
 
             ' The connection opens only after every parameter is built. Finally closes it on every
             ' path, including when Open itself fails.
@@ -128,6 +129,7 @@ Public Class returResepRiHD
             cmd.Parameters.Add(New SqlParameter("@kdalsretur", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, String.Empty, DataRowVersion.Proposed, _kdalsretur))
             cmd.Parameters.Add(New SqlParameter("@kdjenisretur", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, String.Empty, DataRowVersion.Proposed, _kdjenisretur))
             cmd.Parameters.Add("@NoJO", _NoJO)
+            cmd.Parameters.Add("@NoBuktiRI", _NoBuktiRI)
             _mainConnection.Open()
             cmd.ExecuteNonQuery()
             Return True

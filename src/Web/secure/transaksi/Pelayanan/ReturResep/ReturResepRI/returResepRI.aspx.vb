@@ -48,7 +48,7 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
             If tmp_boleh Then
                 sb.Append("var urlasli = '" & UrlBase & "/secure/transaksi/Pelayanan/ReturResep/ReturResepRI/returResepRI_selRegByOrder.aspx';" & Environment.NewLine)
             Else
-                sb.Append("var urlasli = '" & UrlBase & "/secure/transaksi/Pelayanan/ReturResep/ReturResepRI/returResepRI_selReg.aspx';" & Environment.NewLine)
+                sb.Append("var urlasli = '" & UrlBase & "/secure/transaksi/Pelayanan/ReturResep/ReturResepRI/returResepRiSelReg.aspx';" & Environment.NewLine)
             End If
             sb.Append("<")
             sb.Append("/")
@@ -1298,9 +1298,8 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
                         txtKodeDokter.Text = Trim(.Dokter.Value)
                         chkPPn.Checked = .PPn.Value
                         lblKetPPn.Text = .FPPn.Value.ToString
-                        ' The warehouse code here is taken from the lkreturri setting. This is the
-                        ' same key clearAddNewRow uses to select the default location.
-                        txtKodeGudang.Text = Methods.GetSettingParameter("lkreturri", HisConfiguration.AppId)
+                        ' The return goes into the warehouse of the gdreturri setting, as in _Open.
+                        txtKodeGudang.Text = Methods.GetSettingParameter("gdreturri", HisConfiguration.AppId)
                         _OpenGudang()
 
                         CommonFunction.SetDropDownLisToLokasi(ddlLokasi, Trim(txtKodeGudang.Text), False)

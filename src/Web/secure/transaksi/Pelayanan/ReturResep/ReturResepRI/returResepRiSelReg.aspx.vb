@@ -28,7 +28,7 @@ Partial Public Class returResepRiSelReg
         Dim script As New StringBuilder
         ' Opens the return form in the same window, passing the registration number as id.
         script.Append("<script language=JavaScript> function openreturResepRI(querystring){" & Environment.NewLine)
-        script.Append("var url = '" & UrlBase & "/secure/transaksi/Pelayanan/ReturResep/ReturResepRI/returresepri.aspx?id='+querystring;" & Environment.NewLine)
+        script.Append("var url = '" & UrlBase & "/secure/transaksi/Pelayanan/ReturResep/ReturResepRI/returResepRI.aspx?nb=&no=&id='+querystring;" & Environment.NewLine)
         script.Append("var urlasli = document.location;" & Environment.NewLine)
         script.Append("window.location.href = url;}</script>")
 

@@ -318,7 +318,7 @@ Public Class returResep
 
                 End If
 
-            Case CSSToolbarItem.tidRefresh
+            Case CSSToolbarItem.tidNew
                 prepareScreen()
 
             Case CSSToolbarItem.tidNext
