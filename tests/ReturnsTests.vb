@@ -1,0 +1,172 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>
+''' Prescription returns (issue 10): an outpatient, inpatient and over-the-counter return copies two
+''' lines of a sold prescription of the stand-in's data (RJ10-0001, RI10-0001, BB10-0001), is saved
+''' and read back; a return of more than was sold and an unknown prescription are refused.
+''' </summary>
+Public Class ReturnsTests
+    Private Const Folder As String = "/Web/secure/transaksi/Pelayanan/ReturResep/"
+    Private Const RJ As String = Folder & "ReturResepRJ/ReturResepRJ.aspx"
+    Private Const Bebas As String = Folder & "ReturResep/returBebas.aspx"
+    Private Const Picker As String = Folder & "ReturResepRI/returResepRiSelReg.aspx"
+
+    ''' <summary>Logs in as admin and opens the page from the menu of Main.aspx.</summary>
+    Private Shared Function OpenFromMenu(ByVal path As String) As WebPage
+        Dim page As New WebPage()
+        page.Open("/Web/Login.aspx")
+        page.PostBack("txtUserID", "admin", "btnLogin", "Login")
+        Assert.Contains("href=""" & path & """", page.Html)
+        page.Open(path)
+        Return page
+    End Function
+
+    Private Shared Function Field(ByVal page As WebPage, ByVal name As String) As String
+        Dim input As String = Regex.Match(page.Html, "<input[^>]*\sname=""" & Regex.Escape(name) & """[^>]*>").Value
+        Return Net.WebUtility.HtmlDecode(Regex.Match(input, "\svalue=""([^""]*)""").Groups(1).Value)
+    End Function
+
+    ''' <summary>The header fields as the page shows them, with the location and reasons chosen.</summary>
+    Private Shared Function Header(ByVal page As WebPage, ByVal ParamArray more() As String) As String()
+        Dim fields As New List(Of String)
+        For Each name As String In New String() {"txtNoBukti", "txtNoResep", "txtTanggal", "txtKodeGudang"}
+            fields.AddRange({name, Field(page, name)})
+        Next
+        fields.AddRange({"ddlLokasi", "L01", "ddlAlsRetur", "00", "ddlJenisRetur", "00"})
+        fields.AddRange(more)
+        Return fields.ToArray()
+    End Function
+
+    ''' <summary>Picks the prescription, copies its two lines with the quantities given and saves the
+    ''' return; returns its number.</summary>
+    Private Shared Function CopyAndSave(ByVal page As WebPage, ByVal noResep As String, ByVal qty1 As String, ByVal qty2 As String, ByVal ParamArray more() As String) As String
+        page.PostBack("__EVENTTARGET", "txtNoResep", "txtNoResep", noResep)
+        page.PostBack(Header(page, more).Concat({"btnSalinRetur", "Salin Resep"}).ToArray())
+        page.PostBack("btnSaveRetur", "Simpan Retur", "gridSalinRetur$ctl01$_chkPesan", "on", "gridSalinRetur$ctl01$txtQtyRetur", qty1,
+                      "gridSalinRetur$ctl02$_chkPesan", "on", "gridSalinRetur$ctl02$txtQtyRetur", qty2)
+        Assert.Equal(Net.HttpStatusCode.OK, page.Status)
+        Return Field(page, "txtNoBukti")
+    End Function
+
+    ''' <summary>Opens the saved return by its number on a fresh page and checks its lines and total.</summary>
+    Private Shared Sub AssertReadBack(ByVal path As String, ByVal noBukti As String, ByVal total As String)
+        Dim page As WebPage = OpenFromMenu(path)
+        page.PostBack("__EVENTTARGET", "txtNoBukti", "txtNoBukti", noBukti)
+        Assert.Contains(">OBT10A<", page.Html)
+        Assert.Contains(">OBT10B<", page.Html)
+        Assert.Matches("_lblQtySatuan[^>]*>3<", page.Html)
+        Assert.Equal(total, Field(page, "lblTotal"))
+    End Sub
+
+    ''' <summary>Posts the return from the toolbar, reads it back posted, unposts it and reads it back
+    ''' unposted.</summary>
+    Private Shared Sub PostAndUnpost(ByVal page As WebPage, ByVal noBukti As String, ByVal ParamArray more() As String)
+        page.PostBack(Header(page, more).Concat({"__EVENTTARGET", "CSSToolbar$lbtnApprove"}).ToArray())
+        page.PostBack("__EVENTTARGET", "txtNoBukti", "txtNoBukti", noBukti)
+        Assert.Matches("<input[^>]*checked=""checked""[^>]*name=""chkPosting""", page.Html)
+        page.PostBack(Header(page, more).Concat({"btnUnposting", "Unposting"}).ToArray())
+        page.PostBack("__EVENTTARGET", "txtNoBukti", "txtNoBukti", noBukti)
+        Assert.DoesNotContain("btnUnposting", page.Html)
+    End Sub
+
+    ''' <summary>Opens the first line of the return for editing and saves it with the quantity given.</summary>
+    Private Shared Sub EditFirstLine(ByVal page As WebPage, ByVal qty As String, ByVal ParamArray more() As String)
+        Dim shown() As String = Header(page, more)
+        page.PostBack(shown.Concat({"__EVENTTARGET", "gridReturResep$ctl01$_lbtnEdit"}).ToArray())
+        Dim line As New List(Of String)(shown)
+        For Each name As String In New String() {"txtCounter", "AddNewRow_Satuan", "AddNewRow_TglExpired", "AddNewRow_txtHarga", "AddNewRow_txtSelisih",
+                                                 "AddNewRow_txtEmbalaceR", "AddNewRow_txtEmbalaceO", "AddNewRow_txtDiskon"}
+            line.AddRange({name, Field(page, name)})
+        Next
+        line.AddRange({"AddNewRow_txtJumlahObat", qty, "btnAddNewRow", "Simpan Baris"})
+        page.PostBack(line.ToArray())
+    End Sub
+
+    Private Shared Function OpenInpatientReturnFromThePicker() As WebPage
+        Dim page As WebPage = OpenFromMenu(Picker)
+        Dim url As String = Regex.Match(page.Html, "var url = '([^']*)'").Groups(1).Value
+        Dim noReg As String = Regex.Match(page.Html, "openreturResepRI\(&#39;(RI10-REG01)&#39;\)").Groups(1).Value
+        page.Open(url & noReg)
+        Assert.Equal("RI10-REG01", Field(page, "txtNoReg"))
+        Return page
+    End Function
+
+    <Fact>
+    Public Sub OutpatientReturnCopiesTwoLinesOfThePrescription()
+        Dim noBukti As String = CopyAndSave(OpenFromMenu(RJ), "RJ10-0001", "3", "2")
+        Assert.StartsWith("707", noBukti)
+        AssertReadBack(RJ, noBukti, "12,500.00")
+    End Sub
+
+    Private Const NoPostingYet As String = "The SQL Server stand-in cannot post yet: spfm_History_Update...Posting (@snobukti only) and the unposting text UPDATE ... SET posting = 0 change no row"
+
+    <Fact(Skip:=NoPostingYet)>
+    Public Sub OutpatientReturnIsPostedAndUnposted()
+        Dim page As WebPage = OpenFromMenu(RJ)
+        PostAndUnpost(page, CopyAndSave(page, "RJ10-0001", "1", "1"))
+    End Sub
+
+    <Fact>
+    Public Sub OutpatientReturnOfMoreThanWasSoldIsRefused()
+        Dim page As WebPage = OpenFromMenu(RJ)
+        CopyAndSave(page, "RJ10-0001", "1", "1")
+        EditFirstLine(page, "11")
+        Assert.Contains("Jumlah Retur melebihi jumlah penjualan (10) !", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub ReturnOfAnUnknownPrescriptionIsRefused()
+        Dim page As WebPage = OpenFromMenu(RJ)
+        page.PostBack("__EVENTTARGET", "txtNoResep", "txtNoResep", "XX10-9999")
+        page.PostBack("__EVENTTARGET", "txtKodeGudang", "txtNoResep", "XX10-9999", "txtKodeGudang", "G01")
+        page.PostBack(Header(page).Concat({"btnSalinRetur", "Salin Resep"}).ToArray())
+        page.PostBack("btnSaveRetur", "Simpan Retur")
+        Assert.Contains("Anda belum memilih Resep yang akan diretur !", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub InpatientReturnIsPickedByRegistrationAndCopiesTwoLines()
+        Dim noBukti As String = CopyAndSave(OpenInpatientReturnFromThePicker(), "RI10-0001", "2", "1", "ddlLokPemb", "0")
+        Assert.StartsWith("708", noBukti)
+        Dim page As WebPage = OpenInpatientReturnFromThePicker()
+        page.PostBack("__EVENTTARGET", "txtNoBukti", "txtNoBukti", noBukti)
+        Assert.Contains(">RI10-0001<", page.Html)
+        Assert.Equal("7,000.00", Field(page, "lblTotal"))
+    End Sub
+
+    <Fact(Skip:=NoPostingYet)>
+    Public Sub InpatientReturnIsPostedAndUnposted()
+        Dim page As WebPage = OpenInpatientReturnFromThePicker()
+        PostAndUnpost(page, CopyAndSave(page, "RI10-0001", "1", "1", "ddlLokPemb", "0"), "ddlLokPemb", "0")
+    End Sub
+
+    <Fact>
+    Public Sub InpatientReturnOfMoreThanWasSoldIsRefused()
+        Dim page As WebPage = OpenInpatientReturnFromThePicker()
+        CopyAndSave(page, "RI10-0001", "1", "1", "ddlLokPemb", "0")
+        EditFirstLine(page, "9", "ddlLokPemb", "0")
+        Assert.Contains("Jumlah Retur melebihi jumlah penjualan (8) !", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub OverTheCounterReturnCopiesTwoLinesOfTheSale()
+        Dim noBukti As String = CopyAndSave(OpenFromMenu(Bebas), "BB10-0001", "3", "2")
+        Assert.StartsWith("705", noBukti)
+        AssertReadBack(Bebas, noBukti, "12,500.00")
+    End Sub
+
+    <Fact(Skip:=NoPostingYet)>
+    Public Sub OverTheCounterReturnIsPostedAndUnposted()
+        Dim page As WebPage = OpenFromMenu(Bebas)
+        PostAndUnpost(page, CopyAndSave(page, "BB10-0001", "1", "1"))
+    End Sub
+
+    <Fact>
+    Public Sub OverTheCounterReturnOfMoreThanWasSoldIsRefused()
+        Dim page As WebPage = OpenFromMenu(Bebas)
+        CopyAndSave(page, "BB10-0001", "1", "1")
+        EditFirstLine(page, "7")
+        Assert.Contains("Jumlah Retur melebihi jumlah penjualan (6) !", page.Html)
+    End Sub
+End Class
