@@ -163,6 +163,24 @@ Namespace BussinessRules
             Return table
         End Function
 
+        ''' <summary>
+        ''' Employee Nopegawai; the first row fills the name parts, street, sex and birth date.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("sppg_pegawai_SelectOne", New SqlClient.SqlParameter("@nopegawai", _nopegawai))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    _nama1 = ProcessNull.GetString(.Item("nama1"))
+                    _nama2 = ProcessNull.GetString(.Item("nama2"))
+                    _nama3 = ProcessNull.GetString(.Item("nama3"))
+                    _jalan = ProcessNull.GetString(.Item("jalan"))
+                    _kdseks = ProcessNull.GetString(.Item("kdseks"))
+                    If Not IsDBNull(.Item("tgllahir")) Then _tgllahir = CDate(.Item("tgllahir"))
+                End With
+            End If
+            Return table
+        End Function
+
 #Region "Property Get,Set"
 
         ''' <summary>

@@ -281,7 +281,7 @@ Partial Public Class byrBebas2
 
     Private Sub HitungFeeKartu()
         Dim Values As New DRAVANIX.Common.SetVar
-        Dim ClsBank As New Bank
+        Dim ClsBank As New MTX.Bank
         ' One Bank object serves all four slots; KdBank and TipeKartu are set again before each
         ' lookup.
         With ClsBank

@@ -227,6 +227,38 @@ Namespace BussinessRules.MTX
 		End Function
 
 		''' <summary>
+		''' The fee row of KdBank and TipeKartu (set both first); the first row found fills CCFee.
+		''' Returns Nothing after a published error.
+		''' </summary>
+		Public Function SelectByKdBankTpKartu() As DataTable
+			Dim SelectCmd As SqlClient.SqlCommand = New SqlClient.SqlCommand
+			SelectCmd.CommandText = "dbo.[spglmtx_Bank_SelectByKdBankTpKartu]"
+			SelectCmd.CommandType = CommandType.StoredProcedure
+
+			Dim dtbResult As DataTable = New DataTable("glmtx_Bank")
+			Dim dapResult As New SqlClient.SqlDataAdapter(SelectCmd)
+			SelectCmd.Connection = _mainConnection
+
+			Try
+				SelectCmd.Parameters.Add(New SqlClient.SqlParameter("@kdBank", SqlDbType.Char, 10, ParameterDirection.Input, True, 0, 0, "", DataRowVersion.Proposed, _kdBank))
+				SelectCmd.Parameters.Add(New SqlClient.SqlParameter("@tpkartu", SqlDbType.Char, 10, ParameterDirection.Input, True, 0, 0, "", DataRowVersion.Proposed, _TipeKartu))
+
+				_mainConnection.Open()
+				dapResult.Fill(dtbResult)
+				If dtbResult.Rows.Count > 0 Then
+					_CCFee = New SqlTypes.SqlMoney(CDec(dtbResult.Rows(0).Item("CCFee")))
+				End If
+				Return dtbResult
+			Catch ex As Exception
+				ExceptionManager.Publish(ex)
+			Finally
+				_mainConnection.Close()
+				SelectCmd.Dispose()
+				dapResult.Dispose()
+			End Try
+		End Function
+
+		''' <summary>
 		''' Takes the bank code and card type as arguments, not from the properties, so no property
 		''' needs setting first. Returns Nothing after a published error.
 		''' </summary>

@@ -72,7 +72,7 @@ Partial Public Class resepBebas
                 End If
                 _deleteNoResep()
                 prepareScreen()
-            Case CSSToolbarItem.tidCancel
+            Case CSSToolbarItem.tidNew
                 prepareScreen()
             Case CSSToolbarItem.tidNext
                 CommonFunction.ShowPanel(PanelROPAddNewRow, False)
