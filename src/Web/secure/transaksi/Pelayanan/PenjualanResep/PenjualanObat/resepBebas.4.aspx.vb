@@ -33,7 +33,7 @@ Partial Public Class resepBebas
         Else
             ' The script is written into the response, so the popup opens when the page next
             ' renders.
-            Response.Write("<script language=javascript>window.open('" + UrlBase + "/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObat/Tanggungan.aspx?np=" & Server.UrlEncode(txtNIP.Text.Trim) & "','null','status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
+            Response.Write("<script language=javascript>window.open('" + UrlBase + "/secure/Parameter/Masterdata/pegawai/tanggungan.aspx?np=" & Server.UrlEncode(txtNIP.Text.Trim) & "','null','status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
         End If
     End Sub
 
@@ -489,7 +489,7 @@ Partial Public Class resepBebas
         chkDiskon.Enabled = False
         ' The payment window gets the recipe number, sale type, name, patient type and instansi
         ' code, each URL-encoded. Setting returnValue to false stops the button's own postback.
-        btnBayar.Attributes("OnClick") = "javascript:hwnd=window.open('../../PembayaranResep/ByrResep/byrBebas2.aspx?i=" & Server.UrlEncode(Trim(txtNoResep.Text)) & "&jnjual=" & _
+        btnBayar.Attributes("OnClick") = "javascript:hwnd=window.open('" & UrlBase & "/byrBebas2.aspx?i=" & Server.UrlEncode(Trim(txtNoResep.Text)) & "&jnjual=" & _
                                     Server.UrlEncode(Trim(ddlJenisPenjualan.SelectedItem.Value)) & "&nama=" & Server.UrlEncode(Trim(txtNama.Text)) & "&jnpasien=" & Server.UrlEncode(Trim(ddlJenisPasien.SelectedItem.Value)) & _
                                     "&kdinstansi=" & Server.UrlEncode(Trim(txtKodeInstansi.Text)) & "','_byrBebas', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();" _
                                     & "window.event.returnValue=false;"

@@ -132,7 +132,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
                         ' The name is URL-encoded and then JavaScript-string-encoded so it
                         ' survives both the query string and the script literal. Setting
                         ' returnValue to false stops the click from posting back.
-                        btnBayar.Attributes.Add("OnClick", "javascript:hwnd=window.open('../../PembayaranResep/ByrResep/byrBebas2.aspx?i=" & Trim(txtNoResep.Text) & "&jnjual=" & Trim(ddlJenisPenjualan.SelectedItem.Value) & "&nama=" & HttpUtility.JavaScriptStringEncode(HttpUtility.UrlEncode(Trim(txtNama.Text))) & "&jnpasien=" & Trim(ddlJenisPasien.SelectedItem.Value) & "&kdinstansi=" & Trim(txtKodeInstansi.Text) & "','_byrBebas', 'height=550,width=800, status=no,toolbar=no,menubar=yes,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
+                        btnBayar.Attributes.Add("OnClick", "javascript:hwnd=window.open('" & UrlBase & "/byrBebas2.aspx?i=" & Trim(txtNoResep.Text) & "&jnjual=" & Trim(ddlJenisPenjualan.SelectedItem.Value) & "&nama=" & HttpUtility.JavaScriptStringEncode(HttpUtility.UrlEncode(Trim(txtNama.Text))) & "&jnpasien=" & Trim(ddlJenisPasien.SelectedItem.Value) & "&kdinstansi=" & Trim(txtKodeInstansi.Text) & "','_byrBebas', 'height=550,width=800, status=no,toolbar=no,menubar=yes,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
                         btnUnposting.Attributes.Add("OnClick", "return dlgUnpostData();")
                         btnAddNewRow.Enabled = False
                         ' The first two grid columns are hidden while the prescription is posted
