@@ -511,7 +511,7 @@ Namespace BussinessRules
                     If Not IsDBNull(.Item("selesai")) Then _selesai = CBool(.Item("selesai"))
                     If Not IsDBNull(.Item("norm")) Then _norm = CStr(.Item("norm"))
                     If Not IsDBNull(.Item("batal")) Then _batal = CBool(.Item("batal"))
-                    If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                    _posting = ProcessNull.GetBoolean(.Item("posting"))
                     If Not IsDBNull(.Item("jeniskelamin")) Then _jeniskelamin = CStr(.Item("jeniskelamin"))
                 End With
             End If

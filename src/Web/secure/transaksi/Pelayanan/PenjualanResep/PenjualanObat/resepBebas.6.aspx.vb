@@ -71,7 +71,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
                 End If
 
                 ' Tipe is 1 for a unit-based quantity and 2 otherwise.
-                .Tipe = IIf((AddNewRow_rbtnSatuan.Checked = True), 1, 2)
+                .Tipe = CDbl(IIf((AddNewRow_rbtnSatuan.Checked = True), 1, 2))
 
                 If PanelSubsObat.Visible Then
                     .Kdbarang = Trim(AddNewRow_txtSubsBarang.Text)

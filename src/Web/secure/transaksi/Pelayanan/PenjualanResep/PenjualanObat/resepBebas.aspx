@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" Inherits="DRAVANIX.Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat.resepBebas" %>
+<%@ Page Language="vb" AutoEventWireup="false" EnableEventValidation="false" Inherits="DRAVANIX.Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat.resepBebas" %>
 <%@ Register TagPrefix="ew" Namespace="eWorld.UI" Assembly="eWorld.UI" %>
 <%@ Register TagPrefix="uc" TagName="CSSToolbar" Src="~/CSSToolbar.ascx" %>
 <!DOCTYPE html>
@@ -28,7 +28,7 @@
 <tr><td><asp:LinkButton ID="lbtnKodeGudang" runat="server" Text="Gudang" /></td><td><asp:TextBox ID="txtKodeGudang" runat="server" AutoPostBack="true" /><asp:RequiredFieldValidator ID="rfvGudang" runat="server" ControlToValidate="txtKodeGudang" ErrorMessage="Gudang harus diisi" Display="Dynamic" /></td>
     <td colspan="2"><asp:TextBox ID="lblNamaGudang" runat="server" ReadOnly="true" /></td>
     <td>Lokasi</td><td><asp:DropDownList ID="ddlLokasi" runat="server" AutoPostBack="true" /><asp:RequiredFieldValidator ID="rfvLokasi" runat="server" ControlToValidate="ddlLokasi" ErrorMessage="Lokasi harus diisi" Display="Dynamic" /></td>
-    <td colspan="2"><asp:CheckBox ID="chkPPn" runat="server" Text="PPn" AutoPostBack="true" /> <asp:CheckBox ID="chkPosting" runat="server" Text="Posting" Enabled="false" /></td></tr>
+    <td colspan="2"><asp:CheckBox ID="chkPPn" runat="server" Text="PPn" AutoPostBack="true" /> <asp:CheckBox ID="chkPosting" runat="server" Text="Posting" onclick="return false;" /></td></tr>
 </table>
 <asp:Panel ID="pnlKaryawan" runat="server">
 <asp:LinkButton ID="lbtnNIP" runat="server" Text="N.I.P." /> <asp:TextBox ID="txtNIP" runat="server" AutoPostBack="true" />
@@ -77,7 +77,7 @@ Ikut R/ <asp:DropDownList ID="ddlR" runat="server" AutoPostBack="true" />
 <asp:LinkButton ID="lbtnKodeBarang" runat="server" Text="Kode Barang" /> <asp:TextBox ID="AddNewRow_txtKodeBarang" runat="server" AutoPostBack="true" />
 <asp:RequiredFieldValidator ID="rfv_AddNewRow_txtKodeBarang" runat="server" ControlToValidate="AddNewRow_txtKodeBarang" ErrorMessage="Kode barang harus diisi" Display="Dynamic" />
 <asp:TextBox ID="AddNewRow_lblNamaBarang" runat="server" ReadOnly="true" />
-<asp:CheckBox ID="chkNonStock" runat="server" Text="Non Stock" Enabled="false" />
+<asp:CheckBox ID="chkNonStock" runat="server" Text="Non Stock" onclick="return false;" />
 <asp:CheckBox ID="chkJamin" runat="server" Text="Dijamin" AutoPostBack="true" /><asp:Label ID="AddNewRow_lbljamin" runat="server" />
 <asp:Panel ID="PanelSubsObat" runat="server">
 <asp:LinkButton ID="lbtnSubsBarang" runat="server" Text="Substitusi" /> <asp:TextBox ID="AddNewRow_txtSubsBarang" runat="server" AutoPostBack="true" />
@@ -129,7 +129,7 @@ Mark Up <asp:TextBox ID="AddNewRow_txtMarkUp" runat="server" ReadOnly="true" /> 
 <asp:TemplateColumn><ItemTemplate><asp:ImageButton ID="__ibtnDelete" runat="server" CommandName="__delete" AlternateText="Hapus" CausesValidation="false" /></ItemTemplate></asp:TemplateColumn>
 <asp:TemplateColumn HeaderText="Kode" SortExpression="kdbarang"><ItemTemplate><asp:Label ID="_lblKodeItem" runat="server" Text='<%# Eval("kdbarang") %>' /></ItemTemplate></asp:TemplateColumn>
 <asp:TemplateColumn HeaderText="Nama" SortExpression="nmdesc1"><ItemTemplate><asp:Label ID="_lblNamaItem" runat="server" Text='<%# Eval("nmdesc1") %>' /></ItemTemplate></asp:TemplateColumn>
-<asp:TemplateColumn HeaderText="R/"><ItemTemplate><asp:CheckBox ID="_chkResep" runat="server" Enabled="false" Checked='<%# DRAVANIX.Common.ProcessNull.GetBoolean(Eval("jenis")) %>' /></ItemTemplate></asp:TemplateColumn>
+<asp:TemplateColumn HeaderText="R/"><ItemTemplate><asp:CheckBox ID="_chkResep" runat="server" onclick="return false;" Checked='<%# DRAVANIX.Common.ProcessNull.GetBoolean(Eval("jenis")) %>' /></ItemTemplate></asp:TemplateColumn>
 <asp:TemplateColumn HeaderText="Jumlah"><ItemTemplate><asp:Label ID="_lblQtySatuan" runat="server" Text='<%# Eval("qtysatuan") %>' /> <asp:Label ID="_lblSatuanObat" runat="server" Text='<%# Eval("satobat") %>' /></ItemTemplate></asp:TemplateColumn>
 <asp:TemplateColumn HeaderText="Jml R/"><ItemTemplate><asp:Label ID="_lblQtyResep" runat="server" Text='<%# Eval("qtyresep") %>' /></ItemTemplate></asp:TemplateColumn>
 <asp:TemplateColumn HeaderText="Hasil"><ItemTemplate><asp:Label ID="_lblHasil" runat="server" Text='<%# Eval("hasil") %>' /></ItemTemplate></asp:TemplateColumn>
