@@ -717,6 +717,9 @@ Namespace BussinessRules
                     If Not IsDBNull(.Item("gratisvoucher")) Then _gratisvoucher = CDec(.Item("gratisvoucher"))
                     If Not IsDBNull(.Item("pembulatan")) Then _pembulatan = CDec(.Item("pembulatan"))
                     If Not IsDBNull(.Item("tipepasien")) Then _tipepasien = CStr(.Item("tipepasien"))
+                    ' Shift and time of the payment (written by UpdateShift after the insert).
+                    _shift = If(table.Columns.Contains("shift"), ProcessNull.GetString(.Item("shift")), String.Empty)
+                    _jam = If(table.Columns.Contains("jam"), ProcessNull.GetString(.Item("jam")), String.Empty)
                 End With
             End If
             Return table

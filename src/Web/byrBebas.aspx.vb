@@ -203,7 +203,7 @@ Namespace Web
             txtCoverageLimit_TextChanged(Nothing, Nothing)
         End Sub
 
-        Private Sub lBtnCetak_Click(sender As Object, e As EventArgs)
+        Private Sub lBtnCetak_Click(sender As Object, e As EventArgs) Handles LbtnCetak.Click
 
             If txtNobayar IsNot Nothing Then
                 ' The payment number is URL-encoded for the query string, then encoded again for
