@@ -144,6 +144,10 @@ Public Class searchresults2
         Dim objSearchEngine As Global.DRAVANIX.Web.SearchEngine = New Global.DRAVANIX.Web.SearchEngine
         Dim values As DataTable
 
+        ' The first request fills the field list of the filter as well, so that the rows it lists
+        ' can be filtered (the filter link reads listFieldDlg).
+        If bJustLoadSetting Then ShowFilterDlg(False)
+
         ' The result view is assumed first. ShowFilterDlg reverses these panels if the result set
         ' is too large.
         CommonFunction.ShowPanel(SearchResultPanel, True)
