@@ -187,13 +187,13 @@ Public Class MatriksSupplierItem
         ' On a fresh screen only browsing with Next and Previous is enabled. New, Save, Delete and
         ' Void stay off.
         With Me.CSSToolbar
-            .VoidConfirmation = True
-            .EnableVoid = False
-            .EnableDelete = False
-            .EnableNew = False
-            .EnableSave = False
-            .EnableNext = True
-            .EnablePrevious = True
+            ' VoidConfirmation: the toolbar asks for a confirmation whenever Void is enabled.
+            .EnableButton(CSSToolbarItem.tidVoid) = False
+            .EnableButton(CSSToolbarItem.tidDelete) = False
+            .EnableButton(CSSToolbarItem.tidNew) = False
+            .EnableButton(CSSToolbarItem.tidSave) = False
+            .EnableButton(CSSToolbarItem.tidNext) = True
+            .EnableButton(CSSToolbarItem.tidPrevious) = True
         End With
         CommonFunction.ShowPanel(panelSupplier, True)
         CommonFunction.ShowPanel(Me.pnlMatriksSupplier, True)

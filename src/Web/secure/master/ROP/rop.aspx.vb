@@ -245,7 +245,7 @@ Public Class rop
     End Sub
 
     Private Sub _openInventory()
-        Dim theInventoryItem As New inventoryItem
+        Dim theInventoryItem As New BussinessRules.inventoryItem
         Dim theitemROP As New itemROP
 
         With theInventoryItem
@@ -391,7 +391,7 @@ Public Class rop
     End Sub
 
     Private Sub UpdateViewGridCheckRop(ByVal kdbarang As String, ByVal IsNew As Boolean)
-        Dim theinventory As New inventoryItem
+        Dim theinventory As New BussinessRules.inventoryItem
         Dim dt As DataTable
         With theinventory
             .Kdgudang = New SqlString(Trim(_kodeGudang))
@@ -498,7 +498,7 @@ Public Class rop
 
     Private Sub _GetSearchList()
         Dim dt As DataTable
-        Dim theItem As New inventoryItem
+        Dim theItem As New BussinessRules.inventoryItem
 
         With theItem
             dt = .SelectForSearchList

@@ -204,7 +204,7 @@ Partial Class tarifObat
 
     Private Sub loadSatuanItem()
 
-        Dim _inventoryItem As New InventoryItem
+        Dim _inventoryItem As New BussinessRules.InventoryItem
 
         Me.AddNewRow_ddlSatuan.Items.Clear()
 
@@ -258,7 +258,7 @@ Partial Class tarifObat
 
     Private Sub _openInventory()
 
-        Dim _inventoryItem As New InventoryItem
+        Dim _inventoryItem As New BussinessRules.InventoryItem
         Dim _tarif_Obat As New Tarif_Obat
         With _inventoryItem
             .KdBarang = Trim(Me.ROP_AddNewRow_txtKodeBarang.Text)
@@ -381,7 +381,7 @@ Partial Class tarifObat
 
     Private Sub UpdateViewgridCheckTarifObat(ByVal kdbarang As String)
         Dim _dataTable As DataTable
-        Dim _InventoryItem As New InventoryItem
+        Dim _InventoryItem As New BussinessRules.InventoryItem
 
         With _InventoryItem
 
@@ -487,7 +487,7 @@ Partial Class tarifObat
     Private Sub _GetSearchList()
 
         Dim _dataTable As DataTable
-        Dim _tarif_Obat As New InventoryItem
+        Dim _tarif_Obat As New BussinessRules.InventoryItem
 
         With _tarif_Obat
             _dataTable = .SelectForSearchList()

@@ -66,7 +66,7 @@ Partial Public Class KontrakSupplierItem
             Exit Sub
         End If
 
-        Dim myInventory As New inventoryItem
+        Dim myInventory As New BussinessRules.inventoryItem
         With myInventory
             .KdBarang = lblKodeBarang.Text
             If .SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then

@@ -223,7 +223,7 @@ Namespace Web.secure.master.InventoryItem.MasterItem
         Private Sub _Open()
             If _kodeItem.Length = 0 Then Exit Sub
 
-            Dim _inventoryItem As New inventoryItem
+            Dim _inventoryItem As New BussinessRules.inventoryItem
 
             With _inventoryItem
                 .KdBarang = New SqlTypes.SqlString(_kodeItem)

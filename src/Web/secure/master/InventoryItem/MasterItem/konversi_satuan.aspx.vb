@@ -103,7 +103,7 @@ Partial Class konvsat
                 Return
             End If
             Dim myFaktor As New faktor
-            Dim MyInvItem As New inventoryItem
+            Dim MyInvItem As New BussinessRules.inventoryItem
 
             MyInvItem.KdBarang = _kodeBrg
             MyInvItem.SelectOne(DRAVANIXRecStatus.CurrentRecord)
@@ -135,7 +135,7 @@ Partial Class konvsat
                 If lblKodeSatuanAlt IsNot Nothing Then
                     AddNewRow_txtKodeSatuan.Text = Trim(lblKodeSatuanAlt.Text)
                     _openSatuan()
-                    Me.CSSToolbar.ToolbarItem(CSSToolbarItem.tidDelete) = True
+                    Me.CSSToolbar.EnableButton(CSSToolbarItem.tidDelete) = True
                 End If
                 CommonFunction.Focus(Me, AddNewRow_txtKodeSatuan.ClientID)
             Case "__delete"
@@ -177,7 +177,7 @@ Partial Class konvsat
                 Me._delete(AddNewRow_txtKodeSatuan.Text)
             Case CSSToolbarItem.tidNew
                 CommonFunction.ShowPanel(Me.panelKonvSatAddNewRow, True)
-                Me.CSSToolbar.ToolbarItem(CSSToolbarItem.tidDelete) = True
+                Me.CSSToolbar.EnableButton(CSSToolbarItem.tidDelete) = True
                 AddNewRow_txtFaktor.Text = String.Empty
                 AddNewRow_txtKodeSatuan.Text = String.Empty
                 AddNewRow_txtFaktor.Text = "0.00"
@@ -208,7 +208,7 @@ Partial Class konvsat
 #Region " TextChange, ValueChange "
 
     Private Sub _validasi_checkbox_active()
-        Dim inventoryItem As New inventoryItem
+        Dim inventoryItem As New BussinessRules.inventoryItem
         inventoryItem.KdBarang = _kodeBrg
         If inventoryItem.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
             If inventoryItem.Satuanbs.Value = Trim(AddNewRow_txtKodeSatuan.Text) Or inventoryItem.Satuankc.Value = Trim(AddNewRow_txtKodeSatuan.Text) Then
@@ -228,9 +228,9 @@ Partial Class konvsat
 #Region " Business Process "
     Private Function _IsItemHasStock() As Boolean
         Dim bSuccess As Boolean = False
-        Dim myInvItem As inventoryItem
+        Dim myInvItem As BussinessRules.inventoryItem
         Dim DblQty As Double = 0
-        myInvItem = New inventoryItem
+        myInvItem = New BussinessRules.inventoryItem
         With myInvItem
             .KdBarang = _kodeBrg.Trim
             If .SelectQtyByKdBarang.Rows.Count > 0 Then
@@ -284,7 +284,7 @@ Partial Class konvsat
 
     Private Function _IsSatuanExistsInMasterItem() As Boolean
         Dim bSuccess As Boolean = False
-        Dim myInvItem As New inventoryItem
+        Dim myInvItem As New BussinessRules.inventoryItem
         Dim SatuanKecil As String
         Dim SatuanBesar As String
         With myInvItem
@@ -312,7 +312,7 @@ Partial Class konvsat
     Private Sub _Open()
         If Len(_kodeBrg) = 0 Then Exit Sub
 
-        Dim myInvItem As New inventoryItem
+        Dim myInvItem As New BussinessRules.inventoryItem
         Dim MyKdBarang As New SqlString(_kodeBrg)
         With myInvItem
             .KdBarang = MyKdBarang

@@ -79,8 +79,8 @@ Partial Public Class konvsat2
                     Me._openSatuan()
                     ' Save and Delete are enabled only after a row has been loaded into the entry
                     ' panel.
-                    Me.CSSToolbar.Item(CSSToolbarItem.tidSave) = True
-                    Me.CSSToolbar.Item(CSSToolbarItem.tidDelete) = True
+                    Me.CSSToolbar.EnableButton(CSSToolbarItem.tidSave) = True
+                    Me.CSSToolbar.EnableButton(CSSToolbarItem.tidDelete) = True
                 End If
                 CommonFunction.Focus(Me, AddNewRow_txtKodeSatuan.ClientID)
             Case "__delete"
@@ -106,18 +106,18 @@ Partial Public Class konvsat2
 #Region " Toolbar Event Handlers "
     Private Sub mdlToolbar_commandBarClick(ByVal sender As System.Object, ByVal e As CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
         Select Case e
-            Case CSSToolbarItem.tidFind
+            Case CSSToolbarItem.tidPrevious
             Case CSSToolbarItem.tidDelete
                 Me._delete(Me.AddNewRow_txtKodeSatuan.Text)
             Case CSSToolbarItem.tidNew
                 CommonFunction.ShowPanel(Me.panelKonvSatAddNewRow, True)
-                Me.CSSToolbar.Item(CSSToolbarItem.tidSave) = True
-                Me.CSSToolbar.Item(CSSToolbarItem.tidDelete) = True
+                Me.CSSToolbar.EnableButton(CSSToolbarItem.tidSave) = True
+                Me.CSSToolbar.EnableButton(CSSToolbarItem.tidDelete) = True
                 Me.AddNewRow_txtFaktor.Text = String.Empty
                 Me.AddNewRow_txtKodeSatuan.Text = String.Empty
                 Me.AddNewRow_txtFaktor.Text = "0.00"
             Case CSSToolbarItem.tidPrint
-            Case CSSToolbarItem.tidPreview
+            Case CSSToolbarItem.tidPrint
             Case CSSToolbarItem.tidSave
                 Me._update()
         End Select
