@@ -25,7 +25,18 @@ fi
 # Microsoft.Net.Compilers.Toolset, restored by the build) under Mono.
 TOOLSET="$(dotnet msbuild "$ROOT/src/DRAVANIX.vbproj" -nologo -getProperty:PkgMicrosoft_Net_Compilers_Toolset)"
 [ -f "$TOOLSET/tasks/net472/vbc.exe" ] || { echo "vbc.exe not found under '$TOOLSET'"; exit 1; }
-printf '#!/bin/sh\nexec mono "%s/tasks/net472/vbc.exe" "$@"\n' "$TOOLSET" > "$RUN/bin/vbnc"
+# Mono's VB code provider passes no embedded resources: the shim adds the .resources files that
+# Mono made from App_GlobalResources/*.resx to that assembly (GetGlobalResourceObject reads them).
+cat > "$RUN/bin/vbnc" <<SHIM
+#!/bin/sh
+res=""
+for a in "\$@"; do
+  case "\$a" in /out:*App_GlobalResources.*)
+    for f in "\$(dirname "\${a#/out:}")"/Resources.*.resources; do [ -f "\$f" ] && res="\$res /resource:\$f"; done ;;
+  esac
+done
+exec mono "$TOOLSET/tasks/net472/vbc.exe" "\$@" \$res
+SHIM
 chmod +x "$RUN/bin/vbnc"
 export PATH="$RUN/bin:$PATH"
 
