@@ -32,7 +32,7 @@ Public Class inventoryItem
     Private _kdmarkup As SqlString
     Private _abc As SqlString
     Private _kdgudang As SqlString
-    Private _kdlokasi As SqlString
+    Private _kdlokasi As SqlString = String.Empty
     Private _kdinstansi As SqlString
     Private _satuanbs As SqlString
     Private _kdBarang As SqlTypes.SqlString
@@ -51,7 +51,7 @@ Public Class inventoryItem
     Private _VEN As SqlString
     Private _kdTherapi As SqlTypes.SqlString
     Private _kdDTTherapi As SqlString
-    Private _userPJ As SqlString
+    Private _userPJ As SqlString = String.Empty
 
     Private _lastbuy As SqlTypes.SqlDateTime
     Private _lastcount As SqlDateTime
@@ -74,11 +74,11 @@ Public Class inventoryItem
     Private _saldo As SqlTypes.SqlDouble
     Private _kadar As SqlTypes.SqlDouble
 
-    Private _hargadsr As SqlTypes.SqlMoney
-    Private _hargaakh As SqlTypes.SqlMoney
+    Private _hargadsr As SqlTypes.SqlMoney = 0
+    Private _hargaakh As SqlTypes.SqlMoney = 0
     Private _hargalama As SqlTypes.SqlMoney
-    Private _hargastock As SqlTypes.SqlMoney
-    Private _hargadsrb As SqlTypes.SqlMoney
+    Private _hargastock As SqlTypes.SqlMoney = 0
+    Private _hargadsrb As SqlTypes.SqlMoney = 0
     Private _nmdesc1 As SqlTypes.SqlString
     Private _nmdesc2 As SqlTypes.SqlString
     Private _BarcodeID As SqlTypes.SqlString

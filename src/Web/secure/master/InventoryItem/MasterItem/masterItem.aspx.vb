@@ -709,10 +709,10 @@ Public Class masterItem
                 ReadQueryString()
                 ' The popup handlers are rebuilt from the code now in the box, which after
                 ' navigation may differ from what was typed.
-                btnKonversiSatuan.Attributes.Add("OnClick", "javascript:hwnd=window.open('konvsat.aspx?i=" & ItemCodeArg(txtKodeItem.Text.Trim) & "', '_konvsat', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
+                btnKonversiSatuan.Attributes.Add("OnClick", "javascript:hwnd=window.open('konversi_satuan.aspx?i=" & ItemCodeArg(txtKodeItem.Text.Trim) & "', '_konvsat', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
                 btnZatAktif.Attributes.Add("OnClick", "javascript:hwnd=window.open('zataktif.aspx?i=" & ItemCodeArg(txtKodeItem.Text.Trim) & "', '_zataktif', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
                 btnUbahHarga.Attributes.Add("OnClick", "javascript:hwnd=window.open('ubahharga.aspx?i=" & ItemCodeArg(txtKodeItem.Text.Trim) & "', '_ubahharga', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
-                btnKontrakPembelian.Attributes.Add("OnClick", "javascript:hwnd=window.open('KontrakPembelianSupplier.aspx?i=" & ItemCodeArg(txtKodeItem.Text.Trim) & "', '_kontrakPembelian', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
+                btnKontrakPembelian.Attributes.Add("OnClick", "javascript:hwnd=window.open('KontrakSupplierItem.aspx?i=" & ItemCodeArg(txtKodeItem.Text.Trim) & "', '_kontrakPembelian', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
                 btnSubstitusi.Attributes.Add("OnClick", "javascript:hwnd=window.open('SubstitusiObat.aspx?i=" & ItemCodeArg(txtKodeItem.Text.Trim) & "', '_substitusi', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
 
                 chkDiscountGetVoucher.Checked = _h.DiscountVoucher.Value
@@ -1023,10 +1023,10 @@ Public Class masterItem
                 txtKodeItem.Text = .KdBarang.ToString
             End If
 
-            Me.btnKonversiSatuan.Attributes.Add("OnClick", "javascript:hwnd=window.open('konvsat.aspx?i=" & ItemCodeArg(Trim(Me.txtKodeItem.Text)) & "', '_konvsat', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
+            Me.btnKonversiSatuan.Attributes.Add("OnClick", "javascript:hwnd=window.open('konversi_satuan.aspx?i=" & ItemCodeArg(Trim(Me.txtKodeItem.Text)) & "', '_konvsat', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
             Me.btnZatAktif.Attributes.Add("OnClick", "javascript:hwnd=window.open('zataktif.aspx?i=" & ItemCodeArg(Trim(Me.txtKodeItem.Text)) & "', '_zataktif', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
             Me.btnUbahHarga.Attributes.Add("OnClick", "javascript:hwnd=window.open('ubahharga.aspx?i=" & ItemCodeArg(txtKodeItem.Text.Trim) & "', '_ubahharga', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
-            Me.btnKontrakPembelian.Attributes.Add("OnClick", "javascript:hwnd=window.open('KontrakPembelian.aspx?i=" & ItemCodeArg(Trim(Me.txtKodeItem.Text)) & "', '_kontrakPembelian', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
+            Me.btnKontrakPembelian.Attributes.Add("OnClick", "javascript:hwnd=window.open('KontrakSupplierItem.aspx?i=" & ItemCodeArg(Trim(Me.txtKodeItem.Text)) & "', '_kontrakPembelian', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
             Me.btnSubstitusi.Attributes.Add("OnClick", "javascript:hwnd=window.open('SubstitusiObat.aspx?i=" & ItemCodeArg(Trim(Me.txtKodeItem.Text)) & "', '_substitusi', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
             .Dispose()
         End With
@@ -1036,7 +1036,7 @@ Public Class masterItem
         ' Only for a new item, the unit conversion dialog opens and then the price dialog. Each
         ' modal dialog blocks the page until it is closed.
         If fExist = False Then
-            RegisterStartupScript("_Satuan", "<script language=javascript>window.showModalDialog('konvsat.htm?i=" & ItemCodeArg(Trim(Me.txtKodeItem.Text)) & "', '_konvsat', 'dialogWidth: 800px; dialogHeight: 550px; edge: Raised; center: Yes; help: No; resizable: Yes; status: No;');" & _
+            RegisterStartupScript("_Satuan", "<script language=javascript>window.showModalDialog('konversi_satuan.aspx?i=" & ItemCodeArg(Trim(Me.txtKodeItem.Text)) & "', '_konvsat', 'dialogWidth: 800px; dialogHeight: 550px; edge: Raised; center: Yes; help: No; resizable: Yes; status: No;');" & _
             "window.showModalDialog('ubahharga.htm?i=" & ItemCodeArg(txtKodeItem.Text.Trim) & "', '_ubahharga', 'dialogWidth: 800px; dialogHeight: 550px; edge: Raised; center: Yes; help: No; resizable: Yes; status: No;')</script>;")
         End If
     End Sub
