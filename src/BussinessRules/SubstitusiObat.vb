@@ -52,7 +52,7 @@ Namespace BussinessRules
         ''' </summary>
         Public Overrides Function Delete() As Boolean
             Dim _sqlCmd As New SqlClient.SqlCommand
-            _sqlCmd.CommandText = "spfm_Faktor_Delete"
+            _sqlCmd.CommandText = "spfm_Generik_Delete"
             _sqlCmd.CommandType = CommandType.StoredProcedure
             _sqlCmd.Connection = _mainConnection
             Try

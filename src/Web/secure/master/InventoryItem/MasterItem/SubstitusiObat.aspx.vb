@@ -191,7 +191,7 @@ Public Class SubstitusiObat : Inherits PageBase
                         kdBrg = Server.HtmlDecode(lblKodeBarang.Text).Trim
                         .KdBarang = kdBrg
 
-                        kdBrg = AddNewRow_txtKodeBrgGen.Text.Trim
+                        kdBrg = sender.Text.Trim
                         .KdBrgGenerik = kdBrg
 
                         If .Delete Then
