@@ -226,4 +226,10 @@ Public Class MasterDataTests
         page.PostBack("__EVENTTARGET", "txtKodeMarkup", "txtKodeMarkup", "TMU")
         Assert.DoesNotContain("MARKUP TES", page.Html)
     End Sub
+    <Fact>
+    Public Sub EmployeesDependantsAreListed()
+        Dim page As WebPage = Open("/Web/secure/Parameter/Masterdata/pegawai/tanggungan.aspx?np=P0001")
+        Assert.Contains("SITI AMINAH", page.Html)
+        Assert.Contains("BUDI SANTOSO", page.Html)
+    End Sub
 End Class
