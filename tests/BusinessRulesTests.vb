@@ -51,10 +51,9 @@ Public Class BusinessRulesTests
 
     <Fact>
     Public Sub ItemPriceTakesEachComponentFromItsColumn()
-        Execute("sprs_ItemPrice_Insert", New SqlParameter("@itemID", "TPRICE01"), New SqlParameter("@unitGroupID", "FMRJ_"), _
-                New SqlParameter("@unitID", "FAR"), New SqlParameter("@businessPartnerID", "I01"), New SqlParameter("@classID", "K1"), _
-                New SqlParameter("@appID", "FM_"), New SqlParameter("@BasePrice", 1000D), New SqlParameter("@Price", 1250D), _
-                New SqlParameter("@DeductiblePrice", 50D), New SqlParameter("@Discount", 25D))
+        ' Only the item and the price columns: the pages' price look-ups match on the item alone.
+        Execute("sprs_ItemPrice_Insert", New SqlParameter("@itemID", "TPRICE01"), New SqlParameter("@BasePrice", 1000D), _
+                New SqlParameter("@Price", 1250D), New SqlParameter("@DeductiblePrice", 50D), New SqlParameter("@Discount", 25D))
         Dim itemPrice As Price = Price.GetItemPrice("", "FM_", "TPRICE01", "FMRJ_", "FAR", "K1", "I01", DateTime.Now, "", "", "")
         Assert.Equal(1250D, itemPrice.komptr1)
         Assert.Equal(50D, itemPrice.komptr1sl)

@@ -5,6 +5,8 @@ Imports Xunit.Abstractions
 Imports Xunit.Sdk
 
 <Assembly: Xunit.TestFramework("DRAVANIX.Tests.MonoTestFramework", "DRAVANIX.Tests")>
+' The tests share one running program and one stand-in, so they run one after another.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
 ''' xunit's own test framework with one repair for Mono: the first use of System.Web (HttpRuntime)

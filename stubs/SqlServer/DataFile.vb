@@ -12,6 +12,7 @@ Namespace SqlServerStandIn
         Public Sub Load(ByVal path As String)
             Dim table As Table = Nothing
             Dim route As Route = Nothing
+            Dim sectionColumns As New List(Of Column)   ' the columns a row of this table section fills, in order
             Dim lineNo As Integer = 0
             For Each raw As String In File.ReadAllLines(path)
                 lineNo += 1
@@ -25,6 +26,7 @@ Namespace SqlServerStandIn
                         Case "table"
                             If args.Length <> 1 Then Throw New FormatException("table takes one name")
                             table = Engine.GetTable(args(0))
+                            sectionColumns = New List(Of Column)
                             route = Nothing
                         Case "key"
                             If table Is Nothing Then Throw New FormatException("key outside a table section")
@@ -36,15 +38,17 @@ Namespace SqlServerStandIn
                             If Not m.Success Then Throw New FormatException("column <name> <type>[(size)] [identity]")
                             Dim c As Column = table.Columns.Find(Function(x) String.Equals(x.Name, m.Groups(1).Value, StringComparison.OrdinalIgnoreCase))
                             If c Is Nothing Then c = table.AddColumn(m.Groups(1).Value)
+                            If Not sectionColumns.Contains(c) Then sectionColumns.Add(c)
                             c.Type = ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value)
                             c.Identity = m.Groups(7).Success
                         Case "row"
                             If table Is Nothing Then Throw New FormatException("row outside a table section")
                             Dim values As List(Of String) = SplitValues(rest)
-                            If values.Count > table.Columns.Count Then Throw New FormatException("more values than the " & table.Columns.Count & " columns declared")
+                            Dim columns As List(Of Column) = If(sectionColumns.Count > 0, sectionColumns, table.Columns)
+                            If values.Count > columns.Count Then Throw New FormatException("more values than the " & columns.Count & " columns declared")
                             Dim row As New Dictionary(Of String, Cell)(StringComparer.OrdinalIgnoreCase)
                             For i As Integer = 0 To values.Count - 1
-                                Dim c As Column = table.Columns(i)
+                                Dim c As Column = columns(i)
                                 Dim v As Object = If(values(i) Is Nothing, Nothing, Engine.Convert(values(i), c.Type))
                                 If values(i) IsNot Nothing AndAlso v Is Nothing Then Throw New FormatException("'" & values(i) & "' is no " & c.Type.Kind.ToString() & " (column " & c.Name & ")")
                                 row(c.Name) = New Cell With {.Type = c.Type, .Value = v}
