@@ -73,12 +73,12 @@ Public Class PurchasingTests
         Return Attr(Regex.Match(page.Html, "<input[^>]*name=""" & Regex.Escape(name) & """[^>]*>").Value, "value")
     End Function
 
-    ''' <summary>A request of PB001 (10 boxes) and PB002 (5 boxes) at warehouse G01, saved (posted).</summary>
+    ''' <summary>A request of BLI0000001 (10 boxes) and BLI0000002 (5 boxes) at warehouse G01, saved (posted).</summary>
     Private Shared Function PostedRequest(ByVal page As WebPage) As String
         page.Open(Pembelian & "PurchaseRequest/pr.aspx")
         Post(page, "txtKodeGudang", "G01", "!txtKodeGudang")
         Post(page, "!gridPermintaan$ctl00$__lbtnAddNewRow")
-        For Each line As String() In {New String() {"PB001", "10"}, New String() {"PB002", "5"}}
+        For Each line As String() In {New String() {"BLI0000001", "10"}, New String() {"BLI0000002", "5"}}
             Post(page, "Permintaan_AddNewRow_txtKodeItem", line(0), "!Permintaan_AddNewRow_txtKodeItem")
             Post(page, "Permintaan_AddNewRow_txtKuantitas", line(1), "Permintaan_btnAddNewRow", "Simpan Item")
         Next
@@ -97,12 +97,12 @@ Public Class PurchasingTests
         Post(page, ticks.ToArray())
     End Sub
 
-    ''' <summary>An order from PBF01 of PB001 (20 boxes) and PB002 (3 boxes), saved and posted.</summary>
+    ''' <summary>An order from PBF01 of BLI0000001 (20 boxes) and BLI0000002 (3 boxes), saved and posted.</summary>
     Private Shared Function PostedOrder(ByVal page As WebPage) As String
         page.Open(Pembelian & "PurchaseOrder/po.aspx")
         Post(page, "txtKodeSupplier", "PBF01", "!txtKodeSupplier")
         Post(page, "!gridPemesanan$ctl00$__lbtnAddNewRow")
-        For Each line As String() In {New String() {"PB001", "20"}, New String() {"PB002", "3"}}
+        For Each line As String() In {New String() {"BLI0000001", "20"}, New String() {"BLI0000002", "3"}}
             Post(page, "Pemesanan_AddNewRow_txtKodeItem", line(0), "!Pemesanan_AddNewRow_txtKodeItem")
             Post(page, "Pemesanan_AddNewRow_txtKuantitas", line(1), "Pemesanan_btnAddNewRow", "Simpan Item")
         Next
@@ -111,12 +111,12 @@ Public Class PurchasingTests
         Return Field(page, "txtNoBukti")
     End Function
 
-    ''' <summary>A cash purchase from PBF02 of PB001 (2 boxes) and PB002 (1 box), saved and posted.</summary>
+    ''' <summary>A cash purchase from PBF02 of BLI0000001 (2 boxes) and BLI0000002 (1 box), saved and posted.</summary>
     Private Shared Function PostedCashPurchase(ByVal page As WebPage) As String
         page.Open(Pembelian & "PembelianTunai/pembelianCash.aspx")
         Post(page, "txtKodeSupplier", "PBF02", "!txtKodeSupplier")
         Post(page, "!gridPembBebas$ctl00$__lbtnAddNewRow")
-        For Each line As String() In {New String() {"PB001", "2"}, New String() {"PB002", "1"}}
+        For Each line As String() In {New String() {"BLI0000001", "2"}, New String() {"BLI0000002", "1"}}
             Post(page, "PembBebas_AddNewRow_txtKodeItem", line(0), "!PembBebas_AddNewRow_txtKodeItem")
             Post(page, "PembBebas_AddNewRow_txtKuantitas", line(1), "PembBebas_AddNewRow_txtExpired", "31-12-2027", "PembBebas_btnAddNewRow", "Simpan Item")
         Next
@@ -257,7 +257,7 @@ Public Class PurchasingTests
         Post(page, "txtNoBPB", "BP25000040", "!txtNoBPB")
         Assert.Equal("PBF01", Field(page, "txtKodeSupplier"))
         Post(page, "!gridRetur$ctl00$__lbtnAddNewRow")
-        For Each item As String In {"PB001", "PB002"}
+        For Each item As String In {"BLI0000001", "BLI0000002"}
             Post(page, "Retur_AddNewRow_txtKodeItem", item, "!Retur_AddNewRow_txtKodeItem")
             Post(page, "Retur_AddNewRow_txtKuantitas", "20", "Retur_btnAddNewRow", "Simpan Item")
         Next
@@ -285,10 +285,10 @@ Public Class PurchasingTests
     <Fact>
     Public Sub PurchasePricesOfAnItemAreShown()
         Dim page As WebPage = LogIn()
-        page.Open("/Web/secure/InformasiHargaBeliItem.aspx?i=PB001")
+        page.Open("/Web/secure/InformasiHargaBeliItem.aspx?i=BLI0000001")
         Assert.Contains("Parasetamol 500 mg tablet", page.Html)
         Assert.Contains("48,000.00", page.Html)
-        Post(page, "txtKodeItem", "PB002", "!txtKodeItem")
+        Post(page, "txtKodeItem", "BLI0000002", "!txtKodeItem")
         Assert.Contains("95,000.00", page.Html)
         Assert.DoesNotContain("48,000.00", page.Html)
     End Sub
@@ -320,7 +320,7 @@ Public Class PurchasingTests
         page.Open(Pembelian & "ReturPembelian/returPemb.aspx")
         Post(page, "txtNoBPB", "BP25000040", "!txtNoBPB")
         Post(page, "!gridRetur$ctl00$__lbtnAddNewRow")
-        Post(page, "Retur_AddNewRow_txtKodeItem", "PB002", "!Retur_AddNewRow_txtKodeItem")
+        Post(page, "Retur_AddNewRow_txtKodeItem", "BLI0000002", "!Retur_AddNewRow_txtKodeItem")
         Post(page, "Retur_AddNewRow_txtKuantitas", "101", "Retur_btnAddNewRow", "Simpan Item")
         Assert.Contains("Jumlah Qty Retur tidak boleh lebih dari Qty Penerimaan !", page.Html)
     End Sub
