@@ -21,13 +21,13 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
 #Region "PROCEDURE"
         Private Sub setToolbarVisibleButton()
             With CSSToolbar
-                .set_VisibleButton(CSSToolbarItem.tidPrint, False)
-                .set_VisibleButton(CSSToolbarItem.tidVoid, False)
+                .VisibleButton(CSSToolbarItem.tidPrint) = False
+                .VisibleButton(CSSToolbarItem.tidVoid) = False
                 ' Save and Approve follow edit rights and Delete follows delete rights. Print and
                 ' Void are hidden here; _Open shows Void only for posted records.
-                .set_VisibleButton(CSSToolbarItem.tidSave, AllowEdit(MODULE_ID.Trim))
-                .set_VisibleButton(CSSToolbarItem.tidApprove, AllowEdit(MODULE_ID.Trim))
-                .set_VisibleButton(CSSToolbarItem.tidDelete, AllowDelete(MODULE_ID.Trim))
+                .VisibleButton(CSSToolbarItem.tidSave) = AllowEdit(MODULE_ID.Trim)
+                .VisibleButton(CSSToolbarItem.tidApprove) = AllowEdit(MODULE_ID.Trim)
+                .VisibleButton(CSSToolbarItem.tidDelete) = AllowDelete(MODULE_ID.Trim)
             End With
             btnBayar.Enabled = AllowEdit(MODULE_ID)
             btnAddNewRow.Enabled = AllowEdit(MODULE_ID)
@@ -474,10 +474,10 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
                         gridResep.Columns(1).Visible = False
                         ShowPanel(pnlPosting, True)
                         With CSSToolbar
-                            .set_VisibleButton(CSSToolbarItem.tidApprove, False)
-                            .set_VisibleButton(CSSToolbarItem.tidSave, False)
-                            .set_VisibleButton(CSSToolbarItem.tidDelete, False)
-                            .set_VisibleButton(CSSToolbarItem.tidVoid, True)
+                            .VisibleButton(CSSToolbarItem.tidApprove) = False
+                            .VisibleButton(CSSToolbarItem.tidSave) = False
+                            .VisibleButton(CSSToolbarItem.tidDelete) = False
+                            .VisibleButton(CSSToolbarItem.tidVoid) = True
                         End With
                     Else
                         btnReCalculate.Enabled = True

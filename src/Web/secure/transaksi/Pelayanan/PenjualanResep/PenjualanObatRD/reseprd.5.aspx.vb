@@ -34,20 +34,20 @@ Partial Class reseprd
                 is_update = False
             Else
                 .Noresep = Trim(txtNoResep.Text)
-                .Counter = Trim(txtCounter.Text)
+                .Counter = New SqlTypes.SqlGuid(Trim(txtCounter.Text))
                 is_update = (.SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0)
             End If
             .Noresep = Trim(txtNoResep.Text)
             If Len(txtCounter.Text.ToString.Trim) > 0 Then
-                .Counter = Trim(txtCounter.Text)
+                .Counter = New SqlTypes.SqlGuid(Trim(txtCounter.Text))
             End If
             .Kdlokasi = ddlLokasi.SelectedItem.Value
             .Jenis = chkR.Checked
             If chkR.Checked = False Then
-                .IkutObat = ddlR.SelectedItem.Value
+                .IkutObat = New SqlTypes.SqlGuid(ddlR.SelectedItem.Value)
             Else
                 If is_update Then
-                    .IkutObat = Trim(txtCounter.Text)
+                    .IkutObat = New SqlTypes.SqlGuid(Trim(txtCounter.Text))
                 End If
             End If
             .Tipe = IIf(AddNewRow_rbtnSatuan.Checked = True, 1, 2)
@@ -113,7 +113,7 @@ Partial Class reseprd
             .AturanPakaiLain = AddNewRow_txtAturanPakaiLain.Text.Trim
             .ObatDalam = chkObatDalam.Checked
             If is_update Then
-                .Counter = txtCounter.Text
+                .Counter = New SqlTypes.SqlGuid(txtCounter.Text)
                 i_RowsAffected = .Update()
                 CommonFunction.ShowPanel(PanelROPAddNewRow, False)
             Else
@@ -121,8 +121,8 @@ Partial Class reseprd
             End If
             If chkR.Checked = False Then
                 .Noresep = Trim(txtNoResep.Text)
-                .Counter = Trim(ddlR.SelectedItem.Value)
-                .IkutObat = ddlR.SelectedItem.Value
+                .Counter = New SqlTypes.SqlGuid(Trim(ddlR.SelectedItem.Value))
+                .IkutObat = New SqlTypes.SqlGuid(ddlR.SelectedItem.Value)
                 .UpdateIkutObat()
             End If
 
@@ -146,7 +146,7 @@ Partial Class reseprd
         Dim resepDTDAL As New DRAVANIX.BussinessRules.RawatDarurat.resepDt
         With resepDTDAL
             .Noresep = Trim(txtNoResep.Text)
-            .Counter = Trim(txtCounter.Text)
+            .Counter = New SqlTypes.SqlGuid(Trim(txtCounter.Text))
             .Delete()
         End With
         resepDTDAL.Dispose()

@@ -474,7 +474,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
 
         '-------------------------- CETAK LABEL -----------------------
 
-        Private Sub btnObatDalamLuar_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub btnObatDalamLuar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnObatDalamLuar.Click
             CetakEtiket()
         End Sub
 

@@ -120,7 +120,7 @@ Partial Public Class reseprj
 
                 End If
 
-            Case CSSToolbarItem.tidShow
+            Case CSSToolbarItem.tidNew
                 CommonFunction.ShowPanel(PanelROPAddNewRow, False)
                 ' The query string is read again first because prepareScreen uses the registration
                 ' number it sets for the patient banner.
@@ -150,7 +150,7 @@ Partial Public Class reseprj
                 Else
                     _save(False, False, False, False)
                 End If
-            Case CSSToolbarItem.tidUnPost
+            Case CSSToolbarItem.tidVoid
                 Dim x As Boolean
                 x = IsPosting()
                 ' Unposting runs only for a posted transaction. Otherwise the command does

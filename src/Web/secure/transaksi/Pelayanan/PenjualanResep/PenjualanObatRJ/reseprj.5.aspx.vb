@@ -485,7 +485,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
 
 #Region "Button Add New Row Bahan"
 
-        Private Sub btnObatDalamLuar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Private Sub btnObatDalamLuar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnObatDalamLuar.Click
             CetakEtiket()
         End Sub
 

@@ -199,7 +199,7 @@ Partial Public Class reseprj
         End If
     End Sub
 
-    Private Sub btnCetakResepDokter_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnCetakResepDokter_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCetakResepDokter.Click
         Dim oReport As New DRAVANIX.Common.BussinessRules.MyReport
         With oReport
             ' Report parameters are positional, so their order here must match the report's
@@ -217,7 +217,7 @@ Partial Public Class reseprj
 #End Region
 
 #Region " Button Action "
-    Private Sub btnRightPanelPrint_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs)
+    Private Sub btnRightPanelPrint_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnRightPanelPrint.Click
         ' A value not listed below matches no case and prints nothing.
         Select Case rdbCetakan.SelectedValue
             Case "ctkNotaResep"
@@ -275,7 +275,7 @@ Partial Public Class reseprj
                 oReport = Nothing
         End Select
     End Sub
-    Private Sub btnRightPanelPrintEtiket_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs)
+    Private Sub btnRightPanelPrintEtiket_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnRightPanelPrintEtiket.Click
         ' Label printing runs only when the DirectPrint setting for "RS_" is exactly "1".
         ' Otherwise the click does nothing.
         If DRAVANIX.Common.Methods.GetSettingParameter("DirectPrint", "RS_") = "1" Then
