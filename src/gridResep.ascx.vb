@@ -1,8 +1,8 @@
 ''' <summary>
-''' Page class with no behaviour of its own; its Init and Load handlers do nothing.
+''' User control with no behaviour of its own; its Init and Load handlers do nothing.
 ''' </summary>
 Public Class gridResep_Incl
-    Inherits System.Web.UI.Page
+    Inherits System.Web.UI.UserControl
 
 #Region " Web Form Designer Generated Code "
 

@@ -1,7 +1,7 @@
 Imports DRAVANIX.BussinessRules
 
 Partial Public Class InformasiPasienRD_incl
-    Inherits System.Web.UI.Page
+    Inherits System.Web.UI.UserControl
 
 #Region " Web Form Designer Generated Code "
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()

@@ -330,6 +330,8 @@ Namespace BussinessRules
                 _kdperusahaan = ProcessNull.GetString(row("kdperusahaan"))
                 _nminstansi = ProcessNull.GetString(row("nminstansi"))
                 _nomember = ProcessNull.GetString(row("nomember"))
+                _StatusPasien = ProcessNull.GetString(row("StatusPasien"))
+                _Alergi = ProcessNull.GetString(row("Alergi"))
             End If
             Return myDataTable
         End Function

@@ -32,12 +32,13 @@ Namespace SqlServerStandIn
                             table.Key.AddRange(args)
                         Case "column"
                             If table Is Nothing Then Throw New FormatException("column outside a table section")
-                            Dim m As Match = Regex.Match(rest, "^(\S+)\s+(\S+?)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?(\s+identity)?$", RegexOptions.IgnoreCase)
-                            If Not m.Success Then Throw New FormatException("column <name> <type>[(size)] [identity]")
+                            Dim m As Match = Regex.Match(rest, "^(\S+)\s+(\S+?)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?(\s+identity)?(\s+default\s+(.+))?$", RegexOptions.IgnoreCase)
+                            If Not m.Success Then Throw New FormatException("column <name> <type>[(size)] [identity] [default <value>]")
                             Dim c As Column = table.Columns.Find(Function(x) String.Equals(x.Name, m.Groups(1).Value, StringComparison.OrdinalIgnoreCase))
                             If c Is Nothing Then c = table.AddColumn(m.Groups(1).Value)
                             c.Type = ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value)
                             c.Identity = m.Groups(7).Success
+                            c.DefaultValue = If(m.Groups(8).Success, SplitValues(m.Groups(9).Value)(0), Nothing)
                         Case "row"
                             If table Is Nothing Then Throw New FormatException("row outside a table section")
                             Dim values As List(Of String) = SplitValues(rest)
@@ -68,8 +69,15 @@ Namespace SqlServerStandIn
                             table = Nothing
                         Case "param"
                             If route Is Nothing Then Throw New FormatException("param outside a proc section")
-                            If args.Length <> 2 OrElse Not args(0).StartsWith("@") Then Throw New FormatException("param @<name> <length>")
-                            route.Params.Add(New KeyValuePair(Of String, Integer)(args(0), Integer.Parse(args(1), CultureInfo.InvariantCulture)))
+                            If args.Length = 3 AndAlso args(0).StartsWith("@") AndAlso args(1).ToLowerInvariant() = "as" Then
+                                route.Aliases(args(0)) = args(2)
+                            Else
+                                If args.Length <> 2 OrElse Not args(0).StartsWith("@") Then Throw New FormatException("param @<name> <length> | param @<name> as <column>")
+                                route.Params.Add(New KeyValuePair(Of String, Integer)(args(0), Integer.Parse(args(1), CultureInfo.InvariantCulture)))
+                            End If
+                        Case "result"
+                            If route Is Nothing OrElse args.Length <> 2 Then Throw New FormatException("result <name> <column>[+<column>...] (in a proc section)")
+                            route.Results.Add(New KeyValuePair(Of String, String())(args(0), args(1).Split("+"c)))
                         Case Else
                             Throw New FormatException("unknown statement '" & word & "'")
                     End Select

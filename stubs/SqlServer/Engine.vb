@@ -91,6 +91,7 @@ Namespace SqlServerStandIn
         Public Type As SqlType          ' Nothing when the column was made by a parameter
         Public Seen As SqlType          ' the type of the first value stored in it
         Public Identity As Boolean
+        Public DefaultValue As String   ' what an Insert stores when no parameter gives a value (Nothing: NULL)
     End Class
 
     Public Class Table
@@ -146,6 +147,8 @@ Namespace SqlServerStandIn
         Public Table As String
         Public Params As New List(Of KeyValuePair(Of String, Integer))   ' for the syscolumns query
         Public Column As String, ResultName As String                      ' max: the column and its result name
+        Public Aliases As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)  ' @parameter -> the column it stands for
+        Public Results As New List(Of KeyValuePair(Of String, String()))  ' select: extra result columns, each the sum of columns
     End Class
 
     ''' <summary>An error the server reports with an ERROR token (number as SQL Server gives it).</summary>
@@ -279,6 +282,13 @@ Namespace SqlServerStandIn
         ''' <summary>Runs a stored procedure called as RPC.</summary>
         Public Function Execute(ByVal procName As String, ByVal params As List(Of Param), ByVal tx As Transaction) As Outcome
             Dim proc As String = PlainName(procName)
+            Dim aliased As Route = Nothing
+            If Routes.TryGetValue(proc, aliased) Then
+                For Each p As Param In params
+                    Dim column As String = Nothing
+                    If aliased.Aliases.TryGetValue(p.Name, column) Then p.Name = "@" & column
+                Next
+            End If
             Dim tableName As String = Nothing
             Dim op As Operation = Resolve(proc, tableName)
             Dim o As New Outcome
@@ -307,6 +317,7 @@ Namespace SqlServerStandIn
                         AddSet(o, t, t.Rows)
                     Case Operation.Select
                         AddSet(o, t, t.Rows.FindAll(Function(r) Matches(t, r, inputs, False)))
+                        AddResults(o, proc)
                     Case Operation.Search
                         Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) Matches(t, r, inputs, True))
                         AddSet(o, t, rows)
@@ -338,6 +349,11 @@ Namespace SqlServerStandIn
                 If c.Seen Is Nothing Then c.Seen = p.Type
             Next
             FillIdentities(t, row)
+            For Each c As Column In t.Columns
+                If c.DefaultValue IsNot Nothing AndAlso (Not row.ContainsKey(c.Name) OrElse row(c.Name).Value Is Nothing) Then
+                    row(c.Name) = New Cell With {.Type = c.Type, .Value = Convert(c.DefaultValue, c.Type)}
+                End If
+            Next
             If t.Key.Count > 0 AndAlso t.Key.TrueForAll(Function(k) row.ContainsKey(k) AndAlso row(k).Value IsNot Nothing) Then
                 For Each r As Dictionary(Of String, Cell) In t.Rows
                     If t.Key.TrueForAll(Function(k) r.ContainsKey(k) AndAlso SameValue(r(k).Value, row(k).Value)) Then
@@ -621,6 +637,32 @@ Namespace SqlServerStandIn
                 rs.Rows.Add(values)
             Next
             o.Sets.Add(rs)
+        End Sub
+
+        ''' <summary>Appends the route's result columns to the answer of a select: each holds, per row, the sum of
+        ''' the columns it names (a column the answer lacks, or NULL, counts 0).</summary>
+        Private Sub AddResults(ByVal o As Outcome, ByVal proc As String)
+            Dim r As Route = Nothing
+            If o.Sets.Count = 0 OrElse Not Routes.TryGetValue(proc, r) OrElse r.Results.Count = 0 Then Return
+            Dim rs As ResultSet = o.Sets(0)
+            Dim number As New SqlType(SqlKind.Float)
+            For Each result As KeyValuePair(Of String, String()) In r.Results
+                Dim sources As New List(Of Integer)
+                For Each name As String In result.Value
+                    sources.Add(rs.Names.FindIndex(Function(x) Same(x, name)))
+                Next
+                rs.Names.Add(result.Key) : rs.Types.Add(number)
+                For i As Integer = 0 To rs.Rows.Count - 1
+                    Dim sum As Double = 0
+                    For Each j As Integer In sources
+                        If j >= 0 AndAlso rs.Rows(i)(j) IsNot Nothing Then sum += CDbl(Convert(rs.Rows(i)(j), number))
+                    Next
+                    Dim values As Object() = rs.Rows(i)
+                    ReDim Preserve values(values.Length)
+                    values(values.Length - 1) = sum
+                    rs.Rows(i) = values
+                Next
+            Next
         End Sub
 
         ''' <summary>A text command (SQL batch or sp_executesql). Only the syscolumns query of SearchEngine is
