@@ -639,27 +639,55 @@ Namespace SqlServerStandIn
             o.Sets.Add(rs)
         End Sub
 
-        ''' <summary>Appends the route's result columns to the answer of a select: each holds, per row, the sum of
-        ''' the columns it names (a column the answer lacks, or NULL, counts 0).</summary>
+        ''' <summary>Appends the route's result columns to the answer of a select, per row: one column copies that
+        ''' column; several (a+b) hold their sum (a column the answer lacks, or NULL, counts 0); Table.column with a
+        ''' key column k (or k=kt) takes that column of the first row of Table whose k (kt) has this row's k.</summary>
         Private Sub AddResults(ByVal o As Outcome, ByVal proc As String)
             Dim r As Route = Nothing
             If o.Sets.Count = 0 OrElse Not Routes.TryGetValue(proc, r) OrElse r.Results.Count = 0 Then Return
             Dim rs As ResultSet = o.Sets(0)
             Dim number As New SqlType(SqlKind.Float)
             For Each result As KeyValuePair(Of String, String()) In r.Results
+                Dim spec As String() = result.Value
                 Dim sources As New List(Of Integer)
-                For Each name As String In result.Value
+                Dim keyHere As String = If(spec.Length = 2, spec(1).Split("="c)(0), Nothing)
+                Dim keyThere As String = If(spec.Length = 2, spec(1).Split("="c).Last(), Nothing)
+                For Each name As String In If(spec.Length = 2, New String() {keyHere}, spec(0).Split("+"c))
                     sources.Add(rs.Names.FindIndex(Function(x) Same(x, name)))
                 Next
-                rs.Names.Add(result.Key) : rs.Types.Add(number)
+                Dim other As Table = Nothing
+                Dim otherColumn As String = Nothing
+                Dim type As SqlType = number
+                If spec.Length = 2 Then
+                    Dim dot As Integer = spec(0).IndexOf("."c)
+                    Tables.TryGetValue(spec(0).Substring(0, dot), other)
+                    otherColumn = spec(0).Substring(dot + 1)
+                    Dim declared As Column = If(other Is Nothing, Nothing, other.Columns.Find(Function(c) Same(c.Name, otherColumn)))
+                    type = If(declared IsNot Nothing AndAlso declared.Type IsNot Nothing, declared.Type, New SqlType(SqlKind.NVarChar, 4000))
+                ElseIf sources.Count = 1 AndAlso sources(0) >= 0 Then
+                    type = rs.Types(sources(0))
+                End If
+                rs.Names.Add(result.Key) : rs.Types.Add(type)
                 For i As Integer = 0 To rs.Rows.Count - 1
-                    Dim sum As Double = 0
-                    For Each j As Integer In sources
-                        If j >= 0 AndAlso rs.Rows(i)(j) IsNot Nothing Then sum += CDbl(Convert(rs.Rows(i)(j), number))
-                    Next
+                    Dim value As Object = Nothing
+                    If spec.Length = 2 Then
+                        Dim key As Object = If(sources(0) >= 0, rs.Rows(i)(sources(0)), Nothing)
+                        If other IsNot Nothing AndAlso key IsNot Nothing Then
+                            Dim match As Dictionary(Of String, Cell) = other.Rows.Find(Function(x) x.ContainsKey(keyThere) AndAlso SameValue(x(keyThere).Value, key))
+                            If match IsNot Nothing AndAlso match.ContainsKey(otherColumn) Then value = Convert(match(otherColumn).Value, type)
+                        End If
+                    ElseIf sources.Count = 1 Then
+                        If sources(0) >= 0 Then value = rs.Rows(i)(sources(0))
+                    Else
+                        Dim sum As Double = 0
+                        For Each j As Integer In sources
+                            If j >= 0 AndAlso rs.Rows(i)(j) IsNot Nothing Then sum += CDbl(Convert(rs.Rows(i)(j), number))
+                        Next
+                        value = sum
+                    End If
                     Dim values As Object() = rs.Rows(i)
                     ReDim Preserve values(values.Length)
-                    values(values.Length - 1) = sum
+                    values(values.Length - 1) = value
                     rs.Rows(i) = values
                 Next
             Next

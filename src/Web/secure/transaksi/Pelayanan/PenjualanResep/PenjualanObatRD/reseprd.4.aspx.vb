@@ -49,7 +49,7 @@ Partial Public Class reseprd
             ' posting and worklist steps below read the prescription number from there.
             If Len(Trim(txtNoResep.Text)) = 0 Then
                 .Noresep = .GetNewNoResep
-                txtNoResep.Text = .GetNewNoResep
+                txtNoResep.Text = .Noresep.Value.Trim
             Else
                 .Noresep = Trim(txtNoResep.Text)
             End If

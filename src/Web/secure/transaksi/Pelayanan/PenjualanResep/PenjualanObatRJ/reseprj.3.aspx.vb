@@ -294,7 +294,7 @@ Partial Public Class reseprj
                 ' Later steps read the prescription number back from txtNoResep, such as the
                 ' work-list NoTransaksi and the approval check, so the new number must be written
                 ' into the box here.
-                txtNoResep.Text = .GetNewNoResep.Trim().ToString()
+                txtNoResep.Text = .Noresep.Value.Trim()
             Else
                 .Noresep = New SqlString(Trim(txtNoResep.Text))
             End If
