@@ -36,8 +36,8 @@ Partial Public Class ResepRdSelReg : Inherits PageBase
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim sbScript As New Text.StringBuilder
-        sbScript.Append("<script language=JavaScript> function openResepRD(nobukti, noresep, nojo, kdlayan){" & Environment.NewLine)
-        sbScript.Append("var url = '" & PageBase.UrlBase & "/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRD/reseprd.aspx?nb='+nobukti+'&nr='+noresep+'&no='+nojo+'&kl='+kdlayan;" & Environment.NewLine)
+        sbScript.Append("<script language=JavaScript> function openResepRD(nobukti, noresep, nojo, kdlayan, noreg){" & Environment.NewLine)
+        sbScript.Append("var url = '" & PageBase.UrlBase & "/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRD/reseprd.aspx?nb='+nobukti+'&nt='+noresep+'&no='+nojo+'&kl='+kdlayan+'&nr='+noreg;" & Environment.NewLine)
         sbScript.Append("window.location.href = url;}</script>")
         ' The key keeps the script from being registered twice when the page is built more than
         ' once.
@@ -173,9 +173,9 @@ Partial Public Class ResepRdSelReg : Inherits PageBase
                 Else
                     e.Item.Attributes.Add("onmouseout", "javascript:this.style.backgroundColor='#eeeeee';this.style.color='#000000';")
                 End If
-                ' The argument order must match openResepRD(nobukti, noresep, nojo, kdlayan),
-                ' which maps them to the nb, nr, no and kl query keys.
-                e.Item.Attributes.Add("onclick", "javascript:openResepRD('" & ID & "', '" & noresep & "', '" & NoJO & "', '" & kdlayan & "')")
+                ' The argument order must match openResepRD(nobukti, noresep, nojo, kdlayan, noreg),
+                ' which maps them to the nb, nt, no, kl and nr query keys (kddokter holds "noreg").
+                e.Item.Attributes.Add("onclick", "javascript:openResepRD('" & ID & "', '" & noresep & "', '" & NoJO & "', '" & kdlayan & "', '" & kddokter & "')")
 
 
                 varKetGolBahaya = tmpKetGolBahaya.Trim
@@ -218,9 +218,9 @@ Partial Public Class ResepRdSelReg : Inherits PageBase
         End With
         reg.Dispose()
         reg = Nothing
-        ' The page is opened with the typed registration number and the doctor code from that
+        ' The page is opened with the typed registration number (nr); it reads the doctor from that
         ' registration.
-        Response.Redirect(PageBase.UrlBase & "/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRD/reseprd.aspx/?&id=" & txtNoReg.Text.Trim & "&kddokter=" & kddokter)
+        Response.Redirect(PageBase.UrlBase & "/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRD/reseprd.aspx/?no=&nb=&nt=&kl=&nr=" & txtNoReg.Text.Trim)
     End Sub
 
     Private Sub lbtnRefresh_Clicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles lbtnRefresh.Click
@@ -330,7 +330,7 @@ Partial Public Class ResepRdSelReg : Inherits PageBase
                 End If
                 ' This list passes only the receipt number; the other three arguments are sent
                 ' empty.
-                e.Item.Attributes.Add("onclick", "javascript:openResepRD('" & id & "', '', '', '')")
+                e.Item.Attributes.Add("onclick", "javascript:openResepRD('" & id & "', '', '', '', '')")
         End Select
     End Sub
 

@@ -50,7 +50,7 @@ Partial Class reseprd
                     .IkutObat = New SqlTypes.SqlGuid(Trim(txtCounter.Text))
                 End If
             End If
-            .Tipe = IIf(AddNewRow_rbtnSatuan.Checked = True, 1, 2)
+            .Tipe = New SqlTypes.SqlDouble(IIf(AddNewRow_rbtnSatuan.Checked = True, 1, 2))
             If PanelSubsObat.Visible Then
                 .Kdbarang = Trim(AddNewRow_txtSubsBarang.Text)
             Else

@@ -30,8 +30,8 @@ Public Class ResepRj_SelReg
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim sbRes As New Text.StringBuilder
-        sbRes.Append("<script language=JavaScript> function openResepRJ(snobukti, snoresep, snojo, skdlayan){" & System.Environment.NewLine)
-        sbRes.Append("var url = '" & UrlBase & "/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRJ/reseprj.aspx?nb='+snobukti+'&nr='+snoresep+'&no='+snojo+'&kl='+skdlayan;" & System.Environment.NewLine)
+        sbRes.Append("<script language=JavaScript> function openResepRJ(snobukti, snoresep, snojo, skdlayan, snoreg){" & System.Environment.NewLine)
+        sbRes.Append("var url = '" & UrlBase & "/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRJ/reseprj.aspx?nb='+snobukti+'&nt='+snoresep+'&no='+snojo+'&kl='+skdlayan+'&nr='+snoreg;" & System.Environment.NewLine)
         ' The closing tag is built from three appends, which together emit "</script>" to end the
         ' block.
         sbRes.Append("window.location.href = url;}<")
@@ -158,9 +158,9 @@ Public Class ResepRj_SelReg
             e.Item.Attributes.Add("onmouseout", "javascript:this.style.backgroundColor='#eeeeee';this.style.color='#000000';")
         End If
 
-        ' Calls the function registered in Page_Load. The arguments map in order to nb, nr, no and
-        ' kl.
-        e.Item.Attributes.Add("onclick", "javascript:openResepRJ('" & nobukti & "', '" & notransaksi & "', '" & nojo & "', '" & kdlayan & "')")
+        ' Calls the function registered in Page_Load. The arguments map in order to nb, nt, no, kl
+        ' and nr.
+        e.Item.Attributes.Add("onclick", "javascript:openResepRJ('" & nobukti & "', '" & notransaksi & "', '" & nojo & "', '" & kdlayan & "', '" & strNoRegistrasi & "')")
 
     End Sub
 
@@ -180,7 +180,7 @@ Public Class ResepRj_SelReg
             Dim myVar As New SetVar
             Dim strKodeInstalasiFM As String = myVar.GetValue("kdlayanfm", "FM_")
             With oWorkList
-                Response.Redirect(UrlBase + "/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRJ/reseprj.aspx/?no=" + _
+                Response.Redirect(UrlBase + "/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRJ/reseprj.aspx/?nt=&no=" + _
                                .NoJO.Trim + _
                                "&nb=" + .NoBukti.Trim + _
                                "&nr=" + .NoReg + _
