@@ -1,0 +1,212 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>
+''' Outpatient (RJ) and emergency (RD) prescription sales (issue 7): the pickers open the sale pages
+''' with a registration; on reseprj and reseprd lines are added, one is voided, the prescription is
+''' saved, posted and read back, an unknown item is refused, and the labels reach the spool file.
+''' </summary>
+Public Class SalesRjRdTests
+    Private Const RJ As String = "/Web/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRJ/"
+    Private Const RD As String = "/Web/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRD/"
+
+    Private Shared Function LogIn() As WebPage
+        Dim page As New WebPage()
+        page.Open("/Web/Login.aspx")
+        page.PostBack("txtUserID", "admin", "btnLogin", "Login")
+        Return page
+    End Function
+
+    ''' <summary>Posts the form as a browser does: every field with its value, then the given ones.</summary>
+    Private Shared Sub Post(ByVal page As WebPage, ByVal ParamArray nameValues() As String)
+        Dim fields As New Dictionary(Of String, String)
+        For Each m As Match In Regex.Matches(page.Html, "<input[^>]*>")
+            Dim name As Match = Regex.Match(m.Value, "name=""([^""]*)""")
+            Dim type As String = Regex.Match(m.Value, "type=""([^""]*)""").Groups(1).Value
+            If Not name.Success OrElse name.Groups(1).Value.StartsWith("__") OrElse type = "submit" OrElse type = "image" Then Continue For
+            If (type = "checkbox" OrElse type = "radio") AndAlso Not m.Value.Contains("checked") Then Continue For
+            Dim value As Match = Regex.Match(m.Value, "value=""([^""]*)""")
+            fields(name.Groups(1).Value) = If(value.Success, Net.WebUtility.HtmlDecode(value.Groups(1).Value), If(type = "checkbox", "on", ""))
+        Next
+        For Each m As Match In Regex.Matches(page.Html, "<select[^>]*name=""([^""]*)""[^>]*>(.*?)</select>", RegexOptions.Singleline)
+            Dim selected As Match = Regex.Match(m.Groups(2).Value, "<option selected=""selected"" value=""([^""]*)""")
+            If Not selected.Success Then selected = Regex.Match(m.Groups(2).Value, "<option[^>]*value=""([^""]*)""")
+            If selected.Success Then fields(m.Groups(1).Value) = Net.WebUtility.HtmlDecode(selected.Groups(1).Value)
+        Next
+        For i As Integer = 0 To nameValues.Length - 2 Step 2
+            fields(nameValues(i)) = nameValues(i + 1)
+        Next
+        Dim all As New List(Of String)
+        For Each kv As KeyValuePair(Of String, String) In fields
+            all.Add(kv.Key) : all.Add(kv.Value)
+        Next
+        page.PostBack(all.ToArray())
+    End Sub
+
+    Private Shared Function Value(ByVal page As WebPage, ByVal id As String) As String
+        Dim tag As String = Regex.Match(page.Html, "<input[^>]*\sid=""" & id & """[^>]*>").Value
+        Return Net.WebUtility.HtmlDecode(Regex.Match(tag, "value=""([^""]*)""").Groups(1).Value)
+    End Function
+
+    ''' <summary>Opens the sale page of a registration as its picker's row does.</summary>
+    Private Shared Function OpenSale(ByVal folderAndPage As String, ByVal noBukti As String, ByVal noReg As String) As WebPage
+        Dim page As WebPage = LogIn()
+        page.Open(folderAndPage & "?nb=" & noBukti & "&nt=&no=&kl=FAR&nr=" & noReg)
+        Return page
+    End Function
+
+    Private Shared Sub AddLine(ByVal page As WebPage, ByVal code As String, ByVal quantity As String)
+        Post(page, "__EVENTTARGET", "gridResep$ctl00$_lbtnAddNewRow")
+        Post(page, "__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", code)
+        Post(page, "AddNewRow_txtJumlahObat", quantity, "AddNewRow_txtAturanPakai", "3X1", "btnAddNewRow", "Simpan Item")
+    End Sub
+
+    Private Shared Function ItemCodes(ByVal page As WebPage) As List(Of String)
+        Dim codes As New List(Of String)
+        For Each m As Match In Regex.Matches(page.Html, "id=""gridResep_ctl\d+__lblKodeItem[^""]*"">([^<]*)<")
+            codes.Add(m.Groups(1).Value)
+        Next
+        Return codes
+    End Function
+
+    ''' <summary>Two lines and a third that is voided; saved, posted and opened again by its number.</summary>
+    Private Shared Sub SellPostAndReadBack(ByVal folderAndPage As String, ByVal noBukti As String, ByVal noReg As String, ByVal total As String)
+        Dim page As WebPage = OpenSale(folderAndPage, noBukti, noReg)
+        AddLine(page, "RJ7OB01", "10")
+        AddLine(page, "RJ7OB02", "6")
+        AddLine(page, "RJ7OB03", "4")
+        Dim noResep As String = Value(page, "txtNoResep")
+        Assert.Equal({"RJ7OB01", "RJ7OB02", "RJ7OB03"}, ItemCodes(page))
+        Post(page, "gridResep$ctl03$__ibtnDelete.x", "1", "gridResep$ctl03$__ibtnDelete.y", "1")
+        Assert.Equal({"RJ7OB01", "RJ7OB02"}, ItemCodes(page))
+        Post(page, "btnDone", "Selesai")
+        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
+
+        Dim again As WebPage = LogIn()
+        again.Open(folderAndPage & "?nb=&nt=" & noResep & "&no=&kl=&nr=")
+        Assert.Equal(noResep, Value(again, "txtNoResep"))
+        Assert.Contains("checked=""checked""", Regex.Match(again.Html, "<input id=""chkPosting""[^>]*>").Value)
+        Assert.Equal({"RJ7OB01", "RJ7OB02"}, ItemCodes(again))
+        Assert.Equal(total, Value(again, "lblTotal"))
+    End Sub
+
+    Private Shared Sub UnknownItemIsRefused(ByVal folderAndPage As String, ByVal noBukti As String, ByVal noReg As String)
+        Dim page As WebPage = OpenSale(folderAndPage, noBukti, noReg)
+        AddLine(page, "RJ7XX99", "5")
+        Assert.Contains("Maaf, Kuantitas barang anda kurang atau sama dengan nol", page.Html)
+    End Sub
+
+    Private Shared Sub LabelReachesTheSpoolFile(ByVal folderAndPage As String, ByVal noBukti As String, ByVal noReg As String, ByVal patient As String)
+        Dim page As WebPage = OpenSale(folderAndPage, noBukti, noReg)
+        AddLine(page, "RJ7OB01", "10")
+        Dim noResep As String = Value(page, "txtNoResep")
+        Post(page, "btnDone", "Selesai")
+        Post(page, "rdbEtiket", "ETIKET-FARMASI", "btnRightPanelPrintEtiket.x", "1", "btnRightPanelPrintEtiket.y", "1")
+        Dim spool As String = IO.Path.Combine(SrcFolder(), "App_Data", "spool", "ETIKET-FARMASI")
+        Dim text As String = IO.File.ReadAllText(spool)
+        Assert.Contains("^FD" & noResep & "^FS", text)
+        Assert.Contains("^FDPro: " & patient, text.Substring(text.LastIndexOf(noResep)))
+    End Sub
+
+    Private Shared Function SrcFolder() As String
+        Dim dir As New IO.DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        Do Until IO.File.Exists(IO.Path.Combine(dir.FullName, "src", "DRAVANIX.vbproj"))
+            dir = dir.Parent
+        Loop
+        Return IO.Path.Combine(dir.FullName, "src")
+    End Function
+
+    <Fact>
+    Public Sub RjPickerFromTheMenuOpensTheSaleOfTheRegistration()
+        Dim page As WebPage = LogIn()
+        Assert.Contains("href=""" & RJ & "ResepRj_SelReg.aspx""", page.Html)
+        page.Open(RJ & "ResepRj_SelReg.aspx")
+        Dim row As Match = Regex.Match(page.Html, "openResepRJ\(&#39;(.*?)&#39;, &#39;(.*?)&#39;, &#39;(.*?)&#39;, &#39;(.*?)&#39;, &#39;(RJ7-0001)&#39;\)")
+        Assert.True(row.Success)
+        page.Open(RJ & "reseprj.aspx?nb=" & row.Groups(1).Value & "&nt=" & row.Groups(2).Value & "&no=" & row.Groups(3).Value & "&kl=" & row.Groups(4).Value & "&nr=" & row.Groups(5).Value)
+        Assert.Contains("07-00-01", page.Html)
+        Assert.Equal("D01", Value(page, "txtKodeDokter"))
+    End Sub
+
+    <Fact>
+    Public Sub RjPrescriptionIsSoldPostedAndReadBack()
+        SellPostAndReadBack(RJ & "reseprj.aspx", "RJ7-B0001", "RJ7-0001", "19,000.00")
+    End Sub
+
+    <Fact>
+    Public Sub RjUnknownItemCodeIsRefused()
+        UnknownItemIsRefused(RJ & "reseprj.aspx", "RJ7-B0001", "RJ7-0001")
+    End Sub
+
+    <Fact>
+    Public Sub RjLabelPrintWritesItsSpoolFile()
+        LabelReachesTheSpoolFile(RJ & "reseprj.aspx", "RJ7-B0001", "RJ7-0001", "Ani")
+    End Sub
+
+    <Fact>
+    Public Sub RjReportsOpenAtTheReportHost()
+        Dim page As WebPage = OpenSale(RJ & "reseprj.aspx", "RJ7-B0001", "RJ7-0001")
+        AddLine(page, "RJ7OB01", "10")
+        Dim noResep As String = Value(page, "txtNoResep")
+        Post(page, "btnDone", "Selesai")
+        Post(page, "PrintCetakNotaResep", "Cetak Nota")
+        Assert.Contains("/prohms/rj_print/FM/CetakNotaResepRJ.aspx?noresep=" & noResep, page.Html)
+        Post(page, "rdbCetakan", "ctkSalinanResep", "btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
+        Assert.Contains("PrintPreview.aspx?rpt=89032&par=%27" & noResep & "%27", page.Html)
+        Post(page, "btnCetakResepDokter", "Resep Dokter")
+        Assert.Contains("/pharmacy/PrintPreview.aspx?rpt=89030&par=%27" & noResep & "%27", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub RjLineWithoutItemCodeIsNotSaved()
+        Dim page As WebPage = OpenSale(RJ & "reseprj.aspx", "RJ7-B0001", "RJ7-0001")
+        Post(page, "__EVENTTARGET", "gridResep$ctl00$_lbtnAddNewRow")
+        Post(page, "AddNewRow_txtJumlahObat", "5", "AddNewRow_txtAturanPakai", "3X1", "btnAddNewRow", "Simpan Item")
+        Assert.Contains("<li>Kode Barang harus diisi", page.Html)
+        Assert.Empty(ItemCodes(page))
+    End Sub
+
+    <Fact>
+    Public Sub RjQuantityAboveTheStockIsRefused()
+        Dim page As WebPage = OpenSale(RJ & "reseprj.aspx", "RJ7-B0001", "RJ7-0001")
+        AddLine(page, "RJ7OB01", "600")
+        Assert.Contains("Parasetamol 500 mg pada gudang dan lokasi ini hanya ada 500, tidak mencukupi untuk transaksi ini", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub RdPickerFromTheMenuOpensTheSaleOfTheRegistration()
+        Dim page As WebPage = LogIn()
+        Assert.Contains("href=""" & RD & "ResepRdSelReg.aspx""", page.Html)
+        page.Open(RD & "ResepRdSelReg.aspx")
+        Dim row As Match = Regex.Match(page.Html, "openResepRD\(&#39;(.*?)&#39;, &#39;(.*?)&#39;, &#39;(.*?)&#39;, &#39;(.*?)&#39;, &#39;(RD7-0001)&#39;\)")
+        Assert.True(row.Success)
+        page.Open(RD & "reseprd.aspx?nb=" & row.Groups(1).Value & "&nt=" & row.Groups(2).Value & "&no=" & row.Groups(3).Value & "&kl=" & row.Groups(4).Value & "&nr=" & row.Groups(5).Value)
+        Assert.Contains("07-00-02", page.Html)
+        Assert.Equal("D02", Value(page, "txtKodeDokter"))
+    End Sub
+
+    <Fact>
+    Public Sub RdPrescriptionIsSoldPostedAndReadBack()
+        SellPostAndReadBack(RD & "reseprd.aspx", "RD7-B0001", "RD7-0001", "20,900.00")
+    End Sub
+
+    <Fact>
+    Public Sub RdUnknownItemCodeIsRefused()
+        UnknownItemIsRefused(RD & "reseprd.aspx", "RD7-B0001", "RD7-0001")
+    End Sub
+
+    <Fact>
+    Public Sub RdLabelPrintWritesItsSpoolFile()
+        LabelReachesTheSpoolFile(RD & "reseprd.aspx", "RD7-B0001", "RD7-0001", "Bayu")
+    End Sub
+
+    <Fact>
+    Public Sub RdRegistrationNumberOpensTheSale()
+        Dim page As WebPage = LogIn()
+        page.Open(RD & "ResepRdSelReg.aspx")
+        Post(page, "txtNoReg", "RD7-0001", "BtnNoReg", "Buka")
+        Assert.Contains("reseprd.aspx", page.Url)
+        Assert.Contains("07-00-02", page.Html)
+    End Sub
+End Class
