@@ -4,7 +4,7 @@ Imports Xunit
 ''' <summary>
 ''' Outpatient (RJ) and emergency (RD) prescription sales (issue 7): the pickers open the sale pages
 ''' with a registration; on reseprj and reseprd lines are added, one is voided, the prescription is
-''' saved, posted and read back, an unknown item is refused, and the labels reach the spool file.
+''' saved, posted, read back and unposted, an unknown item is refused, and the labels reach the spool file.
 ''' </summary>
 Public Class SalesRjRdTests
     Private Const RJ As String = "/Web/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRJ/"
@@ -69,7 +69,7 @@ Public Class SalesRjRdTests
         Return codes
     End Function
 
-    ''' <summary>Two lines and a third that is voided; saved, posted and opened again by its number.</summary>
+    ''' <summary>Two lines and a third that is voided; saved, posted, opened again by its number, unposted.</summary>
     Private Shared Sub SellPostAndReadBack(ByVal folderAndPage As String, ByVal noBukti As String, ByVal noReg As String, ByVal total As String)
         Dim page As WebPage = OpenSale(folderAndPage, noBukti, noReg)
         AddLine(page, "RJ7OB01", "10")
@@ -89,6 +89,8 @@ Public Class SalesRjRdTests
         Assert.Contains("checked=""checked""", Regex.Match(again.Html, "<input id=""chkPosting""[^>]*>").Value)
         Assert.Equal({"RJ7OB01", "RJ7OB02"}, ItemCodes(again))
         Assert.Equal(total, Value(again, "lblTotal"))
+        Post(again, "__EVENTTARGET", "CSSToolbar$lbtnVoid")
+        Assert.DoesNotContain("checked=""checked""", Regex.Match(again.Html, "<input id=""chkPosting""[^>]*>").Value)
     End Sub
 
     Private Shared Sub UnknownItemIsRefused(ByVal folderAndPage As String, ByVal noBukti As String, ByVal noReg As String)

@@ -39,6 +39,9 @@ Namespace SqlServerStandIn
                             c.Type = ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value)
                             c.Identity = m.Groups(7).Success
                             c.DefaultValue = If(m.Groups(8).Success, SplitValues(m.Groups(9).Value)(0), Nothing)
+                        Case "also"
+                            If table Is Nothing OrElse args.Length <> 1 Then Throw New FormatException("also <name> (in a table section)")
+                            Engine.TextTables(args(0)) = table
                         Case "row"
                             If table Is Nothing Then Throw New FormatException("row outside a table section")
                             Dim values As List(Of String) = SplitValues(rest)

@@ -165,6 +165,7 @@ Namespace SqlServerStandIn
     Public Module Engine
         Public ReadOnly Gate As New Object
         Public ReadOnly Tables As New Dictionary(Of String, Table)(StringComparer.OrdinalIgnoreCase)
+        Public ReadOnly TextTables As New Dictionary(Of String, Table)(StringComparer.OrdinalIgnoreCase)   ' names text SQL uses
         Public ReadOnly Routes As New Dictionary(Of String, Route)(StringComparer.OrdinalIgnoreCase)
         ' Type prefixes, written in lowercase, longest first. AliasPrefixes are those the code's parameters
         ' use; str, int, mny, bln and dt begin only field names (@dtgldistribusi is d + tgldistribusi).
@@ -693,9 +694,46 @@ Namespace SqlServerStandIn
             Next
         End Sub
 
-        ''' <summary>A text command (SQL batch or sp_executesql). Only the syscolumns query of SearchEngine is
-        ''' answered; any other text gets no rows and 0 rows affected.</summary>
+        ''' <summary>The one-table statements the code sends as text, on a table the data file names so
+        ''' ("also <name>"): update T set c = <number> where k = @p, and select c from T where k = @p. Nothing
+        ''' for any other text.</summary>
+        Private Function RunSimpleText(ByVal sql As String, ByVal params As List(Of Param)) As Outcome
+            Dim u As Match = Regex.Match(sql, "^\s*update\s+(\w+)\s+set\s+(\w+)\s*=\s*(-?\d+)\s+where\s+(\w+)\s*=\s*(@\w+)\s*$", RegexOptions.IgnoreCase)
+            Dim s As Match = Regex.Match(sql, "^\s*select\s+(\w+)\s+from\s+(\w+)\s+where\s+(\w+)\s*=\s*(@\w+)\s*$", RegexOptions.IgnoreCase)
+            Dim t As Table = Nothing
+            If Not (u.Success AndAlso TextTables.TryGetValue(u.Groups(1).Value, t)) AndAlso Not (s.Success AndAlso TextTables.TryGetValue(s.Groups(2).Value, t)) Then Return Nothing
+            Dim m As Match = If(u.Success, u, s)
+            Dim column As Column = t.Columns.Find(Function(c) Same(c.Name, If(u.Success, u.Groups(2).Value, s.Groups(1).Value)))
+            Dim key As String = If(u.Success, u.Groups(4).Value, s.Groups(3).Value)
+            Dim p As Param = params.Find(Function(x) Same(x.Name, If(u.Success, u.Groups(5).Value, s.Groups(4).Value)))
+            If column Is Nothing OrElse p Is Nothing Then Return Nothing
+            Dim o As New Outcome
+            SyncLock Gate
+                Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) r.ContainsKey(key) AndAlso SameValue(r(key).Value, p.Value))
+                If u.Success Then
+                    For Each r As Dictionary(Of String, Cell) In rows
+                        r(column.Name) = New Cell With {.Type = column.Type, .Value = Convert(u.Groups(3).Value, column.Type)}
+                    Next
+                    o.RowsAffected = rows.Count
+                Else
+                    Dim rs As New ResultSet
+                    rs.Names.Add(column.Name) : rs.Types.Add(ColumnType(t, column, rows))
+                    For Each r As Dictionary(Of String, Cell) In rows
+                        rs.Rows.Add(New Object() {If(r.ContainsKey(column.Name), Convert(r(column.Name).Value, rs.Types(0)), Nothing)})
+                    Next
+                    o.Sets.Add(rs)
+                    o.RowsAffected = -1
+                End If
+            End SyncLock
+            o.Note = "text on " & t.Name & ": " & If(o.Sets.Count > 0, o.Sets(0).Rows.Count, o.RowsAffected).ToString() & " row(s)"
+            Return o
+        End Function
+
+        ''' <summary>A text command (SQL batch or sp_executesql). The syscolumns query of SearchEngine and the
+        ''' simple statements of RunSimpleText are answered; any other text gets no rows and 0 rows affected.</summary>
         Public Function RunText(ByVal sql As String, ByVal params As List(Of Param)) As Outcome
+            Dim simple As Outcome = RunSimpleText(sql, params)
+            If simple IsNot Nothing Then Return simple
             Dim o As New Outcome With {.RowsAffected = 0, .Note = "text, empty answer"}
             Dim m As Match = Regex.Match(sql, "from\s+syscolumns\s.*object_id\s*\(\s*(@\w+)\s*\)", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If Not m.Success Then Return o
