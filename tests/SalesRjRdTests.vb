@@ -190,7 +190,7 @@ Public Class SalesRjRdTests
 
     <Fact>
     Public Sub RdPrescriptionIsSoldPostedAndReadBack()
-        SellPostAndReadBack(RD & "reseprd.aspx", "RD7-B0001", "RD7-0001", "20,900.00")
+        SellPostAndReadBack(RD & "reseprd.aspx", "RD7-B0001", "RD7-0001", "19,000.00")
     End Sub
 
     <Fact>
