@@ -72,13 +72,13 @@ Public Class SalesRjRdTests
     ''' <summary>Two lines and a third that is voided; saved, posted, opened again by its number, unposted.</summary>
     Private Shared Sub SellPostAndReadBack(ByVal folderAndPage As String, ByVal noBukti As String, ByVal noReg As String, ByVal total As String)
         Dim page As WebPage = OpenSale(folderAndPage, noBukti, noReg)
-        AddLine(page, "RJ7OB01", "10")
-        AddLine(page, "RJ7OB02", "6")
-        AddLine(page, "RJ7OB03", "4")
+        AddLine(page, "PCT0000701", "10")
+        AddLine(page, "AMX0000702", "6")
+        AddLine(page, "VTC0000703", "4")
         Dim noResep As String = Value(page, "txtNoResep")
-        Assert.Equal({"RJ7OB01", "RJ7OB02", "RJ7OB03"}, ItemCodes(page))
+        Assert.Equal({"PCT0000701", "AMX0000702", "VTC0000703"}, ItemCodes(page))
         Post(page, "gridResep$ctl03$__ibtnDelete.x", "1", "gridResep$ctl03$__ibtnDelete.y", "1")
-        Assert.Equal({"RJ7OB01", "RJ7OB02"}, ItemCodes(page))
+        Assert.Equal({"PCT0000701", "AMX0000702"}, ItemCodes(page))
         Post(page, "btnDone", "Selesai")
         Post(page, "__EVENTTARGET", "CSSToolbar$lbtnSave")
         Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
@@ -87,7 +87,7 @@ Public Class SalesRjRdTests
         again.Open(folderAndPage & "?nb=&nt=" & noResep & "&no=&kl=&nr=")
         Assert.Equal(noResep, Value(again, "txtNoResep"))
         Assert.Contains("checked=""checked""", Regex.Match(again.Html, "<input id=""chkPosting""[^>]*>").Value)
-        Assert.Equal({"RJ7OB01", "RJ7OB02"}, ItemCodes(again))
+        Assert.Equal({"PCT0000701", "AMX0000702"}, ItemCodes(again))
         Assert.Equal(total, Value(again, "lblTotal"))
         Post(again, "__EVENTTARGET", "CSSToolbar$lbtnVoid")
         Assert.DoesNotContain("checked=""checked""", Regex.Match(again.Html, "<input id=""chkPosting""[^>]*>").Value)
@@ -101,7 +101,7 @@ Public Class SalesRjRdTests
 
     Private Shared Sub LabelReachesTheSpoolFile(ByVal folderAndPage As String, ByVal noBukti As String, ByVal noReg As String, ByVal patient As String)
         Dim page As WebPage = OpenSale(folderAndPage, noBukti, noReg)
-        AddLine(page, "RJ7OB01", "10")
+        AddLine(page, "PCT0000701", "10")
         Dim noResep As String = Value(page, "txtNoResep")
         Post(page, "btnDone", "Selesai")
         Post(page, "rdbEtiket", "ETIKET-FARMASI", "btnRightPanelPrintEtiket.x", "1", "btnRightPanelPrintEtiket.y", "1")
@@ -149,7 +149,7 @@ Public Class SalesRjRdTests
     <Fact>
     Public Sub RjReportsOpenAtTheReportHost()
         Dim page As WebPage = OpenSale(RJ & "reseprj.aspx", "RJ7-B0001", "RJ7-0001")
-        AddLine(page, "RJ7OB01", "10")
+        AddLine(page, "PCT0000701", "10")
         Dim noResep As String = Value(page, "txtNoResep")
         Post(page, "btnDone", "Selesai")
         Post(page, "PrintCetakNotaResep", "Cetak Nota")
@@ -172,7 +172,7 @@ Public Class SalesRjRdTests
     <Fact>
     Public Sub RjQuantityAboveTheStockIsRefused()
         Dim page As WebPage = OpenSale(RJ & "reseprj.aspx", "RJ7-B0001", "RJ7-0001")
-        AddLine(page, "RJ7OB01", "600")
+        AddLine(page, "PCT0000701", "600")
         Assert.Contains("Parasetamol 500 mg pada gudang dan lokasi ini hanya ada 500, tidak mencukupi untuk transaksi ini", page.Html)
     End Sub
 
