@@ -307,7 +307,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
                         Exit Sub
                     End If
                     'messagebox add edit telah memilih status bonus
-                    Bonus = False
+                    fBonus = False
                     CommonFunction.ShowPanel(panelPenerimaanAddNewRow, True)
                     Dim _chkAcc As CheckBox
                     Dim _lblCounter As Label

@@ -19,7 +19,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
         Inherits PageBase
 
 
-        Dim MODULE_ID As String
+        Dim MODULE_ID As String = "83001"
         Dim _post As Boolean
         Dim _noBukti As String
 

@@ -63,6 +63,9 @@ Partial Public Class penerimaanBarang
     Protected WithEvents btnRightPanelPrint As Global.System.Web.UI.WebControls.ImageButton
     Protected WithEvents rdbCetakan As Global.System.Web.UI.WebControls.RadioButtonList
     Protected WithEvents txtJmlLabel As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents lblNamaGudang As Global.System.Web.UI.WebControls.Label
+    Protected WithEvents lbtnGudang As Global.System.Web.UI.WebControls.LinkButton
+    Protected WithEvents lBtnNoPenerimaan As Global.System.Web.UI.WebControls.LinkButton
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         ' Setup runs only on the first request; on postbacks the controls keep their state and the
@@ -94,7 +97,7 @@ Partial Public Class penerimaanBarang
                 ' The script reads the receipt, supplier and delivery number from the browser when
                 ' clicked, so values typed after the page loaded are the ones passed to
                 ' UpdateNoFaktur.aspx.
-                btnUpdateNoFaktur.Attributes.Add("OnClick", "javascript:NewWindow('" & UrlBase & "/secure/Transaksi/Farmasi/Pembelian/PenerimaanBarang/UpdateNoFaktur.aspx?bpb=' + document.getElementById('" & txtNoPenerimaan.ClientID & "').value + '&kds=' + document.getElementById('" & txtKodeSupplier.ClientID & "').value + '&nms=' + document.getElementById('" & lblNamaSupplier.ClientID & "').value + '&nof=' + document.getElementById('" & txtNoKirim.ClientID & "').value, '_updatefaktur', 600, 400, 'no');")
+                btnUpdateNoFaktur.Attributes.Add("OnClick", "javascript:NewWindow('" & UrlBase & "/UpdateNoFaktur.aspx?bpb=' + document.getElementById('" & txtNoPenerimaan.ClientID & "').value + '&kds=' + document.getElementById('" & txtKodeSupplier.ClientID & "').value + '&nms=' + document.getElementById('" & lblNamaSupplier.ClientID & "').value + '&nof=' + document.getElementById('" & txtNoKirim.ClientID & "').value, '_updatefaktur', 600, 400, 'no');")
                 lBtnNoPenerimaan.Attributes.Add("OnClick", "ShowDialogPenerimaan('" & txtNoPenerimaan.ClientID & "');")
                 lbtnKodeSupplier.Attributes.Add("OnClick", "ShowDialogSupplierSp('" & txtKodeSupplier.ClientID & "');")
                 lBtnKodeItem.Attributes.Add("OnClick", "ShowDialogItem('" & Penerimaan_AddNewRow_txtKodeItem.ClientID & "');")
