@@ -66,6 +66,23 @@ Namespace SqlServerStandIn
                                 If isMax Then route.Column = args(3) : route.ResultName = args(5)
                             End If
                             table = Nothing
+                        Case "relation"
+                            Dim m As Match = Regex.Match(rest, "^(\S+)\s+([^.\s]+)\.(\S+)\s+([^.\s]+)\.(\S+)$")
+                            If Not m.Success Then Throw New FormatException("relation <name> <Parent>.<col>[+<col>...] <Child>.<col>[+<col>...]")
+                            Views.Relations.Add(New Relation With {.Name = m.Groups(1).Value, .Parent = m.Groups(2).Value, .ParentColumns = m.Groups(3).Value.Split("+"c), .Child = m.Groups(4).Value, .ChildColumns = m.Groups(5).Value.Split("+"c)})
+                        Case "view"
+                            If args.Length <> 2 Then Throw New FormatException("view <name> <table>")
+                            table = Engine.GetTable(args(0))
+                            Views.ViewBase(args(0)) = args(1)
+                            route = Nothing
+                        Case "compute"
+                            If table Is Nothing Then Throw New FormatException("compute outside a table or view section")
+                            Dim m As Match = Regex.Match(rest, "^(\S+)\s+([a-z0-9]+?)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?\s+(.+)$", RegexOptions.IgnoreCase)
+                            If Not m.Success Then Throw New FormatException("compute <name> <type>[(size)] <expression>")
+                            Views.AddComputed(table, m.Groups(1).Value, ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value), m.Groups(7).Value)
+                        Case "filter"
+                            If table Is Nothing OrElse Not Views.ViewBase.ContainsKey(table.Name) Then Throw New FormatException("filter outside a view section")
+                            Views.Filters(table.Name) = rest
                         Case "param"
                             If route Is Nothing Then Throw New FormatException("param outside a proc section")
                             If args.Length <> 2 OrElse Not args(0).StartsWith("@") Then Throw New FormatException("param @<name> <length>")

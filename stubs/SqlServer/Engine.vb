@@ -296,6 +296,7 @@ Namespace SqlServerStandIn
                     SetRecCount(params, 0)
                     Return o
                 End If
+                Views.Refresh(t)
                 Select Case op
                     Case Operation.Insert
                         o.RowsAffected = Insert(t, params, tx)

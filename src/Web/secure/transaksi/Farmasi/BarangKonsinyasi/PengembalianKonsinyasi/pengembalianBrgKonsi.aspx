@@ -131,7 +131,7 @@ Faktor <asp:TextBox ID="Penerimaan_AddNewRow_txtFaktor" runat="server" ReadOnly=
 </asp:TemplateColumn>
 <asp:BoundColumn DataField="nmdesc1" HeaderText="Nama Item" SortExpression="nmdesc1" />
 <asp:TemplateColumn HeaderText="Qty Kembali">
-<ItemTemplate><asp:TextBox ID="_txtQtyKembali" runat="server" Columns="6" Text='<%# DataBinder.Eval(Container.DataItem, "qty") %>' /></ItemTemplate>
+<ItemTemplate><asp:TextBox ID="_txtQtyKembali" runat="server" Columns="6" Text='<%# DataBinder.Eval(Container.DataItem, "qtysisa") %>' /></ItemTemplate>
 </asp:TemplateColumn>
 <asp:TemplateColumn HeaderText="Satuan">
 <ItemTemplate><asp:Label ID="_lblSatuan" runat="server" Text='<%# DataBinder.Eval(Container.DataItem, "satuan") %>' />

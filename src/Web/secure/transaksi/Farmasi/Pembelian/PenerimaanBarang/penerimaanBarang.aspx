@@ -142,7 +142,7 @@ Jumlah <asp:TextBox ID="Penerimaan_AddNewRow_txtJumlah" runat="server" ReadOnly=
 <ItemTemplate><asp:Label ID="_lblNoBatch" runat="server" Text='<%# DataBinder.Eval(Container.DataItem, "nobatch") %>' /></ItemTemplate>
 </asp:TemplateColumn>
 <asp:TemplateColumn HeaderText="Expired">
-<ItemTemplate><asp:Label ID="_lblExpired" runat="server" Text='<%# If(Len(Trim(DataBinder.Eval(Container.DataItem, "expired") & "")) = 8, Format(DRAVANIX.Web.CommonFunction.[CDate](Trim(DataBinder.Eval(Container.DataItem, "expired") & ""), "yyyyMMdd"), "dd-MM-yyyy"), "") %>' /></ItemTemplate>
+<ItemTemplate><asp:Label ID="_lblExpired" runat="server" Text='<%# If((DataBinder.Eval(Container.DataItem, "expired") & "").Trim().Length = 8, DRAVANIX.Web.CommonFunction.[CDate]((DataBinder.Eval(Container.DataItem, "expired") & "").Trim(), "yyyyMMdd").ToString("dd-MM-yyyy"), "") %>' /></ItemTemplate>
 </asp:TemplateColumn>
 <asp:TemplateColumn HeaderText="Bonus">
 <ItemTemplate><asp:CheckBox ID="_chkBonus" runat="server" Enabled="false" Checked='<%# DRAVANIX.Common.ProcessNull.GetBoolean(DataBinder.Eval(Container.DataItem, "bonus")) %>' /></ItemTemplate>
