@@ -78,6 +78,7 @@ Namespace SqlServerStandIn
                             If args.Length <> 2 Then Throw New FormatException("view <name> <table>")
                             table = Engine.GetTable(args(0))
                             Views.ViewBase(args(0)) = args(1)
+                            sectionColumns = New List(Of Column)
                             route = Nothing
                         Case "compute"
                             If table Is Nothing Then Throw New FormatException("compute outside a table or view section")
