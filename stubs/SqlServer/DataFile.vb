@@ -12,6 +12,7 @@ Namespace SqlServerStandIn
         Public Sub Load(ByVal path As String)
             Dim table As Table = Nothing
             Dim route As Route = Nothing
+            Dim procName As String = Nothing
             Dim sectionColumns As New List(Of Column)   ' the columns a row of this table section fills, in order
             Dim lineNo As Integer = 0
             For Each raw As String In File.ReadAllLines(path)
@@ -60,6 +61,7 @@ Namespace SqlServerStandIn
                             Dim ok As Boolean = args.Length = 1 OrElse (args.Length = 3 AndAlso Not isMax) OrElse (args.Length = 2 AndAlso args(1).ToLowerInvariant() = "none") OrElse (isMax AndAlso args.Length = 6 AndAlso args(4).ToLowerInvariant() = "as")
                             If Not ok Then Throw New FormatException("proc <name> [<operation> <table>] (none takes no table; max <table> <column> as <result>)")
                             Dim name As String = Engine.PlainName(args(0))
+                            procName = name
                             If Not Engine.Routes.TryGetValue(name, route) Then
                                 route = New Route
                                 Engine.Routes(name) = route
@@ -85,6 +87,15 @@ Namespace SqlServerStandIn
                             Dim m As Match = Regex.Match(rest, "^(\S+)\s+([a-z0-9]+?)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?\s+(.+)$", RegexOptions.IgnoreCase)
                             If Not m.Success Then Throw New FormatException("compute <name> <type>[(size)] <expression>")
                             Views.AddComputed(table, m.Groups(1).Value, ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value), m.Groups(7).Value)
+                        Case "given"
+                            If route Is Nothing Then Throw New FormatException("given outside a proc section")
+                            Dim m As Match = Regex.Match(rest, "^(@\S+)\s+([a-z0-9]+?)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?\s+(.+)$", RegexOptions.IgnoreCase)
+                            If Not m.Success Then Throw New FormatException("given @<name> <type>[(size)] <value>")
+                            Dim type As SqlType = ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value)
+                            Dim value As Object = Engine.Convert(m.Groups(7).Value, type)
+                            If value Is Nothing Then Throw New FormatException("'" & m.Groups(7).Value & "' is no " & type.Kind.ToString())
+                            If Not Views.GivenParams.ContainsKey(procName) Then Views.GivenParams(procName) = New List(Of Param)
+                            Views.GivenParams(procName).Add(New Param With {.Name = m.Groups(1).Value, .Type = type, .Value = value})
                         Case "filter"
                             If table Is Nothing OrElse Not Views.ViewBase.ContainsKey(table.Name) Then Throw New FormatException("filter outside a view section")
                             Views.Filters(table.Name) = rest

@@ -296,7 +296,7 @@ Namespace SqlServerStandIn
                     SetRecCount(params, 0)
                     Return o
                 End If
-                Views.Refresh(t)
+                Views.Prepare(proc, t, params, inputs)
                 Select Case op
                     Case Operation.Insert
                         o.RowsAffected = Insert(t, params, tx)

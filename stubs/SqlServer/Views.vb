@@ -1,7 +1,8 @@
 ' Stand-in for Microsoft SQL Server and the DRAVANIX stored procedures: what the real procedures compute or
 ' join in their answers. A table may have computed columns (data file: compute), a view's rows are those of
 ' another table with columns of its own (view, filter); both are worked out, as System.Data.DataColumn
-' expressions, over the tables held in memory and the relations the data file declares (relation).
+' expressions, over the tables held in memory and the relations the data file declares (relation). A
+' procedure may get constant parameters besides its own (given), e.g. the flag its update sets.
 Imports System.Collections.Generic
 Imports System.Data
 
@@ -29,6 +30,20 @@ Namespace SqlServerStandIn
         Public ReadOnly ViewBase As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         ''' <summary>The condition (an expression over the base row) a row must meet to be in a view.</summary>
         Public ReadOnly Filters As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+
+        ''' <summary>Parameters a procedure gets besides those it is called with (data file: given), as the
+        ''' constant values its statements use (e.g. the posting flag it sets).</summary>
+        Public ReadOnly GivenParams As New Dictionary(Of String, List(Of Param))(StringComparer.OrdinalIgnoreCase)
+
+        ''' <summary>Before procedure proc works on table t: adds the parameters given to it and refreshes t.</summary>
+        Public Sub Prepare(ByVal proc As String, ByVal t As Table, ByVal params As List(Of Param), ByVal inputs As List(Of Param))
+            Dim given As List(Of Param) = Nothing
+            If GivenParams.TryGetValue(proc, given) Then
+                params.AddRange(given)
+                inputs.AddRange(given)
+            End If
+            Refresh(t)
+        End Sub
 
         ''' <summary>Declares a computed column of table (or view) t, returned after the columns declared before it.</summary>
         Public Sub AddComputed(ByVal t As Table, ByVal name As String, ByVal type As SqlType, ByVal expression As String)

@@ -51,7 +51,7 @@ Tgl. Faktur Pajak <asp:TextBox ID="txtTglFPajak" runat="server" MaxLength="10" /
 <asp:Panel ID="pnlposting" runat="server">
 <b>Penerimaan ini sudah di-approve.</b>
 <asp:Button ID="btnUpdate" runat="server" Text="Update Keterangan" CausesValidation="false" />
-<asp:Button ID="btnUpdateNoFaktur" runat="server" Text="Update No. Faktur" CausesValidation="false" UseSubmitBehavior="false" />
+<asp:Button ID="btnUpdateNoFaktur" runat="server" Text="Update No. Faktur" CausesValidation="false" />
 </asp:Panel>
 <asp:Panel ID="panelPenerimaanAddNewRow" runat="server">
 <table>
