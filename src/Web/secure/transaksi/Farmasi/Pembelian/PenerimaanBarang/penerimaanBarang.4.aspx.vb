@@ -278,9 +278,9 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
             Dim _result As Boolean = False
             Dim _isExist As Boolean = False
             With _penerimaanDT
-                ' An empty counter means a new line, so the per-item check runs. Otherwise the
+                ' An empty CounterTerima means a new line, so the per-item check runs. Otherwise the
                 ' line is looked up by CounterTerima to choose Update or Insert.
-                If Len(Trim(Penerimaan_AddNewRow_txtCounter.Text)) = 0 Then
+                If Len(Trim(Penerimaan_AddNewRow_txtCounterTerima.Text)) = 0 Then
                     _isExist = False
 
                     _CekPerItem()
