@@ -12,6 +12,7 @@ Namespace SqlServerStandIn
         Public Sub Load(ByVal path As String)
             Dim table As Table = Nothing
             Dim route As Route = Nothing
+            Dim procName As String = Nothing
             Dim sectionColumns As New List(Of Column)   ' the columns a row of this table section fills, in order
             Dim lineNo As Integer = 0
             For Each raw As String In File.ReadAllLines(path)
@@ -64,6 +65,7 @@ Namespace SqlServerStandIn
                             Dim ok As Boolean = args.Length = 1 OrElse (args.Length = 3 AndAlso Not isMax) OrElse (args.Length = 2 AndAlso args(1).ToLowerInvariant() = "none") OrElse (isMax AndAlso args.Length = 6 AndAlso args(4).ToLowerInvariant() = "as")
                             If Not ok Then Throw New FormatException("proc <name> [<operation> <table>] (none takes no table; max <table> <column> as <result>)")
                             Dim name As String = Engine.PlainName(args(0))
+                            procName = name
                             If Not Engine.Routes.TryGetValue(name, route) Then
                                 route = New Route
                                 Engine.Routes(name) = route
@@ -74,6 +76,33 @@ Namespace SqlServerStandIn
                                 If isMax Then route.Column = args(3) : route.ResultName = args(5)
                             End If
                             table = Nothing
+                        Case "relation"
+                            Dim m As Match = Regex.Match(rest, "^(\S+)\s+([^.\s]+)\.(\S+)\s+([^.\s]+)\.(\S+)$")
+                            If Not m.Success Then Throw New FormatException("relation <name> <Parent>.<col>[+<col>...] <Child>.<col>[+<col>...]")
+                            Views.Relations.Add(New Relation With {.Name = m.Groups(1).Value, .Parent = m.Groups(2).Value, .ParentColumns = m.Groups(3).Value.Split("+"c), .Child = m.Groups(4).Value, .ChildColumns = m.Groups(5).Value.Split("+"c)})
+                        Case "view"
+                            If args.Length <> 2 Then Throw New FormatException("view <name> <table>")
+                            table = Engine.GetTable(args(0))
+                            Views.ViewBase(args(0)) = args(1)
+                            sectionColumns = New List(Of Column)
+                            route = Nothing
+                        Case "compute"
+                            If table Is Nothing Then Throw New FormatException("compute outside a table or view section")
+                            Dim m As Match = Regex.Match(rest, "^(\S+)\s+([a-z0-9]+?)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?\s+(.+)$", RegexOptions.IgnoreCase)
+                            If Not m.Success Then Throw New FormatException("compute <name> <type>[(size)] <expression>")
+                            Views.AddComputed(table, m.Groups(1).Value, ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value), m.Groups(7).Value)
+                        Case "given"
+                            If route Is Nothing Then Throw New FormatException("given outside a proc section")
+                            Dim m As Match = Regex.Match(rest, "^(@\S+)\s+([a-z0-9]+?)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?\s+(.+)$", RegexOptions.IgnoreCase)
+                            If Not m.Success Then Throw New FormatException("given @<name> <type>[(size)] <value>")
+                            Dim type As SqlType = ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value)
+                            Dim value As Object = Engine.Convert(m.Groups(7).Value, type)
+                            If value Is Nothing Then Throw New FormatException("'" & m.Groups(7).Value & "' is no " & type.Kind.ToString())
+                            If Not Views.GivenParams.ContainsKey(procName) Then Views.GivenParams(procName) = New List(Of Param)
+                            Views.GivenParams(procName).Add(New Param With {.Name = m.Groups(1).Value, .Type = type, .Value = value})
+                        Case "filter"
+                            If table Is Nothing OrElse Not Views.ViewBase.ContainsKey(table.Name) Then Throw New FormatException("filter outside a view section")
+                            Views.Filters(table.Name) = rest
                         Case "param"
                             If route Is Nothing Then Throw New FormatException("param outside a proc section")
                             If args.Length = 3 AndAlso args(0).StartsWith("@") AndAlso args(1).ToLowerInvariant() = "as" Then
