@@ -132,10 +132,13 @@ Public Class PurchasingTests
     <Fact>
     Public Sub EveryPurchasingPageOpensFromTheMenu()
         Dim page As WebPage = LogIn()
-        Dim links As MatchCollection = Regex.Matches(page.Html, "href=""(/Web/secure/(?:transaksi/Farmasi/Pembelian/[^""]*|InformasiHargaBeliItem.aspx|\.\./ProsesROP.aspx|\.\./SalinPesanan.aspx))""")
-        Assert.Equal(11, links.Count)
-        For Each link As Match In links
-            page.Open(link.Groups(1).Value)
+        Dim menu As String = page.Html
+        For Each url As String In {"PurchaseRequest/pr.aspx", "PurchaseRequest/ApprovalPR.aspx", "PurchaseRequest/PermintaanPembelian.aspx",
+                                   "PurchaseOrder/po.aspx", "ApprovalPemesanan.aspx", "PembelianTunai/pembelianCash.aspx", "PembelianTunai/retur.aspx",
+                                   "ReturPembelian/returPemb.aspx", "/Web/secure/../ProsesROP.aspx", "/Web/secure/../SalinPesanan.aspx", "/Web/secure/InformasiHargaBeliItem.aspx"}
+            Dim href As String = If(url.StartsWith("/"), url, Pembelian & url)
+            Assert.Contains("href=""" & href & """", menu)
+            page.Open(href)
             Assert.Equal(HttpStatusCode.OK, page.Status)
             Assert.Contains("<form", page.Html)
         Next

@@ -91,16 +91,7 @@ Namespace SqlServerStandIn
         Public Type As SqlType          ' Nothing when the column was made by a parameter
         Public Seen As SqlType          ' the type of the first value stored in it
         Public Identity As Boolean
-        Public DefaultValue As Object   ' given to a row that gets no value for it (data file: default)
-        Public Lookup As Lookup         ' read from a row of another table (data file: from ... by ...)
-    End Class
-
-    ''' <summary>A column read from another table: Column of the first row of Table whose columns
-    ''' (Pairs values) equal this row's columns (Pairs keys), as a view's join does.</summary>
-    Public Class Lookup
-        Public Table As String
-        Public Column As String
-        Public Pairs As New List(Of KeyValuePair(Of String, String))
+        Public DefaultValue As String   ' what an Insert stores when no parameter gives a value (Nothing: NULL)
     End Class
 
     Public Class Table
@@ -156,6 +147,8 @@ Namespace SqlServerStandIn
         Public Table As String
         Public Params As New List(Of KeyValuePair(Of String, Integer))   ' for the syscolumns query
         Public Column As String, ResultName As String                      ' max: the column and its result name
+        Public Aliases As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)  ' @parameter -> the column it stands for
+        Public Results As New List(Of KeyValuePair(Of String, String()))  ' select: extra result columns, each the sum of columns
         Public Where As New List(Of KeyValuePair(Of String, String))      ' select/search/max: fixed column values
         Public SetColumns As List(Of KeyValuePair(Of String, String))     ' insert/update: the columns it writes (value Nothing: from the parameter)
         Public Key As List(Of String)                                      ' update/delete: the columns that pick the rows (else the table's key)
@@ -174,9 +167,8 @@ Namespace SqlServerStandIn
 
     Public Module Engine
         Public ReadOnly Gate As New Object
-        ''' <summary>The default value getdate(): the time of the insert.</summary>
-        Public ReadOnly GetDateDefault As New Object
         Public ReadOnly Tables As New Dictionary(Of String, Table)(StringComparer.OrdinalIgnoreCase)
+        Public ReadOnly TextTables As New Dictionary(Of String, Table)(StringComparer.OrdinalIgnoreCase)   ' names text SQL uses
         Public ReadOnly Routes As New Dictionary(Of String, Route)(StringComparer.OrdinalIgnoreCase)
         ' Type prefixes, written in lowercase, longest first. AliasPrefixes are those the code's parameters
         ' use; str, int, mny, bln and dt begin only field names (@dtgldistribusi is d + tgldistribusi).
@@ -294,6 +286,13 @@ Namespace SqlServerStandIn
         ''' <summary>Runs a stored procedure called as RPC.</summary>
         Public Function Execute(ByVal procName As String, ByVal params As List(Of Param), ByVal tx As Transaction) As Outcome
             Dim proc As String = PlainName(procName)
+            Dim aliased As Route = Nothing
+            If Routes.TryGetValue(proc, aliased) Then
+                For Each p As Param In params
+                    Dim column As String = Nothing
+                    If aliased.Aliases.TryGetValue(p.Name, column) Then p.Name = "@" & column
+                Next
+            End If
             Dim tableName As String = Nothing
             Dim op As Operation = Resolve(proc, tableName)
             Dim o As New Outcome
@@ -302,8 +301,6 @@ Namespace SqlServerStandIn
                 Return o
             End If
             Dim inputs As List(Of Param) = params.FindAll(Function(p) Not p.Output)
-            Dim route As Route = Nothing
-            Routes.TryGetValue(proc, route)
             SyncLock Gate
                 Dim t As Table = Nothing
                 If op = Operation.Insert Then t = GetTable(tableName) Else Tables.TryGetValue(tableName, t)
@@ -313,23 +310,25 @@ Namespace SqlServerStandIn
                     SetRecCount(params, 0)
                     Return o
                 End If
+                Views.Prepare(proc, t, params, inputs)
                 Select Case op
                     Case Operation.Insert
-                        o.RowsAffected = Insert(t, params, tx, route)
+                        o.RowsAffected = Insert(t, params, tx, aliased)
                     Case Operation.Update
-                        o.RowsAffected = Update(t, inputs, tx, route)
+                        o.RowsAffected = Update(t, inputs, tx, aliased)
                     Case Operation.Delete
-                        o.RowsAffected = Delete(t, inputs, tx, route)
+                        o.RowsAffected = Delete(t, inputs, tx, aliased)
                     Case Operation.SelectAll
                         AddSet(o, t, t.Rows)
                     Case Operation.Select
-                        AddSet(o, t, t.Rows.FindAll(Function(r) Matches(t, r, inputs, False) AndAlso Fixed(t, r, route)))
+                        AddSet(o, t, t.Rows.FindAll(Function(r) Matches(t, r, inputs, False) AndAlso Fixed(t, r, aliased)))
+                        AddResults(o, proc)
                     Case Operation.Search
-                        Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) Matches(t, r, inputs, True) AndAlso Fixed(t, r, route))
+                        Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) Matches(t, r, inputs, True) AndAlso Fixed(t, r, aliased))
                         AddSet(o, t, rows)
                         SetRecCount(params, rows.Count)
                     Case Operation.Max
-                        AddMax(o, t, route, t.Rows.FindAll(Function(r) Matches(t, r, inputs, False) AndAlso Fixed(t, r, route)))
+                        AddMax(o, t, Routes(proc), t.Rows.FindAll(Function(r) Matches(t, r, inputs, False) AndAlso Fixed(t, r, aliased)))
                 End Select
                 o.Note = op.ToString().ToLowerInvariant() & " " & t.Name & ": " & If(o.Sets.Count > 0, o.Sets(0).Rows.Count, o.RowsAffected).ToString() & " row(s)"
             End SyncLock
@@ -356,6 +355,12 @@ Namespace SqlServerStandIn
             Next
             If route IsNot Nothing AndAlso route.SetColumns IsNot Nothing Then SetListed(t, row, params, route.SetColumns)
             FillIdentities(t, row)
+            For Each c As Column In t.Columns
+                If c.DefaultValue IsNot Nothing AndAlso (Not row.ContainsKey(c.Name) OrElse row(c.Name).Value Is Nothing) Then
+                    Dim value As Object = If(Same(c.DefaultValue, "getdate()"), CObj(Date.Now), c.DefaultValue)
+                    row(c.Name) = New Cell With {.Type = c.Type, .Value = Convert(value, c.Type)}
+                End If
+            Next
             If t.Key.Count > 0 AndAlso t.Key.TrueForAll(Function(k) row.ContainsKey(k) AndAlso row(k).Value IsNot Nothing) Then
                 For Each r As Dictionary(Of String, Cell) In t.Rows
                     If t.Key.TrueForAll(Function(k) r.ContainsKey(k) AndAlso SameValue(r(k).Value, row(k).Value)) Then
@@ -368,14 +373,11 @@ Namespace SqlServerStandIn
             Return 1
         End Function
 
-        ''' <summary>Gives each identity column of the row that has no value a new one, and each column with a
-        ''' default that has no value its default.</summary>
+        ''' <summary>Gives each identity column of the row that has no value a new one.</summary>
         Public Sub FillIdentities(ByVal t As Table, ByVal row As Dictionary(Of String, Cell))
             For Each c As Column In t.Columns
                 If c.Identity AndAlso (Not row.ContainsKey(c.Name) OrElse row(c.Name).Value Is Nothing) Then
                     row(c.Name) = New Cell With {.Type = c.Type, .Value = Convert(NewValue(t, c.Name, c.Type), c.Type)}
-                ElseIf c.DefaultValue IsNot Nothing AndAlso (Not row.ContainsKey(c.Name) OrElse row(c.Name).Value Is Nothing) Then
-                    row(c.Name) = New Cell With {.Type = c.Type, .Value = If(GetDateDefault.Equals(c.DefaultValue), Convert(Date.Now, c.Type), c.DefaultValue)}
                 End If
             Next
         End Sub
@@ -478,7 +480,8 @@ Namespace SqlServerStandIn
                 If p.Value Is Nothing Then Continue For
                 Dim c As Column = FindColumn(t, p.Name)
                 If c Is Nothing Then Continue For
-                Dim value As Object = CellValue(t, row, c)
+                Dim cell As Cell = Nothing
+                Dim value As Object = If(row.TryGetValue(c.Name, cell), cell.Value, Nothing)
                 If search AndAlso p.Type.IsString Then
                     Dim pattern As String = CStr(p.Value).Replace("*", "%").TrimEnd()
                     If pattern.Length = 0 Then Continue For
@@ -604,11 +607,9 @@ Namespace SqlServerStandIn
         ''' route's column among the rows (NULL when there is none).</summary>
         Private Sub AddMax(ByVal o As Outcome, ByVal t As Table, ByVal route As Route, ByVal rows As List(Of Dictionary(Of String, Cell)))
             Dim best As Cell = Nothing
-            Dim maxColumn As Column = t.Columns.Find(Function(x) Same(x.Name, route.Column))
             For Each r As Dictionary(Of String, Cell) In rows
                 Dim c As Cell = Nothing
-                If maxColumn IsNot Nothing AndAlso maxColumn.Lookup IsNot Nothing Then c = New Cell With {.Type = maxColumn.Type, .Value = CellValue(t, r, maxColumn)} Else r.TryGetValue(route.Column, c)
-                If c IsNot Nothing AndAlso c.Value IsNot Nothing AndAlso (best Is Nothing OrElse Compare(c.Value, best.Value) > 0) Then best = c
+                If r.TryGetValue(route.Column, c) AndAlso c.Value IsNot Nothing AndAlso (best Is Nothing OrElse Compare(c.Value, best.Value) > 0) Then best = c
             Next
             Dim rs As New ResultSet
             rs.Names.Add(route.ResultName)
@@ -642,16 +643,108 @@ Namespace SqlServerStandIn
             For Each r As Dictionary(Of String, Cell) In rows
                 Dim values(sources.Count - 1) As Object
                 For i As Integer = 0 To sources.Count - 1
-                    values(i) = Convert(CellValue(t, r, sources(i)), rs.Types(i))
+                    Dim cell As Cell = Nothing
+                    If r.TryGetValue(sources(i).Name, cell) Then values(i) = Convert(cell.Value, rs.Types(i))
                 Next
                 rs.Rows.Add(values)
             Next
             o.Sets.Add(rs)
         End Sub
 
-        ''' <summary>A text command (SQL batch or sp_executesql). Only the syscolumns query of SearchEngine is
-        ''' answered; any other text gets no rows and 0 rows affected.</summary>
+        ''' <summary>Appends the route's result columns to the answer of a select, per row: one column copies that
+        ''' column; several (a+b) hold their sum (a column the answer lacks, or NULL, counts 0); Table.column with a
+        ''' key column k (or k=kt) takes that column of the first row of Table whose k (kt) has this row's k.</summary>
+        Private Sub AddResults(ByVal o As Outcome, ByVal proc As String)
+            Dim r As Route = Nothing
+            If o.Sets.Count = 0 OrElse Not Routes.TryGetValue(proc, r) OrElse r.Results.Count = 0 Then Return
+            Dim rs As ResultSet = o.Sets(0)
+            Dim number As New SqlType(SqlKind.Float)
+            For Each result As KeyValuePair(Of String, String()) In r.Results
+                Dim spec As String() = result.Value
+                Dim sources As New List(Of Integer)
+                Dim keyHere As String = If(spec.Length = 2, spec(1).Split("="c)(0), Nothing)
+                Dim keyThere As String = If(spec.Length = 2, spec(1).Split("="c).Last(), Nothing)
+                For Each name As String In If(spec.Length = 2, New String() {keyHere}, spec(0).Split("+"c))
+                    sources.Add(rs.Names.FindIndex(Function(x) Same(x, name)))
+                Next
+                Dim other As Table = Nothing
+                Dim otherColumn As String = Nothing
+                Dim type As SqlType = number
+                If spec.Length = 2 Then
+                    Dim dot As Integer = spec(0).IndexOf("."c)
+                    Tables.TryGetValue(spec(0).Substring(0, dot), other)
+                    otherColumn = spec(0).Substring(dot + 1)
+                    Dim declared As Column = If(other Is Nothing, Nothing, other.Columns.Find(Function(c) Same(c.Name, otherColumn)))
+                    type = If(declared IsNot Nothing AndAlso declared.Type IsNot Nothing, declared.Type, New SqlType(SqlKind.NVarChar, 4000))
+                ElseIf sources.Count = 1 AndAlso sources(0) >= 0 Then
+                    type = rs.Types(sources(0))
+                End If
+                rs.Names.Add(result.Key) : rs.Types.Add(type)
+                For i As Integer = 0 To rs.Rows.Count - 1
+                    Dim value As Object = Nothing
+                    If spec.Length = 2 Then
+                        Dim key As Object = If(sources(0) >= 0, rs.Rows(i)(sources(0)), Nothing)
+                        If other IsNot Nothing AndAlso key IsNot Nothing Then
+                            Dim match As Dictionary(Of String, Cell) = other.Rows.Find(Function(x) x.ContainsKey(keyThere) AndAlso SameValue(x(keyThere).Value, key))
+                            If match IsNot Nothing AndAlso match.ContainsKey(otherColumn) Then value = Convert(match(otherColumn).Value, type)
+                        End If
+                    ElseIf sources.Count = 1 Then
+                        If sources(0) >= 0 Then value = rs.Rows(i)(sources(0))
+                    Else
+                        Dim sum As Double = 0
+                        For Each j As Integer In sources
+                            If j >= 0 AndAlso rs.Rows(i)(j) IsNot Nothing Then sum += CDbl(Convert(rs.Rows(i)(j), number))
+                        Next
+                        value = sum
+                    End If
+                    Dim values As Object() = rs.Rows(i)
+                    ReDim Preserve values(values.Length)
+                    values(values.Length - 1) = value
+                    rs.Rows(i) = values
+                Next
+            Next
+        End Sub
+
+        ''' <summary>The one-table statements the code sends as text, on a table the data file names so
+        ''' ("also <name>"): update T set c = <number> where k = @p, and select c from T where k = @p. Nothing
+        ''' for any other text.</summary>
+        Private Function RunSimpleText(ByVal sql As String, ByVal params As List(Of Param)) As Outcome
+            Dim u As Match = Regex.Match(sql, "^\s*update\s+(\w+)\s+set\s+(\w+)\s*=\s*(-?\d+)\s+where\s+(\w+)\s*=\s*(@\w+)\s*$", RegexOptions.IgnoreCase)
+            Dim s As Match = Regex.Match(sql, "^\s*select\s+(\w+)\s+from\s+(\w+)\s+where\s+(\w+)\s*=\s*(@\w+)\s*$", RegexOptions.IgnoreCase)
+            Dim t As Table = Nothing
+            If Not (u.Success AndAlso TextTables.TryGetValue(u.Groups(1).Value, t)) AndAlso Not (s.Success AndAlso TextTables.TryGetValue(s.Groups(2).Value, t)) Then Return Nothing
+            Dim m As Match = If(u.Success, u, s)
+            Dim column As Column = t.Columns.Find(Function(c) Same(c.Name, If(u.Success, u.Groups(2).Value, s.Groups(1).Value)))
+            Dim key As String = If(u.Success, u.Groups(4).Value, s.Groups(3).Value)
+            Dim p As Param = params.Find(Function(x) Same(x.Name, If(u.Success, u.Groups(5).Value, s.Groups(4).Value)))
+            If column Is Nothing OrElse p Is Nothing Then Return Nothing
+            Dim o As New Outcome
+            SyncLock Gate
+                Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) r.ContainsKey(key) AndAlso SameValue(r(key).Value, p.Value))
+                If u.Success Then
+                    For Each r As Dictionary(Of String, Cell) In rows
+                        r(column.Name) = New Cell With {.Type = column.Type, .Value = Convert(u.Groups(3).Value, column.Type)}
+                    Next
+                    o.RowsAffected = rows.Count
+                Else
+                    Dim rs As New ResultSet
+                    rs.Names.Add(column.Name) : rs.Types.Add(ColumnType(t, column, rows))
+                    For Each r As Dictionary(Of String, Cell) In rows
+                        rs.Rows.Add(New Object() {If(r.ContainsKey(column.Name), Convert(r(column.Name).Value, rs.Types(0)), Nothing)})
+                    Next
+                    o.Sets.Add(rs)
+                    o.RowsAffected = -1
+                End If
+            End SyncLock
+            o.Note = "text on " & t.Name & ": " & If(o.Sets.Count > 0, o.Sets(0).Rows.Count, o.RowsAffected).ToString() & " row(s)"
+            Return o
+        End Function
+
+        ''' <summary>A text command (SQL batch or sp_executesql). The syscolumns query of SearchEngine and the
+        ''' simple statements of RunSimpleText are answered; any other text gets no rows and 0 rows affected.</summary>
         Public Function RunText(ByVal sql As String, ByVal params As List(Of Param)) As Outcome
+            Dim simple As Outcome = RunSimpleText(sql, params)
+            If simple IsNot Nothing Then Return simple
             Dim o As New Outcome With {.RowsAffected = 0, .Note = "text, empty answer"}
             Dim m As Match = Regex.Match(sql, "from\s+syscolumns\s.*object_id\s*\(\s*(@\w+)\s*\)", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If Not m.Success Then Return o
@@ -673,37 +766,14 @@ Namespace SqlServerStandIn
             Return o
         End Function
 
-        ''' <summary>The value of a column of a row: the stored one, or for a lookup column the value in the
-        ''' row of the other table that it points at (NULL when there is none).</summary>
-        Public Function CellValue(ByVal t As Table, ByVal row As Dictionary(Of String, Cell), ByVal c As Column, Optional ByVal depth As Integer = 0) As Object
-            If c.Lookup Is Nothing OrElse depth > 8 Then
-                Dim cell As Cell = Nothing
-                Return If(row.TryGetValue(c.Name, cell), cell.Value, Nothing)
-            End If
-            Dim other As Table = Nothing
-            If Not Tables.TryGetValue(c.Lookup.Table, other) Then Return Nothing
-            Dim target As Column = other.Columns.Find(Function(x) Same(x.Name, c.Lookup.Column))
-            If target Is Nothing Then Return Nothing
-            For Each r As Dictionary(Of String, Cell) In other.Rows
-                Dim found As Boolean = True
-                For Each pair As KeyValuePair(Of String, String) In c.Lookup.Pairs
-                    Dim mine As Column = t.Columns.Find(Function(x) Same(x.Name, pair.Key))
-                    Dim theirs As Column = other.Columns.Find(Function(x) Same(x.Name, pair.Value))
-                    If mine Is Nothing OrElse theirs Is Nothing OrElse Not SameValue(CellValue(t, row, mine, depth + 1), CellValue(other, r, theirs, depth + 1)) Then found = False : Exit For
-                Next
-                If found Then Return CellValue(other, r, target, depth + 1)
-            Next
-            Return Nothing
-        End Function
-
         ''' <summary>The fixed column values of a route (where): a row must have each of them.</summary>
         Private Function Fixed(ByVal t As Table, ByVal row As Dictionary(Of String, Cell), ByVal route As Route) As Boolean
             If route Is Nothing Then Return True
             For Each w As KeyValuePair(Of String, String) In route.Where
                 Dim c As Column = t.Columns.Find(Function(x) Same(x.Name, w.Key))
-                If c Is Nothing Then Return False
-                Dim wanted As Object = If(c.Type IsNot Nothing, Convert(w.Value, c.Type), w.Value)
-                If Not SameValue(CellValue(t, row, c), wanted) Then Return False
+                Dim cell As Cell = Nothing
+                If c Is Nothing OrElse Not row.TryGetValue(c.Name, cell) Then Return False
+                If Not SameValue(cell.Value, If(c.Type IsNot Nothing, Convert(w.Value, c.Type), w.Value)) Then Return False
             Next
             Return True
         End Function
