@@ -505,7 +505,7 @@ Public Class pembelianCash
                 CommonFunction.ShowPanel(pnlVoid, False)
             End If
         End With
-        btnKonversiSatuan.Attributes.Add("OnClick", "javascript:hwnd=window.open('konvsat.aspx?i=" & HttpUtility.JavaScriptStringEncode(HttpUtility.UrlEncode(Trim(PembBebas_AddNewRow_txtKodeItem.Text))) & "','_konvsat', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
+        btnKonversiSatuan.Attributes.Add("OnClick", "javascript:hwnd=window.open('" & UrlBase & "/secure/master/InventoryItem/MasterItem/konversi_satuan.aspx?i=" & HttpUtility.JavaScriptStringEncode(HttpUtility.UrlEncode(Trim(PembBebas_AddNewRow_txtKodeItem.Text))) & "','_konvsat', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
         rh.Dispose()
         rh = Nothing
         Me.Page.DataBind()

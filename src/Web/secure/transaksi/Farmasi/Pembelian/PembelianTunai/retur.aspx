@@ -5,7 +5,6 @@
 <head><title>Retur Pembelian Tunai</title>
 <script type="text/javascript" src="<%= DRAVANIX.Web.PageBase.UrlBase %>/JSDLGGlobalVar.aspx"></script>
 <script type="text/javascript" src="<%= DRAVANIX.Web.PageBase.UrlBase %>/dravanix.js"></script>
-<script type="text/javascript">function konfirmasi() { return confirm('Salin item yang dipilih ke retur?'); }</script>
 </head>
 <body>
 <form id="Form1" runat="server">

@@ -801,7 +801,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
                 End If
             End With
 
-            btnKonversiSatuan.Attributes.Add("OnClick", "javascript:hwnd=window.open('konvsat.aspx?i=" & ScriptUrlValue(Trim(Me.Pemesanan_AddNewRow_txtKodeItem.Text)) & "','_konvsat', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
+            btnKonversiSatuan.Attributes.Add("OnClick", "javascript:hwnd=window.open('" & UrlBase & "/secure/master/InventoryItem/MasterItem/konversi_satuan.aspx?i=" & ScriptUrlValue(Trim(Me.Pemesanan_AddNewRow_txtKodeItem.Text)) & "','_konvsat', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
 
             oTRS.Dispose()
             oTRS = Nothing
@@ -1347,7 +1347,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
             oItem.Dispose()
             oItem = Nothing
 
-            btnKonversiSatuan.Attributes.Add("OnClick", "javascript:hwnd=window.open('konvsat.aspx?i=" & ScriptUrlValue(Trim(Me.Pemesanan_AddNewRow_txtKodeItem.Text)) & "','_konvsat', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
+            btnKonversiSatuan.Attributes.Add("OnClick", "javascript:hwnd=window.open('" & UrlBase & "/secure/master/InventoryItem/MasterItem/konversi_satuan.aspx?i=" & ScriptUrlValue(Trim(Me.Pemesanan_AddNewRow_txtKodeItem.Text)) & "','_konvsat', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
 
         End Sub
 

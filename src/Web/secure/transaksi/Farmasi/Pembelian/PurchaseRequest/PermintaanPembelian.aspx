@@ -5,7 +5,6 @@
 <head><title>Permintaan Pembelian menjadi Pemesanan</title>
 <script type="text/javascript" src="<%= DRAVANIX.Web.PageBase.UrlBase %>/JSDLGGlobalVar.aspx"></script>
 <script type="text/javascript" src="<%= DRAVANIX.Web.PageBase.UrlBase %>/dravanix.js"></script>
-<script type="text/javascript">function konfirmasi() { return confirm('Buat PO dari item yang dipilih?'); }</script>
 </head>
 <body>
 <form id="Form1" runat="server">
