@@ -183,6 +183,8 @@ Public Class PurchasingTests
         page.Open(Pembelian & "PurchaseOrder/po.aspx?id=" & orders(0).Groups(2).Value)
         Assert.Equal(orders(0).Groups(1).Value, Field(page, "txtKodeSupplier"))
         Assert.Contains(">" & noMinta & "<", page.Html)
+        page.Open(Pembelian & "PurchaseRequest/PermintaanPembelian.aspx")
+        Assert.DoesNotContain(">" & noMinta & "<", page.Html)
     End Sub
 
     <Fact>
@@ -216,6 +218,9 @@ Public Class PurchasingTests
         page.Open(Pembelian & "ApprovalPemesanan.aspx")
         Post(page, "btnPreview", "Tampilkan")
         Assert.DoesNotContain(">" & noPesan & "<", page.Html)
+        page.Open(Pembelian & "PurchaseOrder/po.aspx?id=" & noPesan)
+        Assert.True(IsPosted(page))
+        Assert.Equal("1,244,000.00", Field(page, "lblTotal"))
     End Sub
 
     <Fact>
