@@ -52,9 +52,11 @@ Namespace SqlServerStandIn
                             Engine.FillIdentities(table, row)
                             table.Rows.Add(row)
                         Case "proc"
+                            Dim sql As Match = Regex.Match(rest, "^(\S+)\s+sql\s+(.+)$", RegexOptions.IgnoreCase)
+                            If sql.Success Then args = {args(0), "sql", ""}
                             Dim isMax As Boolean = args.Length >= 2 AndAlso args(1).ToLowerInvariant() = "max"
-                            Dim ok As Boolean = args.Length = 1 OrElse (args.Length = 3 AndAlso Not isMax) OrElse (args.Length = 2 AndAlso args(1).ToLowerInvariant() = "none") OrElse (isMax AndAlso args.Length = 6 AndAlso args(4).ToLowerInvariant() = "as")
-                            If Not ok Then Throw New FormatException("proc <name> [<operation> <table>] (none takes no table; max <table> <column> as <result>)")
+                            Dim ok As Boolean = args.Length = 1 OrElse sql.Success OrElse (args.Length = 3 AndAlso Not isMax) OrElse (args.Length = 2 AndAlso args(1).ToLowerInvariant() = "none") OrElse (isMax AndAlso args.Length = 6 AndAlso args(4).ToLowerInvariant() = "as")
+                            If Not ok Then Throw New FormatException("proc <name> [<operation> <table>] (none takes no table; max <table> <column> as <result>; sql <statement>)")
                             Dim name As String = Engine.PlainName(args(0))
                             If Not Engine.Routes.TryGetValue(name, route) Then
                                 route = New Route
@@ -64,8 +66,30 @@ Namespace SqlServerStandIn
                                 route.Op = CType([Enum].Parse(GetType(Operation), args(1), True), Operation)
                                 route.Table = If(args.Length >= 3, args(2), "")
                                 If isMax Then route.Column = args(3) : route.ResultName = args(5)
+                                If sql.Success Then route.Text = sql.Groups(2).Value
                             End If
                             table = Nothing
+                        Case "alias"
+                            If table Is Nothing Then Throw New FormatException("alias outside a table section")
+                            If args.Length = 0 Then Throw New FormatException("alias <name> [<name> ...]")
+                            For Each name As String In args
+                                Engine.AddAlias(name, table)
+                            Next
+                        Case "default"
+                            If table Is Nothing Then Throw New FormatException("default outside a table section")
+                            table.Defaults.Add(TypedValue("default", rest, ""))
+                        Case "map"
+                            If route Is Nothing Then Throw New FormatException("map outside a proc section")
+                            If args.Length <> 2 OrElse Not args(0).StartsWith("@") Then Throw New FormatException("map @<parameter> <column> (or -)")
+                            route.Renames(args(0)) = args(1)
+                        Case "set"
+                            If route Is Nothing Then Throw New FormatException("set outside a proc section")
+                            route.Sets.Add(TypedValue("set", rest, "@"))
+                        Case "by"
+                            If route Is Nothing Then Throw New FormatException("by outside a proc section")
+                            If args.Length = 0 Then Throw New FormatException("by <column> [<column> ...]")
+                            route.By.Clear()
+                            route.By.AddRange(args)
                         Case "param"
                             If route Is Nothing Then Throw New FormatException("param outside a proc section")
                             If args.Length <> 2 OrElse Not args(0).StartsWith("@") Then Throw New FormatException("param @<name> <length>")
@@ -78,6 +102,18 @@ Namespace SqlServerStandIn
                 End Try
             Next
         End Sub
+
+        ''' <summary>"<column> <type>[(size)] <value>" of a default or set statement, as a parameter named
+        ''' prefix + column holding the value in that type.</summary>
+        Private Function TypedValue(ByVal word As String, ByVal text As String, ByVal prefix As String) As Param
+            Dim m As Match = Regex.Match(text, "^(\S+)\s+(\w+)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?\s+(.+)$", RegexOptions.IgnoreCase)
+            If Not m.Success Then Throw New FormatException(word & " <column> <type> <value>")
+            Dim type As SqlType = ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value)
+            Dim text2 As String = SplitValues(m.Groups(7).Value)(0)
+            Dim value As Object = If(text2 Is Nothing, Nothing, Engine.Convert(text2, type))
+            If text2 IsNot Nothing AndAlso value Is Nothing Then Throw New FormatException("'" & text2 & "' is no " & type.Kind.ToString())
+            Return New Param With {.Name = prefix & m.Groups(1).Value, .Type = type, .Value = value}
+        End Function
 
         Private Function ParseType(ByVal name As String, ByVal size As String, ByVal scale As String) As SqlType
             Dim kind As SqlKind

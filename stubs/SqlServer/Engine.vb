@@ -98,6 +98,7 @@ Namespace SqlServerStandIn
         Public Key As New List(Of String)
         Public Columns As New List(Of Column)
         Public Rows As New List(Of Dictionary(Of String, Cell))
+        Public Defaults As New List(Of Param)    ' default values: Name is the column (without "@")
 
         Public Function AddColumn(ByVal name As String) As Column
             Dim c As New Column With {.Name = name}
@@ -139,6 +140,7 @@ Namespace SqlServerStandIn
         [Select]
         Search
         Max
+        Sql
     End Enum
 
     Public Class Route
@@ -146,6 +148,10 @@ Namespace SqlServerStandIn
         Public Table As String
         Public Params As New List(Of KeyValuePair(Of String, Integer))   ' for the syscolumns query
         Public Column As String, ResultName As String                      ' max: the column and its result name
+        Public Renames As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)  ' map: @param -> column ("-": dropped)
+        Public Sets As New List(Of Param)                                  ' set: parameters the procedure adds itself
+        Public By As New List(Of String)                                   ' by: the columns that pick the rows
+        Public Text As String                                              ' sql: the statement the procedure runs
     End Class
 
     ''' <summary>An error the server reports with an ERROR token (number as SQL Server gives it).</summary>
@@ -163,6 +169,7 @@ Namespace SqlServerStandIn
         Public ReadOnly Gate As New Object
         Public ReadOnly Tables As New Dictionary(Of String, Table)(StringComparer.OrdinalIgnoreCase)
         Public ReadOnly Routes As New Dictionary(Of String, Route)(StringComparer.OrdinalIgnoreCase)
+        Public ReadOnly Aliases As New Dictionary(Of String, Table)(StringComparer.OrdinalIgnoreCase)
         ' Type prefixes, written in lowercase, longest first. AliasPrefixes are those the code's parameters
         ' use; str, int, mny, bln and dt begin only field names (@dtgldistribusi is d + tgldistribusi).
         Public ReadOnly Prefixes As String() = {"guid", "cur", "str", "int", "mny", "bln", "da", "dc", "dt", "s", "f", "b", "d", "g", "i"}
@@ -170,13 +177,27 @@ Namespace SqlServerStandIn
         Private ReadOnly Invariant As CultureInfo = CultureInfo.InvariantCulture
 
         Public Function GetTable(ByVal name As String) As Table
-            Dim t As Table = Nothing
-            If Not Tables.TryGetValue(name, t) Then
+            Dim t As Table = FindTable(name)
+            If t Is Nothing Then
                 t = New Table With {.Name = name}
                 Tables(name) = t
             End If
             Return t
         End Function
+
+        ''' <summary>The table of that name or alias; Nothing when there is none.</summary>
+        Public Function FindTable(ByVal name As String) As Table
+            Dim t As Table = Nothing
+            If Tables.TryGetValue(name, t) OrElse Aliases.TryGetValue(name, t) Then Return t
+            Return Nothing
+        End Function
+
+        ''' <summary>Another name of a table (the physical name the SQL text uses).</summary>
+        Public Sub AddAlias(ByVal name As String, ByVal t As Table)
+            Dim other As Table = FindTable(name)
+            If other IsNot Nothing AndAlso other IsNot t Then Throw New FormatException("'" & name & "' already names table " & other.Name)
+            If other Is Nothing Then Aliases(name) = t
+        End Sub
 
         ''' <summary>"dbo.[x]", "[dbo].[x]" and "x" all give "x".</summary>
         Public Function PlainName(ByVal name As String) As String
@@ -286,23 +307,41 @@ Namespace SqlServerStandIn
                 o.Note = "no table operation, empty answer"
                 Return o
             End If
-            Dim inputs As List(Of Param) = params.FindAll(Function(p) Not p.Output)
+            Dim route As Route = Nothing
+            Routes.TryGetValue(proc, route)
+            Dim proxies As New Dictionary(Of Param, Param)
+            Dim sent As List(Of Param) = If(route Is Nothing, params, RouteParams(route, params, proxies))
+            Dim inputs As List(Of Param) = sent.FindAll(Function(p) Not p.Output)
+            If op = Operation.Sql Then
+                o = SqlText.Run(route.Text, inputs, tx)
+                o.Note = "sql: " & o.Note
+                Return o
+            End If
             SyncLock Gate
                 Dim t As Table = Nothing
-                If op = Operation.Insert Then t = GetTable(tableName) Else Tables.TryGetValue(tableName, t)
+                If op = Operation.Insert Then t = GetTable(tableName) Else t = FindTable(tableName)
+                If t Is Nothing AndAlso op = Operation.Max Then
+                    AddMax(o, Nothing, route, New List(Of Dictionary(Of String, Cell)))
+                    o.Note = "max " & tableName & ": no such table, empty maximum"
+                    Return o
+                End If
                 If t Is Nothing Then
                     o.Note = op.ToString().ToLowerInvariant() & " " & tableName & ": no such table, empty answer"
                     If op = Operation.Update OrElse op = Operation.Delete Then o.RowsAffected = 0
                     SetRecCount(params, 0)
                     Return o
                 End If
+                Dim by As List(Of String) = If(route Is Nothing, Nothing, route.By)
                 Select Case op
                     Case Operation.Insert
-                        o.RowsAffected = Insert(t, params, tx)
+                        o.RowsAffected = Insert(t, sent, tx)
+                        For Each kv As KeyValuePair(Of Param, Param) In proxies
+                            If kv.Key.Output Then kv.Key.Value = kv.Value.Value
+                        Next
                     Case Operation.Update
-                        o.RowsAffected = Update(t, inputs, tx)
+                        o.RowsAffected = Update(t, inputs, tx, by)
                     Case Operation.Delete
-                        o.RowsAffected = Delete(t, inputs, tx)
+                        o.RowsAffected = Delete(t, inputs, tx, by)
                     Case Operation.SelectAll
                         AddSet(o, t, t.Rows)
                     Case Operation.Select
@@ -312,11 +351,32 @@ Namespace SqlServerStandIn
                         AddSet(o, t, rows)
                         SetRecCount(params, rows.Count)
                     Case Operation.Max
-                        AddMax(o, t, Routes(proc), t.Rows.FindAll(Function(r) Matches(t, r, inputs, False)))
+                        AddMax(o, t, route, t.Rows.FindAll(Function(r) Matches(t, r, inputs, False)))
                 End Select
                 o.Note = op.ToString().ToLowerInvariant() & " " & t.Name & ": " & If(o.Sets.Count > 0, o.Sets(0).Rows.Count, o.RowsAffected).ToString() & " row(s)"
             End SyncLock
             Return o
+        End Function
+
+        ''' <summary>The parameters as the route's map and set statements make them: a mapped parameter under
+        ''' its column's name (or left out), then the route's own values. proxies: each mapped parameter -> its copy.</summary>
+        Private Function RouteParams(ByVal route As Route, ByVal params As List(Of Param), ByVal proxies As Dictionary(Of Param, Param)) As List(Of Param)
+            Dim result As New List(Of Param)
+            For Each p As Param In params
+                Dim column As String = Nothing
+                If Not route.Renames.TryGetValue(p.Name, column) Then
+                    result.Add(p)
+                ElseIf column <> "-" Then
+                    Dim copy As New Param With {.Name = "@" & column, .Output = p.Output, .Type = p.Type, .Value = p.Value}
+                    proxies(p) = copy
+                    result.Add(copy)
+                End If
+            Next
+            For Each s As Param In route.Sets
+                result.RemoveAll(Function(p) Same(p.Name, s.Name))
+                result.Add(New Param With {.Name = s.Name, .Type = s.Type, .Value = s.Value})
+            Next
+            Return result
         End Function
 
         Private Sub SetRecCount(ByVal params As List(Of Param), ByVal count As Integer)
@@ -338,6 +398,7 @@ Namespace SqlServerStandIn
                 If c.Seen Is Nothing Then c.Seen = p.Type
             Next
             FillIdentities(t, row)
+            ApplyDefaults(t, row)
             If t.Key.Count > 0 AndAlso t.Key.TrueForAll(Function(k) row.ContainsKey(k) AndAlso row(k).Value IsNot Nothing) Then
                 For Each r As Dictionary(Of String, Cell) In t.Rows
                     If t.Key.TrueForAll(Function(k) r.ContainsKey(k) AndAlso SameValue(r(k).Value, row(k).Value)) Then
@@ -359,6 +420,18 @@ Namespace SqlServerStandIn
             Next
         End Sub
 
+        ''' <summary>Gives each column with a default (data file) that the row has no value for its default.</summary>
+        Public Sub ApplyDefaults(ByVal t As Table, ByVal row As Dictionary(Of String, Cell))
+            For Each d As Param In t.Defaults
+                Dim c As Column = t.Columns.Find(Function(x) Same(x.Name, d.Name))
+                If c Is Nothing Then c = FindColumn(t, d.Name)
+                If c IsNot Nothing AndAlso row.ContainsKey(c.Name) Then Continue For
+                If c Is Nothing Then c = t.AddColumn(d.Name)
+                row(c.Name) = New Cell With {.Type = d.Type, .Value = d.Value}
+                If c.Seen Is Nothing Then c.Seen = d.Type
+            Next
+        End Sub
+
         ''' <summary>A new GUID for a uniqueidentifier, else one more than the largest number in the column.</summary>
         Private Function NewValue(ByVal t As Table, ByVal column As String, ByVal type As SqlType) As Object
             If type IsNot Nothing AndAlso type.Kind = SqlKind.Guid Then Return System.Guid.NewGuid()
@@ -373,10 +446,18 @@ Namespace SqlServerStandIn
             Return Decimal.Floor(max) + 1
         End Function
 
-        ''' <summary>The parameters that pick the rows of an Update or Delete: the declared key columns that are
-        ''' given; else, for Delete, every parameter that names a column and, for Update, the first parameter.</summary>
-        Private Function KeyParams(ByVal t As Table, ByVal params As List(Of Param), ByVal forDelete As Boolean) As Dictionary(Of Param, Column)
+        ''' <summary>The parameters that pick the rows of an Update or Delete: those of the route's "by" columns
+        ''' when it has them; else the declared key columns that are given; else, for Delete, every parameter that
+        ''' names a column and, for Update, the first parameter.</summary>
+        Private Function KeyParams(ByVal t As Table, ByVal params As List(Of Param), ByVal forDelete As Boolean, ByVal by As List(Of String)) As Dictionary(Of Param, Column)
             Dim keys As New Dictionary(Of Param, Column)
+            If by IsNot Nothing AndAlso by.Count > 0 Then
+                For Each k As String In by
+                    Dim p As Param = FindParam(params, k)
+                    If p IsNot Nothing Then keys(p) = FindColumn(t, k)
+                Next
+                Return keys
+            End If
             For Each k As String In t.Key
                 Dim p As Param = FindParam(params, k)
                 If p IsNot Nothing Then keys(p) = t.Columns.Find(Function(c) Same(c.Name, k))
@@ -399,8 +480,8 @@ Namespace SqlServerStandIn
             Return True
         End Function
 
-        Private Function Update(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction) As Long
-            Dim keys As Dictionary(Of Param, Column) = KeyParams(t, params, False)
+        Private Function Update(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction, ByVal by As List(Of String)) As Long
+            Dim keys As Dictionary(Of Param, Column) = KeyParams(t, params, False, by)
             If keys.Count = 0 Then Return 0
             Dim count As Long = 0
             For Each row As Dictionary(Of String, Cell) In t.Rows
@@ -430,8 +511,8 @@ Namespace SqlServerStandIn
             Return count
         End Function
 
-        Private Function Delete(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction) As Long
-            Dim keys As Dictionary(Of Param, Column) = KeyParams(t, params, True)
+        Private Function Delete(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction, ByVal by As List(Of String)) As Long
+            Dim keys As Dictionary(Of Param, Column) = KeyParams(t, params, True, by)
             If keys.Count = 0 AndAlso params.Count > 0 Then Return 0
             Dim count As Long = 0
             For i As Integer = t.Rows.Count - 1 To 0 Step -1
@@ -539,7 +620,7 @@ Namespace SqlServerStandIn
         End Function
 
         ''' <summary>The type a column is returned in: the declared one, else one that holds the types of its values.</summary>
-        Private Function ColumnType(ByVal t As Table, ByVal c As Column, ByVal rows As List(Of Dictionary(Of String, Cell))) As SqlType
+        Public Function ColumnType(ByVal t As Table, ByVal c As Column, ByVal rows As List(Of Dictionary(Of String, Cell))) As SqlType
             If c.Type IsNot Nothing Then Return c.Type.Copy()
             Dim types As New List(Of SqlType)
             For Each source As List(Of Dictionary(Of String, Cell)) In {rows, t.Rows}
@@ -573,45 +654,37 @@ Namespace SqlServerStandIn
             Return New SqlType(SqlKind.NVarChar)
         End Function
 
-        ''' <summary>A result set of the rows: every column under its name, then each column that a parameter
-        ''' made also under its name without a known prefix, where that name is taken by no other column.</summary>
         ''' <summary>max route: one row, one column (the route's result name) with the largest value of the
-        ''' route's column among the rows (NULL when there is none).</summary>
+        ''' route's column among the rows (an empty string when there is none: the number generators then begin
+        ''' at 1).</summary>
         Private Sub AddMax(ByVal o As Outcome, ByVal t As Table, ByVal route As Route, ByVal rows As List(Of Dictionary(Of String, Cell)))
             Dim best As Cell = Nothing
+            Dim column As Column = If(t Is Nothing, Nothing, FindColumn(t, route.Column))
             For Each r As Dictionary(Of String, Cell) In rows
                 Dim c As Cell = Nothing
-                If r.TryGetValue(route.Column, c) AndAlso c.Value IsNot Nothing AndAlso (best Is Nothing OrElse Compare(c.Value, best.Value) > 0) Then best = c
+                If column IsNot Nothing AndAlso r.TryGetValue(column.Name, c) AndAlso c.Value IsNot Nothing AndAlso (best Is Nothing OrElse Compare(c.Value, best.Value) > 0) Then best = c
             Next
             Dim rs As New ResultSet
             rs.Names.Add(route.ResultName)
             rs.Types.Add(If(best Is Nothing, New SqlType(SqlKind.NVarChar, 50), best.Type))
-            rs.Rows.Add(New Object() {If(best Is Nothing, Nothing, best.Value)})
+            rs.Rows.Add(New Object() {If(best Is Nothing, "", best.Value)})
             o.Sets.Add(rs)
         End Sub
 
-        Private Function Compare(ByVal a As Object, ByVal b As Object) As Integer
-            If IsNumber(a) AndAlso IsNumber(b) Then Return CDec(a).CompareTo(CDec(b))
+        ''' <summary>The order of two values that are not NULL: numbers (and bits) by value, dates by time, else
+        ''' as text without regard to case and trailing spaces.</summary>
+        Public Function Compare(ByVal a As Object, ByVal b As Object) As Integer
+            If IsNumber(a) AndAlso IsNumber(b) Then Return System.Convert.ToDecimal(a).CompareTo(System.Convert.ToDecimal(b))
             If TypeOf a Is DateTime AndAlso TypeOf b Is DateTime Then Return CDate(a).CompareTo(CDate(b))
             Return String.Compare(Text(a).TrimEnd(), Text(b).TrimEnd(), StringComparison.OrdinalIgnoreCase)
         End Function
 
+        ''' <summary>A result set of the rows: every column under its name, then each column that a parameter
+        ''' made also under its name without a known prefix, where that name is taken by no other column.</summary>
         Private Sub AddSet(ByVal o As Outcome, ByVal t As Table, ByVal rows As List(Of Dictionary(Of String, Cell)))
             If t.Columns.Count = 0 Then Return
             Dim rs As New ResultSet
-            Dim sources As New List(Of Column)
-            Dim taken As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
-            For Each c As Column In t.Columns
-                rs.Names.Add(c.Name) : rs.Types.Add(ColumnType(t, c, rows)) : sources.Add(c)
-                taken.Add(c.Name)
-            Next
-            For i As Integer = 0 To t.Columns.Count - 1
-                Dim s As String = AliasOf(t.Columns(i).Name)
-                If t.Columns(i).Type Is Nothing AndAlso s IsNot Nothing AndAlso Not taken.Contains(s) Then
-                    rs.Names.Add(s) : rs.Types.Add(rs.Types(i)) : sources.Add(t.Columns(i))
-                    taken.Add(s)
-                End If
-            Next
+            Dim sources As List(Of Column) = ResultColumns(t, rows, rs)
             For Each r As Dictionary(Of String, Cell) In rows
                 Dim values(sources.Count - 1) As Object
                 For i As Integer = 0 To sources.Count - 1
@@ -623,12 +696,32 @@ Namespace SqlServerStandIn
             o.Sets.Add(rs)
         End Sub
 
-        ''' <summary>A text command (SQL batch or sp_executesql). Only the syscolumns query of SearchEngine is
-        ''' answered; any other text gets no rows and 0 rows affected.</summary>
-        Public Function RunText(ByVal sql As String, ByVal params As List(Of Param)) As Outcome
-            Dim o As New Outcome With {.RowsAffected = 0, .Note = "text, empty answer"}
+        ''' <summary>The columns of a result set of the table's rows (see AddSet): their names and types are added
+        ''' to rs; the column each comes from is returned.</summary>
+        Public Function ResultColumns(ByVal t As Table, ByVal rows As List(Of Dictionary(Of String, Cell)), ByVal rs As ResultSet) As List(Of Column)
+            Dim sources As New List(Of Column)
+            Dim taken As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+            Dim first As Integer = rs.Names.Count
+            For Each c As Column In t.Columns
+                rs.Names.Add(c.Name) : rs.Types.Add(ColumnType(t, c, rows)) : sources.Add(c)
+                taken.Add(c.Name)
+            Next
+            For i As Integer = 0 To t.Columns.Count - 1
+                Dim s As String = AliasOf(t.Columns(i).Name)
+                If t.Columns(i).Type Is Nothing AndAlso s IsNot Nothing AndAlso Not taken.Contains(s) Then
+                    rs.Names.Add(s) : rs.Types.Add(rs.Types(first + i).Copy()) : sources.Add(t.Columns(i))
+                    taken.Add(s)
+                End If
+            Next
+            Return sources
+        End Function
+
+        ''' <summary>A text command (SQL batch or sp_executesql): the syscolumns query of SearchEngine, else one
+        ''' statement that SqlText interprets; any other text gets no rows and 0 rows affected.</summary>
+        Public Function RunText(ByVal sql As String, ByVal params As List(Of Param), ByVal tx As Transaction) As Outcome
             Dim m As Match = Regex.Match(sql, "from\s+syscolumns\s.*object_id\s*\(\s*(@\w+)\s*\)", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-            If Not m.Success Then Return o
+            If Not m.Success Then Return SqlText.Run(sql, params, tx)
+            Dim o As New Outcome
             Dim p As Param = params.Find(Function(x) Same(x.Name, m.Groups(1).Value))
             Dim rs As New ResultSet
             rs.Names.AddRange({"name", "type", "length"})

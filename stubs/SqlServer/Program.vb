@@ -6,6 +6,9 @@
 '
 ' Tables are held in memory, loaded at start from the data file (format at the top of data.txt).
 '
+' Tables. A table is found by its name or by an alias the data file gives it (the physical name that the
+' program's SQL text uses, e.g. fm_hdbebas for ResepBebasHD), so procedures and text see the same rows.
+'
 ' Procedures. A name is taken without schema and brackets (dbo.[x], [dbo].[x] -> x) and, like every
 ' table, column and string comparison, without regard to case; strings also compare without trailing
 ' spaces. The data file can route a procedure to a table and an operation; else a name
@@ -14,26 +17,50 @@
 '   Insert...   adds a row of the parameters. An output parameter gets a new value that is stored in the
 '               row and returned: a new GUID for uniqueidentifier, else one more than the largest number
 '               in its column. A column declared "identity" that gets no value is filled the same way. A
-'               table with a declared key refuses a second row with the same key (error 2627).
-'   Update...   the rows to change are picked by the declared key columns that are given as parameters;
-'               when none is given (or no key is declared) by the first parameter. Every other parameter
-'               is stored into those rows (NULL too).
-'   Delete...   removes the rows picked by the declared key columns that are given; when none is given,
-'               by every parameter that names a column (when no parameter names a column nothing is
-'               removed; a Delete without parameters removes every row).
+'               column with a default (data file) that no parameter gives gets its default. A table with a
+'               declared key refuses a second row with the same key (error 2627).
+'   Update...   the rows to change are picked by the route's "by" columns, else by the declared key
+'               columns that are given as parameters; when none is given (or no key is declared) by the
+'               first parameter. Every other parameter is stored into those rows (NULL too).
+'   Delete...   removes the rows picked by the route's "by" columns, else by the declared key columns that
+'               are given; when none is given, by every parameter that names a column (when no parameter
+'               names a column nothing is removed; a Delete without parameters removes every row).
 '   SelectAll   returns every row.
 '   Select... / Get...   returns the rows whose columns equal the parameters given; a parameter that names
 '               no column, or is NULL, is ignored.
 '   max (by route only)   one row with the largest value of the route's column among the rows that match
-'               as a select does, under the route's result name (GetMaxNo... procedures).
+'               as a select does, under the route's result name (GetMaxNo... procedures); an empty
+'               string when there is none (or no table), which the number generators take for "begin at 1".
 '   search (by route only)   like Select, but string parameters match as a prefix with * and % as
 '               wildcards (empty matches all); the output parameter @recCount gets the number of rows.
 '   Anything else, an unknown procedure or a missing table answers with no result set and no error
 '   (ExecuteScalar then gives Nothing). Key values that are NULL match no row. Output parameters that
 '   nothing sets come back with the value they were sent with. Every procedure returns status 0.
-' Text (SQL batches and sp_executesql) is answered with no rows and 0 rows affected, except the query of
-' Web/SearchEngine.vb "select name, type, length from syscolumns where id = object_id(@spName) ...",
-' answered with the parameters the data file declares for that procedure (type 39, their length).
+'   sql (by route only)   runs the route's one SQL statement (as text below) with the call's parameters:
+'               a procedure that reads several tables (the lines of a sale with their header and item).
+'   A route can also rename the parameters (map @snotran noresep: the procedure stores and compares
+'   @snotran as column noresep; map @x -: the procedure ignores @x) and give values the procedure sets
+'   itself (set posting bit 1: as if @posting = 1 had been sent).
+'
+' Text (SQL batches and sp_executesql; SqlText.vb). The query of Web/SearchEngine.vb "select name, type,
+' length from syscolumns where id = object_id(@spName) ..." is answered with the parameters the data file
+' declares for that procedure (type 39, their length). Other text is interpreted when it is one of these
+' statements (words in any case, an optional ";" at the end):
+'   SELECT <item>, ... FROM <table> [[AS] <alias>] {[INNER | LEFT [OUTER]] JOIN <table> [<alias>] ON <condition>}
+'          [WHERE <condition>]
+'          item: * | <alias>.* | <operand> [[AS] <name>]; * gives the columns as a procedure's select does.
+'   UPDATE <table> SET <column> = <operand>, ... [WHERE <condition>]   (a column it does not have is added)
+'   DELETE [FROM] <table> [WHERE <condition>]
+'   operand: <column> | <alias>.<column> | @<parameter> | 'text' | N'text' | number | NULL | GETDATE() |
+'            ISNULL(<operand>, <operand>)
+'   condition: comparisons <operand> =, <>, !=, <, >, <=, >= <operand> and <operand> IS [NOT] NULL, joined
+'            by AND and OR, in parentheses as needed. A comparison with NULL is false.
+' A column is found as a parameter finds it (so noresep also reads a column snoresep); an unqualified one in
+' the first table that has it; one that the table lacks reads NULL. A table that does not exist has no
+' rows. A value stored by UPDATE takes the column's declared type, else the type of its values so far.
+' UPDATE and DELETE answer the rows affected. A parameter the text names that was not sent is error 137,
+' as SQL Server gives it. Anything else (several statements, DECLARE, INSERT, functions other than these)
+' is answered with no rows and 0 rows affected, and the log says it was not interpreted.
 '
 ' Columns. A parameter names a column when both names are equal (case aside) once a known type prefix,
 ' written in lowercase, is removed from either or both: guid cur str int mny bln da dc dt s f b d g i (so

@@ -368,12 +368,12 @@ Namespace SqlServerStandIn
                 Case &H1
                     r.SkipAllHeaders()
                     Dim sql As String = Encoding.Unicode.GetString(message, r.Pos, message.Length - r.Pos)
-                    Dim o As Outcome = Engine.RunText(sql, New List(Of Param))
+                    Dim o As Outcome = Engine.RunText(sql, New List(Of Param), _tx)
                     Log("batch " & Shorten(sql) & " -> " & o.Note)
                     For Each rs As ResultSet In o.Sets
                         w.ResultSet(rs) : w.Done(&HFD, &H11, rs.Rows.Count)
                     Next
-                    w.Done(&HFD, &H10, 0)
+                    w.Done(&HFD, If(o.RowsAffected >= 0, &H10, 0), o.RowsAffected)
                 Case &H3 : Rpc(r, w)
                 Case &HE : TransactionRequest(r, w)
                 Case &H6 : w.Done(&HFD, &H20, 0)
@@ -470,7 +470,7 @@ Namespace SqlServerStandIn
                 Dim o As Outcome
                 If name = "sp_executesql" Then
                     Dim sql As String = If(params.Count > 0, CStr(params(0).Value), "")
-                    o = Engine.RunText(sql, params.GetRange(Math.Min(2, params.Count), Math.Max(0, params.Count - 2)))
+                    o = Engine.RunText(sql, params.GetRange(Math.Min(2, params.Count), Math.Max(0, params.Count - 2)), _tx)
                     Log("sp_executesql " & Shorten(sql) & " -> " & o.Note)
                 Else
                     o = Engine.Execute(name, params, _tx)
