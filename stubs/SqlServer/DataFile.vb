@@ -34,13 +34,19 @@ Namespace SqlServerStandIn
                             table.Key.AddRange(args)
                         Case "column"
                             If table Is Nothing Then Throw New FormatException("column outside a table section")
-                            Dim m As Match = Regex.Match(rest, "^(\S+)\s+(\S+?)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?(\s+identity)?$", RegexOptions.IgnoreCase)
-                            If Not m.Success Then Throw New FormatException("column <name> <type>[(size)] [identity]")
+                            Dim m As Match = Regex.Match(rest, "^(\S+)\s+(\S+?)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?(\s+identity)?(\s+default\s+(.+))?$", RegexOptions.IgnoreCase)
+                            If Not m.Success Then Throw New FormatException("column <name> <type>[(size)] [identity] [default <value>]")
                             Dim c As Column = table.Columns.Find(Function(x) String.Equals(x.Name, m.Groups(1).Value, StringComparison.OrdinalIgnoreCase))
                             If c Is Nothing Then c = table.AddColumn(m.Groups(1).Value)
                             If Not sectionColumns.Contains(c) Then sectionColumns.Add(c)
                             c.Type = ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value)
                             c.Identity = m.Groups(7).Success
+                            c.DefaultValue = If(m.Groups(8).Success, SplitValues(m.Groups(9).Value)(0), Nothing)
+                        Case "also"
+                            If table Is Nothing OrElse args.Length = 0 Then Throw New FormatException("also <name> [<name> ...] (in a table section)")
+                            For Each name As String In args
+                                Engine.AddAlias(name, table)
+                            Next
                         Case "row"
                             If table Is Nothing Then Throw New FormatException("row outside a table section")
                             Dim values As List(Of String) = SplitValues(rest)
@@ -73,22 +79,32 @@ Namespace SqlServerStandIn
                                 If sql.Success Then route.Text = sql.Groups(2).Value
                             End If
                             table = Nothing
-                        Case "alias"
-                            If table Is Nothing Then Throw New FormatException("alias outside a table section")
-                            If args.Length = 0 Then Throw New FormatException("alias <name> [<name> ...]")
-                            For Each name As String In args
-                                Engine.AddAlias(name, table)
-                            Next
-                        Case "default"
-                            If table Is Nothing Then Throw New FormatException("default outside a table section")
-                            table.Defaults.Add(TypedValue("default", rest, ""))
-                        Case "map"
-                            If route Is Nothing Then Throw New FormatException("map outside a proc section")
-                            If args.Length <> 2 OrElse Not args(0).StartsWith("@") Then Throw New FormatException("map @<parameter> <column> (or -)")
-                            route.Renames(args(0)) = args(1)
-                        Case "set"
-                            If route Is Nothing Then Throw New FormatException("set outside a proc section")
-                            route.Sets.Add(TypedValue("set", rest, "@"))
+                        Case "relation"
+                            Dim m As Match = Regex.Match(rest, "^(\S+)\s+([^.\s]+)\.(\S+)\s+([^.\s]+)\.(\S+)$")
+                            If Not m.Success Then Throw New FormatException("relation <name> <Parent>.<col>[+<col>...] <Child>.<col>[+<col>...]")
+                            Views.Relations.Add(New Relation With {.Name = m.Groups(1).Value, .Parent = m.Groups(2).Value, .ParentColumns = m.Groups(3).Value.Split("+"c), .Child = m.Groups(4).Value, .ChildColumns = m.Groups(5).Value.Split("+"c)})
+                        Case "view"
+                            If args.Length <> 2 Then Throw New FormatException("view <name> <table>")
+                            table = Engine.GetTable(args(0))
+                            Views.ViewBase(args(0)) = args(1)
+                            sectionColumns = New List(Of Column)
+                            route = Nothing
+                        Case "compute"
+                            If table Is Nothing Then Throw New FormatException("compute outside a table or view section")
+                            Dim m As Match = Regex.Match(rest, "^(\S+)\s+([a-z0-9]+?)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?\s+(.+)$", RegexOptions.IgnoreCase)
+                            If Not m.Success Then Throw New FormatException("compute <name> <type>[(size)] <expression>")
+                            Views.AddComputed(table, m.Groups(1).Value, ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value), m.Groups(7).Value)
+                        Case "given"
+                            If route Is Nothing Then Throw New FormatException("given outside a proc section")
+                            Dim m As Match = Regex.Match(rest, "^(@\S+)\s+([a-z0-9]+?)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?\s+(.+)$", RegexOptions.IgnoreCase)
+                            If Not m.Success Then Throw New FormatException("given @<name> <type>[(size)] <value>")
+                            Dim type As SqlType = ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value)
+                            Dim value As Object = Engine.Convert(m.Groups(7).Value, type)
+                            If value Is Nothing Then Throw New FormatException("'" & m.Groups(7).Value & "' is no " & type.Kind.ToString())
+                            route.Sets.Add(New Param With {.Name = m.Groups(1).Value, .Type = type, .Value = value})
+                        Case "filter"
+                            If table Is Nothing OrElse Not Views.ViewBase.ContainsKey(table.Name) Then Throw New FormatException("filter outside a view section")
+                            Views.Filters(table.Name) = rest
                         Case "by"
                             If route Is Nothing Then Throw New FormatException("by outside a proc section")
                             If args.Length = 0 Then Throw New FormatException("by <column> [<column> ...]")
@@ -96,8 +112,15 @@ Namespace SqlServerStandIn
                             route.By.AddRange(args)
                         Case "param"
                             If route Is Nothing Then Throw New FormatException("param outside a proc section")
-                            If args.Length <> 2 OrElse Not args(0).StartsWith("@") Then Throw New FormatException("param @<name> <length>")
-                            route.Params.Add(New KeyValuePair(Of String, Integer)(args(0), Integer.Parse(args(1), CultureInfo.InvariantCulture)))
+                            If args.Length = 3 AndAlso args(0).StartsWith("@") AndAlso args(1).ToLowerInvariant() = "as" Then
+                                route.Renames(args(0)) = args(2)
+                            Else
+                                If args.Length <> 2 OrElse Not args(0).StartsWith("@") Then Throw New FormatException("param @<name> <length> | param @<name> as <column>")
+                                route.Params.Add(New KeyValuePair(Of String, Integer)(args(0), Integer.Parse(args(1), CultureInfo.InvariantCulture)))
+                            End If
+                        Case "result"
+                            If route Is Nothing OrElse args.Length < 2 OrElse args.Length > 3 Then Throw New FormatException("result <name> <column>[+<column>...] | result <name> <Table>.<column> <key column>[=<its column there>] (in a proc section)")
+                            route.Results.Add(New KeyValuePair(Of String, String())(args(0), If(args.Length = 3, New String() {args(1), args(2)}, New String() {args(1)})))
                         Case Else
                             Throw New FormatException("unknown statement '" & word & "'")
                     End Select
@@ -106,18 +129,6 @@ Namespace SqlServerStandIn
                 End Try
             Next
         End Sub
-
-        ''' <summary>"<column> <type>[(size)] <value>" of a default or set statement, as a parameter named
-        ''' prefix + column holding the value in that type.</summary>
-        Private Function TypedValue(ByVal word As String, ByVal text As String, ByVal prefix As String) As Param
-            Dim m As Match = Regex.Match(text, "^(\S+)\s+(\w+)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?\s+(.+)$", RegexOptions.IgnoreCase)
-            If Not m.Success Then Throw New FormatException(word & " <column> <type> <value>")
-            Dim type As SqlType = ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value)
-            Dim text2 As String = SplitValues(m.Groups(7).Value)(0)
-            Dim value As Object = If(text2 Is Nothing, Nothing, Engine.Convert(text2, type))
-            If text2 IsNot Nothing AndAlso value Is Nothing Then Throw New FormatException("'" & text2 & "' is no " & type.Kind.ToString())
-            Return New Param With {.Name = prefix & m.Groups(1).Value, .Type = type, .Value = value}
-        End Function
 
         Private Function ParseType(ByVal name As String, ByVal size As String, ByVal scale As String) As SqlType
             Dim kind As SqlKind

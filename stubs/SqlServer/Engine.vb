@@ -91,6 +91,7 @@ Namespace SqlServerStandIn
         Public Type As SqlType          ' Nothing when the column was made by a parameter
         Public Seen As SqlType          ' the type of the first value stored in it
         Public Identity As Boolean
+        Public DefaultValue As String   ' what an Insert stores when no parameter gives a value (Nothing: NULL)
     End Class
 
     Public Class Table
@@ -148,10 +149,11 @@ Namespace SqlServerStandIn
         Public Table As String
         Public Params As New List(Of KeyValuePair(Of String, Integer))   ' for the syscolumns query
         Public Column As String, ResultName As String                      ' max: the column and its result name
-        Public Renames As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)  ' map: @param -> column ("-": dropped)
-        Public Sets As New List(Of Param)                                  ' set: parameters the procedure adds itself
+        Public Renames As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)  ' param @p as <column>: @p -> column ("-": dropped)
+        Public Sets As New List(Of Param)                                  ' given: parameters the procedure gets besides its own
         Public By As New List(Of String)                                   ' by: the columns that pick the rows
         Public Text As String                                              ' sql: the statement the procedure runs
+        Public Results As New List(Of KeyValuePair(Of String, String()))  ' select: extra result columns, each the sum of columns
     End Class
 
     ''' <summary>An error the server reports with an ERROR token (number as SQL Server gives it).</summary>
@@ -169,7 +171,7 @@ Namespace SqlServerStandIn
         Public ReadOnly Gate As New Object
         Public ReadOnly Tables As New Dictionary(Of String, Table)(StringComparer.OrdinalIgnoreCase)
         Public ReadOnly Routes As New Dictionary(Of String, Route)(StringComparer.OrdinalIgnoreCase)
-        Public ReadOnly Aliases As New Dictionary(Of String, Table)(StringComparer.OrdinalIgnoreCase)
+        Public ReadOnly Aliases As New Dictionary(Of String, Table)(StringComparer.OrdinalIgnoreCase)     ' also: names text SQL uses
         ' Type prefixes, written in lowercase, longest first. AliasPrefixes are those the code's parameters
         ' use; str, int, mny, bln and dt begin only field names (@dtgldistribusi is d + tgldistribusi).
         Public ReadOnly Prefixes As String() = {"guid", "cur", "str", "int", "mny", "bln", "da", "dc", "dt", "s", "f", "b", "d", "g", "i"}
@@ -332,6 +334,7 @@ Namespace SqlServerStandIn
                     Return o
                 End If
                 Dim by As List(Of String) = If(route Is Nothing, Nothing, route.By)
+                Views.Refresh(t)
                 Select Case op
                     Case Operation.Insert
                         o.RowsAffected = Insert(t, sent, tx)
@@ -346,6 +349,7 @@ Namespace SqlServerStandIn
                         AddSet(o, t, t.Rows)
                     Case Operation.Select
                         AddSet(o, t, t.Rows.FindAll(Function(r) Matches(t, r, inputs, False)))
+                        AddResults(o, proc)
                     Case Operation.Search
                         Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) Matches(t, r, inputs, True))
                         AddSet(o, t, rows)
@@ -398,7 +402,11 @@ Namespace SqlServerStandIn
                 If c.Seen Is Nothing Then c.Seen = p.Type
             Next
             FillIdentities(t, row)
-            ApplyDefaults(t, row)
+            For Each c As Column In t.Columns
+                If c.DefaultValue IsNot Nothing AndAlso (Not row.ContainsKey(c.Name) OrElse row(c.Name).Value Is Nothing) Then
+                    row(c.Name) = New Cell With {.Type = c.Type, .Value = Convert(c.DefaultValue, c.Type)}
+                End If
+            Next
             If t.Key.Count > 0 AndAlso t.Key.TrueForAll(Function(k) row.ContainsKey(k) AndAlso row(k).Value IsNot Nothing) Then
                 For Each r As Dictionary(Of String, Cell) In t.Rows
                     If t.Key.TrueForAll(Function(k) r.ContainsKey(k) AndAlso SameValue(r(k).Value, row(k).Value)) Then
@@ -715,6 +723,60 @@ Namespace SqlServerStandIn
             Next
             Return sources
         End Function
+
+        ''' <summary>Appends the route's result columns to the answer of a select, per row: one column copies that
+        ''' column; several (a+b) hold their sum (a column the answer lacks, or NULL, counts 0); Table.column with a
+        ''' key column k (or k=kt) takes that column of the first row of Table whose k (kt) has this row's k.</summary>
+        Private Sub AddResults(ByVal o As Outcome, ByVal proc As String)
+            Dim r As Route = Nothing
+            If o.Sets.Count = 0 OrElse Not Routes.TryGetValue(proc, r) OrElse r.Results.Count = 0 Then Return
+            Dim rs As ResultSet = o.Sets(0)
+            Dim number As New SqlType(SqlKind.Float)
+            For Each result As KeyValuePair(Of String, String()) In r.Results
+                Dim spec As String() = result.Value
+                Dim sources As New List(Of Integer)
+                Dim keyHere As String = If(spec.Length = 2, spec(1).Split("="c)(0), Nothing)
+                Dim keyThere As String = If(spec.Length = 2, spec(1).Split("="c).Last(), Nothing)
+                For Each name As String In If(spec.Length = 2, New String() {keyHere}, spec(0).Split("+"c))
+                    sources.Add(rs.Names.FindIndex(Function(x) Same(x, name)))
+                Next
+                Dim other As Table = Nothing
+                Dim otherColumn As String = Nothing
+                Dim type As SqlType = number
+                If spec.Length = 2 Then
+                    Dim dot As Integer = spec(0).IndexOf("."c)
+                    Tables.TryGetValue(spec(0).Substring(0, dot), other)
+                    otherColumn = spec(0).Substring(dot + 1)
+                    Dim declared As Column = If(other Is Nothing, Nothing, other.Columns.Find(Function(c) Same(c.Name, otherColumn)))
+                    type = If(declared IsNot Nothing AndAlso declared.Type IsNot Nothing, declared.Type, New SqlType(SqlKind.NVarChar, 4000))
+                ElseIf sources.Count = 1 AndAlso sources(0) >= 0 Then
+                    type = rs.Types(sources(0))
+                End If
+                rs.Names.Add(result.Key) : rs.Types.Add(type)
+                For i As Integer = 0 To rs.Rows.Count - 1
+                    Dim value As Object = Nothing
+                    If spec.Length = 2 Then
+                        Dim key As Object = If(sources(0) >= 0, rs.Rows(i)(sources(0)), Nothing)
+                        If other IsNot Nothing AndAlso key IsNot Nothing Then
+                            Dim match As Dictionary(Of String, Cell) = other.Rows.Find(Function(x) x.ContainsKey(keyThere) AndAlso SameValue(x(keyThere).Value, key))
+                            If match IsNot Nothing AndAlso match.ContainsKey(otherColumn) Then value = Convert(match(otherColumn).Value, type)
+                        End If
+                    ElseIf sources.Count = 1 Then
+                        If sources(0) >= 0 Then value = rs.Rows(i)(sources(0))
+                    Else
+                        Dim sum As Double = 0
+                        For Each j As Integer In sources
+                            If j >= 0 AndAlso rs.Rows(i)(j) IsNot Nothing Then sum += CDbl(Convert(rs.Rows(i)(j), number))
+                        Next
+                        value = sum
+                    End If
+                    Dim values As Object() = rs.Rows(i)
+                    ReDim Preserve values(values.Length)
+                    values(values.Length - 1) = value
+                    rs.Rows(i) = values
+                Next
+            Next
+        End Sub
 
         ''' <summary>A text command (SQL batch or sp_executesql): the syscolumns query of SearchEngine, else one
         ''' statement that SqlText interprets; any other text gets no rows and 0 rows affected.</summary>

@@ -6,8 +6,9 @@
 '
 ' Tables are held in memory, loaded at start from the data file (format at the top of data.txt).
 '
-' Tables. A table is found by its name or by an alias the data file gives it (the physical name that the
-' program's SQL text uses, e.g. fm_hdbebas for ResepBebasHD), so procedures and text see the same rows.
+' Tables. A table is found by its name or by another name the data file gives it ("also": the physical
+' name that the program's SQL text uses, e.g. fm_hdbebas for ResepBebasHD), so procedures and text see
+' the same rows.
 '
 ' Procedures. A name is taken without schema and brackets (dbo.[x], [dbo].[x] -> x) and, like every
 ' table, column and string comparison, without regard to case; strings also compare without trailing
@@ -17,7 +18,7 @@
 '   Insert...   adds a row of the parameters. An output parameter gets a new value that is stored in the
 '               row and returned: a new GUID for uniqueidentifier, else one more than the largest number
 '               in its column. A column declared "identity" that gets no value is filled the same way. A
-'               column with a default (data file) that no parameter gives gets its default. A table with a
+'               column with a default (data file) that no parameter gives, or gives NULL, gets its default. A table with a
 '               declared key refuses a second row with the same key (error 2627).
 '   Update...   the rows to change are picked by the route's "by" columns, else by the declared key
 '               columns that are given as parameters; when none is given (or no key is declared) by the
@@ -38,9 +39,9 @@
 '   nothing sets come back with the value they were sent with. Every procedure returns status 0.
 '   sql (by route only)   runs the route's one SQL statement (as text below) with the call's parameters:
 '               a procedure that reads several tables (the lines of a sale with their header and item).
-'   A route can also rename the parameters (map @snotran noresep: the procedure stores and compares
-'   @snotran as column noresep; map @x -: the procedure ignores @x) and give values the procedure sets
-'   itself (set posting bit 1: as if @posting = 1 had been sent).
+'   A route can also rename the parameters (param @snotran as noresep: the procedure stores and compares
+'   @snotran as column noresep; param @x as -: the procedure ignores @x) and give values the procedure
+'   sets itself (given @posting bit 1: as if @posting = 1 had been sent).
 '
 ' Text (SQL batches and sp_executesql; SqlText.vb). The query of Web/SearchEngine.vb "select name, type,
 ' length from syscolumns where id = object_id(@spName) ..." is answered with the parameters the data file
