@@ -99,7 +99,6 @@ Namespace SqlServerStandIn
         Public Key As New List(Of String)
         Public Columns As New List(Of Column)
         Public Rows As New List(Of Dictionary(Of String, Cell))
-        Public Defaults As New List(Of Param)    ' default values: Name is the column (without "@")
 
         Public Function AddColumn(ByVal name As String) As Column
             Dim c As New Column With {.Name = name}
@@ -425,18 +424,6 @@ Namespace SqlServerStandIn
                 If c.Identity AndAlso (Not row.ContainsKey(c.Name) OrElse row(c.Name).Value Is Nothing) Then
                     row(c.Name) = New Cell With {.Type = c.Type, .Value = Convert(NewValue(t, c.Name, c.Type), c.Type)}
                 End If
-            Next
-        End Sub
-
-        ''' <summary>Gives each column with a default (data file) that the row has no value for its default.</summary>
-        Public Sub ApplyDefaults(ByVal t As Table, ByVal row As Dictionary(Of String, Cell))
-            For Each d As Param In t.Defaults
-                Dim c As Column = t.Columns.Find(Function(x) Same(x.Name, d.Name))
-                If c Is Nothing Then c = FindColumn(t, d.Name)
-                If c IsNot Nothing AndAlso row.ContainsKey(c.Name) Then Continue For
-                If c Is Nothing Then c = t.AddColumn(d.Name)
-                row(c.Name) = New Cell With {.Type = d.Type, .Value = d.Value}
-                If c.Seen Is Nothing Then c.Seen = d.Type
             Next
         End Sub
 

@@ -1,6 +1,7 @@
 ' Stand-in for Microsoft SQL Server and the DRAVANIX stored procedures: the small interpreter of the SQL
-' text that the program sends (CommandType.Text). It runs one SELECT, UPDATE or DELETE statement on the
-' tables held in memory; the forms it takes are described at the top of Program.vb.
+' text that the program sends (CommandType.Text) and of the data file's sql routes. It runs one SELECT,
+' UPDATE or DELETE statement on the tables held in memory; the forms it takes are described at the top
+' of Program.vb.
 Imports System.Collections.Generic
 Imports System.Globalization
 Imports System.Text.RegularExpressions
