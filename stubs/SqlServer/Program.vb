@@ -18,8 +18,8 @@
 '   Insert...   adds a row of the parameters. An output parameter gets a new value that is stored in the
 '               row and returned: a new GUID for uniqueidentifier, else one more than the largest number
 '               in its column. A column declared "identity" that gets no value is filled the same way. A
-'               column with a default (data file) that no parameter gives, or gives NULL, gets its default. A table with a
-'               declared key refuses a second row with the same key (error 2627).
+'               column with a default (data file) that no parameter gives, or gives NULL, gets its
+'               default. A table with a declared key refuses a second row with the same key (error 2627).
 '   Update...   the rows to change are picked by the route's "by" columns, else by the declared key
 '               columns that are given as parameters; when none is given (or no key is declared) by the
 '               first parameter. Every other parameter is stored into those rows (NULL too).
