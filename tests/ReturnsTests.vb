@@ -64,7 +64,7 @@ Public Class ReturnsTests
     Private Shared Sub PostAndUnpost(ByVal page As WebPage, ByVal noBukti As String, ByVal ParamArray more() As String)
         page.PostBack(Header(page, more).Concat({"__EVENTTARGET", "CSSToolbar$lbtnApprove"}).ToArray())
         page.PostBack("__EVENTTARGET", "txtNoBukti", "txtNoBukti", noBukti)
-        Assert.Matches("<input[^>]*checked=""checked""[^>]*name=""chkPosting""", page.Html)
+        Assert.Matches("name=""chkPosting""[^>]*checked=""checked""", page.Html)
         page.PostBack(Header(page, more).Concat({"btnUnposting", "Unposting"}).ToArray())
         page.PostBack("__EVENTTARGET", "txtNoBukti", "txtNoBukti", noBukti)
         Assert.DoesNotContain("btnUnposting", page.Html)
@@ -99,9 +99,7 @@ Public Class ReturnsTests
         AssertReadBack(RJ, noBukti, "12,500.00")
     End Sub
 
-    Private Const NoPostingYet As String = "The SQL Server stand-in cannot post yet: spfm_History_Update...Posting (@snobukti only) and the unposting text UPDATE ... SET posting = 0 change no row"
-
-    <Fact(Skip:=NoPostingYet)>
+    <Fact>
     Public Sub OutpatientReturnIsPostedAndUnposted()
         Dim page As WebPage = OpenFromMenu(RJ)
         PostAndUnpost(page, CopyAndSave(page, "RJ10-0001", "1", "1"))
@@ -135,7 +133,7 @@ Public Class ReturnsTests
         Assert.Equal("7,000.00", Field(page, "lblTotal"))
     End Sub
 
-    <Fact(Skip:=NoPostingYet)>
+    <Fact>
     Public Sub InpatientReturnIsPostedAndUnposted()
         Dim page As WebPage = OpenInpatientReturnFromThePicker()
         PostAndUnpost(page, CopyAndSave(page, "RI10-0001", "1", "1", "ddlLokPemb", "0"), "ddlLokPemb", "0")
@@ -156,7 +154,7 @@ Public Class ReturnsTests
         AssertReadBack(Bebas, noBukti, "12,500.00")
     End Sub
 
-    <Fact(Skip:=NoPostingYet)>
+    <Fact>
     Public Sub OverTheCounterReturnIsPostedAndUnposted()
         Dim page As WebPage = OpenFromMenu(Bebas)
         PostAndUnpost(page, CopyAndSave(page, "BB10-0001", "1", "1"))

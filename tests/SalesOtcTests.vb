@@ -66,12 +66,22 @@ Public Class SalesOtcTests
         Return page
     End Function
 
-    <Fact>
-    Public Sub OtcSaleOfTwoLinesIsSavedAndReadBack()
+    ''' <summary>Enters an OTC sale of two lines (4,500.00), saves it and, when approve is set, posts it
+    ''' (Approve); returns its number.</summary>
+    Private Shared Function SavedSale(ByVal approve As Boolean) As String
         Dim page As WebPage = OtcSale("I9OBAT1", "2", "I9OBAT2", "1")
         Post(page, "btnDone", "Selesai")
         Post(page, "__EVENTTARGET", "CSSToolbar$lbtnSave")
-        Dim noResep As String = Field(page, "txtNoResep")
+        If approve Then Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        Return Field(page, "txtNoResep")
+    End Function
+
+    ''' <summary>The posting box, checked (Mono writes the name before checked="checked").</summary>
+    Private Const PostedBox As String = "name=""chkPosting""[^>]*checked=""checked"""
+
+    <Fact>
+    Public Sub OtcSaleOfTwoLinesIsSavedPostedAndReadBack()
+        Dim noResep As String = SavedSale(True)
         Assert.NotEqual("", noResep)
 
         Dim again As WebPage = LogIn()
@@ -81,6 +91,18 @@ Public Class SalesOtcTests
         Assert.Equal("4,500.00", Field(again, "lblTotal"))
         Assert.Contains("I9OBAT1", again.Html)
         Assert.Contains("I9OBAT2", again.Html)
+        Assert.Matches(PostedBox, again.Html)
+    End Sub
+
+    <Fact>
+    Public Sub PostedOtcSaleIsUnposted()
+        Dim page As WebPage = LogIn()
+        page.Open(Otc)
+        Post(page, "__EVENTTARGET", "txtNoResep", "txtNoResep", SavedSale(True))
+        Assert.Matches(PostedBox, page.Html)
+        Post(page, "btnUnposting", "Batal Posting")
+        Assert.DoesNotMatch(PostedBox, page.Html)
+        Assert.Contains("Anda harus posting transaksi untuk membatalkan posting", page.Html)
     End Sub
 
     <Fact>
@@ -101,26 +123,31 @@ Public Class SalesOtcTests
         Assert.Contains("Maaf, Kuantitas barang anda kurang atau sama dengan nol", page.Html)
     End Sub
 
-    <Fact(Skip:="RBB9SEED1 is posted: the stand-in now answers the posting check; an unposted sale is needed")>
+    <Fact>
     Public Sub CashierRefusesToTakePaymentOfASaleThatIsNotPosted()
         Dim page As WebPage = LogIn()
-        page.Open(Cashier & "?i=RBB9SEED1")
+        page.Open(Cashier & "?i=" & SavedSale(False))
         Post(page, "txtTotalPembayaranCash", "10000", "__EVENTTARGET", "CSSToolbar$lbtnSave")
         Assert.Contains("Maaf anda belum melakukan posting di transaksi resep", page.Html)
     End Sub
 
     <Fact>
-    Public Sub CashierShowsTheAmountDueAndVoidsAPayment()
+    Public Sub CashierTakesACashPaymentOfAPostedSaleAndVoidsIt()
         Dim page As WebPage = LogIn()
-        page.Open(Cashier & "?i=RBB9SEED1")
-        Assert.Equal("PEMBELI TUNAI", Field(page, "txtNama"))
+        page.Open(Cashier & "?i=" & SavedSale(True))
         Assert.Equal("4,500.00", Field(page, "txtPembayaranPasien_Akhir"))
-
-        page.Open(Cashier)
-        Post(page, "__EVENTTARGET", "txtNobayar", "txtNobayar", "KW9SEED2")
-        Assert.Equal("RBB9SEED2", Field(page, "txtNoResep"))
+        Post(page, "txtTotalPembayaranCash", "5000", "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        Assert.NotEqual("", Field(page, "txtNobayar"))
         Post(page, "__EVENTTARGET", "CSSToolbar$lbtnVoid")
         Assert.Contains("PEMBAYARAN INI SUDAH DIBATALKAN", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub CashierRefusesAPaymentBelowTheAmountDue()
+        Dim page As WebPage = LogIn()
+        page.Open(Cashier & "?i=" & SavedSale(True))
+        Post(page, "txtTotalPembayaranCash", "1000", "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        Assert.Contains("Proses Piutang Pribadi dibatalkan, Pasien tidak memiliki no. rekam medis", page.Html)
     End Sub
 
     <Fact>
@@ -152,5 +179,6 @@ Public Class SalesOtcTests
         Post(page, "__EVENTTARGET", "txtNoBukti", "txtNoBukti", noBukti)
         Assert.Equal("7,040.00", Field(page, "lblTotal"))
         Assert.Contains("I9OBAT2", page.Html)
+        Assert.Matches(PostedBox, page.Html)
     End Sub
 End Class
