@@ -232,4 +232,147 @@ Public Class MasterDataTests
         Assert.Contains("SITI AMINAH", page.Html)
         Assert.Contains("BUDI SANTOSO", page.Html)
     End Sub
+
+    ' --- issue 5 (rest): rop, tarifObat, MatriksSupplierItem, AnggotaInstansi ---
+    Private Const Rop As String = "/Web/secure/master/ROP/rop.aspx?g=G01&l=L01"
+    Private Const Tarif As String = "/Web/secure/master/TarifObat/tarifObat.aspx?p=TND0001"
+    Private Const Matriks As String = "/Web/secure/master/MatriksSupplierItem.aspx"
+    Private Const Anggota As String = "/Web/secure/master/AnggotaInstansi.aspx"
+    ''' <summary>The letter Q of a search list: the items QNN0000511 and QNP0000512 of the stand-in.</summary>
+    Private Const LetterQ As String = "listSearch$ctl16$lbtnSearch"
+
+    ''' <summary>The name of the grid row that shows the text, e.g. "gridROP$ctl03".</summary>
+    Private Shared Function RowOf(ByVal page As WebPage, ByVal grid As String, ByVal shown As String) As String
+        For Each row As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(page.Html, "<tr.*?</tr>", Text.RegularExpressions.RegexOptions.Singleline)
+            Dim name As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(row.Value, grid & "\$ctl\d+")
+            If name.Success AndAlso row.Value.Contains(shown) Then Return name.Value
+        Next
+        Return "none"
+    End Function
+
+    <Fact>
+    Public Sub ReorderPointsAreAddedFromTheCheckListAndOneByOneChangedAndDeleted()
+        Dim page As WebPage = Open(Rop)
+        Assert.Contains("LOKASI APOTEK", page.Html)
+        page.PostBack("__EVENTTARGET", LetterQ)
+        Dim row As String = RowOf(page, "gridCheckROP", "QNN0000511")
+        page.PostBack(row & "$_chkPesan", "on", row & "$_txtStockMin", "10", row & "$_txtStockMax", "100", "btnSave", "Simpan Pilihan")
+        page.PostBack("__EVENTTARGET", "lBtnAddNewRow")
+        page.PostBack("__EVENTTARGET", "ROP_AddNewRow_txtKodeBarang", "ROP_AddNewRow_txtKodeBarang", "QNP0000512")
+        Assert.Contains("QUINAPRIL 10 MG", page.Html)
+        page.PostBack("ROP_AddNewRow_txtStockMin", "5", "ROP_AddNewRow_txtStockMax", "50", "ROP_btnAddNewRow", "Simpan")
+        page.PostBack("__EVENTTARGET", "lBtnLihatData")
+        Assert.Contains("QUININE SULFATE 200 MG", page.Html)
+        Assert.Contains(">100.00<", page.Html)
+        page.PostBack("__EVENTTARGET", RowOf(page, "gridROP", "QNP0000512") & "$_lbtnSelect")
+        page.PostBack("ROP_AddNewRow_txtStockMax", "75", "ROP_btnAddNewRow", "Simpan")
+        page.PostBack("__EVENTTARGET", "lBtnLihatData")
+        Assert.Contains(">75.00<", page.Html)
+        ClickImage(page, RowOf(page, "gridROP", "QNP0000512") & "$__ibtnDelete")
+        page.PostBack("__EVENTTARGET", "lBtnLihatData")
+        ClickImage(page, RowOf(page, "gridROP", "QNN0000511") & "$__ibtnDelete")
+        page.PostBack("__EVENTTARGET", "lBtnLihatData")
+        Assert.DoesNotContain("QNP0000512", page.Html)
+        Assert.DoesNotContain("QNN0000511", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub ReorderPointCheckListNeedsATickedItem()
+        Dim page As WebPage = Open(Rop)
+        page.PostBack("__EVENTTARGET", LetterQ)
+        page.PostBack("btnSave", "Simpan Pilihan")
+        Assert.Contains("Maaf, Anda belum memilih item untuk ROP!", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub DrugsOfAServiceAreAddedFromTheCheckListChangedAndDeleted()
+        Dim page As WebPage = Open(Tarif)
+        Assert.Contains("PEMASANGAN INFUS", page.Html)
+        page.PostBack("__EVENTTARGET", LetterQ)
+        Dim first As String = RowOf(page, "gridCheckTarifObat", "QNN0000511")
+        Dim second As String = RowOf(page, "gridCheckTarifObat", "QNP0000512")
+        page.PostBack(first & "$_chkPesan", "on", first & "$_txtQty", "2", second & "$_chkPesan", "on", second & "$_txtQty", "1", "btnSave", "Simpan Pilihan")
+        Assert.Contains("QUININE SULFATE 200 MG", page.Html)
+        Assert.Contains("QUINAPRIL 10 MG", page.Html)
+        page.PostBack("__EVENTTARGET", RowOf(page, "gridTarifObat", "QNN0000511") & "$_lbtnSelect")
+        page.PostBack("ROP_AddNewRow_txtQty", "3", "AddNewRow_ddlSatuan", "BOX", "ROP_btnAddNewRow", "Simpan")
+        Assert.Matches("QNN0000511(.|\n)*>3<(.|\n)*>BOX<", page.Html)
+        ClickImage(page, RowOf(page, "gridTarifObat", "QNN0000511") & "$__ibtnDelete")
+        ClickImage(page, RowOf(page, "gridTarifObat", "QNP0000512") & "$__ibtnDelete")
+        Assert.DoesNotContain("QNN0000511", page.Html)
+        Assert.DoesNotContain("QNP0000512", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub DrugTariffCheckListNeedsATickedItem()
+        Dim page As WebPage = Open(Tarif)
+        page.PostBack("__EVENTTARGET", LetterQ)
+        page.PostBack("btnSave", "Simpan Pilihan")
+        Assert.Contains("Anda belum memilih item !", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub SupplierItemMatrixIsFilledFromTheCheckListAndAnItemDeleted()
+        Dim page As WebPage = Open(Matriks)
+        page.PostBack("__EVENTTARGET", "txtSupplier", "txtSupplier", "S02")
+        Assert.Contains("PT MITRA MEDIKA", page.Html)
+        page.PostBack("__EVENTTARGET", "gridMatriksSupplier$ctl00$lbtnAddNewRow")
+        page.PostBack("__EVENTTARGET", LetterQ)
+        Dim first As String = RowOf(page, "gridCheckList", "QNN0000511")
+        Dim second As String = RowOf(page, "gridCheckList", "QNP0000512")
+        page.PostBack(first & "$_chkPesan", "on", first & "$_txtHarga", "120000", first & "$_txtDiskon", "5", first & "$_chkPPN", "on",
+                      second & "$_chkPesan", "on", second & "$_txtHarga", "180000", second & "$_txtDiskon", "0", "btnSave", "Simpan Pilihan")
+        Assert.Contains("120,000.00", page.Html)
+        Assert.Contains("180,000.00", page.Html)
+        ClickImage(page, RowOf(page, "gridMatriksSupplier", "QNP0000512") & "$__ibtnDelete")
+        Assert.DoesNotContain("180,000.00", page.Html)
+        ClickImage(page, RowOf(page, "gridMatriksSupplier", "QNN0000511") & "$__ibtnDelete")
+        Assert.DoesNotContain("QNN0000511", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub SupplierItemMatrixNeedsASupplierAndATickedItem()
+        Dim page As WebPage = Open(Matriks)
+        page.PostBack("__EVENTTARGET", "gridMatriksSupplier$ctl00$lbtnAddNewRow")
+        page.PostBack("__EVENTTARGET", LetterQ)
+        page.PostBack("btnSave", "Simpan Pilihan")
+        Assert.Contains("Anda belum memilih item !", page.Html)
+        page = Open(Matriks)
+        page.PostBack("__EVENTTARGET", "gridMatriksSupplier$ctl00$lbtnAddNewRow")
+        page.PostBack("__EVENTTARGET", LetterQ)
+        Dim row As String = RowOf(page, "gridCheckList", "QNN0000511")
+        page.PostBack(row & "$_chkPesan", "on", row & "$_txtHarga", "1", "btnSave", "Simpan Pilihan", "txtSupplier", "")
+        Assert.Contains("Kode supplier harus diisi", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub InstitutionMembersAreAddedFoundChangedAndDeleted()
+        Dim page As WebPage = Open(Anggota)
+        page.PostBack("__EVENTTARGET", "txtkdinstansi", "txtkdinstansi", "I02")
+        Assert.Contains("PT KARYA MANDIRI", page.Html)
+        page.PostBack("__EVENTTARGET", "CSSToolbar$lbtnSave", "txtNoMembership", "M-9001", "txtNamaAnggota", "Rina Kusuma", "txtnorm", "00001234")
+        Dim parent As String = Text.RegularExpressions.Regex.Match(page.Html, "value=""(\d+)""[^>]*name=""txtNoAnggotaInstansi""").Groups(1).Value
+        page.PostBack("__EVENTTARGET", "CSSToolbar$lbtnNew")
+        page.PostBack("__EVENTTARGET", "txtkdinstansi", "txtkdinstansi", "I02")
+        page.PostBack("__EVENTTARGET", "txtNoAnggotaParent", "txtNoAnggotaParent", parent)
+        page.PostBack("__EVENTTARGET", "CSSToolbar$lbtnSave", "txtNoMembership", "M-9002", "txtNamaAnggota", "Dimas Kusuma", "txtnorm", "00001235", "ddlStatusHubungan", "02")
+        page.PostBack("__EVENTTARGET", RowOf(page, "grdAnggotaInstansi", "Rina Kusuma") & "$lbtnNoAnggotaInstansi")
+        Assert.Matches("Anggota terkait(.|\n)*Dimas Kusuma", page.Html)
+        page.PostBack("__EVENTTARGET", "CSSToolbar$lbtnSave", "txtNamaAnggota", "Rina Kusumawati")
+        Assert.Contains(">Rina Kusumawati<", page.Html)
+        page.PostBack("__EVENTTARGET", "CSSToolbar$lbtnDelete")
+        page.PostBack("__EVENTTARGET", RowOf(page, "grdAnggotaInstansi", "Dimas Kusuma") & "$lbtnNoAnggotaInstansi")
+        page.PostBack("__EVENTTARGET", "CSSToolbar$lbtnDelete")
+        Assert.DoesNotContain("Kusuma", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub MemberCannotBeItsOwnParent()
+        Dim page As WebPage = Open(Anggota)
+        page.PostBack("__EVENTTARGET", "txtkdinstansi", "txtkdinstansi", "I01")
+        page.PostBack("__EVENTTARGET", "txtNoAnggotaInstansi", "txtNoAnggotaInstansi", "2612010001")
+        Assert.Contains("HENDRA WIJAYA", page.Html)
+        page.PostBack("__EVENTTARGET", "txtNoAnggotaParent", "txtNoAnggotaParent", "2612010001")
+        Assert.Contains("No. Anggota Parent Tidak Boleh Sama Dengan No. Anggota Instansi", page.Html)
+    End Sub
 End Class

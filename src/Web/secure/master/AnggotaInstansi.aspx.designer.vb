@@ -157,5 +157,14 @@ Partial Public Class AnggotaInstansi
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
     Protected WithEvents grdAnggotaInstansiTerkait As Global.System.Web.UI.WebControls.DataGrid
+
+    '''<summary>
+    '''CSSToolbar control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents CSSToolbar As Global.DRAVANIX.CSSToolbar
 End Class
 End Namespace

@@ -30,6 +30,7 @@ Partial Class AnggotaInstansi
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not Page.IsPostBack Then
+            setToolbarVisibleButton()
             preparescreen(True)
             ' Adding the same attribute key again replaces its value, so the scripts added further
             ' down for these two controls are the ones that render.
@@ -264,6 +265,36 @@ Partial Class AnggotaInstansi
             .Dispose()
         End With
         [myClass] = Nothing
+    End Sub
+#End Region
+
+#Region " Toolbar "
+    ''' <summary>
+    ''' The page's only buttons: Save and Delete write the member shown and refresh the institution's
+    ''' list, New clears the form, and Next and Previous browse the members of the institution.
+    ''' </summary>
+    Private Sub setToolbarVisibleButton()
+        With CSSToolbar
+            .VisibleButton(CSSToolbarItem.tidApprove) = False
+            .VisibleButton(CSSToolbarItem.tidVoid) = False
+            .VisibleButton(CSSToolbarItem.tidPrint) = False
+        End With
+    End Sub
+    Private Sub mdlToolbar_commandBarClick(ByVal sender As Object, ByVal e As CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
+        Select Case e
+            Case CSSToolbarItem.tidNew
+                preparescreen(True)
+            Case CSSToolbarItem.tidSave
+                Save()
+                UpdateGrdView()
+            Case CSSToolbarItem.tidDelete
+                _Delete()
+                preparescreen(False)
+            Case CSSToolbarItem.tidNext
+                _open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.NextRecord)
+            Case CSSToolbarItem.tidPrevious
+                _open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.PreviousRecord)
+        End Select
     End Sub
 #End Region
 

@@ -107,7 +107,7 @@ Public Class MatriksSupplierItem
 
         End Select
     End Sub
-    Private Sub gridMatriksSupplier_ItemCreated(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs)
+    Private Sub gridMatriksSupplier_ItemCreated(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles gridMatriksSupplier.ItemCreated
         Select Case e.Item.ItemType
             Case ListItemType.Item, ListItemType.AlternatingItem
                 Dim tmpDeleteButton As ImageButton = e.Item.FindControl("__ibtnDelete")
