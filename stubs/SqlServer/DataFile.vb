@@ -12,7 +12,6 @@ Namespace SqlServerStandIn
         Public Sub Load(ByVal path As String)
             Dim table As Table = Nothing
             Dim route As Route = Nothing
-            Dim procName As String = Nothing
             Dim sectionColumns As New List(Of Column)   ' the columns a row of this table section fills, in order
             Dim lineNo As Integer = 0
             For Each raw As String In File.ReadAllLines(path)
@@ -30,11 +29,7 @@ Namespace SqlServerStandIn
                             sectionColumns = New List(Of Column)
                             route = Nothing
                         Case "key"
-                            If route IsNot Nothing Then
-                                route.Key = New List(Of String)(args)
-                                Continue For
-                            End If
-                            If table Is Nothing Then Throw New FormatException("key outside a table or proc section")
+                            If table Is Nothing Then Throw New FormatException("key outside a table section")
                             table.Key.Clear()
                             table.Key.AddRange(args)
                         Case "column"
@@ -48,8 +43,10 @@ Namespace SqlServerStandIn
                             c.Identity = m.Groups(7).Success
                             c.DefaultValue = If(m.Groups(8).Success, SplitValues(m.Groups(9).Value)(0), Nothing)
                         Case "also"
-                            If table Is Nothing OrElse args.Length <> 1 Then Throw New FormatException("also <name> (in a table section)")
-                            Engine.TextTables(args(0)) = table
+                            If table Is Nothing OrElse args.Length = 0 Then Throw New FormatException("also <name> [<name> ...] (in a table section)")
+                            For Each name As String In args
+                                Engine.AddAlias(name, table)
+                            Next
                         Case "row"
                             If table Is Nothing Then Throw New FormatException("row outside a table section")
                             Dim values As List(Of String) = SplitValues(rest)
@@ -65,11 +62,12 @@ Namespace SqlServerStandIn
                             Engine.FillIdentities(table, row)
                             table.Rows.Add(row)
                         Case "proc"
+                            Dim sql As Match = Regex.Match(rest, "^(\S+)\s+sql\s+(.+)$", RegexOptions.IgnoreCase)
+                            If sql.Success Then args = {args(0), "sql", ""}
                             Dim isMax As Boolean = args.Length >= 2 AndAlso args(1).ToLowerInvariant() = "max"
-                            Dim ok As Boolean = args.Length = 1 OrElse (args.Length = 3 AndAlso Not isMax) OrElse (args.Length = 2 AndAlso args(1).ToLowerInvariant() = "none") OrElse (isMax AndAlso args.Length = 6 AndAlso args(4).ToLowerInvariant() = "as")
-                            If Not ok Then Throw New FormatException("proc <name> [<operation> <table>] (none takes no table; max <table> <column> as <result>)")
+                            Dim ok As Boolean = args.Length = 1 OrElse sql.Success OrElse (args.Length = 3 AndAlso Not isMax) OrElse (args.Length = 2 AndAlso args(1).ToLowerInvariant() = "none") OrElse (isMax AndAlso args.Length = 6 AndAlso args(4).ToLowerInvariant() = "as")
+                            If Not ok Then Throw New FormatException("proc <name> [<operation> <table>] (none takes no table; max <table> <column> as <result>; sql <statement>)")
                             Dim name As String = Engine.PlainName(args(0))
-                            procName = name
                             If Not Engine.Routes.TryGetValue(name, route) Then
                                 route = New Route
                                 Engine.Routes(name) = route
@@ -78,6 +76,7 @@ Namespace SqlServerStandIn
                                 route.Op = CType([Enum].Parse(GetType(Operation), args(1), True), Operation)
                                 route.Table = If(args.Length >= 3, args(2), "")
                                 If isMax Then route.Column = args(3) : route.ResultName = args(5)
+                                If sql.Success Then route.Text = sql.Groups(2).Value
                             End If
                             table = Nothing
                         Case "relation"
@@ -102,8 +101,7 @@ Namespace SqlServerStandIn
                             Dim type As SqlType = ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value)
                             Dim value As Object = Engine.Convert(m.Groups(7).Value, type)
                             If value Is Nothing Then Throw New FormatException("'" & m.Groups(7).Value & "' is no " & type.Kind.ToString())
-                            If Not Views.GivenParams.ContainsKey(procName) Then Views.GivenParams(procName) = New List(Of Param)
-                            Views.GivenParams(procName).Add(New Param With {.Name = m.Groups(1).Value, .Type = type, .Value = value})
+                            route.Sets.Add(New Param With {.Name = m.Groups(1).Value, .Type = type, .Value = value})
                         Case "where", "set"
                             If route Is Nothing Then Throw New FormatException(word & " outside a proc section")
                             Dim isWhere As Boolean = word.ToLowerInvariant() = "where"
@@ -118,10 +116,15 @@ Namespace SqlServerStandIn
                         Case "filter"
                             If table Is Nothing OrElse Not Views.ViewBase.ContainsKey(table.Name) Then Throw New FormatException("filter outside a view section")
                             Views.Filters(table.Name) = rest
+                        Case "by"
+                            If route Is Nothing Then Throw New FormatException("by outside a proc section")
+                            If args.Length = 0 Then Throw New FormatException("by <column> [<column> ...]")
+                            route.By.Clear()
+                            route.By.AddRange(args)
                         Case "param"
                             If route Is Nothing Then Throw New FormatException("param outside a proc section")
                             If args.Length = 3 AndAlso args(0).StartsWith("@") AndAlso args(1).ToLowerInvariant() = "as" Then
-                                route.Aliases(args(0)) = args(2)
+                                route.Renames(args(0)) = args(2)
                             Else
                                 If args.Length <> 2 OrElse Not args(0).StartsWith("@") Then Throw New FormatException("param @<name> <length> | param @<name> as <column>")
                                 route.Params.Add(New KeyValuePair(Of String, Integer)(args(0), Integer.Parse(args(1), CultureInfo.InvariantCulture)))
