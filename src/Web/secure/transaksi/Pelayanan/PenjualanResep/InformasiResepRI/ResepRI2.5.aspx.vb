@@ -438,7 +438,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
                     With tmpNoRef
                         ' The new number is built from the prescription date, which must be in
                         ' dd-MM-yyyy, and the prefixRFM setting, defaulting to "FM_".
-                        tmpVal = .Nomorfm(CommonFunction.CDate(txtTanggal.Text, "dd-MM-yyyy"), ParamSet.GetValue("prefixRFM", "FM_").Trim()).Value
+                        tmpVal = .GetNomorFM(CommonFunction.CDate(txtTanggal.Text, "dd-MM-yyyy"), ParamSet.GetValue("prefixRFM", "FM_").Trim()).Value
                     End With
                     txtNoBuktiResep.Text = Trim(tmpVal)
                 End If

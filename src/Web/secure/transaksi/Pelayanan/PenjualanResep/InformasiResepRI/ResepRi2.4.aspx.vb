@@ -113,7 +113,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
                     txtNoBuktiResep.Text = _OpenNomorfmUtama()
                     _initToolbarAfterOpen()
                     UpdateViewGridResep()
-                Case CSSToolbarItem.tidSaveAs
+                Case CSSToolbarItem.tidSave
                     _save(False)
 
             End Select

@@ -176,7 +176,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                         prepareScreen()
                     End If
 
-                Case CSSToolbarItem.tidRefresh
+                Case CSSToolbarItem.tidNew
                     CommonFunction.ShowPanel(PanelROPAddNewRow, False)
                     prepareScreen()
 
@@ -573,7 +573,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
             ' the worklist is read by job order and service. Otherwise the pharmacy transaction is
             ' read by registration and inpatient number.
             If CBool(ReportVariables.GetValue("IsOrderBecomeWorkList", "RS_")) Then
-                Dim selectedWorkList As New WorkList
+                Dim selectedWorkList As New BussinessRules.WorkList
                 With selectedWorkList
                     .NoJO = txtNoJO.Text.Trim
                     .KdLayan = txtKdLayan.Text.Trim
@@ -612,7 +612,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
         End Sub
 
         Private Sub _updateValidasiWorkList(ByVal Validasi As Boolean)
-            Dim workList As New WorkList
+            Dim workList As New BussinessRules.WorkList
             With workList
                 ' The update is keyed only on the job order number in txtNoJO.
                 .NoJO = txtNoJO.Text.Trim

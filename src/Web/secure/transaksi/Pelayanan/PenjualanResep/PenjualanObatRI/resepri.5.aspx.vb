@@ -355,7 +355,7 @@ Partial Public Class resepri
                         ' The work list is touched only when the setting is on and a job order
                         ' number exists.
                         If (CBool(objSetvar.GetValue("IsOrderBecomeWorkList", "RS_")) And Len(txtNoJO.Text.Trim) > 0) Then
-                            Dim oWorkList As New WorkList
+                            Dim oWorkList As New BussinessRules.WorkList
                             With oWorkList
                                 .NoJO = txtNoJO.Text.Trim
                                 .KdLayan = txtKdLayan.Text.Trim
@@ -427,7 +427,7 @@ Partial Public Class resepri
             Dim e As New SetVar
             ' Runs whenever the setting is on, whether or not txtNoJO holds a value.
             If CBool(e.GetValue("IsOrderBecomeWorkList", "RS_")) Then
-                Dim oWorkList As New WorkList
+                Dim oWorkList As New BussinessRules.WorkList
                 With oWorkList
                     .NoJO = txtNoJO.Text.Trim
                     .KdLayan = txtKdLayan.Text.Trim
