@@ -91,6 +91,7 @@ Namespace SqlServerStandIn
         Public Type As SqlType          ' Nothing when the column was made by a parameter
         Public Seen As SqlType          ' the type of the first value stored in it
         Public Identity As Boolean
+        Public DefaultValue As String   ' what an Insert stores when no parameter gives a value (Nothing: NULL)
     End Class
 
     Public Class Table
@@ -146,6 +147,8 @@ Namespace SqlServerStandIn
         Public Table As String
         Public Params As New List(Of KeyValuePair(Of String, Integer))   ' for the syscolumns query
         Public Column As String, ResultName As String                      ' max: the column and its result name
+        Public Aliases As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)  ' @parameter -> the column it stands for
+        Public Results As New List(Of KeyValuePair(Of String, String()))  ' select: extra result columns, each the sum of columns
     End Class
 
     ''' <summary>An error the server reports with an ERROR token (number as SQL Server gives it).</summary>
@@ -162,6 +165,7 @@ Namespace SqlServerStandIn
     Public Module Engine
         Public ReadOnly Gate As New Object
         Public ReadOnly Tables As New Dictionary(Of String, Table)(StringComparer.OrdinalIgnoreCase)
+        Public ReadOnly TextTables As New Dictionary(Of String, Table)(StringComparer.OrdinalIgnoreCase)   ' names text SQL uses
         Public ReadOnly Routes As New Dictionary(Of String, Route)(StringComparer.OrdinalIgnoreCase)
         ' Type prefixes, written in lowercase, longest first. AliasPrefixes are those the code's parameters
         ' use; str, int, mny, bln and dt begin only field names (@dtgldistribusi is d + tgldistribusi).
@@ -279,6 +283,13 @@ Namespace SqlServerStandIn
         ''' <summary>Runs a stored procedure called as RPC.</summary>
         Public Function Execute(ByVal procName As String, ByVal params As List(Of Param), ByVal tx As Transaction) As Outcome
             Dim proc As String = PlainName(procName)
+            Dim aliased As Route = Nothing
+            If Routes.TryGetValue(proc, aliased) Then
+                For Each p As Param In params
+                    Dim column As String = Nothing
+                    If aliased.Aliases.TryGetValue(p.Name, column) Then p.Name = "@" & column
+                Next
+            End If
             Dim tableName As String = Nothing
             Dim op As Operation = Resolve(proc, tableName)
             Dim o As New Outcome
@@ -296,6 +307,7 @@ Namespace SqlServerStandIn
                     SetRecCount(params, 0)
                     Return o
                 End If
+                Views.Prepare(proc, t, params, inputs)
                 Select Case op
                     Case Operation.Insert
                         o.RowsAffected = Insert(t, params, tx)
@@ -307,6 +319,7 @@ Namespace SqlServerStandIn
                         AddSet(o, t, t.Rows)
                     Case Operation.Select
                         AddSet(o, t, t.Rows.FindAll(Function(r) Matches(t, r, inputs, False)))
+                        AddResults(o, proc)
                     Case Operation.Search
                         Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) Matches(t, r, inputs, True))
                         AddSet(o, t, rows)
@@ -338,6 +351,11 @@ Namespace SqlServerStandIn
                 If c.Seen Is Nothing Then c.Seen = p.Type
             Next
             FillIdentities(t, row)
+            For Each c As Column In t.Columns
+                If c.DefaultValue IsNot Nothing AndAlso (Not row.ContainsKey(c.Name) OrElse row(c.Name).Value Is Nothing) Then
+                    row(c.Name) = New Cell With {.Type = c.Type, .Value = Convert(c.DefaultValue, c.Type)}
+                End If
+            Next
             If t.Key.Count > 0 AndAlso t.Key.TrueForAll(Function(k) row.ContainsKey(k) AndAlso row(k).Value IsNot Nothing) Then
                 For Each r As Dictionary(Of String, Cell) In t.Rows
                     If t.Key.TrueForAll(Function(k) r.ContainsKey(k) AndAlso SameValue(r(k).Value, row(k).Value)) Then
@@ -623,9 +641,100 @@ Namespace SqlServerStandIn
             o.Sets.Add(rs)
         End Sub
 
-        ''' <summary>A text command (SQL batch or sp_executesql). Only the syscolumns query of SearchEngine is
-        ''' answered; any other text gets no rows and 0 rows affected.</summary>
+        ''' <summary>Appends the route's result columns to the answer of a select, per row: one column copies that
+        ''' column; several (a+b) hold their sum (a column the answer lacks, or NULL, counts 0); Table.column with a
+        ''' key column k (or k=kt) takes that column of the first row of Table whose k (kt) has this row's k.</summary>
+        Private Sub AddResults(ByVal o As Outcome, ByVal proc As String)
+            Dim r As Route = Nothing
+            If o.Sets.Count = 0 OrElse Not Routes.TryGetValue(proc, r) OrElse r.Results.Count = 0 Then Return
+            Dim rs As ResultSet = o.Sets(0)
+            Dim number As New SqlType(SqlKind.Float)
+            For Each result As KeyValuePair(Of String, String()) In r.Results
+                Dim spec As String() = result.Value
+                Dim sources As New List(Of Integer)
+                Dim keyHere As String = If(spec.Length = 2, spec(1).Split("="c)(0), Nothing)
+                Dim keyThere As String = If(spec.Length = 2, spec(1).Split("="c).Last(), Nothing)
+                For Each name As String In If(spec.Length = 2, New String() {keyHere}, spec(0).Split("+"c))
+                    sources.Add(rs.Names.FindIndex(Function(x) Same(x, name)))
+                Next
+                Dim other As Table = Nothing
+                Dim otherColumn As String = Nothing
+                Dim type As SqlType = number
+                If spec.Length = 2 Then
+                    Dim dot As Integer = spec(0).IndexOf("."c)
+                    Tables.TryGetValue(spec(0).Substring(0, dot), other)
+                    otherColumn = spec(0).Substring(dot + 1)
+                    Dim declared As Column = If(other Is Nothing, Nothing, other.Columns.Find(Function(c) Same(c.Name, otherColumn)))
+                    type = If(declared IsNot Nothing AndAlso declared.Type IsNot Nothing, declared.Type, New SqlType(SqlKind.NVarChar, 4000))
+                ElseIf sources.Count = 1 AndAlso sources(0) >= 0 Then
+                    type = rs.Types(sources(0))
+                End If
+                rs.Names.Add(result.Key) : rs.Types.Add(type)
+                For i As Integer = 0 To rs.Rows.Count - 1
+                    Dim value As Object = Nothing
+                    If spec.Length = 2 Then
+                        Dim key As Object = If(sources(0) >= 0, rs.Rows(i)(sources(0)), Nothing)
+                        If other IsNot Nothing AndAlso key IsNot Nothing Then
+                            Dim match As Dictionary(Of String, Cell) = other.Rows.Find(Function(x) x.ContainsKey(keyThere) AndAlso SameValue(x(keyThere).Value, key))
+                            If match IsNot Nothing AndAlso match.ContainsKey(otherColumn) Then value = Convert(match(otherColumn).Value, type)
+                        End If
+                    ElseIf sources.Count = 1 Then
+                        If sources(0) >= 0 Then value = rs.Rows(i)(sources(0))
+                    Else
+                        Dim sum As Double = 0
+                        For Each j As Integer In sources
+                            If j >= 0 AndAlso rs.Rows(i)(j) IsNot Nothing Then sum += CDbl(Convert(rs.Rows(i)(j), number))
+                        Next
+                        value = sum
+                    End If
+                    Dim values As Object() = rs.Rows(i)
+                    ReDim Preserve values(values.Length)
+                    values(values.Length - 1) = value
+                    rs.Rows(i) = values
+                Next
+            Next
+        End Sub
+
+        ''' <summary>The one-table statements the code sends as text, on a table the data file names so
+        ''' ("also <name>"): update T set c = <number> where k = @p, and select c from T where k = @p. Nothing
+        ''' for any other text.</summary>
+        Private Function RunSimpleText(ByVal sql As String, ByVal params As List(Of Param)) As Outcome
+            Dim u As Match = Regex.Match(sql, "^\s*update\s+(\w+)\s+set\s+(\w+)\s*=\s*(-?\d+)\s+where\s+(\w+)\s*=\s*(@\w+)\s*$", RegexOptions.IgnoreCase)
+            Dim s As Match = Regex.Match(sql, "^\s*select\s+(\w+)\s+from\s+(\w+)\s+where\s+(\w+)\s*=\s*(@\w+)\s*$", RegexOptions.IgnoreCase)
+            Dim t As Table = Nothing
+            If Not (u.Success AndAlso TextTables.TryGetValue(u.Groups(1).Value, t)) AndAlso Not (s.Success AndAlso TextTables.TryGetValue(s.Groups(2).Value, t)) Then Return Nothing
+            Dim m As Match = If(u.Success, u, s)
+            Dim column As Column = t.Columns.Find(Function(c) Same(c.Name, If(u.Success, u.Groups(2).Value, s.Groups(1).Value)))
+            Dim key As String = If(u.Success, u.Groups(4).Value, s.Groups(3).Value)
+            Dim p As Param = params.Find(Function(x) Same(x.Name, If(u.Success, u.Groups(5).Value, s.Groups(4).Value)))
+            If column Is Nothing OrElse p Is Nothing Then Return Nothing
+            Dim o As New Outcome
+            SyncLock Gate
+                Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) r.ContainsKey(key) AndAlso SameValue(r(key).Value, p.Value))
+                If u.Success Then
+                    For Each r As Dictionary(Of String, Cell) In rows
+                        r(column.Name) = New Cell With {.Type = column.Type, .Value = Convert(u.Groups(3).Value, column.Type)}
+                    Next
+                    o.RowsAffected = rows.Count
+                Else
+                    Dim rs As New ResultSet
+                    rs.Names.Add(column.Name) : rs.Types.Add(ColumnType(t, column, rows))
+                    For Each r As Dictionary(Of String, Cell) In rows
+                        rs.Rows.Add(New Object() {If(r.ContainsKey(column.Name), Convert(r(column.Name).Value, rs.Types(0)), Nothing)})
+                    Next
+                    o.Sets.Add(rs)
+                    o.RowsAffected = -1
+                End If
+            End SyncLock
+            o.Note = "text on " & t.Name & ": " & If(o.Sets.Count > 0, o.Sets(0).Rows.Count, o.RowsAffected).ToString() & " row(s)"
+            Return o
+        End Function
+
+        ''' <summary>A text command (SQL batch or sp_executesql). The syscolumns query of SearchEngine and the
+        ''' simple statements of RunSimpleText are answered; any other text gets no rows and 0 rows affected.</summary>
         Public Function RunText(ByVal sql As String, ByVal params As List(Of Param)) As Outcome
+            Dim simple As Outcome = RunSimpleText(sql, params)
+            If simple IsNot Nothing Then Return simple
             Dim o As New Outcome With {.RowsAffected = 0, .Note = "text, empty answer"}
             Dim m As Match = Regex.Match(sql, "from\s+syscolumns\s.*object_id\s*\(\s*(@\w+)\s*\)", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If Not m.Success Then Return o
