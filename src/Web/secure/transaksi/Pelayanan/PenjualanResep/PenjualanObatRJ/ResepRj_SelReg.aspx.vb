@@ -73,7 +73,7 @@ Public Class ResepRj_SelReg
             If CBool(myVar.GetValue("nobuktipnj", "RJ_").Trim) Then
                 If CBool(myVar.GetValue("IsOrderBecomeWorklist", "RS_").Trim) Then
                     lblTotPasien.Text = "Total No. Bukti : "
-                    Dim oWorkList As New WorkList
+                    Dim oWorkList As New BussinessRules.WorkList
                     ' An unset calendar date equals Nothing, which is DateTime.MinValue. In that
                     ' case the worklist is loaded without a date filter.
                     If DateTime.Compare(calTanggal.selectedDate, Nothing) = 0 Then
@@ -172,7 +172,7 @@ Public Class ResepRj_SelReg
     Private Sub BtnNoReg_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnNoReg.Click
         ' A blank or whitespace-only number does nothing.
         If Len(Trim(txtNoReg.Text)) = 0 Then Return
-        Dim oWorkList As New WorkList
+        Dim oWorkList As New BussinessRules.WorkList
         oWorkList.NoJO = txtNoReg.Text.Trim
         ' Redirects only when a matching order exists. The kl value comes from the kdlayanfm
         ' setting, not from the order.
@@ -262,7 +262,7 @@ Public Class ResepRj_SelReg
         If e.CommandName = "Save" Then
             ' The control IDs must match the IDs used in the grid template.
             If CType(e.Item.FindControl("grdRegHeader_chkValidasi"), CheckBox).Checked Then
-                Dim oWorkList As New WorkList
+                Dim oWorkList As New BussinessRules.WorkList
                 With oWorkList
                     .NoJO = CType(e.Item.FindControl("_lblNoJO"), Label).Text.Trim
                     .IsServiced = True

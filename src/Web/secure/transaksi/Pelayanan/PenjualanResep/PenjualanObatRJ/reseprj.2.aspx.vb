@@ -470,7 +470,7 @@ Partial Public Class reseprj
             ' on, looked up by job order and service code. Otherwise it comes from the transaction
             ' by proof number and registration number.
             If .GetValue("IsOrderBecomeWorkList", "RS_") Then
-                Dim brWorkList As New WorkList
+                Dim brWorkList As New BussinessRules.WorkList
                 With brWorkList
                     .NoJO = txtNoJO.Text.Trim
                     .KdLayan = txtKdLayan.Text.Trim
@@ -521,7 +521,7 @@ Partial Public Class reseprj
     End Sub
 
     Private Sub _updateValidasiWorkList(ByVal Validasi As Boolean)
-        Dim br As New WorkList
+        Dim br As New BussinessRules.WorkList
         With br
             ' The update is keyed by job order number only, so every work-list row with that
             ' number gets the same flag.

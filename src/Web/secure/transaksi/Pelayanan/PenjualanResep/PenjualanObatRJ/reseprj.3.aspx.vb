@@ -366,7 +366,7 @@ Partial Public Class reseprj
             ' The setting must be True, False or numeric, or CBool throws. The work list is
             ' updated on every save, not only on posting.
             If CBool(cvar2.GetValue("IsOrderBecomeWorkList", "RS_")) Then
-                Dim fWorkList As New WorkList
+                Dim fWorkList As New BussinessRules.WorkList
                 With fWorkList
                     .NoJO = txtNoJO.Text.Trim
                     .KdLayan = Me.txtKdLayan.Text.Trim
