@@ -696,21 +696,26 @@ Namespace SqlServerStandIn
         End Sub
 
         ''' <summary>The one-table statements the code sends as text, on a table the data file names so
-        ''' ("also <name>"): update T set c = <number> where k = @p, and select c from T where k = @p. Nothing
-        ''' for any other text.</summary>
+        ''' ("also <name>"): update T set c = <number> where k = @p, and select c from T where k = @p, where
+        ''' the condition may also be several k = @p joined by "and". Nothing for any other text.</summary>
         Private Function RunSimpleText(ByVal sql As String, ByVal params As List(Of Param)) As Outcome
-            Dim u As Match = Regex.Match(sql, "^\s*update\s+(\w+)\s+set\s+(\w+)\s*=\s*(-?\d+)\s+where\s+(\w+)\s*=\s*(@\w+)\s*$", RegexOptions.IgnoreCase)
-            Dim s As Match = Regex.Match(sql, "^\s*select\s+(\w+)\s+from\s+(\w+)\s+where\s+(\w+)\s*=\s*(@\w+)\s*$", RegexOptions.IgnoreCase)
+            Const Conditions As String = "(\w+\s*=\s*@\w+(?:\s+and\s+\w+\s*=\s*@\w+)*)"
+            Dim u As Match = Regex.Match(sql, "^\s*update\s+(\w+)\s+set\s+(\w+)\s*=\s*(-?\d+)\s+where\s+" & Conditions & "\s*$", RegexOptions.IgnoreCase)
+            Dim s As Match = Regex.Match(sql, "^\s*select\s+(\w+)\s+from\s+(\w+)\s+where\s+" & Conditions & "\s*$", RegexOptions.IgnoreCase)
             Dim t As Table = Nothing
             If Not (u.Success AndAlso TextTables.TryGetValue(u.Groups(1).Value, t)) AndAlso Not (s.Success AndAlso TextTables.TryGetValue(s.Groups(2).Value, t)) Then Return Nothing
             Dim m As Match = If(u.Success, u, s)
             Dim column As Column = t.Columns.Find(Function(c) Same(c.Name, If(u.Success, u.Groups(2).Value, s.Groups(1).Value)))
-            Dim key As String = If(u.Success, u.Groups(4).Value, s.Groups(3).Value)
-            Dim p As Param = params.Find(Function(x) Same(x.Name, If(u.Success, u.Groups(5).Value, s.Groups(4).Value)))
-            If column Is Nothing OrElse p Is Nothing Then Return Nothing
+            Dim keys As New List(Of KeyValuePair(Of String, Param))
+            For Each c As Match In Regex.Matches(If(u.Success, u.Groups(4).Value, s.Groups(3).Value), "(\w+)\s*=\s*(@\w+)")
+                Dim p As Param = params.Find(Function(x) Same(x.Name, c.Groups(2).Value))
+                If p Is Nothing Then Return Nothing
+                keys.Add(New KeyValuePair(Of String, Param)(c.Groups(1).Value, p))
+            Next
+            If column Is Nothing Then Return Nothing
             Dim o As New Outcome
             SyncLock Gate
-                Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) r.ContainsKey(key) AndAlso SameValue(r(key).Value, p.Value))
+                Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) keys.TrueForAll(Function(k) r.ContainsKey(k.Key) AndAlso SameValue(r(k.Key).Value, k.Value.Value)))
                 If u.Success Then
                     For Each r As Dictionary(Of String, Cell) In rows
                         r(column.Name) = New Cell With {.Type = column.Type, .Value = Convert(u.Groups(3).Value, column.Type)}
