@@ -1973,7 +1973,7 @@ Namespace BussinessRules
             With command
                 .CommandText = "spfm_ReCalculate_SelectResepRI"
                 .CommandType = CommandType.StoredProcedure
-                .Parameters.Add(New SqlParameter("@noresep", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _NoResep))
+                .Parameters.Add(New SqlParameter("@noresep", SqlDbType.Char, 15, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _NoResep))
                 .Connection = connection
 
             End With
@@ -2027,7 +2027,7 @@ Namespace BussinessRules
                         With xcommand
                             .CommandText = "spfm_ReCalculate_UpdateResepRI"
                             .CommandType = CommandType.StoredProcedure
-                            .Parameters.Add(New SqlParameter("@snoresep", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, Trim(nomer)))
+                            .Parameters.Add(New SqlParameter("@snoresep", SqlDbType.Char, 15, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, Trim(nomer)))
                             .Parameters.Add(New SqlParameter("@guidcounter", SqlDbType.UniqueIdentifier, 16, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, counter))
                             .Parameters.Add(New SqlParameter("@skdbarang", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, Trim(kdbarang)))
                             .Parameters.Add(New SqlParameter("@fhargajual", SqlDbType.Float, 8, ParameterDirection.Input, False, CType(38, Byte), CType(0, Byte), "", DataRowVersion.Proposed, resppn))

@@ -79,10 +79,9 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
             With Me.CSSToolbar
                 .VisibleButton(CSSToolbarItem.tidPrint) = False
                 .VisibleButton(CSSToolbarItem.tidVoid) = False
-                ' Bayar is enabled only with edit rights on this module. Adding rows starts
-                ' disabled.
+                ' Bayar and adding rows are enabled only with edit rights on this module.
                 btnBayar.Enabled = Me.AllowEdit(MODULE_ID)
-                btnAddNewRow.Enabled = False
+                btnAddNewRow.Enabled = Me.AllowEdit(MODULE_ID)
             End With
         End Sub
         Private Sub mdlToolbar_commandBarClick(ByVal sender As Object, ByVal e As CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
@@ -124,7 +123,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
             _tgl = Request.QueryString("tgl")
             _noreg = Request.QueryString("reg").ToUpper
             _noresep = Request.QueryString("rsp").ToUpper
-            _jnfilter = Request.QueryString("jf").ToUpper
+            _jnfilter = Request.QueryString("jf").ToLower
 
             Return Len(Trim(_jnfilter)) > 0
         End Function

@@ -150,7 +150,7 @@ Partial Class ResepRi2
             If chkR.Checked = False Then
                 .IkutObat = New SqlTypes.SqlGuid(ddlR.SelectedItem.Value)
             End If
-            .Tipe = IIf(AddNewRow_rbtnSatuan.Checked = True, 1, 2)
+            .Tipe = CDbl(IIf(AddNewRow_rbtnSatuan.Checked = True, 1, 2))
             .Kdbarang = Trim(AddNewRow_txtKodeBarang.Text)
             .Qtysatuan = Trim(AddNewRow_txtJumlahObat.Text)
             .Satobat = Trim(AddNewRow_Satuan.Text)

@@ -202,7 +202,7 @@ Partial Public Class ResepRi2
         ' disabled and Approve, Save and Delete are hidden.
         If cekPosting() Then
             btnReCalculate.Enabled = False
-            Dim urlBayar As String = UrlBase & "/secure/transaksi/Pelayanan/PembayaranResep/ByrResep/byrBebas.aspx?i=" & QueryValue(txtNoResep.Text) & "&jnjual=" & QueryValue(ddlJenisPenjualan.SelectedItem.Value) & "&nama=" & QueryValue(lbtnNamaPasien.Text) & "&jnpasien=" & QueryValue(ddlJenisPasien.SelectedItem.Value) & "&kdinstansi=" & QueryValue(lblKodePerusahaan.Text)
+            Dim urlBayar As String = UrlBase & "/byrBebas2.aspx?i=" & QueryValue(txtNoResep.Text) & "&jnjual=" & QueryValue(ddlJenisPenjualan.SelectedItem.Value) & "&nama=" & QueryValue(lbtnNamaPasien.Text) & "&jnpasien=" & QueryValue(ddlJenisPasien.SelectedItem.Value) & "&kdinstansi=" & QueryValue(lblKodePerusahaan.Text)
             ' The URL is embedded in a single-quoted JavaScript literal, so it is
             ' JavaScript-encoded on top of the URL encoding done in QueryValue. Returning false
             ' keeps the button from posting back, so payment happens only in the popup.
@@ -452,7 +452,7 @@ Public Class ResepRi_SelReg2
         tmpTgl = Format(calTanggal.selectedDate, "dd-MM-yyyy")
         tmpNoReg = txtNoReg.Text.Trim
         tmpNoRsp = txtNoResep.Text.Trim
-        Response.Redirect(UrlBase & "/secure/transaksi/Pelayanan/PenjualanResep/InformasiResepRI/resepri2.aspx/?reg=" & tmpNoReg & "&tgl=" & tmpTgl & "&rsp=" & tmpNoRsp & "&jf=" & tmpJenisOk)
+        Response.Redirect(UrlBase & "/secure/transaksi/Pelayanan/PenjualanResep/InformasiResepRI/ResepRi2.aspx?reg=" & tmpNoReg & "&tgl=" & tmpTgl & "&rsp=" & tmpNoRsp & "&jf=" & tmpJenisOk)
 
     End Sub
 

@@ -104,7 +104,7 @@ Partial Class ResepRiSelReg
             Exit Sub
         End If
 
-        Response.Redirect(PageBase.UrlBase & "/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRI/resepri.aspx/?id=" & txtNoReg.Text.Trim)
+        Response.Redirect(PageBase.UrlBase & "/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRI/resepri.aspx?nr=" & txtNoReg.Text.Trim & "&nb=&no=&kl=&nt=&app=RI")
     End Sub
 
     Private Sub btnNoBukti_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnNoBukti.Click
@@ -122,7 +122,7 @@ Partial Class ResepRiSelReg
 
         ' If the receipt number matches no registration, txtNoReg keeps whatever the user last
         ' typed there.
-        Response.Redirect(PageBase.UrlBase & "/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRI/resepri.aspx/?nr=" & txtNoReg.Text.Trim & "&nb= " & txtNoBukti.Text.Trim)
+        Response.Redirect(PageBase.UrlBase & "/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRI/resepri.aspx?nr=" & txtNoReg.Text.Trim & "&nb= " & txtNoBukti.Text.Trim & "&no=&kl=&nt=&app=RI")
     End Sub
 
     Private Sub UpdateViewGrid()
@@ -447,7 +447,7 @@ Partial Class ResepRiSelReg
         If (Me.txtNoreg2.Text = String.Empty) Then
             Exit Sub
         Else
-            Response.Redirect(PageBase.UrlBase & "/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRI/resepri.aspx/?nr=" & txtNoreg2.Text.Trim & "&nb=&no=&kl=&nt=&app=RI")
+            Response.Redirect(PageBase.UrlBase & "/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRI/resepri.aspx?nr=" & txtNoreg2.Text.Trim & "&nb=&no=&kl=&nt=&app=RI")
 
         End If
     End Sub

@@ -125,7 +125,7 @@ Partial Public Class resepri
             ' false stops the server postback in browsers that have window.event. Keep this script
             ' the same as the one in _initToolbarAfterPosting.
             Me.btnBayar.Attributes.Add("OnClick", "javascript:hwnd=window.open('" & PageBase.UrlBase & _
-                                    "/secure/transaksi/Pelayanan/PembayaranResep/ByrResep/byrBebas.aspx?i=" & _
+                                    "/byrBebas2.aspx?i=" & _
                                                 _ScriptQueryValue(Trim(Me.txtNoResep.Text)) & _
                                                 "&jnjual=" & _ScriptQueryValue(Trim(Me.ddlJenisPenjualan.SelectedItem.Value)) & _
                                                 "&nama=" & _ScriptQueryValue(Trim(Me.lbtnNamaPasien.Text)) & _
@@ -168,7 +168,7 @@ Partial Public Class resepri
     Public Sub _initToolbarAfterPosting()
         Me.btnReCalculate.Enabled = False
         Me.btnBayar.Attributes.Add("OnClick", "javascript:hwnd=window.open('" & PageBase.UrlBase & _
-                                    "/secure/transaksi/Pelayanan/PembayaranResep/ByrResep/byrBebas.aspx?i=" & _
+                                    "/byrBebas2.aspx?i=" & _
                                                 _ScriptQueryValue(Trim(Me.txtNoResep.Text)) & _
                                                 "&jnjual=" & _ScriptQueryValue(Trim(Me.ddlJenisPenjualan.SelectedItem.Value)) & _
                                                 "&nama=" & _ScriptQueryValue(Trim(Me.lbtnNamaPasien.Text)) & _
