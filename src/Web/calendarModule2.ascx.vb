@@ -25,5 +25,14 @@ Namespace Web
                 txtDate.Text = value.ToString(CommonFunction.FORMAT_DATE, CultureInfo.InvariantCulture)
             End Set
         End Property
+
+        ''' <summary>
+        ''' The date box is also found under the name the pages and CommonFunction give it,
+        ''' txtPopUpCal (e.g. calTglLahir.FindControl("txtPopUpCal")).
+        ''' </summary>
+        Public Overrides Function FindControl(ByVal id As String) As System.Web.UI.Control
+            If id = "txtPopUpCal" Then Return txtDate
+            Return MyBase.FindControl(id)
+        End Function
     End Class
 End Namespace

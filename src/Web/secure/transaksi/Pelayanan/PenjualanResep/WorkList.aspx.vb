@@ -48,6 +48,9 @@ Partial Public Class WorkList
         'Jenis Kelamin
         CommonFunction.SetDropDownLisToStdData(ddlJenisKelamin, "KDSEKS", False)
 
+        'Penunjang Medis (the unit of an appointment and of the orders without a unit)
+        CommonFunction.SetDropDownLisToPMedis(ddlPnjMedis, False)
+
         '-----------------------------------------------------------------------------------------------
         'Otorisasi Penanggung Medis Atau Ruang
         '-----------------------------------------------------------------------------------------------
