@@ -713,18 +713,19 @@ Public Class ResepRiHd
     End Function
 
     ''' <summary>
-    ''' The prescription of registration Noreg, read into the fields by SelectOne.
+    ''' The prescription Noresep of registration Noreg (its caller sets both), read into the fields
+    ''' by SelectOne.
     ''' </summary>
     Public Function SelectOneByNoreg(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
-        Return SelectOneByKey("spfm_ResepRiHD_SelectOneByNoreg", New SqlParameter("@snoreg", _noreg))
+        Return SelectOneByKey("spfm_ResepRiHD_SelectOneByNoreg", New SqlParameter("@snoreg", _noreg), New SqlParameter("@snoresep", _noresep))
     End Function
 
     ''' <summary>
     ''' Finds the prescription number through another key and then reads that prescription with
     ''' SelectOne; no row leaves the fields as they were.
     ''' </summary>
-    Private Function SelectOneByKey(ByVal procName As String, ByVal key As SqlParameter) As DataTable
-        Dim table As DataTable = ExecuteTable(procName, key)
+    Private Function SelectOneByKey(ByVal procName As String, ByVal ParamArray keys() As SqlParameter) As DataTable
+        Dim table As DataTable = ExecuteTable(procName, keys)
         If table Is Nothing OrElse table.Rows.Count = 0 Then Return table
         _noresep = ProcessNull.GetString(table.Rows(0)("noresep"))
         Return SelectOne(DRAVANIXRecStatus.CurrentRecord)
