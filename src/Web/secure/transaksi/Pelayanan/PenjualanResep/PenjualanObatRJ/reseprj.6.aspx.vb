@@ -285,7 +285,7 @@ Partial Public Class reseprj
     End Sub
 
     Private Sub PrinterZebra(ByVal strPrintAddress As String)
-        Dim oClass As New PrintOtomatis
+        Dim oClass As New Web.secure.transaksi.PrintOtomatis
 
         oClass.GenerateEtiket(txtNoResep.Text.Trim, "RJ_", strPrintAddress.Trim)
 
