@@ -118,12 +118,12 @@ Public Class inisialisasi
 
     Private Sub setToolbarVisibleButton()
         With Me.CSSToolbar
-            .Visible_Void_Button = False
-            .Visible_Print_Button = False
-            .Visible_Delete_Button = False
-            .Visible_Previous_Button = False
-            .Visible_Next_Button = False
-            .Visible_Save_Button = False
+            .VisibleButton(CSSToolbarItem.tidVoid) = False
+            .VisibleButton(CSSToolbarItem.tidPrint) = False
+            .VisibleButton(CSSToolbarItem.tidDelete) = False
+            .VisibleButton(CSSToolbarItem.tidPrevious) = False
+            .VisibleButton(CSSToolbarItem.tidNext) = False
+            .VisibleButton(CSSToolbarItem.tidSave) = False
         End With
     End Sub
 
@@ -147,7 +147,7 @@ Public Class inisialisasi
                 ShowPanel(pnlGrid, True)
                 ShowPanel(pnlCheckItem, False)
 
-            Case CSSToolbarItem.tidPosting
+            Case CSSToolbarItem.tidApprove
                 posting()
                 UpdateViewGridInisialisasi()
 

@@ -426,9 +426,7 @@ Public Class Penyesuaian
                             ElseIf Mid(.NoAdjust.Value, 3, 2) = Format(Now, "yy") Then
                                 IDPenyesuaian = "AD" & Format(Now, "yy") & Format(CInt(Right(.NoAdjust.Value.Trim, 6)) + 1, "0#####")
                             ElseIf Mid(.NoAdjust.Value, 3, 2) > Format(Now, "yy") Then
-                                ' On this branch IDPenyesuaian stays empty, so the record is saved
-                                ' with an empty NoAdjust.
-                                MsgBox("Proses simpan tidak bisa dilanjutkan" & vbNewLine & "Cek Kembali Tanggal di Komputer anda !", MsgBoxStyle.Exclamation, "Kesalahan")
+                                CommonFunction.MsgBox(Me, "Proses simpan tidak bisa dilanjutkan\nCek Kembali Tanggal di Komputer anda !") : Exit Sub
                             End If
                         Else
                             ' When no earlier AD number exists, numbering starts at counter 000001
