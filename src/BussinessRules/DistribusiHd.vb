@@ -177,7 +177,7 @@ Public Class DistribusiHd
                 If Not IsDBNull(.Item("lupdate1")) Then _lupdate1 = CDate(.Item("lupdate1"))
                 If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
                 If Not IsDBNull(.Item("fppn")) Then _fppn = CDbl(.Item("fppn"))
-                If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                _posting = ProcessNull.GetBoolean(.Item("posting"))
             End With
         End If
         Return table

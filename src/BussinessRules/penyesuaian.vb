@@ -476,7 +476,7 @@ Inherits BRInteractionBase
                 If Not IsDBNull(.Item("harganow")) Then _harganow = CDbl(.Item("harganow"))
                 If Not IsDBNull(.Item("catatan")) Then _catatan = CStr(.Item("catatan"))
                 If Not IsDBNull(.Item("updater")) Then _updater = CStr(.Item("updater"))
-                If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                _posting = ProcessNull.GetBoolean(.Item("posting"))
             End With
         End If
         Return table
