@@ -198,7 +198,7 @@ Namespace BussinessRules
                     If Not IsDBNull(.Item("kdpemakai")) Then _kdpemakai = CStr(.Item("kdpemakai"))
                     If Not IsDBNull(.Item("kdDeskripsi")) Then _kdDeskripsi = CStr(.Item("kdDeskripsi"))
                     If Not IsDBNull(.Item("user")) Then _user = CStr(.Item("user"))
-                    If Not IsDBNull(.Item("posting")) Then _posting = CBool(.Item("posting"))
+                    _posting = ProcessNull.GetBoolean(.Item("posting"))
                 End With
             End If
             Return table
