@@ -142,7 +142,7 @@ Partial Public Class ApprovalPermintaanBarang
                     ' after the postback returns.
                     Response.Write("<script language=javascript>window.open('" + _
                                                PageBase.UrlBase + _
-                                               "/Secure/Transaksi/Farmasi/Permintaan/InfoKeteranganPermintaan.aspx?" + _
+                                               "/InfoKeteranganPermintaan.aspx?" + _
                                                "nominta=" + lblNoMinta.Text.Trim + _
                                                "',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
                 End If

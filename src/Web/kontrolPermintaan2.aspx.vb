@@ -234,7 +234,7 @@ Partial Public Class kontrolPermintaan2
             Case "__InfoKeterangan"
                 Dim _noPermintaan As LinkButton = CType(e.Item.FindControl("_lblNoMinta"), LinkButton)
                 If _noPermintaan.Text.Trim.Length > 0 Then
-                    Response.Write("<script language=javascript>window.open('" & UrlBase & "/Secure/Transaksi/Farmasi/Permintaan/InfoKeteranganPermintaan.aspx?nominta=" & _noPermintaan.Text.Trim & "',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
+                    Response.Write("<script language=javascript>window.open('" & UrlBase & "/InfoKeteranganPermintaan.aspx?nominta=" & _noPermintaan.Text.Trim & "',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
                 End If
         End Select
     End Sub
