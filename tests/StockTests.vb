@@ -1,0 +1,261 @@
+Imports System.Data.SqlClient
+Imports System.Net
+Imports System.Text.RegularExpressions
+Imports DRAVANIX.Common
+Imports Xunit
+
+''' <summary>
+''' Internal requests, distribution and stock (issue 13): the request, its approval and control, the
+''' request note, the distribution, the outpatient usage, the initial stock and the adjustment, driven
+''' over HTTP on the running program with the warehouses and items of the stand-in's data (section
+''' "issue 13"). The stand-in keeps no posting flag that a posting routine sets, so a posting is read
+''' back from the history rows that the routine writes.
+''' </summary>
+Public Class StockTests
+    Private Const Request As String = "/Web/Permintaan/PermintaanBarang.aspx"
+    Private Const Distribution As String = "/Web/secure/transaksi/Farmasi/DistribusiBarang/Distribusi.aspx"
+    Private Const InitialStock As String = "/Web/secure/transaksi/Farmasi/Stock/Inisialisasi/inisialisasi.aspx"
+    Private Const Adjustment As String = "/Web/secure/transaksi/Farmasi/Stock/Penyesuaian/Penyesuaian.aspx"
+
+    Private Shared Function LogIn() As WebPage
+        Dim page As New WebPage()
+        page.Open("/Web/Login.aspx")
+        page.PostBack("txtUserID", "admin", "btnLogin", "Login")
+        Return page
+    End Function
+
+    ''' <summary>Posts the form back as a browser does: every enabled field as shown, then the given ones.</summary>
+    Private Shared Sub Post(ByVal page As WebPage, ByVal ParamArray nameValues() As String)
+        Dim given As New HashSet(Of String)
+        For i As Integer = 0 To nameValues.Length - 2 Step 2
+            given.Add(nameValues(i))
+        Next
+        Dim fields As New List(Of String)
+        For Each m As Match In Regex.Matches(page.Html, "<input[^>]*>")
+            Dim name As String = Regex.Match(m.Value, "name=""([^""]*)""").Groups(1).Value
+            Dim type As String = Regex.Match(m.Value, "type=""([^""]*)""").Groups(1).Value
+            If name = "" OrElse name.StartsWith("__") OrElse given.Contains(name) OrElse m.Value.Contains("disabled") Then Continue For
+            If type = "text" OrElse ((type = "checkbox" OrElse type = "radio") AndAlso m.Value.Contains("checked")) Then
+                fields.Add(name)
+                fields.Add(If(type = "checkbox", "on", WebUtility.HtmlDecode(Regex.Match(m.Value, "value=""([^""]*)""").Groups(1).Value)))
+            End If
+        Next
+        For Each m As Match In Regex.Matches(page.Html, "<select([^>]*)>(.*?)</select>", RegexOptions.Singleline)
+            Dim name As String = Regex.Match(m.Groups(1).Value, "name=""([^""]*)""").Groups(1).Value
+            Dim opt As Match = Regex.Match(m.Groups(2).Value, "<option selected=""selected"" value=""([^""]*)""")
+            If Not opt.Success Then opt = Regex.Match(m.Groups(2).Value, "<option[^>]*value=""([^""]*)""")
+            If name = "" OrElse given.Contains(name) OrElse Not opt.Success Then Continue For
+            fields.Add(name)
+            fields.Add(WebUtility.HtmlDecode(opt.Groups(1).Value))
+        Next
+        fields.AddRange(nameValues)
+        page.PostBack(fields.ToArray())
+    End Sub
+
+    Private Shared Function Field(ByVal page As WebPage, ByVal name As String) As String
+        Dim tag As String = Regex.Match(page.Html, "<input[^>]*name=""" & Regex.Escape(name) & """[^>]*>").Value
+        Return WebUtility.HtmlDecode(Regex.Match(tag, "value=""([^""]*)""").Groups(1).Value)
+    End Function
+
+    ''' <summary>The rows that a posting routine left in the stand-in's table of that procedure.</summary>
+    Private Shared Function HistoryRows(ByVal procName As String, ByVal name As String, ByVal value As Object) As Integer
+        Dim table As New DataTable
+        Using cn As New SqlConnection(HisConfiguration.ConnectionString), cmd As New SqlCommand(procName, cn)
+            cmd.CommandType = CommandType.StoredProcedure
+            cmd.Parameters.AddWithValue(name, value)
+            Using adapter As New SqlDataAdapter(cmd)
+                adapter.Fill(table)
+            End Using
+        End Using
+        Return table.Rows.Count
+    End Function
+
+    ''' <summary>A request of warehouse G13 (location given) with lines (item, quantity), saved line by line.</summary>
+    Private Shared Function NewRequest(ByVal lokasi As String, ByVal note As String, ByVal ParamArray lines() As String) As WebPage
+        Dim page As WebPage = LogIn()
+        page.Open(Request)
+        Post(page, "__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G13")
+        For i As Integer = 0 To lines.Length - 2 Step 2
+            Post(page, "__EVENTTARGET", "gridPermintaan$ctl00$lbtnAddNewRow")
+            Post(page, "__EVENTTARGET", "txtKodeItem", "txtKodeItem", lines(i))
+            Post(page, "ddlLokasi", lokasi, "txtKeterangan", note, "txtKuantitas", lines(i + 1), "btnAddNewRow", "Simpan Item")
+        Next
+        Return page
+    End Function
+
+    <Fact>
+    Public Sub EveryPageOfTheAreaOpensFromTheMenu()
+        Dim page As WebPage = LogIn()
+        For Each url As String In New String() {Request, "/Web/ApprovalPermintaanBarang.aspx", "/Web/kontrolPermintaan2.aspx", "/Web/KontrolPermintaan.aspx", Distribution, InitialStock, Adjustment}
+            Assert.Matches("href=""/Web/secure/(\.\./)?" & Regex.Escape(url.Replace("/Web/secure/", "").Replace("/Web/", "")) & """", page.Html)
+        Next
+        page.Open("/Web/kontrolPermintaan2.aspx")
+        Assert.Contains("Kontrol Permintaan Barang", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub RequestOfTwoItemsIsSavedPostedAndUnposted()
+        Dim page As WebPage = NewRequest("L01", "UNTUK STOK BANGSAL", "I13OBAT1", "10", "I13OBAT2", "20")
+        Dim noMinta As String = Field(page, "txtNoBukti")
+        Assert.StartsWith("PR", noMinta)
+        Post(page, "btnDone", "Selesai")
+        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        Assert.Contains("SUDAH DIPOSTING", page.Html)
+
+        Dim again As WebPage = LogIn()
+        again.Open(Request & "?ID=" & noMinta)
+        Assert.Contains("I13OBAT1", again.Html)
+        Assert.Contains("I13OBAT2", again.Html)
+        Post(again, "btnUnposting", "Batal Posting")
+        Assert.DoesNotContain("SUDAH DIPOSTING", again.Html)
+    End Sub
+
+    <Fact>
+    Public Sub RequestFromALocationTheUserMayNotUseIsRefused()
+        Dim page As WebPage = NewRequest("L02", "", "I13OBAT1", "5")
+        Assert.Contains("Anda Tidak Memiliki Otorisasi Untuk Melakukan Transaksi Di Gudang Gudang Ruang Rawat dan Lokasi Depo Tanpa Hak", page.Html)
+        Assert.Equal("", Field(page, "txtNoBukti"))
+    End Sub
+
+    <Fact>
+    Public Sub RequestNoteIsShownAndLinesAreApproved()
+        Dim noMinta As String = Field(NewRequest("L01", "CITO UNTUK PASIEN", "I13OBAT2", "4"), "txtNoBukti")
+        Dim note As WebPage = LogIn()
+        note.Open("/Web/InfoKeteranganPermintaan.aspx?nominta=" & noMinta)
+        Assert.Contains("CITO UNTUK PASIEN", note.Html)
+
+        Dim page As WebPage = LogIn()
+        page.Open("/Web/ApprovalPermintaanBarang.aspx")
+        Post(page, "__EVENTTARGET", "ddlBagian", "ddlBagian", "U13A")
+        Dim row As String = Regex.Match(page.Html, "gridPermintaan\$(ctl\d+)\$_lblNoMinta[^>]*>" & noMinta).Groups(1).Value
+        Post(page, "gridPermintaan$" & row & "$_chkApproval", "on", "btnProses", "Proses")
+        Assert.Matches("name=""gridPermintaan\$" & row & "\$_chkApproval"" checked", page.Html)
+        Post(page, "__EVENTTARGET", "gridPermintaan$" & row & "$_lblNoMinta")
+        Assert.Contains("/Web/InfoKeteranganPermintaan.aspx?nominta=" & noMinta, page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub ControlOfRequestsRefusesToProcessNothing()
+        Dim page As WebPage = LogIn()
+        page.Open("/Web/kontrolPermintaan2.aspx")
+        Post(page, "btnProses", "Proses")
+        Assert.Contains("alert('Anda belum memilih item!')", page.Html)
+        page.Open("/Web/KontrolPermintaan.aspx")
+        Post(page, "btnRefresh", "Tampilkan")
+        Assert.Contains("Maaf, Anda harus mengisi filter gudang anda jika tidak ingin melihat permintaan dari semua gudang", page.Html)
+    End Sub
+
+    ''' <summary>A distribution from G01/L01 to G13/L01 with lines (item, quantity), saved line by line.</summary>
+    Private Shared Function NewDistribution(ByVal ParamArray lines() As String) As WebPage
+        Dim page As WebPage = LogIn()
+        page.Open(Distribution)
+        Post(page, "__EVENTTARGET", "txtGudang1", "txtGudang1", "G01")
+        Post(page, "__EVENTTARGET", "txtGudang2", "txtGudang2", "G13")
+        For i As Integer = 0 To lines.Length - 2 Step 2
+            Post(page, "__EVENTTARGET", "gridDistribusiDt$ctl00$lbtnAddNewRow", "ddlLokasi1", "L01", "ddlLokasi2", "L01")
+            Post(page, "__EVENTTARGET", "txtFldKdBarang", "txtFldKdBarang", lines(i))
+            Post(page, "txtFldQtyDist", lines(i + 1), "DistribusiDt_btnAddNewRow", "Simpan Item")
+        Next
+        Return page
+    End Function
+
+    <Fact>
+    Public Sub DistributionOfTwoItemsIsSavedPostedPrintedAndReadBack()
+        Dim page As WebPage = NewDistribution("I13OBAT1", "5", "I13OBAT2", "7")
+        Dim noDist As String = Field(page, "txtNodistribusi")
+        Assert.StartsWith("MT", noDist)
+        Post(page, "DistribusiDt_btnDone", "Selesai")
+        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        Assert.Equal(2, HistoryRows("spfm_History_Distribusi_SelectByNoTransaksi", "@snoTransaksi", noDist))
+        Post(page, "btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
+        Assert.Contains("PrintPreview.aspx?rpt=89022&par=%27" & noDist & "%27", page.Html)
+
+        Dim again As WebPage = LogIn()
+        again.Open(Distribution & "?ID=" & noDist)
+        Assert.Equal("G13", Field(again, "txtGudang2"))
+        Assert.Contains(">I13OBAT1<", again.Html)
+        Assert.Contains(">I13OBAT2<", again.Html)
+    End Sub
+
+    <Fact>
+    Public Sub DistributionOfAnItemThatTheWarehouseDoesNotHoldIsRefused()
+        Dim page As WebPage = NewDistribution("I13INIT1", "1")
+        Assert.Contains("Maaf, Barang ini tidak ada di gudang dan lokasi ini", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub OutpatientUsageOfTwoItemsIsRecordedAndPosted()
+        Dim page As WebPage = LogIn()
+        page.Open("/Web/PemakaianBarang_RJ.aspx?n=RJ13-0001&t=RJT13-0001&UID=admin")
+        Assert.Contains("Dewi Kartika", page.Html)
+        For Each line As String() In New String()() {New String() {"I13OBAT1", "2"}, New String() {"I13OBAT2", "3"}}
+            Post(page, "__EVENTTARGET", "section1302$btnAddNewRow")
+            Post(page, "__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", line(0))
+            Post(page, "AddNewRow_txtQty", line(1), "btnAddNewRow", "Simpan")
+        Next
+        Assert.Contains("Jumlah barang yang dipakai: 2 item", page.Html)
+        Dim before As Integer = HistoryRows("spfm_History_PemakaianBarangRJ_SelectByID", "@dcIDPakaiObat", 1302D)
+        Post(page, "section1302$btnPostingItem", "Posting")
+        Assert.Contains("name=""section1302$btnPostingItem"" value=""Posting"" disabled", page.Html)
+        Assert.Equal(before + 1, HistoryRows("spfm_History_PemakaianBarangRJ_SelectByID", "@dcIDPakaiObat", 1302D))
+    End Sub
+
+    ''' <summary>The initial stock page at warehouse G13, location L01, with an item (code, quantity) entered.</summary>
+    Private Shared Function InitialStockOf(ByVal page As WebPage, ByVal item As String, ByVal qty As String) As WebPage
+        Post(page, "__EVENTTARGET", "gridInisialisasi$ctl00$lbtnAddNewRow")
+        Post(page, "__EVENTTARGET", "txtFldKdBarang", "txtFldKdBarang", item)
+        Post(page, "txtFldQtyDist", qty, "btnAddNewRow", "Simpan Item")
+        Return page
+    End Function
+
+    <Fact>
+    Public Sub InitialStockOfTwoItemsIsPosted()
+        Dim page As WebPage = LogIn()
+        page.Open(InitialStock)
+        Post(page, "__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G13")
+        InitialStockOf(page, "I13INIT1", "25")
+        InitialStockOf(page, "I13INIT2", "40")
+        Assert.Contains(">I13INIT1<", page.Html)
+        Assert.Contains(">I13INIT2<", page.Html)
+        Dim before As Integer = HistoryRows("spfm_History_Inisialisasi_SelectByGudang", "@skdgudang", "G13")
+        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        Assert.Equal(before + 1, HistoryRows("spfm_History_Inisialisasi_SelectByGudang", "@skdgudang", "G13"))
+    End Sub
+
+    <Fact>
+    Public Sub InitialStockOfAnItemWithMovementsOrWithoutPriceIsRefused()
+        Dim page As WebPage = LogIn()
+        page.Open(InitialStock)
+        Post(page, "__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G13")
+        Assert.Contains("Maaf, Barang ini telah pernah ada transaksi di gudang dan lokasi ini", InitialStockOf(page, "I13HIST", "5").Html)
+        page.Open(InitialStock)
+        Post(page, "__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G13")
+        Assert.Contains("Maaf, Barang ini belum mempunyai harga stock", InitialStockOf(page, "I13NOHRG", "5").Html)
+    End Sub
+
+    <Fact>
+    Public Sub AdjustmentIsSavedAndPosted()
+        Dim page As WebPage = LogIn()
+        page.Open(Adjustment)
+        Post(page, "__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G01")
+        Post(page, "__EVENTTARGET", "txtKodeBarang", "txtKodeBarang", "I13OBAT1")
+        Assert.Contains(">200<", page.Html)
+        Post(page, "lblQtyStOpname", "-5", "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        Dim noAdjust As String = Field(page, "txtNoAdjust")
+        Assert.StartsWith("AD", noAdjust)
+        Assert.Equal("-5.00", Field(page, "lblQtyStOpname"))
+        Dim before As Integer = HistoryRows("spfm_History_Adjustment_SelectByNoAdjust", "@snoadjust", noAdjust)
+        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        Assert.Equal(before + 1, HistoryRows("spfm_History_Adjustment_SelectByNoAdjust", "@snoadjust", noAdjust))
+    End Sub
+
+    <Fact>
+    Public Sub AdjustmentOfNothingIsRefused()
+        Dim page As WebPage = LogIn()
+        page.Open(Adjustment)
+        Post(page, "__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G01")
+        Post(page, "__EVENTTARGET", "txtKodeBarang", "txtKodeBarang", "I13OBAT2")
+        Post(page, "lblQtyStOpname", "0", "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        Assert.Contains("Maaf, Penyesuaian tidak bisa dilakukan, kuantitas penyesuaian anda 0", page.Html)
+    End Sub
+End Class
