@@ -57,7 +57,7 @@ Public Class KontrolPermintaan
 		Dim strBuff2 As New System.Text.StringBuilder
 		With strBuff2
 			.Append("<script language=JavaScript> function openpo(querystring){" & System.Environment.NewLine)
-			.Append("var url = '" & PageBase.UrlBase & "/secure/transaksi/Permintaan/PermintaanPembelian.aspx?id='+querystring;" & System.Environment.NewLine)
+			.Append("var url = '" & PageBase.UrlBase & "/secure/transaksi/Farmasi/Pembelian/PurchaseRequest/PermintaanPembelian.aspx?id='+querystring;" & System.Environment.NewLine)
 			.Append("var hwnd = window.open(url, '_blank', 'status=yes,toolbar=no,menubar=no,location=no,resizable=yes,scrollbars=yes');}</" & "script>")
 			If Not Page.IsClientScriptBlockRegistered("openpo") Then
 				Page.RegisterClientScriptBlock("openpo", .ToString)
@@ -67,7 +67,7 @@ Public Class KontrolPermintaan
 		Dim strBuff As New System.Text.StringBuilder
 		With strBuff
 			.Append("<script language=JavaScript> function opendist(querystring){" & System.Environment.NewLine)
-			.Append("var url = '" & PageBase.UrlBase & "/secure/Transaksi/Distribusi/distribusi.aspx?id='+querystring;" & System.Environment.NewLine)
+			.Append("var url = '" & PageBase.UrlBase & "/secure/transaksi/Farmasi/DistribusiBarang/Distribusi.aspx?id='+querystring;" & System.Environment.NewLine)
 			.Append("var hwnd = window.open(url, '_blank', 'status=yes,toolbar=no,menubar=no,location=no,resizable=yes,scrollbars=yes');}</" & "script>")
 			If Not Page.IsClientScriptBlockRegistered("opendist") Then
 				Page.RegisterClientScriptBlock("opendist", .ToString)
