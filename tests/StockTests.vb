@@ -1,15 +1,13 @@
-Imports System.Data.SqlClient
 Imports System.Net
 Imports System.Text.RegularExpressions
-Imports DRAVANIX.Common
 Imports Xunit
 
 ''' <summary>
 ''' Internal requests, distribution and stock (issue 13): the request, its approval and control, the
 ''' request note, the distribution, the outpatient usage, the initial stock and the adjustment, driven
 ''' over HTTP on the running program with the warehouses and items of the stand-in's data (section
-''' "issue 13"). The stand-in keeps no posting flag that a posting routine sets, so a posting is read
-''' back from the history rows that the routine writes.
+''' "issue 13"). A posting is read
+''' back from the page.
 ''' </summary>
 Public Class StockTests
     Private Const Request As String = "/Web/Permintaan/PermintaanBarang.aspx"
@@ -57,17 +55,13 @@ Public Class StockTests
         Return WebUtility.HtmlDecode(Regex.Match(tag, "value=""([^""]*)""").Groups(1).Value)
     End Function
 
-    ''' <summary>The rows that a posting routine left in the stand-in's table of that procedure.</summary>
-    Private Shared Function HistoryRows(ByVal procName As String, ByVal name As String, ByVal value As Object) As Integer
-        Dim table As New DataTable
-        Using cn As New SqlConnection(HisConfiguration.ConnectionString), cmd As New SqlCommand(procName, cn)
-            cmd.CommandType = CommandType.StoredProcedure
-            cmd.Parameters.AddWithValue(name, value)
-            Using adapter As New SqlDataAdapter(cmd)
-                adapter.Fill(table)
-            End Using
-        End Using
-        Return table.Rows.Count
+    ''' <summary>The grid rows (ctlNN) whose request number is noMinta.</summary>
+    Private Shared Function RowsOf(ByVal page As WebPage, ByVal noMinta As String) As List(Of String)
+        Dim rows As New List(Of String)
+        For Each m As Match In Regex.Matches(page.Html, "gridPermintaan\$(ctl\d+)\$_lblNoMinta[^>]*>" & noMinta & "<")
+            rows.Add(m.Groups(1).Value)
+        Next
+        Return rows
     End Function
 
     ''' <summary>A request of warehouse G13 (location given) with lines (item, quantity), saved line by line.</summary>
@@ -118,20 +112,34 @@ Public Class StockTests
     End Sub
 
     <Fact>
-    Public Sub RequestNoteIsShownAndLinesAreApproved()
-        Dim noMinta As String = Field(NewRequest("L01", "CITO UNTUK PASIEN", "I13OBAT2", "4"), "txtNoBukti")
-        Dim note As WebPage = LogIn()
-        note.Open("/Web/InfoKeteranganPermintaan.aspx?nominta=" & noMinta)
-        Assert.Contains("CITO UNTUK PASIEN", note.Html)
+    Public Sub PostedRequestIsApprovedAndProcessedIntoAPostedDistribution()
+        Dim page As WebPage = NewRequest("L01", "CITO UNTUK PASIEN", "I13OBAT1", "3", "I13OBAT2", "4")
+        Dim noMinta As String = Field(page, "txtNoBukti")
+        Post(page, "btnDone", "Selesai")
+        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        page.Open("/Web/InfoKeteranganPermintaan.aspx?nominta=" & noMinta)
+        Assert.Contains("CITO UNTUK PASIEN", page.Html)
 
-        Dim page As WebPage = LogIn()
         page.Open("/Web/ApprovalPermintaanBarang.aspx")
         Post(page, "__EVENTTARGET", "ddlBagian", "ddlBagian", "U13A")
-        Dim row As String = Regex.Match(page.Html, "gridPermintaan\$(ctl\d+)\$_lblNoMinta[^>]*>" & noMinta).Groups(1).Value
-        Post(page, "gridPermintaan$" & row & "$_chkApproval", "on", "btnProses", "Proses")
-        Assert.Matches("name=""gridPermintaan\$" & row & "\$_chkApproval"" checked", page.Html)
-        Post(page, "__EVENTTARGET", "gridPermintaan$" & row & "$_lblNoMinta")
-        Assert.Contains("/Web/InfoKeteranganPermintaan.aspx?nominta=" & noMinta, page.Html)
+        Dim rows As List(Of String) = RowsOf(page, noMinta)
+        Assert.Equal(2, rows.Count)
+        Post(page, "gridPermintaan$" & rows(0) & "$_chkApproval", "on", "gridPermintaan$" & rows(1) & "$_chkApproval", "on", "btnProses", "Proses")
+        Assert.Matches("name=""gridPermintaan\$" & RowsOf(page, noMinta)(1) & "\$_chkApproval"" checked", page.Html)
+
+        page.Open("/Web/kontrolPermintaan2.aspx")
+        Post(page, "__EVENTTARGET", "ddlBagian", "ddlBagian", "U13A")
+        rows = RowsOf(page, noMinta)
+        Post(page, "gridPermintaan$" & rows(0) & "$_chkDistribusi", "on", "gridPermintaan$" & rows(1) & "$_chkDistribusi", "on", "btnProses", "Proses")
+        Dim noDist As String = Regex.Match(page.Html, "No. Bukti Distribusi baru: <a href=JavaScript:opendist\('(MT\w+)'\)").Groups(1).Value
+        Assert.NotEqual("", noDist)
+
+        page.Open(Distribution & "?ID=" & noDist)
+        Assert.Equal("G13", Field(page, "txtGudang2"))
+        Assert.Contains(">CETIRIZINE 10 TAB<", page.Html)
+        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        page.Open(Distribution & "?ID=" & noDist)
+        Assert.Contains("SUDAH DIPOSTING", page.Html)
     End Sub
 
     <Fact>
@@ -166,7 +174,7 @@ Public Class StockTests
         Assert.StartsWith("MT", noDist)
         Post(page, "DistribusiDt_btnDone", "Selesai")
         Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
-        Assert.Equal(2, HistoryRows("spfm_History_Distribusi_SelectByNoTransaksi", "@snoTransaksi", noDist))
+        Assert.Contains("SUDAH DIPOSTING", page.Html)
         Post(page, "btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
         Assert.Contains("PrintPreview.aspx?rpt=89022&par=%27" & noDist & "%27", page.Html)
 
@@ -194,10 +202,10 @@ Public Class StockTests
             Post(page, "AddNewRow_txtQty", line(1), "btnAddNewRow", "Simpan")
         Next
         Assert.Contains("Jumlah barang yang dipakai: 2 item", page.Html)
-        Dim before As Integer = HistoryRows("spfm_History_PemakaianBarangRJ_SelectByID", "@dcIDPakaiObat", 1302D)
         Post(page, "section1302$btnPostingItem", "Posting")
+        page.Open("/Web/PemakaianBarang_RJ.aspx?n=RJ13-0001&t=RJT13-0001&UID=admin")
         Assert.Contains("name=""section1302$btnPostingItem"" value=""Posting"" disabled", page.Html)
-        Assert.Equal(before + 1, HistoryRows("spfm_History_PemakaianBarangRJ_SelectByID", "@dcIDPakaiObat", 1302D))
+        Assert.Contains(">I13OBAT2<", page.Html)
     End Sub
 
     ''' <summary>The initial stock page at warehouse G13, location L01, with an item (code, quantity) entered.</summary>
@@ -216,10 +224,10 @@ Public Class StockTests
         InitialStockOf(page, "I13INIT1", "25")
         InitialStockOf(page, "I13INIT2", "40")
         Assert.Contains(">I13INIT1<", page.Html)
-        Assert.Contains(">I13INIT2<", page.Html)
-        Dim before As Integer = HistoryRows("spfm_History_Inisialisasi_SelectByGudang", "@skdgudang", "G13")
+        Assert.Contains(">VITAMIN C 50 TAB<", page.Html)
         Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
-        Assert.Equal(before + 1, HistoryRows("spfm_History_Inisialisasi_SelectByGudang", "@skdgudang", "G13"))
+        Assert.DoesNotContain(">I13INIT1<", page.Html)
+        Assert.DoesNotContain(">I13INIT2<", page.Html)
     End Sub
 
     <Fact>
@@ -244,9 +252,9 @@ Public Class StockTests
         Dim noAdjust As String = Field(page, "txtNoAdjust")
         Assert.StartsWith("AD", noAdjust)
         Assert.Equal("-5.00", Field(page, "lblQtyStOpname"))
-        Dim before As Integer = HistoryRows("spfm_History_Adjustment_SelectByNoAdjust", "@snoadjust", noAdjust)
         Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
-        Assert.Equal(before + 1, HistoryRows("spfm_History_Adjustment_SelectByNoAdjust", "@snoadjust", noAdjust))
+        Post(page, "__EVENTTARGET", "txtNoAdjust", "txtNoAdjust", noAdjust)
+        Assert.Contains("SUDAH DIPOSTING", page.Html)
     End Sub
 
     <Fact>
