@@ -95,6 +95,8 @@ Public Class StockTests
         Post(page, "btnDone", "Selesai")
         Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
         Assert.Contains("SUDAH DIPOSTING", page.Html)
+        Post(page, "btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
+        Assert.Contains("PrintPreview.aspx?rpt=89021&par=%27" & noMinta & "%27", page.Html)
 
         Dim again As WebPage = LogIn()
         again.Open(Request & "?ID=" & noMinta)
