@@ -69,7 +69,7 @@ Namespace Web.secure.utilities.ReOrderDist
 				Dim kl As String = Trim(ddlKeLokasi.SelectedItem.Value)
 				Dim dari As String = Trim(ddlDariGudang.SelectedItem.Value)
 				Dim ld As String = Trim(ddlDariLokasi.SelectedItem.Value)
-				Dim cmdQuery As ReorderSR = New ReorderSR()
+				Dim cmdQuery As BussinessRules.ReorderSR = New BussinessRules.ReorderSR()
 				' The target warehouse and location go on the query object, while the source
 				' warehouse and location are passed as arguments.
 				cmdQuery.Kdgudang = New SqlString(ke)

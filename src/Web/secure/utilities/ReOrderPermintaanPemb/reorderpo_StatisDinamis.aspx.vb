@@ -366,7 +366,7 @@ Public Class reorderpo_StatisDinamis
                     ' section.
                     Dim tblHasil As DataTable = SumByKodeBrg(tbl)
 
-                    Dim pr As New reorderPO
+                    Dim pr As New BussinessRules.reorderPO
                     ' There is one request per warehouse/location pair. A failed insert is
                     ' reported and the remaining groups are still processed. The request date is
                     ' the page date label read as dd-MM-yyyy, and the time is the current HH:mm.
@@ -628,7 +628,7 @@ Public Class reorderpo_StatisDinamis
             headerCounter = headerCounter + 1
         End While
 
-        Dim pr As New reorderPO
+        Dim pr As New BussinessRules.reorderPO
         pr.Update_tblTempROP(tblTempROP)
         pr.Dispose()
         pr = Nothing

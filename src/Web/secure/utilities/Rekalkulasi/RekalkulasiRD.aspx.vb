@@ -215,7 +215,7 @@ Namespace Web.secure.utilities.Rekalkulasi
 
 		Private Sub _prosesRekalkulasi(ByVal _noresep As String)
 			' ambil resep HD untuk mendapatkan kdDokter
-			Dim cTmp As New resepHd
+			Dim cTmp As New RawatDarurat.resepHd
 			Dim cKdDokter As String
 			With cTmp
 				.Noresep = _noresep.Trim

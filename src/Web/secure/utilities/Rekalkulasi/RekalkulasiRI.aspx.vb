@@ -16,7 +16,7 @@ Imports DRAVANIX.Common.Facility
 Namespace Web.secure.utilities.Rekalkulasi
 Partial Public Class RekalkulasiRI
 
-    Inherits DRAVANIX.BussinessRules.PageBase
+    Inherits DRAVANIX.Web.PageBase
 
 #Region " Public Properties "
 

@@ -66,7 +66,7 @@ Namespace Web.secure.utilities.VerifikasiResepRI
                 ' is not found.
                 If .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
                     'cek pasien
-                    Dim oReg As New Registrasi
+                    Dim oReg As New RawatInap.Registrasi
                     oReg.Noreg = oRsHeader.Noreg
                     If oReg.SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
                         Dim oPasien As New Pasien

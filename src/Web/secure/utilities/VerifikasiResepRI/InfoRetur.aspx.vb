@@ -63,7 +63,7 @@ Namespace Web.secure.utilities.VerifikasiResepRI
                 ' not found.
                 If .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
                     'cek pasien
-                    Dim oReg As New Registrasi
+                    Dim oReg As New RawatInap.Registrasi
                     oReg.Noreg = oRsHeader.NoReg
                     If oReg.SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
                         Dim oPasien As New Pasien
