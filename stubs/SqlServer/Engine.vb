@@ -359,9 +359,10 @@ Namespace SqlServerStandIn
             Next
         End Sub
 
-        ''' <summary>A new GUID for a uniqueidentifier, else one more than the largest number in the column.</summary>
+        ''' <summary>A new GUID for a uniqueidentifier, the current time for a datetime (a column with default getdate()), else one more than the largest number in the column.</summary>
         Private Function NewValue(ByVal t As Table, ByVal column As String, ByVal type As SqlType) As Object
             If type IsNot Nothing AndAlso type.Kind = SqlKind.Guid Then Return System.Guid.NewGuid()
+            If type IsNot Nothing AndAlso type.Kind = SqlKind.DateTime Then Return DateTime.Now
             Dim max As Decimal = 0
             For Each r As Dictionary(Of String, Cell) In t.Rows
                 Dim c As Cell = Nothing

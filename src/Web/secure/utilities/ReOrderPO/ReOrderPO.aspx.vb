@@ -165,7 +165,7 @@ Namespace Web.secure.utilities.ReOrderPO
                         el = 0
                         '''''''''' ============== s T A T I S =============
                         Dim ctlObj1 As ReOrderPO_Statis = New ReOrderPO_Statis
-                        ctlObj1 = CType(Me.LoadControl("ReOrderPO_Statis.ascx"), ReOrderPO_Statis)
+                        ctlObj1 = CType(Me.LoadControl("~/Web/ReOrderPO_Statis.ascx"), ReOrderPO_Statis)
                         List.Controls.Add(ctlObj1)
 
                         row = tbl.Rows.Item(i)
@@ -200,7 +200,7 @@ Namespace Web.secure.utilities.ReOrderPO
                         el = 1
                         '''''''''' ============== d i n a m i s =============
                         Dim ctlObj2 As ReOrderPO_Dinamis = New ReOrderPO_Dinamis
-                        ctlObj2 = CType(Me.LoadControl("ReOrderPO_Dinamis.ascx"), ReOrderPO_Dinamis)
+                        ctlObj2 = CType(Me.LoadControl("~/Web/ReOrderPO_Dinamis.ascx"), ReOrderPO_Dinamis)
                         List.Controls.Add(ctlObj2)
 
                         row = tbl.Rows.Item(i)

@@ -102,7 +102,7 @@ Namespace Web.secure.utilities.ReOrderPermintaanPemb
                     Dim v As Integer
                     For v = 0 To lkcount - 1
                         Dim StockItemsList As ProsesROP_List = New ProsesROP_List
-                        StockItemsList = CType(Me.LoadControl("ProsesROP_List.ascx"), ProsesROP_List)
+                        StockItemsList = CType(Me.LoadControl("~/Web/ProsesROP_List.ascx"), ProsesROP_List)
                         List.Controls.Add(StockItemsList)
 
                         Dim lokasi As DataRow = data_lk.Rows.Item(v)
@@ -149,7 +149,7 @@ Namespace Web.secure.utilities.ReOrderPermintaanPemb
                     Dim v As Integer
                     For v = 0 To lkcount - 1
                         Dim StockItemsList As reorderpo2_List = New reorderpo2_List
-                        StockItemsList = CType(Me.LoadControl("reorderpo2_List.ascx"), reorderpo2_List)
+                        StockItemsList = CType(Me.LoadControl("~/Web/reorderpo2_List.ascx"), reorderpo2_List)
                         List.Controls.Add(StockItemsList)
 
                         Dim lokasi As DataRow = data_lk.Rows.Item(v)

@@ -122,7 +122,7 @@ Public Class reorderpo_StatisDinamis
                 If ddlprosesROP.SelectedValue.Trim = "Statis" Or ddlprosesROP.SelectedValue.Trim = "Semua" Then
                     Dim srop As Integer = 0
                     Dim _list As New reorderpo2_List
-                    _list = LoadControl("reorderpo2_List.ascx")
+                    _list = LoadControl("~/Web/reorderpo2_List.ascx")
                     List.Controls.Add(_list)
                     Dim dr As DataRow = _dtLokasi.Rows(i)
                     Dim dv As New DataView(tblHasil, "KDLokasi='" & _
@@ -149,7 +149,7 @@ Public Class reorderpo_StatisDinamis
                 If ddlprosesROP.SelectedValue.Trim = "Dinamis" Or ddlprosesROP.SelectedValue.Trim = "Semua" Then
                     Dim srop As Integer = 1
                     Dim _list2 As New ProsesROP_List
-                    _list2 = LoadControl("ProsesROP_List.ascx")
+                    _list2 = LoadControl("~/Web/ProsesROP_List.ascx")
                     List.Controls.Add(_list2)
                     Dim dr As DataRow = _dtLokasi.Rows(i)
                     Dim dv2 As New DataView(tblHasil, "KDLokasi='" & CStr(dr("KDLokasi")) & _

@@ -96,7 +96,7 @@ Namespace Web.secure.utilities.Rekalkulasi
 					_lblNoResep = e.Item.FindControl("_lblNoResep")
 					' The detail window is opened by a script written into the response, with the
 					' recipe number passed as nr.
-					Response.Write("<script language=javascript>window.open('" & DRAVANIX.Web.PageBase.UrlBase & "/secure/utilities/Rekalkulasi/InfoResepRD.aspx?nr=" & _lblNoResep.Text.Trim & "',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
+					Response.Write("<script language=javascript>window.open('" & DRAVANIX.Web.PageBase.UrlBase & "/utilities/Rekalkulasi/InfoResepRD.aspx?nr=" & _lblNoResep.Text.Trim & "',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
 			End Select
 		End Sub
 

@@ -98,7 +98,7 @@ Partial Public Class RekalkulasiRI
                 ' InfoResep.aspx, which opens in a new window.
                 Response.Write("<script language=javascript>window.open('" & _
                                PageBase.UrlBase & _
-                               "/secure/utilities/Rekalkulasi/InfoResep.aspx?nr=" & _
+                               "/utilities/Rekalkulasi/InfoResep.aspx?nr=" & _
                                _lblNoResep.Text.Trim & "',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
 
             Case Else

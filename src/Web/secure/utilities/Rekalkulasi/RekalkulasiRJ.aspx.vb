@@ -74,7 +74,7 @@ Public Class RekalkulasiRJ
                 ' The written script opens the detail page in a new window for this prescription
                 ' number.
                 Response.Write("<script language=javascript>window.open('" & UrlBase & _
-                  "/secure/utilities/Rekalkulasi/InfoResepRJ.aspx?nr=" & _lblNoResep.Text.Trim & "',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
+                  "/utilities/Rekalkulasi/InfoResepRJ.aspx?nr=" & _lblNoResep.Text.Trim & "',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
         End Select
     End Sub
 

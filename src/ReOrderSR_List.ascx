@@ -1,0 +1,1 @@
+<%@ Control Language="vb" AutoEventWireup="false" Inherits="DRAVANIX.ReOrderSR_List" %>
