@@ -1,0 +1,152 @@
+Imports System.Net
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+''' <summary>
+''' The utilities pages (issue 14) driven over HTTP on the running program: closing transactions,
+''' system settings, confirmations of discount and price rises, PO control, the reorder proposals
+''' turned into their documents, recalculation and verification of prescriptions, with the rows of
+''' the stand-in's data (section "issue 14").
+''' </summary>
+Public Class UtilitiesTests
+    Private Const Utl As String = "/Web/secure/utilities/"
+
+    Private Shared Function Open(ByVal path As String) As WebPage
+        Dim page As New WebPage()
+        page.Open("/Web/Login.aspx")
+        page.PostBack("txtUserID", "admin", "btnLogin", "Login")
+        page.Open(path)
+        Return page
+    End Function
+
+    ''' <summary>Posts the form back as a browser does: every enabled field as shown, then the given ones.</summary>
+    Private Shared Sub Post(ByVal page As WebPage, ByVal ParamArray nameValues() As String)
+        Dim given As New HashSet(Of String)
+        For i As Integer = 0 To nameValues.Length - 2 Step 2
+            given.Add(nameValues(i))
+        Next
+        Dim fields As New List(Of String)
+        For Each m As Match In Regex.Matches(page.Html, "<input[^>]*>")
+            Dim name As String = Regex.Match(m.Value, "name=""([^""]*)""").Groups(1).Value
+            Dim type As String = Regex.Match(m.Value, "type=""([^""]*)""").Groups(1).Value
+            If name = "" OrElse name.StartsWith("__") OrElse given.Contains(name) OrElse m.Value.Contains("disabled") Then Continue For
+            Dim value As String = WebUtility.HtmlDecode(Regex.Match(m.Value, "value=""([^""]*)""").Groups(1).Value)
+            If type = "text" OrElse ((type = "checkbox" OrElse type = "radio") AndAlso m.Value.Contains("checked")) Then
+                fields.Add(name)
+                fields.Add(If(type = "checkbox", "on", value))
+            End If
+        Next
+        For Each m As Match In Regex.Matches(page.Html, "<select([^>]*)>(.*?)</select>", RegexOptions.Singleline)
+            Dim name As String = Regex.Match(m.Groups(1).Value, "name=""([^""]*)""").Groups(1).Value
+            Dim opt As Match = Regex.Match(m.Groups(2).Value, "<option selected=""selected"" value=""([^""]*)""")
+            If Not opt.Success Then opt = Regex.Match(m.Groups(2).Value, "<option[^>]*value=""([^""]*)""")
+            If name = "" OrElse given.Contains(name) OrElse m.Groups(1).Value.Contains("disabled") OrElse Not opt.Success Then Continue For
+            fields.Add(name)
+            fields.Add(WebUtility.HtmlDecode(opt.Groups(1).Value))
+        Next
+        fields.AddRange(nameValues)
+        page.PostBack(fields.ToArray())
+    End Sub
+
+    ''' <summary>Ticks the check box of every grid row that shows one of <paramref name="texts"/>: name, "on", ...</summary>
+    Private Shared Function Tick(ByVal page As WebPage, ByVal ParamArray texts() As String) As String()
+        Dim fields As New List(Of String)
+        For Each row As Match In Regex.Matches(page.Html, "<tr[^>]*>.*?</tr>", RegexOptions.Singleline)
+            If Array.Exists(texts, Function(t) row.Value.Contains(t)) Then
+                fields.Add(Regex.Match(row.Value, "name=""([^""]*\$_chkPesan)""").Groups(1).Value)
+                fields.Add("on")
+            End If
+        Next
+        Return fields.ToArray()
+    End Function
+
+    ''' <summary>Ticks rows as <see cref="Tick"/> does and posts the form with the given fields too.</summary>
+    Private Shared Sub PostTicked(ByVal page As WebPage, ByVal texts() As String, ByVal ParamArray nameValues() As String)
+        Dim fields As New List(Of String)(Tick(page, texts))
+        fields.AddRange(nameValues)
+        Post(page, fields.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub TransactionsAreClosedForADateAndReopened()
+        Dim page As WebPage = Open(Utl & "CloseTransaksi.aspx")
+        Post(page, "__EVENTTARGET", "txtTransaksi", "txtTransaksi", "PJ", "calProses$txtDate", "01-03-2026")
+        Assert.Contains("PENJUALAN RESEP", page.Html)
+        Post(page, "btnProses", "Proses")
+        Assert.Contains("Pernah Di Proses Pada Tanggal", page.Html)
+        Post(page, "__EVENTTARGET", "txtTransaksi", "txtTransaksi", "PB", "calProses$txtDate", "01-03-2026")
+        Assert.DoesNotContain("Pernah Di Proses", page.Html)
+        Post(page, "__EVENTTARGET", "txtTransaksi", "txtTransaksi", "PJ", "calProses$txtDate", "01-03-2026")
+        Assert.Contains("Pernah Di Proses Pada Tanggal", page.Html)
+        Post(page, "btnUnProses", "Batal Proses")
+        Assert.DoesNotContain("Pernah Di Proses", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub UnknownTransactionTypeShowsNoName()
+        Dim page As WebPage = Open(Utl & "CloseTransaksi.aspx")
+        Post(page, "__EVENTTARGET", "txtTransaksi", "txtTransaksi", "PB")
+        Post(page, "__EVENTTARGET", "txtTransaksi", "txtTransaksi", "XX")
+        Assert.DoesNotContain("PEMBELIAN", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub SettingIsChangedAndReadAgain()
+        Dim page As WebPage = Open(Utl & "setting_variable.aspx")
+        Dim edit As String = Regex.Match(page.Html, "maxitempo.*?__doPostBack\(&#39;([^&]*)&#39;", RegexOptions.Singleline).Groups(1).Value
+        Post(page, "__EVENTTARGET", edit)
+        Dim box As String = Regex.Match(page.Html, "name=""([^""]*\$__txtNilai)""").Groups(1).Value
+        Dim update As String = Regex.Match(page.Html, "__doPostBack\(&#39;([^&]*)&#39;,&#39;&#39;\)"">Simpan").Groups(1).Value
+        Post(page, box, "25", "__EVENTTARGET", update)
+        page.Open(Utl & "setting_variable.aspx")
+        Assert.Matches("maxitempo</span>\s*</td><td>\s*<span[^>]*>25<", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub DiscountRisesAreConfirmed()
+        Dim page As WebPage = Open(Utl & "KonfirmKenaikanDiskon/KonfirmasiKenaikanDiskon.aspx")
+        PostTicked(page, {"AMO0000001", "PAR0000001"}, "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        Assert.DoesNotContain("AMO0000001", page.Html)
+        Assert.DoesNotContain("PAR0000001", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub PriceRisesAreConfirmed()
+        Dim page As WebPage = Open(Utl & "KonfirmKenaikanHarga/KonfirmasiKenaikanHarga.aspx")
+        PostTicked(page, {"AMO0000001", "PAR0000001"}, "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        Assert.DoesNotContain("AMO0000001", page.Html)
+        Assert.DoesNotContain("PAR0000001", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub ConfirmationWithNothingTickedIsRefused()
+        Dim page As WebPage = Open(Utl & "KonfirmKenaikanHarga/KonfirmasiKenaikanHarga.aspx")
+        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        Assert.Contains("Anda belum memilih Barang yang akan dikonfirmasikan kenaikan harganya", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub OutstandingPOLinesAreClosed()
+        Dim page As WebPage = Open(Utl & "KontrolSuratPesanan/maintsp.aspx")
+        Assert.Contains("PO14000002", page.Html)
+        PostTicked(page, {"PO14000002"}, "btnClosePO", "Tutup PO")
+        Assert.DoesNotContain("PO14000002", page.Html)
+        Assert.Contains("PO14000001", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub OutstandingPOLinesBecomeANewPO()
+        Dim page As WebPage = Open(Utl & "KontrolSuratPesanan/maintsp.aspx")
+        PostTicked(page, {"PO14000001"}, "btnGeneratedPO", "Buat PO Baru")
+        Assert.Matches("SupplierID: <b>S01</b> No. Bukti PO baru: <a[^>]*><B>\w+</B>", page.Html)
+        Post(page, "btnDone", "Selesai")
+        Assert.DoesNotContain("PO14000001", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub ClosingNoPOIsRefused()
+        Dim page As WebPage = Open(Utl & "KontrolSuratPesanan/maintsp.aspx")
+        Post(page, "btnClosePO", "Tutup PO")
+        Assert.Contains("Anda belum memilih PO yang akan dibatalkan", page.Html)
+    End Sub
+End Class
