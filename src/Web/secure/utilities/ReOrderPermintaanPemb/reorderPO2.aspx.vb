@@ -28,7 +28,7 @@ Namespace Web.secure.utilities.ReOrderPermintaanPemb
         Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
             Dim sb As New StringBuilder
             sb.Append("<script language=JavaScript> function openpo(querystring){" & Environment.NewLine)
-            sb.Append("var url = '" & PageBase.UrlBase & "/secure/transaksi/po.aspx?id='+querystring;" & Environment.NewLine)
+            sb.Append("var url = '" & PageBase.UrlBase & "/secure/transaksi/Farmasi/Pembelian/PurchaseOrder/po.aspx?id='+querystring;" & Environment.NewLine)
             sb.Append("var hwnd = window.open(url, '_blank', 'status=yes,toolbar=no,menubar=no,location=no,resizable=yes,scrollbars=yes');}<" & "/" & "script>")
 
             If Not Page.IsClientScriptBlockRegistered("openpo") Then

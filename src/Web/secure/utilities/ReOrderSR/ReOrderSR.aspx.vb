@@ -27,7 +27,7 @@ Public Class ReOrderSR : Inherits PageBase
 
         'untuk buka detail permintaan
         msg.Append("<script language=JavaScript> function opendist(querystring){" & Environment.NewLine)
-        msg.Append("var url = '" & PageBase.UrlBase & "/secure/transaksi/Farmasi/Permintaan/PermintaanBarang.aspx?id='+querystring;" & Environment.NewLine)
+        msg.Append("var url = '" & PageBase.UrlBase & "/Permintaan/PermintaanBarang.aspx?id='+querystring;" & Environment.NewLine)
         msg.Append("var hwnd = window.open(url, '_blank', 'status=yes,toolbar=no,menubar=no,location=no,resizable=yes,scrollbars=yes');}<")
         msg.Append("/")
         msg.Append("script>")
