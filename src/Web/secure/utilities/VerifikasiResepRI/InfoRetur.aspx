@@ -12,7 +12,8 @@ No. Retur <asp:TextBox ID="txtNoRetur" runat="server" ReadOnly="true" /> <asp:La
 <asp:DataGrid ID="gridReturResep" runat="server" AutoGenerateColumns="false" AllowSorting="true">
 <Columns>
 <asp:BoundColumn DataField="kdbarang" HeaderText="Kode" SortExpression="kdbarang" />
-<asp:BoundColumn DataField="jumlah" HeaderText="Jumlah" SortExpression="jumlah" />
+<asp:BoundColumn DataField="qtysatuan" HeaderText="Jumlah" SortExpression="qtysatuan" />
+<asp:BoundColumn DataField="jumlah" HeaderText="Nilai" SortExpression="jumlah" />
 <asp:BoundColumn DataField="subtotal" HeaderText="Subtotal" SortExpression="subtotal" />
 </Columns>
 </asp:DataGrid>

@@ -29,7 +29,7 @@
 <asp:TemplateColumn HeaderText="Pilih"><ItemTemplate><asp:CheckBox ID="_chkPesan" runat="server" /></ItemTemplate></asp:TemplateColumn>
 <asp:TemplateColumn HeaderText="No. Retur" SortExpression="nobukti"><ItemTemplate><asp:LinkButton ID="__lbtnNoRetur" runat="server" CommandName="__ReturDt" Text='<%# Eval("nobukti") %>' /></ItemTemplate></asp:TemplateColumn>
 <asp:BoundColumn DataField="noreg" HeaderText="No. Registrasi" SortExpression="noreg" />
-<asp:BoundColumn DataField="tglretur" HeaderText="Tanggal" SortExpression="tglretur" DataFormatString="{0:dd-MM-yyyy}" />
+<asp:BoundColumn DataField="tgtrans" HeaderText="Tanggal" SortExpression="tgtrans" DataFormatString="{0:dd-MM-yyyy}" />
 </Columns>
 </asp:DataGrid>
 <asp:Button ID="btnProses" runat="server" Text="Verifikasi" />
