@@ -149,4 +149,103 @@ Public Class UtilitiesTests
         Post(page, "btnClosePO", "Tutup PO")
         Assert.Contains("Anda belum memilih PO yang akan dibatalkan", page.Html)
     End Sub
+
+    ''' <summary>Computes a reorder list on the page and turns the rows of the two items into its document.</summary>
+    Private Shared Function Reorder(ByVal path As String, ByVal generate As String, ByVal ParamArray fields() As String) As WebPage
+        Dim page As WebPage = Open(Utl & path)
+        Dim compute As New List(Of String)(fields)
+        compute.AddRange({"btnHitungReorder", "Hitung Reorder"})
+        Post(page, compute.ToArray())
+        PostTicked(page, {"AMO0000001", "PAR0000001"}, generate.Split("="c)(0), generate.Split("="c)(1))
+        Return page
+    End Function
+
+    <Fact>
+    Public Sub PurchaseReorderBecomesAPO()
+        Dim page As WebPage = Reorder("ReOrderPO/ReOrderPO.aspx", "btnGeneratedPO=Buat PO")
+        Assert.Matches("Proses Reorder PO Selesai.*No. PO baru : <a[^>]*><B>PS\d+</B>", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub PurchaseReorderWithoutLocationIsRefused()
+        Dim page As WebPage = Open(Utl & "ReOrderPO/ReOrderPO.aspx")
+        Post(page, "ddlLokasi", " ", "btnHitungReorder", "Hitung Reorder")
+        Assert.Contains("alert('Gudang atau Lokasi harus dipilih terlebih dahulu.')", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub OrderReorderBecomesPOsPerSupplier()
+        Dim page As WebPage = Reorder("ReOrderPermintaanPemb/reorderPO2.aspx", "btnGeneratedPO=Buat PO")
+        Assert.Matches("SupplierID: <b>S01</b> No. Bukti PO baru: <a[^>]*><B>PS\d+</B>", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub PurchaseRequestReorderBecomesARequest()
+        Dim page As WebPage = Reorder("ReOrderPermintaanPemb/reorderpo_StatisDinamis.aspx", "btnGeneratedPO=Buat Permintaan Pembelian")
+        Assert.Matches("Proses Reorder Permintaan Selesai.*No. Permintaan Baru : <a[^>]*><B>\w+</B>", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub StoreReorderBecomesAStockRequest()
+        Dim page As WebPage = Reorder("ReOrderSR/ReOrderSR.aspx", "btnGenSR=Buat Permintaan", "ddlPemakai", "APT", "ddlDeskripsi", "RUT")
+        Assert.Matches("Proses ReOrder Permintaan Barang berhasil. No. Permintaan baru : <a[^>]*><B>\w+</B>", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub DistributionReorderBecomesADistribution()
+        Dim page As WebPage = Open(Utl & "ReOrderDist/reorderdistribusi.aspx")
+        Post(page, "__EVENTTARGET", "ddlKeGudang", "ddlKeGudang", "G14")
+        Post(page, "btnHitungReorder", "Hitung Reorder")
+        PostTicked(page, {"AMO0000001", "PAR0000001"}, "btnGenDistribusi", "Buat Distribusi")
+        Assert.Matches("Proses ReOrder Distribusi berhasil. No. Distribusi baru : <a[^>]*><B>\w+</B>", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub DistributionWithinOneWarehouseIsRefused()
+        Dim page As WebPage = Reorder("ReOrderDist/reorderdistribusi.aspx", "btnGenDistribusi=Buat Distribusi")
+        Assert.Contains("Gudang tidak boleh sama.", page.Html)
+    End Sub
+
+    ''' <summary>Recalculates both prescriptions of a registration and opens the detail of one of them.</summary>
+    Private Shared Function Recalculate(ByVal page As String, ByVal noreg As String, ByVal info As String) As WebPage
+        Dim p As WebPage = Open(Utl & "Rekalkulasi/" & page)
+        Post(p, "__EVENTTARGET", "txtNoRegistrasi", "txtNoRegistrasi", noreg)
+        PostTicked(p, {noreg.Substring(0, 2) & "14R"}, "btnProses", "Proses Rekalkulasi")
+        Assert.Contains("Rekalkulasi selesai.", p.Html)
+        p.Open("/Web/utilities/Rekalkulasi/" & info)
+        Return p
+    End Function
+
+    <Fact>
+    Public Sub OutpatientPrescriptionsAreRecalculated()
+        Dim page As WebPage = Recalculate("RekalkulasiRJ.aspx", "RJ14-0001", "InfoResepRJ.aspx?nr=RJ14R00001")
+        Assert.Contains("Rina Utami", page.Html)
+        Assert.Matches("value=""9,000.00""[^>]*name=""lblTotal""", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub EmergencyPrescriptionsAreRecalculated()
+        Dim page As WebPage = Recalculate("RekalkulasiRD.aspx", "RD14-0001", "InfoResepRD.aspx?nr=RD14R00002")
+        Assert.Matches("value=""5,000.00""[^>]*name=""lblTotal""", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub UnknownRegistrationClearsThePatient()
+        Dim page As WebPage = Open(Utl & "Rekalkulasi/RekalkulasiRJ.aspx")
+        Post(page, "__EVENTTARGET", "txtNoRegistrasi", "txtNoRegistrasi", "RJ14-0001")
+        Post(page, "__EVENTTARGET", "txtNoRegistrasi", "txtNoRegistrasi", "RJ14-9999")
+        Assert.DoesNotContain("Rina Utami", page.Html)
+        Assert.DoesNotContain("RJ14R00001", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub InpatientPrescriptionsAndReturnsAreVerified()
+        Dim page As WebPage = Open(Utl & "VerifikasiResepRI/Verifikasi.aspx")
+        PostTicked(page, {"RI14R00001", "RI14R00002", "RI14B00001"}, "btnProses", "Verifikasi")
+        Assert.DoesNotContain("RI14R0000", page.Html)
+        Assert.DoesNotContain("RI14B00001", page.Html)
+        Post(page, "__EVENTTARGET", "ddlpilihan", "ddlpilihan", "1")
+        Assert.Contains("RI14R00002", page.Html)
+        Assert.Contains("RI14B00001", page.Html)
+    End Sub
 End Class
