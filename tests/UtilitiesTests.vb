@@ -206,26 +206,28 @@ Public Class UtilitiesTests
         Assert.Contains("Gudang tidak boleh sama.", page.Html)
     End Sub
 
-    ''' <summary>Recalculates both prescriptions of a registration and opens the detail of one of them.</summary>
-    Private Shared Function Recalculate(ByVal page As String, ByVal noreg As String, ByVal info As String) As WebPage
+    ''' <summary>Recalculates both prescriptions of a registration and opens the detail of one of them from its row.</summary>
+    Private Shared Function Recalculate(ByVal page As String, ByVal noreg As String, ByVal noresep As String) As WebPage
         Dim p As WebPage = Open(Utl & "Rekalkulasi/" & page)
         Post(p, "__EVENTTARGET", "txtNoRegistrasi", "txtNoRegistrasi", noreg)
         PostTicked(p, {noreg.Substring(0, 2) & "14R"}, "btnProses", "Proses Rekalkulasi")
         Assert.Contains("Rekalkulasi selesai.", p.Html)
-        p.Open("/Web/utilities/Rekalkulasi/" & info)
+        Dim row As String = Regex.Match(p.Html, "<tr[^>]*>(?:(?!</tr>).)*" & noresep & ".*?</tr>", RegexOptions.Singleline).Value
+        Post(p, "__EVENTTARGET", Regex.Match(row, "__doPostBack\(&#39;([^&]*__lbtnResepDt)&#39;").Groups(1).Value)
+        p.Open(Regex.Match(p.Html, "window.open\('([^']*)'").Groups(1).Value)
         Return p
     End Function
 
     <Fact>
     Public Sub OutpatientPrescriptionsAreRecalculated()
-        Dim page As WebPage = Recalculate("RekalkulasiRJ.aspx", "RJ14-0001", "InfoResepRJ.aspx?nr=RJ14R00001")
+        Dim page As WebPage = Recalculate("RekalkulasiRJ.aspx", "RJ14-0001", "RJ14R00001")
         Assert.Contains("Rina Utami", page.Html)
         Assert.Matches("value=""9,000.00""[^>]*name=""lblTotal""", page.Html)
     End Sub
 
     <Fact>
     Public Sub EmergencyPrescriptionsAreRecalculated()
-        Dim page As WebPage = Recalculate("RekalkulasiRD.aspx", "RD14-0001", "InfoResepRD.aspx?nr=RD14R00002")
+        Dim page As WebPage = Recalculate("RekalkulasiRD.aspx", "RD14-0001", "RD14R00002")
         Assert.Matches("value=""5,000.00""[^>]*name=""lblTotal""", page.Html)
     End Sub
 
