@@ -232,6 +232,14 @@ Public Class UtilitiesTests
     End Sub
 
     <Fact>
+    Public Sub InpatientPrescriptionsAndTheirReturnAreRecalculated()
+        Dim page As WebPage = Recalculate("RekalkulasiRI.aspx", "RI14-0001", "RI14R00002")
+        Assert.Matches("value=""5,000.00""[^>]*name=""lblTotal""", page.Html)
+        page.Open(Utl & "VerifikasiResepRI/InfoRetur.aspx?nr=RI14B00001")
+        Assert.Matches("value=""1,800.00""[^>]*name=""lblTotal""", page.Html)
+    End Sub
+
+    <Fact>
     Public Sub UnknownRegistrationClearsThePatient()
         Dim page As WebPage = Open(Utl & "Rekalkulasi/RekalkulasiRJ.aspx")
         Post(page, "__EVENTTARGET", "txtNoRegistrasi", "txtNoRegistrasi", "RJ14-0001")

@@ -842,6 +842,7 @@ Namespace BussinessRules
                 With table.Rows(0)
                     _nomorfm = ProcessNull.GetString(.Item("nomorfm"))
                     _posting = ProcessNull.GetBoolean(.Item("posting"))
+                    _tambahan = ProcessNull.GetBoolean(.Item("tambahan"))
                 End With
             End If
             Return table
