@@ -16,7 +16,7 @@ Imports DRAVANIX.Common.Facility
 Namespace Web.secure.utilities.Rekalkulasi
 Partial Public Class RekalkulasiRI
 
-    Inherits DRAVANIX.BussinessRules.PageBase
+    Inherits DRAVANIX.Web.PageBase
 
 #Region " Public Properties "
 
@@ -98,7 +98,7 @@ Partial Public Class RekalkulasiRI
                 ' InfoResep.aspx, which opens in a new window.
                 Response.Write("<script language=javascript>window.open('" & _
                                PageBase.UrlBase & _
-                               "/secure/utilities/Rekalkulasi/InfoResep.aspx?nr=" & _
+                               "/utilities/Rekalkulasi/InfoResep.aspx?nr=" & _
                                _lblNoResep.Text.Trim & "',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
 
             Case Else
