@@ -53,14 +53,15 @@ Public Class ReceivingTests
     ''' 1,000) are approved, as the purchase-order pages store it. Returns the supplier's code.</summary>
     Private Shared Function NewOrder(ByVal ParamArray lines() As String) As String
         Dim code As String = Guid.NewGuid().ToString("N").Substring(0, 8).ToUpperInvariant()
+        Dim noPesan As String = (New pesananHD)(Date.Today).Value
         Using hd As New pesananHD()
-            hd.Nopesan = "PS" & code : hd.Kdsupplier = "S" & code : hd.Tglpesan = Date.Today
+            hd.Nopesan = noPesan : hd.Kdsupplier = "S" & code : hd.Tglpesan = Date.Today
             hd.Kdpesan = "P01" : hd.mataUang = "IDR" : hd.kurs = 1D : hd.Posting = True
             Assert.True(hd.Insert())
         End Using
         For i As Integer = 0 To lines.Length - 1 Step 4
             Using dt As New pesananDT()
-                dt.Nopesan = "PS" & code : dt.Kdbarang = lines(i) : dt.Satuan = lines(i + 1) : dt.Faktor = CDbl(lines(i + 2))
+                dt.Nopesan = noPesan : dt.Kdbarang = lines(i) : dt.Satuan = lines(i + 1) : dt.Faktor = CDbl(lines(i + 2))
                 dt.Qtypesan = CDbl(lines(i + 3)) : dt.Harga = 1000D : dt.Diskonpc = 0 : dt.Diskonpc2 = 0 : dt.Bonus = False : dt.IsApprove = True
                 Assert.True(dt.Insert())
             End Using

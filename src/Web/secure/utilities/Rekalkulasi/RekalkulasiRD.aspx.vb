@@ -96,7 +96,7 @@ Namespace Web.secure.utilities.Rekalkulasi
 					_lblNoResep = e.Item.FindControl("_lblNoResep")
 					' The detail window is opened by a script written into the response, with the
 					' recipe number passed as nr.
-					Response.Write("<script language=javascript>window.open('" & DRAVANIX.Web.PageBase.UrlBase & "/secure/utilities/Rekalkulasi/InfoResepRD.aspx?nr=" & _lblNoResep.Text.Trim & "',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
+					Response.Write("<script language=javascript>window.open('" & DRAVANIX.Web.PageBase.UrlBase & "/utilities/Rekalkulasi/InfoResepRD.aspx?nr=" & _lblNoResep.Text.Trim & "',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
 			End Select
 		End Sub
 
@@ -215,7 +215,7 @@ Namespace Web.secure.utilities.Rekalkulasi
 
 		Private Sub _prosesRekalkulasi(ByVal _noresep As String)
 			' ambil resep HD untuk mendapatkan kdDokter
-			Dim cTmp As New resepHd
+			Dim cTmp As New RawatDarurat.resepHd
 			Dim cKdDokter As String
 			With cTmp
 				.Noresep = _noresep.Trim
