@@ -8,12 +8,6 @@ Imports Xunit
 ''' filters them by a field and a typed value, and hands the code of a row back (CloseWindow).
 ''' </summary>
 Public Class LookupTests
-    Private Shared Function LogIn() As WebPage
-        Dim page As New WebPage()
-        page.Open("/Web/Login.aspx")
-        page.PostBack("txtUserID", "admin", "btnLogin", "Login")
-        Return page
-    End Function
 
     Private Shared Function UniqueCode() As String
         Return "L" & Guid.NewGuid().ToString("N").Substring(0, 4).ToUpperInvariant()
@@ -32,7 +26,7 @@ Public Class LookupTests
 
     ''' <summary>The warehouse look-up of the master page opens the search of browse type fgd2.</summary>
     Private Shared Function OpenWarehouseSearch(ByVal searchValue As String) As WebPage
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open("/Web/searchresults2.aspx?bt=fgd2&fn=kdGudang&ctl=txtKodeGudang&sv=" & searchValue)
         Return page
     End Function
@@ -48,7 +42,7 @@ Public Class LookupTests
 
     <Fact>
     Public Sub LookUpVariableLeadsThroughItsDialogToTheSearchOfItsBrowseType()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open("/Web/JSDLGGlobalVar.aspx")
         Assert.Contains("var urlbgudangall='/Web/search/s032.htm';", page.Html)
         page.Open("/Web/search/s032.htm")
@@ -107,7 +101,7 @@ Public Class LookupTests
                 Assert.True(a.Insert())
             End Using
         Next
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open("/Web/searchresults2.aspx?bt=anginst&fn=NoAnggotaInst&sv=&ctl=txtNoAnggotaInstansi&kdNI=" & institution)
         Assert.Contains("A" & institution, page.Html)
         Assert.DoesNotContain("A" & other, page.Html)

@@ -8,9 +8,7 @@ Public Class MasterDataTests
     Private Const Item As String = "/Web/secure/master/InventoryItem/"
 
     Private Shared Function Open(ByVal path As String) As WebPage
-        Dim page As New WebPage()
-        page.Open("/Web/Login.aspx")
-        page.PostBack("txtUserID", "admin", "btnLogin", "Login")
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(path)
         Return page
     End Function

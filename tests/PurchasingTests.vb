@@ -10,67 +10,30 @@ Imports Xunit
 Public Class PurchasingTests
     Private Const Pembelian As String = "/Web/secure/transaksi/Farmasi/Pembelian/"
 
-    Private Shared Function LogIn() As WebPage
-        Dim page As New WebPage()
-        page.Open("/Web/Login.aspx")
-        page.PostBack("txtUserID", "admin", "btnLogin", "Login")
-        Return page
-    End Function
-
     ''' <summary>Posts the whole form back as a browser does (its fields with their current values),
     ''' with the given fields changed; "!target" clicks the link button or autopostback control target,
     ''' "all:suffix" ticks every check box whose name ends with suffix.</summary>
     Private Shared Function Post(ByVal page As WebPage, ByVal ParamArray changes() As String) As String
-        Dim values As New Dictionary(Of String, String) From {{"__EVENTTARGET", ""}, {"__EVENTARGUMENT", ""}}
-        For Each m As Match In Regex.Matches(page.Html, "<input([^>]*)>", RegexOptions.IgnoreCase)
-            Dim a As String = m.Groups(1).Value
-            Dim name As String = Attr(a, "name"), type As String = If(Attr(a, "type"), "text").ToLower()
-            If name Is Nothing OrElse name.StartsWith("__VIEWSTATE") OrElse name = "__EVENTVALIDATION" OrElse Regex.IsMatch(a, "\bdisabled\b") Then Continue For
-            If type = "submit" OrElse type = "image" OrElse type = "button" Then Continue For
-            If (type = "checkbox" OrElse type = "radio") AndAlso Not Regex.IsMatch(a, "\bchecked\b") Then Continue For
-            values(name) = If(Attr(a, "value"), If(type = "checkbox" OrElse type = "radio", "on", ""))
-        Next
-        For Each m As Match In Regex.Matches(page.Html, "<select([^>]*)>(.*?)</select>", RegexOptions.Singleline)
-            Dim options As MatchCollection = Regex.Matches(m.Groups(2).Value, "<option([^>]*)>")
-            If options.Count = 0 OrElse Regex.IsMatch(m.Groups(1).Value, "\bdisabled\b") Then Continue For
-            Dim chosen As String = Attr(options(0).Groups(1).Value, "value")
-            For Each o As Match In options
-                If o.Groups(1).Value.Contains("selected") Then chosen = Attr(o.Groups(1).Value, "value")
-            Next
-            values(Attr(m.Groups(1).Value, "name")) = chosen
-        Next
+        Dim values As New List(Of String) From {"__EVENTTARGET", ""}
         For i As Integer = 0 To changes.Length - 1
             If changes(i).StartsWith("!") Then
-                values("__EVENTTARGET") = Target(page, changes(i).Substring(1))
+                values(1) = Target(page, changes(i).Substring(1))
             ElseIf changes(i).StartsWith("all:") Then
                 For Each m As Match In Regex.Matches(page.Html, "name=""([^""]*" & Regex.Escape(changes(i).Substring(4)) & ")""")
-                    values(m.Groups(1).Value) = "on"
+                    values.Add(m.Groups(1).Value) : values.Add("on")
                 Next
             Else
-                values(changes(i)) = changes(i + 1)
+                values.Add(changes(i)) : values.Add(changes(i + 1))
                 i += 1
             End If
         Next
-        Dim flat As New List(Of String)
-        For Each kv As KeyValuePair(Of String, String) In values
-            flat.Add(kv.Key) : flat.Add(kv.Value)
-        Next
-        Return page.PostBack(flat.ToArray())
-    End Function
-
-    Private Shared Function Attr(ByVal tag As String, ByVal name As String) As String
-        Dim m As Match = Regex.Match(tag, "\b" & name & "=""([^""]*)""", RegexOptions.IgnoreCase)
-        Return If(m.Success, WebUtility.HtmlDecode(m.Groups(1).Value), Nothing)
+        Return page.Submit(values.ToArray())
     End Function
 
     ''' <summary>The postback target of the page whose name ends with <paramref name="suffix"/>.</summary>
     Private Shared Function Target(ByVal page As WebPage, ByVal suffix As String) As String
         Dim m As Match = Regex.Match(page.Html, "__doPostBack\(&#39;([^&]*" & Regex.Escape(suffix) & ")&#39;")
         Return If(m.Success, m.Groups(1).Value, suffix)
-    End Function
-
-    Private Shared Function Field(ByVal page As WebPage, ByVal name As String) As String
-        Return Attr(Regex.Match(page.Html, "<input[^>]*name=""" & Regex.Escape(name) & """[^>]*>").Value, "value")
     End Function
 
     ''' <summary>A request of BLI0000001 (10 boxes) and BLI0000002 (5 boxes) at warehouse G01, saved (posted).</summary>
@@ -84,7 +47,7 @@ Public Class PurchasingTests
         Next
         Post(page, "Permintaan_btnDone", "Selesai")
         Post(page, "!CSSToolbar$lbtnSave")
-        Return Field(page, "txtNoBukti")
+        Return page.Field("txtNoBukti")
     End Function
 
     Private Shared Sub ApproveRequest(ByVal page As WebPage, ByVal noMinta As String)
@@ -108,7 +71,7 @@ Public Class PurchasingTests
         Next
         Post(page, "Pemesanan_btnDone", "Selesai")
         Post(page, "!CSSToolbar$lbtnApprove")
-        Return Field(page, "txtNoBukti")
+        Return page.Field("txtNoBukti")
     End Function
 
     ''' <summary>A cash purchase from PBF02 of BLI0000001 (2 boxes) and BLI0000002 (1 box), saved and posted.</summary>
@@ -122,7 +85,7 @@ Public Class PurchasingTests
         Next
         Post(page, "PembBebas_btnDone", "Selesai")
         Post(page, "!CSSToolbar$lbtnApprove")
-        Return Field(page, "txtNoBukti")
+        Return page.Field("txtNoBukti")
     End Function
 
     Private Shared Function IsPosted(ByVal page As WebPage) As Boolean
@@ -131,7 +94,7 @@ Public Class PurchasingTests
 
     <Fact>
     Public Sub EveryPurchasingPageOpensFromTheMenu()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         Dim menu As String = page.Html
         For Each url As String In {"PurchaseRequest/pr.aspx", "PurchaseRequest/ApprovalPR.aspx", "PurchaseRequest/PermintaanPembelian.aspx",
                                    "PurchaseOrder/po.aspx", "ApprovalPemesanan.aspx", "PembelianTunai/pembelianCash.aspx", "PembelianTunai/retur.aspx",
@@ -146,7 +109,7 @@ Public Class PurchasingTests
 
     <Fact>
     Public Sub RequestOfTwoItemsIsEnteredAndPosted()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         Dim noMinta As String = PostedRequest(page)
         Assert.Matches("^PR\d{8}$", noMinta)
         Assert.True(IsPosted(page))
@@ -158,7 +121,7 @@ Public Class PurchasingTests
 
     <Fact>
     Public Sub RequestLinesAreApproved()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         Dim noMinta As String = PostedRequest(page)
         page.Open(Pembelian & "PurchaseRequest/ApprovalPR.aspx")
         Assert.Contains(">" & noMinta & "<", page.Html)
@@ -168,7 +131,7 @@ Public Class PurchasingTests
 
     <Fact>
     Public Sub ApprovedRequestBecomesOrdersPerSupplier()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         Dim noMinta As String = PostedRequest(page)
         ApproveRequest(page, noMinta)
         page.Open(Pembelian & "PurchaseRequest/PermintaanPembelian.aspx")
@@ -181,7 +144,7 @@ Public Class PurchasingTests
         Dim orders As MatchCollection = Regex.Matches(page.Html, "SupplierID: <b>(PBF0\d)</b> No. Bukti PO baru: <a href=JavaScript:openpo\('(PS\d{8})'\)")
         Assert.Equal(2, orders.Count)
         page.Open(Pembelian & "PurchaseOrder/po.aspx?id=" & orders(0).Groups(2).Value)
-        Assert.Equal(orders(0).Groups(1).Value, Field(page, "txtKodeSupplier"))
+        Assert.Equal(orders(0).Groups(1).Value, page.Field("txtKodeSupplier"))
         Assert.Contains(">" & noMinta & "<", page.Html)
         page.Open(Pembelian & "PurchaseRequest/PermintaanPembelian.aspx")
         Assert.DoesNotContain(">" & noMinta & "<", page.Html)
@@ -189,19 +152,19 @@ Public Class PurchasingTests
 
     <Fact>
     Public Sub OrderOfTwoLinesIsSavedPostedAndUnposted()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         Dim noPesan As String = PostedOrder(page)
         Assert.Matches("^PS\d{8}$", noPesan)
         page.Open(Pembelian & "PurchaseOrder/po.aspx?id=" & noPesan)
         Assert.True(IsPosted(page))
-        Assert.Equal("1,244,000.00", Field(page, "lblTotal"))
+        Assert.Equal("1,244,000.00", page.Field("lblTotal"))
         Post(page, "btnUnposting", "Unposting")
         Assert.False(IsPosted(page))
     End Sub
 
     <Fact>
     Public Sub PostedOrderIsApprovedAndPrinted()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         Dim noPesan As String = PostedOrder(page)
         page.Open(Pembelian & "ApprovalPemesanan.aspx")
         Post(page, "btnPreview", "Tampilkan")
@@ -220,12 +183,12 @@ Public Class PurchasingTests
         Assert.DoesNotContain(">" & noPesan & "<", page.Html)
         page.Open(Pembelian & "PurchaseOrder/po.aspx?id=" & noPesan)
         Assert.True(IsPosted(page))
-        Assert.Equal("1,244,000.00", Field(page, "lblTotal"))
+        Assert.Equal("1,244,000.00", page.Field("lblTotal"))
     End Sub
 
     <Fact>
     Public Sub SuppliersOrderIsChosenForCopying()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         Dim noPesan As String = PostedOrder(page)
         page.Open("/Web/SalinPesanan.aspx?i=PBF01")
         Assert.Contains("PT Farma Sehat", page.Html)
@@ -236,53 +199,53 @@ Public Class PurchasingTests
 
     <Fact>
     Public Sub CashPurchaseIsSavedAndPosted()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         Dim noBukti As String = PostedCashPurchase(page)
         Assert.Matches("^PC\d{8}$", noBukti)
         Assert.True(IsPosted(page))
-        Assert.Equal("200,000.00", Field(page, "lblTotal"))
+        Assert.Equal("200,000.00", page.Field("lblTotal"))
     End Sub
 
     <Fact>
     Public Sub CashPurchaseIsReturnedAndPosted()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         Dim noBukti As String = PostedCashPurchase(page)
         page.Open(Pembelian & "PembelianTunai/retur.aspx")
         Post(page, "txtNoBPB", noBukti, "!txtNoBPB")
-        Assert.Equal("PBF02", Field(page, "txtKodeSupplier"))
+        Assert.Equal("PBF02", page.Field("txtKodeSupplier"))
         Post(page, "btnSalinRetur", "Salin dari pembelian")
         Post(page, "all:$_chkPesan", "gridSalinPembelian$ctl01$txtQtyRetur", "1", "gridSalinPembelian$ctl02$txtQtyRetur", "1", "btnSaveRetur", "Simpan retur")
-        Assert.Matches("^RT\d{8}$", Field(page, "txtNoRetur"))
-        Assert.Equal("148,000.00", Field(page, "lblTotal"))
+        Assert.Matches("^RT\d{8}$", page.Field("txtNoRetur"))
+        Assert.Equal("148,000.00", page.Field("lblTotal"))
         Post(page, "!CSSToolbar$lbtnApprove")
         Assert.True(IsPosted(page))
     End Sub
 
     <Fact>
     Public Sub ReceivedGoodsAreReturnedToTheSupplier()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(Pembelian & "ReturPembelian/returPemb.aspx")
         Post(page, "txtNoBPB", "BP25000040", "!txtNoBPB")
-        Assert.Equal("PBF01", Field(page, "txtKodeSupplier"))
+        Assert.Equal("PBF01", page.Field("txtKodeSupplier"))
         Post(page, "!gridRetur$ctl00$__lbtnAddNewRow")
         For Each item As String In {"BLI0000001", "BLI0000002"}
             Post(page, "Retur_AddNewRow_txtKodeItem", item, "!Retur_AddNewRow_txtKodeItem")
             Post(page, "Retur_AddNewRow_txtKuantitas", "20", "Retur_btnAddNewRow", "Simpan Item")
         Next
         Post(page, "Retur_btnDone", "Selesai")
-        Assert.Equal("30,000.00", Field(page, "lblTotal"))
+        Assert.Equal("30,000.00", page.Field("lblTotal"))
         Post(page, "!CSSToolbar$lbtnApprove")
-        Assert.Matches("^RT\d{8}$", Field(page, "txtNoRetur"))
+        Assert.Matches("^RT\d{8}$", page.Field("txtNoRetur"))
         Assert.True(IsPosted(page))
     End Sub
 
     <Fact>
     Public Sub UsageOfLastMonthBecomesOrdersPerSupplier()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open("/Web/ProsesROP.aspx")
         Post(page, "btnProsesROP", "Proses ROP")
         Post(page, "btnHitungReorder", "Hitung Reorder")
-        Assert.Equal("PT Farma Sehat [PBF01]", Field(page, "section1$gridReorderPO$ctl01$txtPBF"))
+        Assert.Equal("PT Farma Sehat [PBF01]", page.Field("section1$gridReorderPO$ctl01$txtPBF"))
         Post(page, "all:$_chkPesan", "btnGeneratedPO", "Buat PO")
         Dim orders As MatchCollection = Regex.Matches(page.Html, "New PO number just created: <a href=JavaScript:openpo\('(PS\d{8})'\)")
         Assert.Equal(2, orders.Count)
@@ -292,7 +255,7 @@ Public Class PurchasingTests
 
     <Fact>
     Public Sub PurchasePricesOfAnItemAreShown()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open("/Web/secure/InformasiHargaBeliItem.aspx?i=BLI0000001")
         Assert.Contains("Parasetamol 500 mg tablet", page.Html)
         Assert.Contains("48,000.00", page.Html)
@@ -303,7 +266,7 @@ Public Class PurchasingTests
 
     <Fact>
     Public Sub OrderWithoutSupplierIsRefused()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         Dim noMinta As String = PostedRequest(page)
         ApproveRequest(page, noMinta)
         page.Open(Pembelian & "PurchaseRequest/PermintaanPembelian.aspx")
@@ -314,7 +277,7 @@ Public Class PurchasingTests
 
     <Fact>
     Public Sub ZeroQuantityIsRefused()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         Dim noMinta As String = PostedRequest(page)
         page.Open(Pembelian & "PurchaseRequest/ApprovalPR.aspx")
         Dim row As String = Regex.Match(page.Html, "name=""(gridPermintaanPembelian\$ctl\d+\$)_chkApp""(?:(?!_chkApp"")[\s\S])*?>" & noMinta & "<").Groups(1).Value
@@ -324,7 +287,7 @@ Public Class PurchasingTests
 
     <Fact>
     Public Sub ReturnOfMoreThanWasReceivedIsRefused()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(Pembelian & "ReturPembelian/returPemb.aspx")
         Post(page, "txtNoBPB", "BP25000040", "!txtNoBPB")
         Post(page, "!gridRetur$ctl00$__lbtnAddNewRow")
@@ -335,7 +298,7 @@ Public Class PurchasingTests
 
     <Fact>
     Public Sub PostedCashPurchaseCannotBeVoided()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         PostedCashPurchase(page)
         Post(page, "!CSSToolbar$lbtnVoid")
         Assert.Contains("Tidak dapat melakukan void transaksi karena transaksi ini sudah diposting", page.Html)

@@ -14,24 +14,17 @@ Public Class ReturnsTests
 
     ''' <summary>Logs in as admin and opens the page from the menu of Main.aspx.</summary>
     Private Shared Function OpenFromMenu(ByVal path As String) As WebPage
-        Dim page As New WebPage()
-        page.Open("/Web/Login.aspx")
-        page.PostBack("txtUserID", "admin", "btnLogin", "Login")
+        Dim page As WebPage = WebPage.LogIn()
         Assert.Contains("href=""" & path & """", page.Html)
         page.Open(path)
         Return page
-    End Function
-
-    Private Shared Function Field(ByVal page As WebPage, ByVal name As String) As String
-        Dim input As String = Regex.Match(page.Html, "<input[^>]*\sname=""" & Regex.Escape(name) & """[^>]*>").Value
-        Return Net.WebUtility.HtmlDecode(Regex.Match(input, "\svalue=""([^""]*)""").Groups(1).Value)
     End Function
 
     ''' <summary>The header fields as the page shows them, with the location and reasons chosen.</summary>
     Private Shared Function Header(ByVal page As WebPage, ByVal ParamArray more() As String) As String()
         Dim fields As New List(Of String)
         For Each name As String In New String() {"txtNoBukti", "txtNoResep", "txtTanggal", "txtKodeGudang"}
-            fields.AddRange({name, Field(page, name)})
+            fields.AddRange({name, page.Field(name)})
         Next
         fields.AddRange({"ddlLokasi", "L01", "ddlAlsRetur", "00", "ddlJenisRetur", "00"})
         fields.AddRange(more)
@@ -46,7 +39,7 @@ Public Class ReturnsTests
         page.PostBack("btnSaveRetur", "Simpan Retur", "gridSalinRetur$ctl01$_chkPesan", "on", "gridSalinRetur$ctl01$txtQtyRetur", qty1,
                       "gridSalinRetur$ctl02$_chkPesan", "on", "gridSalinRetur$ctl02$txtQtyRetur", qty2)
         Assert.Equal(Net.HttpStatusCode.OK, page.Status)
-        Return Field(page, "txtNoBukti")
+        Return page.Field("txtNoBukti")
     End Function
 
     ''' <summary>Opens the saved return by its number on a fresh page and checks its lines and total.</summary>
@@ -56,7 +49,7 @@ Public Class ReturnsTests
         Assert.Contains(">OBT10A<", page.Html)
         Assert.Contains(">OBT10B<", page.Html)
         Assert.Matches("_lblQtySatuan[^>]*>3<", page.Html)
-        Assert.Equal(total, Field(page, "lblTotal"))
+        Assert.Equal(total, page.Field("lblTotal"))
     End Sub
 
     ''' <summary>Posts the return from the toolbar, reads it back posted, unposts it and reads it back
@@ -77,7 +70,7 @@ Public Class ReturnsTests
         Dim line As New List(Of String)(shown)
         For Each name As String In New String() {"txtCounter", "AddNewRow_Satuan", "AddNewRow_TglExpired", "AddNewRow_txtHarga", "AddNewRow_txtSelisih",
                                                  "AddNewRow_txtEmbalaceR", "AddNewRow_txtEmbalaceO", "AddNewRow_txtDiskon"}
-            line.AddRange({name, Field(page, name)})
+            line.AddRange({name, page.Field(name)})
         Next
         line.AddRange({"AddNewRow_txtJumlahObat", qty, "btnAddNewRow", "Simpan Baris"})
         page.PostBack(line.ToArray())
@@ -88,7 +81,7 @@ Public Class ReturnsTests
         Dim url As String = Regex.Match(page.Html, "var url = '([^']*)'").Groups(1).Value
         Dim noReg As String = Regex.Match(page.Html, "openreturResepRI\(&#39;(RI10-REG01)&#39;\)").Groups(1).Value
         page.Open(url & noReg)
-        Assert.Equal("RI10-REG01", Field(page, "txtNoReg"))
+        Assert.Equal("RI10-REG01", page.Field("txtNoReg"))
         Return page
     End Function
 
@@ -130,7 +123,7 @@ Public Class ReturnsTests
         Dim page As WebPage = OpenInpatientReturnFromThePicker()
         page.PostBack("__EVENTTARGET", "txtNoBukti", "txtNoBukti", noBukti)
         Assert.Contains(">RI10-0001<", page.Html)
-        Assert.Equal("7,000.00", Field(page, "lblTotal"))
+        Assert.Equal("7,000.00", page.Field("lblTotal"))
     End Sub
 
     <Fact>

@@ -15,71 +15,33 @@ Public Class SalesRiTests
     Private Const RI2 As String = "/Web/secure/transaksi/Pelayanan/PenjualanResep/InformasiResepRI/"
     Private Const WL As String = "/Web/secure/transaksi/Pelayanan/PenjualanResep/WorkList.aspx"
 
-    Private Shared Function LogIn() As WebPage
-        Dim page As New WebPage()
-        page.Open("/Web/Login.aspx")
-        page.PostBack("txtUserID", "admin", "btnLogin", "Login")
-        Return page
-    End Function
-
-    ''' <summary>Posts the form as a browser does: every field with its value, then the given ones.</summary>
-    Private Shared Sub Post(ByVal page As WebPage, ByVal ParamArray nameValues() As String)
-        Dim fields As New Dictionary(Of String, String)
-        For Each m As Match In Regex.Matches(page.Html, "<input[^>]*>")
-            Dim name As Match = Regex.Match(m.Value, "name=""([^""]*)""")
-            Dim type As String = Regex.Match(m.Value, "type=""([^""]*)""").Groups(1).Value
-            If Not name.Success OrElse name.Groups(1).Value.StartsWith("__") OrElse type = "submit" OrElse type = "image" Then Continue For
-            If (type = "checkbox" OrElse type = "radio") AndAlso Not m.Value.Contains("checked") Then Continue For
-            Dim value As Match = Regex.Match(m.Value, "value=""([^""]*)""")
-            fields(name.Groups(1).Value) = If(value.Success, WebUtility.HtmlDecode(value.Groups(1).Value), If(type = "checkbox", "on", ""))
-        Next
-        For Each m As Match In Regex.Matches(page.Html, "<select[^>]*name=""([^""]*)""[^>]*>(.*?)</select>", RegexOptions.Singleline)
-            Dim selected As Match = Regex.Match(m.Groups(2).Value, "<option selected=""selected"" value=""([^""]*)""")
-            If Not selected.Success Then selected = Regex.Match(m.Groups(2).Value, "<option[^>]*value=""([^""]*)""")
-            If selected.Success Then fields(m.Groups(1).Value) = WebUtility.HtmlDecode(selected.Groups(1).Value)
-        Next
-        For i As Integer = 0 To nameValues.Length - 2 Step 2
-            fields(nameValues(i)) = nameValues(i + 1)
-        Next
-        Dim all As New List(Of String)
-        For Each kv As KeyValuePair(Of String, String) In fields
-            all.Add(kv.Key) : all.Add(kv.Value)
-        Next
-        page.PostBack(all.ToArray())
-    End Sub
-
-    Private Shared Function Field(ByVal page As WebPage, ByVal name As String) As String
-        Dim tag As String = Regex.Match(page.Html, "<input[^>]*name=""" & Regex.Escape(name) & """[^>]*>").Value
-        Return WebUtility.HtmlDecode(Regex.Match(tag, "value=""([^""]*)""").Groups(1).Value)
-    End Function
-
     ''' <summary>Adds a line through the add-row panel of the grid (resepri and ResepRi2 alike).</summary>
     Private Shared Sub AddLine(ByVal page As WebPage, ByVal code As String, ByVal quantity As String)
-        Post(page, "__EVENTTARGET", Regex.Match(page.Html, "gridResep\$ctl\d+\$__lbtnAddNewRow").Value)
-        Post(page, "__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", code)
-        Post(page, "AddNewRow_txtJumlahObat", quantity, "AddNewRow_txtAturanPakai", "3X1", "btnAddNewRow", "Simpan Item")
+        page.Submit("__EVENTTARGET", Regex.Match(page.Html, "gridResep\$ctl\d+\$__lbtnAddNewRow").Value)
+        page.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", code)
+        page.Submit("AddNewRow_txtJumlahObat", quantity, "AddNewRow_txtAturanPakai", "3X1", "btnAddNewRow", "Simpan Item")
     End Sub
 
     ''' <summary>resepri of a registration as the picker's row opens it, with the given lines.</summary>
     Private Shared Function Sale(ByVal noReg As String, ByVal ParamArray lines() As String) As WebPage
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(RI & "resepri.aspx?nr=" & noReg & "&nb=&no=&kl=&nt=&app=RI_")
         For i As Integer = 0 To lines.Length - 2 Step 2
             AddLine(page, lines(i), lines(i + 1))
         Next
-        Post(page, "btnDone", "Selesai")
+        page.Submit("btnDone", "Selesai")
         Return page
     End Function
 
     ''' <summary>ResepRi2 of a registration as its picker opens it, with the given lines.</summary>
     Private Shared Function SecondEntry(ByVal noReg As String, ByVal ParamArray lines() As String) As WebPage
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(RI2 & "ResepRi_SelReg2.aspx")
-        Post(page, "jf", "rbtnReg", "txtNoReg", noReg, "btnOk", "OK")
+        page.Submit("jf", "rbtnReg", "txtNoReg", noReg, "btnOk", "OK")
         For i As Integer = 0 To lines.Length - 2 Step 2
             AddLine(page, lines(i), lines(i + 1))
         Next
-        Post(page, "btnDone", "Selesai")
+        page.Submit("btnDone", "Selesai")
         Return page
     End Function
 
@@ -89,11 +51,11 @@ Public Class SalesRiTests
 
     <Fact>
     Public Sub PickerListsTheInpatientsAndOpensTheSaleOfARegistration()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         Assert.Contains("href=""/Web/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRI/ResepRawatInap.aspx""", page.Html)
         page.Open(RI & "ResepRawatInap.aspx")
         Assert.Contains("resepri.aspx?nr=RI8-REG01&amp;nb=", page.Html)
-        Post(page, "txtNoReg", "RI8-REG02", "BtnNoReg", "Buka")
+        page.Submit("txtNoReg", "RI8-REG02", "BtnNoReg", "Buka")
         Assert.Contains("/resepri.aspx?nr=RI8-REG02", page.Url)
         Assert.Contains("Dewi Lestari", page.Html)
     End Sub
@@ -101,15 +63,15 @@ Public Class SalesRiTests
     <Fact>
     Public Sub InpatientSaleOfTwoLinesIsSavedPostedAndReadBack()
         Dim page As WebPage = Sale("RI8-REG01", "CFT0000801", "2", "OMZ0000802", "3")
-        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
-        Dim noResep As String = Field(page, "txtNoResep")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        Dim noResep As String = page.Field("txtNoResep")
         Assert.True(Posted(page))
 
-        Dim again As WebPage = LogIn()
+        Dim again As WebPage = WebPage.LogIn()
         again.Open(RI & "resepri.aspx?nr=&nb=&no=&kl=&nt=&app=RI")
-        Post(again, "__EVENTTARGET", "txtNoResep", "txtNoResep", noResep)
-        Assert.Equal("RI8-REG01", Field(again, "txtNoReg"))
-        Assert.Equal("34,000.00", Field(again, "lblTotal"))
+        again.Submit("__EVENTTARGET", "txtNoResep", "txtNoResep", noResep)
+        Assert.Equal("RI8-REG01", again.Field("txtNoReg"))
+        Assert.Equal("34,000.00", again.Field("lblTotal"))
         Assert.Contains("CEFTRIAXONE 1 G INJ", again.Html)
         Assert.Contains("OMEPRAZOLE 20 KAP", again.Html)
         Assert.True(Posted(again))
@@ -118,21 +80,21 @@ Public Class SalesRiTests
     <Fact>
     Public Sub LineIsVoidedFromTheSale()
         Dim page As WebPage = Sale("RI8-REG02", "CFT0000801", "1", "OMZ0000802", "4")
-        Post(page, Regex.Match(page.Html, "gridResep\$ctl\d+\$__ibtnDelete").Value & ".x", "1", Regex.Match(page.Html, "gridResep\$ctl\d+\$__ibtnDelete").Value & ".y", "1")
+        page.Submit(Regex.Match(page.Html, "gridResep\$ctl\d+\$__ibtnDelete").Value & ".x", "1", Regex.Match(page.Html, "gridResep\$ctl\d+\$__ibtnDelete").Value & ".y", "1")
         Assert.DoesNotContain("CEFTRIAXONE 1 G INJ", page.Html)
-        Assert.Equal("12,000.00", Field(page, "lblTotal"))
+        Assert.Equal("12,000.00", page.Field("lblTotal"))
     End Sub
 
     <Fact>
     Public Sub PostedSaleIsVoidedAndUnposted()
         Dim page As WebPage = Sale("RI8-REG01", "OMZ0000802", "1")
-        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
         Assert.True(Posted(page))
-        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnVoid")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnVoid")
         Assert.False(Posted(page))
-        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
         Assert.True(Posted(page))
-        Post(page, "btnUnposting", "Batal Posting")
+        page.Submit("btnUnposting", "Batal Posting")
         Assert.False(Posted(page))
         Assert.Contains("CSSToolbar$lbtnApprove", page.Html)
     End Sub
@@ -140,29 +102,29 @@ Public Class SalesRiTests
     <Fact>
     Public Sub RecalculationTakesTheItemsSalePrice()
         Dim page As WebPage = Sale("RI8-REG01", "CFT0000801", "2")
-        Assert.Equal("25,000.00", Field(page, "lblTotal"))
-        Post(page, "btnReCalculate", "Hitung Ulang")
-        Assert.Equal("24,000.00", Field(page, "lblTotal"))
+        Assert.Equal("25,000.00", page.Field("lblTotal"))
+        page.Submit("btnReCalculate", "Hitung Ulang")
+        Assert.Equal("24,000.00", page.Field("lblTotal"))
     End Sub
 
     <Fact>
     Public Sub PostedSalePrintsNotaCopyAndLabelsAndOpensThePayment()
         Dim page As WebPage = Sale("RI8-REG02", "OMZ0000802", "2")
-        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
-        Dim noResep As String = Field(page, "txtNoResep")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        Dim noResep As String = page.Field("txtNoResep")
         Assert.Contains("/byrBebas2.aspx?i=" & noResep & "&amp;jnjual=RI", page.Html)
-        Post(page, "rdbCetakan", "ctkNotaResep", "btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
+        page.Submit("rdbCetakan", "ctkNotaResep", "btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
         Assert.Contains("PrintPreview.aspx?rpt=89027&par=%27" & noResep & "%27", page.Html)
-        Post(page, "rdbCetakan", "ctkSalinanResep", "btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
+        page.Submit("rdbCetakan", "ctkSalinanResep", "btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
         Assert.Contains("PrintPreview.aspx?rpt=89029&par=%27" & noResep & "%27%2c%27admin%27", page.Html)
-        Post(page, "rdbEtiket", "LABEL8", "btnRightPanelPrintEtiket.x", "1", "btnRightPanelPrintEtiket.y", "1")
+        page.Submit("rdbEtiket", "LABEL8", "btnRightPanelPrintEtiket.x", "1", "btnRightPanelPrintEtiket.y", "1")
         Dim spool As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "src", "App_Data", "spool", "LABEL8")
         Assert.Contains("^FO430,21^FD" & noResep & "^FS", File.ReadAllText(spool))
     End Sub
 
     <Fact>
     Public Sub LineWithAnUnknownItemIsRefused()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(RI & "resepri.aspx?nr=RI8-REG01&nb=&no=&kl=&nt=&app=RI_")
         AddLine(page, "XXX0000899", "1")
         Assert.Contains("Maaf, Kuantitas barang anda kurang atau sama dengan nol", page.Html)
@@ -172,16 +134,16 @@ Public Class SalesRiTests
     Public Sub SecondEntrySavesPostsAndReadsBackAtTheClassPrice()
         Dim page As WebPage = SecondEntry("RI8-REG02", "PCM0000803", "2", "CFT0000801", "1")
         Assert.Contains("1,650.00", page.Html)
-        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnSave")
-        Dim noResep As String = Field(page, "txtNoResep")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnSave")
+        Dim noResep As String = page.Field("txtNoResep")
         Assert.True(Posted(page))
 
-        Dim again As WebPage = LogIn()
+        Dim again As WebPage = WebPage.LogIn()
         Assert.Contains("href=""/Web/secure/transaksi/Pelayanan/PenjualanResep/InformasiResepRI/ResepRi_SelReg2.aspx""", again.Html)
         again.Open(RI2 & "ResepRi_SelReg2.aspx")
-        Post(again, "jf", "rbtnRsp", "txtNoResep", noResep, "btnOk", "OK")
-        Assert.Equal("RI8-REG02", Field(again, "txtNoReg"))
-        Assert.Equal("15,300.00", Field(again, "lblTotal"))
+        again.Submit("jf", "rbtnRsp", "txtNoResep", noResep, "btnOk", "OK")
+        Assert.Equal("RI8-REG02", again.Field("txtNoReg"))
+        Assert.Equal("15,300.00", again.Field("lblTotal"))
         Assert.True(Posted(again))
     End Sub
 
@@ -189,11 +151,11 @@ Public Class SalesRiTests
     Public Sub SecondEntryVoidsALineAndUnpostsTheSale()
         Dim page As WebPage = SecondEntry("RI8-REG01", "PCM0000803", "1", "OMZ0000802", "1")
         Assert.Contains("1,320.00", page.Html)
-        Post(page, Regex.Match(page.Html, "gridResep\$ctl\d+\$__ibtnDelete").Value & ".x", "1", Regex.Match(page.Html, "gridResep\$ctl\d+\$__ibtnDelete").Value & ".y", "1")
-        Assert.Equal("3,000.00", Field(page, "lblTotal"))
-        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        page.Submit(Regex.Match(page.Html, "gridResep\$ctl\d+\$__ibtnDelete").Value & ".x", "1", Regex.Match(page.Html, "gridResep\$ctl\d+\$__ibtnDelete").Value & ".y", "1")
+        Assert.Equal("3,000.00", page.Field("lblTotal"))
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnSave")
         Assert.True(Posted(page))
-        Post(page, "btnUnposting", "Batal Posting")
+        page.Submit("btnUnposting", "Batal Posting")
         Assert.False(Posted(page))
     End Sub
 
@@ -206,17 +168,17 @@ Public Class SalesRiTests
 
     <Fact>
     Public Sub SecondEntryPickerRefusesAnEmptyOrUnknownRegistration()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(RI2 & "ResepRi_SelReg2.aspx")
-        Post(page, "jf", "rbtnReg", "txtNoReg", "", "btnOk", "OK")
+        page.Submit("jf", "rbtnReg", "txtNoReg", "", "btnOk", "OK")
         Assert.Contains("No. Registrasi Belum diisi, proses tidak bisa dilanjutkan", page.Html)
-        Post(page, "__EVENTTARGET", "txtNoReg", "txtNoReg", "RI8-NOSUCH")
+        page.Submit("__EVENTTARGET", "txtNoReg", "txtNoReg", "RI8-NOSUCH")
         Assert.Contains("Nomor Registrasi yang diisi tidak ada.", page.Html)
     End Sub
 
     <Fact>
     Public Sub WorkListListsTheJobOrdersAndOpensThePrescriptionScreen()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         Assert.Contains("href=""/Web/secure/transaksi/Pelayanan/PenjualanResep/WorkList.aspx""", page.Html)
         page.Open(WL)
         Assert.Contains("JO8-0001", page.Html)
@@ -224,41 +186,41 @@ Public Class SalesRiTests
         Dim link As String = WebUtility.HtmlDecode(Regex.Match(page.Html, "(/Web/[^']*resepri\.aspx\?nr=RI8-REG01.*?)&#39;").Groups(1).Value)
         Assert.Equal("/Web/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRI/resepri.aspx?nr=RI8-REG01&nb=RI8-B0001&no=JO8-0001&kl=FAR&nt=&app=RI", link)
         page.Open(link)
-        Assert.Equal("JO8-0001", Field(page, "txtNoJO"))
+        Assert.Equal("JO8-0001", page.Field("txtNoJO"))
         Assert.Contains("Hartono Wijaya", page.Html)
     End Sub
 
     <Fact>
     Public Sub WorkListRegistersAnAppointment()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(WL)
-        Post(page, "__EVENTTARGET", Regex.Match(page.Html, "gridInformasiPasien\$ctl\d+\$__lbtnAddNewRowAppointment").Value)
-        Post(page, "__EVENTTARGET", "txtNoRM", "txtNoRM", "RM8-0001")
-        Assert.Equal("Hartono", Field(page, "txtNmPasien"))
-        Post(page, "txtJamRencana", "15:30", "txtCatatanKlinis", "Kontrol apotek 8", "btnSaveApp", "Simpan")
+        page.Submit("__EVENTTARGET", Regex.Match(page.Html, "gridInformasiPasien\$ctl\d+\$__lbtnAddNewRowAppointment").Value)
+        page.Submit("__EVENTTARGET", "txtNoRM", "txtNoRM", "RM8-0001")
+        Assert.Equal("Hartono", page.Field("txtNmPasien"))
+        page.Submit("txtJamRencana", "15:30", "txtCatatanKlinis", "Kontrol apotek 8", "btnSaveApp", "Simpan")
         Assert.Matches("RM8-0001</td><td>[^<]*</td><td>MD</td>", page.Html)
         Assert.Contains("Kontrol apotek 8", page.Html)
     End Sub
 
     <Fact>
     Public Sub WorkListEditsAnOrder()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(WL)
-        Post(page, "__EVENTTARGET", "gridInformasiPasien$ctl02$_lbtnEdit")
-        Assert.Equal("JO8-0002", Field(page, "Edit_txtNoJO"))
-        Assert.Equal("Dewi", Field(page, "Edit_txtNmPasien"))
-        Post(page, "Edit_txtJamRencana", "13:45", "Edit_btnSave", "Simpan")
+        page.Submit("__EVENTTARGET", "gridInformasiPasien$ctl02$_lbtnEdit")
+        Assert.Equal("JO8-0002", page.Field("Edit_txtNoJO"))
+        Assert.Equal("Dewi", page.Field("Edit_txtNmPasien"))
+        page.Submit("Edit_txtJamRencana", "13:45", "Edit_btnSave", "Simpan")
         page.Open(WL)
-        Post(page, "__EVENTTARGET", "gridInformasiPasien$ctl02$_lbtnEdit")
-        Assert.Equal("13:45", Field(page, "Edit_txtJamRencana"))
+        page.Submit("__EVENTTARGET", "gridInformasiPasien$ctl02$_lbtnEdit")
+        Assert.Equal("13:45", page.Field("Edit_txtJamRencana"))
     End Sub
 
     <Fact>
     Public Sub WorkListAppointmentWithoutAMedicalRecordIsRefused()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(WL)
-        Post(page, "__EVENTTARGET", Regex.Match(page.Html, "gridInformasiPasien\$ctl\d+\$__lbtnAddNewRowAppointment").Value)
-        Post(page, "txtJamRencana", "15:30", "btnSaveApp", "Simpan")
+        page.Submit("__EVENTTARGET", Regex.Match(page.Html, "gridInformasiPasien\$ctl\d+\$__lbtnAddNewRowAppointment").Value)
+        page.Submit("txtJamRencana", "15:30", "btnSaveApp", "Simpan")
         Assert.Contains("No. RM harus diisi", page.Html)
     End Sub
 End Class

@@ -10,39 +10,6 @@ Public Class SalesRjRdTests
     Private Const RJ As String = "/Web/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRJ/"
     Private Const RD As String = "/Web/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRD/"
 
-    Private Shared Function LogIn() As WebPage
-        Dim page As New WebPage()
-        page.Open("/Web/Login.aspx")
-        page.PostBack("txtUserID", "admin", "btnLogin", "Login")
-        Return page
-    End Function
-
-    ''' <summary>Posts the form as a browser does: every field with its value, then the given ones.</summary>
-    Private Shared Sub Post(ByVal page As WebPage, ByVal ParamArray nameValues() As String)
-        Dim fields As New Dictionary(Of String, String)
-        For Each m As Match In Regex.Matches(page.Html, "<input[^>]*>")
-            Dim name As Match = Regex.Match(m.Value, "name=""([^""]*)""")
-            Dim type As String = Regex.Match(m.Value, "type=""([^""]*)""").Groups(1).Value
-            If Not name.Success OrElse name.Groups(1).Value.StartsWith("__") OrElse type = "submit" OrElse type = "image" Then Continue For
-            If (type = "checkbox" OrElse type = "radio") AndAlso Not m.Value.Contains("checked") Then Continue For
-            Dim value As Match = Regex.Match(m.Value, "value=""([^""]*)""")
-            fields(name.Groups(1).Value) = If(value.Success, Net.WebUtility.HtmlDecode(value.Groups(1).Value), If(type = "checkbox", "on", ""))
-        Next
-        For Each m As Match In Regex.Matches(page.Html, "<select[^>]*name=""([^""]*)""[^>]*>(.*?)</select>", RegexOptions.Singleline)
-            Dim selected As Match = Regex.Match(m.Groups(2).Value, "<option selected=""selected"" value=""([^""]*)""")
-            If Not selected.Success Then selected = Regex.Match(m.Groups(2).Value, "<option[^>]*value=""([^""]*)""")
-            If selected.Success Then fields(m.Groups(1).Value) = Net.WebUtility.HtmlDecode(selected.Groups(1).Value)
-        Next
-        For i As Integer = 0 To nameValues.Length - 2 Step 2
-            fields(nameValues(i)) = nameValues(i + 1)
-        Next
-        Dim all As New List(Of String)
-        For Each kv As KeyValuePair(Of String, String) In fields
-            all.Add(kv.Key) : all.Add(kv.Value)
-        Next
-        page.PostBack(all.ToArray())
-    End Sub
-
     Private Shared Function Value(ByVal page As WebPage, ByVal id As String) As String
         Dim tag As String = Regex.Match(page.Html, "<input[^>]*\sid=""" & id & """[^>]*>").Value
         Return Net.WebUtility.HtmlDecode(Regex.Match(tag, "value=""([^""]*)""").Groups(1).Value)
@@ -50,15 +17,15 @@ Public Class SalesRjRdTests
 
     ''' <summary>Opens the sale page of a registration as its picker's row does.</summary>
     Private Shared Function OpenSale(ByVal folderAndPage As String, ByVal noBukti As String, ByVal noReg As String) As WebPage
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(folderAndPage & "?nb=" & noBukti & "&nt=&no=&kl=FAR&nr=" & noReg)
         Return page
     End Function
 
     Private Shared Sub AddLine(ByVal page As WebPage, ByVal code As String, ByVal quantity As String)
-        Post(page, "__EVENTTARGET", "gridResep$ctl00$_lbtnAddNewRow")
-        Post(page, "__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", code)
-        Post(page, "AddNewRow_txtJumlahObat", quantity, "AddNewRow_txtAturanPakai", "3X1", "btnAddNewRow", "Simpan Item")
+        page.Submit("__EVENTTARGET", "gridResep$ctl00$_lbtnAddNewRow")
+        page.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", code)
+        page.Submit("AddNewRow_txtJumlahObat", quantity, "AddNewRow_txtAturanPakai", "3X1", "btnAddNewRow", "Simpan Item")
     End Sub
 
     Private Shared Function ItemCodes(ByVal page As WebPage) As List(Of String)
@@ -77,19 +44,19 @@ Public Class SalesRjRdTests
         AddLine(page, "VTC0000703", "4")
         Dim noResep As String = Value(page, "txtNoResep")
         Assert.Equal({"PCT0000701", "AMX0000702", "VTC0000703"}, ItemCodes(page))
-        Post(page, "gridResep$ctl03$__ibtnDelete.x", "1", "gridResep$ctl03$__ibtnDelete.y", "1")
+        page.Submit("gridResep$ctl03$__ibtnDelete.x", "1", "gridResep$ctl03$__ibtnDelete.y", "1")
         Assert.Equal({"PCT0000701", "AMX0000702"}, ItemCodes(page))
-        Post(page, "btnDone", "Selesai")
-        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnSave")
-        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        page.Submit("btnDone", "Selesai")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnSave")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
 
-        Dim again As WebPage = LogIn()
+        Dim again As WebPage = WebPage.LogIn()
         again.Open(folderAndPage & "?nb=&nt=" & noResep & "&no=&kl=&nr=")
         Assert.Equal(noResep, Value(again, "txtNoResep"))
         Assert.Contains("checked=""checked""", Regex.Match(again.Html, "<input id=""chkPosting""[^>]*>").Value)
         Assert.Equal({"PCT0000701", "AMX0000702"}, ItemCodes(again))
         Assert.Equal(total, Value(again, "lblTotal"))
-        Post(again, "__EVENTTARGET", "CSSToolbar$lbtnVoid")
+        again.Submit("__EVENTTARGET", "CSSToolbar$lbtnVoid")
         Assert.DoesNotContain("checked=""checked""", Regex.Match(again.Html, "<input id=""chkPosting""[^>]*>").Value)
     End Sub
 
@@ -103,8 +70,8 @@ Public Class SalesRjRdTests
         Dim page As WebPage = OpenSale(folderAndPage, noBukti, noReg)
         AddLine(page, "PCT0000701", "10")
         Dim noResep As String = Value(page, "txtNoResep")
-        Post(page, "btnDone", "Selesai")
-        Post(page, "rdbEtiket", "ETIKET-FARMASI", "btnRightPanelPrintEtiket.x", "1", "btnRightPanelPrintEtiket.y", "1")
+        page.Submit("btnDone", "Selesai")
+        page.Submit("rdbEtiket", "ETIKET-FARMASI", "btnRightPanelPrintEtiket.x", "1", "btnRightPanelPrintEtiket.y", "1")
         Dim spool As String = IO.Path.Combine(SrcFolder(), "App_Data", "spool", "ETIKET-FARMASI")
         Dim text As String = IO.File.ReadAllText(spool)
         Assert.Contains("^FD" & noResep & "^FS", text)
@@ -121,7 +88,7 @@ Public Class SalesRjRdTests
 
     <Fact>
     Public Sub RjPickerFromTheMenuOpensTheSaleOfTheRegistration()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         Assert.Contains("href=""" & RJ & "ResepRj_SelReg.aspx""", page.Html)
         page.Open(RJ & "ResepRj_SelReg.aspx")
         Dim row As Match = Regex.Match(page.Html, "openResepRJ\(&#39;(.*?)&#39;, &#39;(.*?)&#39;, &#39;(.*?)&#39;, &#39;(.*?)&#39;, &#39;(RJ7-0001)&#39;\)")
@@ -151,20 +118,20 @@ Public Class SalesRjRdTests
         Dim page As WebPage = OpenSale(RJ & "reseprj.aspx", "RJ7-B0001", "RJ7-0001")
         AddLine(page, "PCT0000701", "10")
         Dim noResep As String = Value(page, "txtNoResep")
-        Post(page, "btnDone", "Selesai")
-        Post(page, "PrintCetakNotaResep", "Cetak Nota")
+        page.Submit("btnDone", "Selesai")
+        page.Submit("PrintCetakNotaResep", "Cetak Nota")
         Assert.Contains("/prohms/rj_print/FM/CetakNotaResepRJ.aspx?noresep=" & noResep, page.Html)
-        Post(page, "rdbCetakan", "ctkSalinanResep", "btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
+        page.Submit("rdbCetakan", "ctkSalinanResep", "btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
         Assert.Contains("PrintPreview.aspx?rpt=89032&par=%27" & noResep & "%27", page.Html)
-        Post(page, "btnCetakResepDokter", "Resep Dokter")
+        page.Submit("btnCetakResepDokter", "Resep Dokter")
         Assert.Contains("/pharmacy/PrintPreview.aspx?rpt=89030&par=%27" & noResep & "%27", page.Html)
     End Sub
 
     <Fact>
     Public Sub RjLineWithoutItemCodeIsNotSaved()
         Dim page As WebPage = OpenSale(RJ & "reseprj.aspx", "RJ7-B0001", "RJ7-0001")
-        Post(page, "__EVENTTARGET", "gridResep$ctl00$_lbtnAddNewRow")
-        Post(page, "AddNewRow_txtJumlahObat", "5", "AddNewRow_txtAturanPakai", "3X1", "btnAddNewRow", "Simpan Item")
+        page.Submit("__EVENTTARGET", "gridResep$ctl00$_lbtnAddNewRow")
+        page.Submit("AddNewRow_txtJumlahObat", "5", "AddNewRow_txtAturanPakai", "3X1", "btnAddNewRow", "Simpan Item")
         Assert.Contains("<li>Kode Barang harus diisi", page.Html)
         Assert.Empty(ItemCodes(page))
     End Sub
@@ -178,7 +145,7 @@ Public Class SalesRjRdTests
 
     <Fact>
     Public Sub RdPickerFromTheMenuOpensTheSaleOfTheRegistration()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         Assert.Contains("href=""" & RD & "ResepRdSelReg.aspx""", page.Html)
         page.Open(RD & "ResepRdSelReg.aspx")
         Dim row As Match = Regex.Match(page.Html, "openResepRD\(&#39;(.*?)&#39;, &#39;(.*?)&#39;, &#39;(.*?)&#39;, &#39;(.*?)&#39;, &#39;(RD7-0001)&#39;\)")
@@ -205,9 +172,9 @@ Public Class SalesRjRdTests
 
     <Fact>
     Public Sub RdRegistrationNumberOpensTheSale()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(RD & "ResepRdSelReg.aspx")
-        Post(page, "txtNoReg", "RD7-0001", "BtnNoReg", "Buka")
+        page.Submit("txtNoReg", "RD7-0001", "BtnNoReg", "Buka")
         Assert.Contains("reseprd.aspx", page.Url)
         Assert.Contains("07-00-02", page.Html)
     End Sub

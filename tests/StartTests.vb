@@ -5,16 +5,9 @@ Imports Xunit
 ''' the user's group, and the page access check refuses a page outside the group's rights.
 ''' </summary>
 Public Class StartTests
-    Private Shared Function LogIn(ByVal userID As String) As WebPage
-        Dim page As New WebPage()
-        page.Open("/Web/Login.aspx")
-        page.PostBack("txtUserID", userID, "btnLogin", "Login")
-        Return page
-    End Function
-
     <Fact>
     Public Sub KnownUserOpensMainWithTheMenuOfTheGroup()
-        Dim page As WebPage = LogIn("admin")
+        Dim page As WebPage = WebPage.LogIn("admin")
         Assert.EndsWith("/Web/Main.aspx", page.Url)
         Assert.Contains("href=""/Web/secure/master/GudangLokasi/gudang.aspx""", page.Html)
         Assert.Contains("Gudang dan Lokasi", page.Html)
@@ -22,13 +15,13 @@ Public Class StartTests
 
     <Fact>
     Public Sub UnknownOrEmptyUserIDIsRefused()
-        Assert.Contains("User ID nobody tidak dikenal.", LogIn("nobody").Html)
-        Assert.Contains("User ID harus diisi.", LogIn("  ").Html)
+        Assert.Contains("User ID nobody tidak dikenal.", WebPage.LogIn("nobody").Html)
+        Assert.Contains("User ID harus diisi.", WebPage.LogIn("  ").Html)
     End Sub
 
     <Fact>
     Public Sub PageOutsideTheGroupsRightsIsRefused()
-        Dim page As WebPage = LogIn("kasir")
+        Dim page As WebPage = WebPage.LogIn("kasir")
         Assert.DoesNotContain("gudang.aspx", page.Html)
         page.Open("/Web/secure/master/GudangLokasi/gudang.aspx")
         Assert.Contains("ACCESS DENIED", page.Html)

@@ -15,46 +15,6 @@ Public Class StockTests
     Private Const InitialStock As String = "/Web/secure/transaksi/Farmasi/Stock/Inisialisasi/inisialisasi.aspx"
     Private Const Adjustment As String = "/Web/secure/transaksi/Farmasi/Stock/Penyesuaian/Penyesuaian.aspx"
 
-    Private Shared Function LogIn() As WebPage
-        Dim page As New WebPage()
-        page.Open("/Web/Login.aspx")
-        page.PostBack("txtUserID", "admin", "btnLogin", "Login")
-        Return page
-    End Function
-
-    ''' <summary>Posts the form back as a browser does: every enabled field as shown, then the given ones.</summary>
-    Private Shared Sub Post(ByVal page As WebPage, ByVal ParamArray nameValues() As String)
-        Dim given As New HashSet(Of String)
-        For i As Integer = 0 To nameValues.Length - 2 Step 2
-            given.Add(nameValues(i))
-        Next
-        Dim fields As New List(Of String)
-        For Each m As Match In Regex.Matches(page.Html, "<input[^>]*>")
-            Dim name As String = Regex.Match(m.Value, "name=""([^""]*)""").Groups(1).Value
-            Dim type As String = Regex.Match(m.Value, "type=""([^""]*)""").Groups(1).Value
-            If name = "" OrElse name.StartsWith("__") OrElse given.Contains(name) OrElse m.Value.Contains("disabled") Then Continue For
-            If type = "text" OrElse ((type = "checkbox" OrElse type = "radio") AndAlso m.Value.Contains("checked")) Then
-                fields.Add(name)
-                fields.Add(If(type = "checkbox", "on", WebUtility.HtmlDecode(Regex.Match(m.Value, "value=""([^""]*)""").Groups(1).Value)))
-            End If
-        Next
-        For Each m As Match In Regex.Matches(page.Html, "<select([^>]*)>(.*?)</select>", RegexOptions.Singleline)
-            Dim name As String = Regex.Match(m.Groups(1).Value, "name=""([^""]*)""").Groups(1).Value
-            Dim opt As Match = Regex.Match(m.Groups(2).Value, "<option selected=""selected"" value=""([^""]*)""")
-            If Not opt.Success Then opt = Regex.Match(m.Groups(2).Value, "<option[^>]*value=""([^""]*)""")
-            If name = "" OrElse given.Contains(name) OrElse Not opt.Success Then Continue For
-            fields.Add(name)
-            fields.Add(WebUtility.HtmlDecode(opt.Groups(1).Value))
-        Next
-        fields.AddRange(nameValues)
-        page.PostBack(fields.ToArray())
-    End Sub
-
-    Private Shared Function Field(ByVal page As WebPage, ByVal name As String) As String
-        Dim tag As String = Regex.Match(page.Html, "<input[^>]*name=""" & Regex.Escape(name) & """[^>]*>").Value
-        Return WebUtility.HtmlDecode(Regex.Match(tag, "value=""([^""]*)""").Groups(1).Value)
-    End Function
-
     ''' <summary>The grid rows (ctlNN) whose request number is noMinta.</summary>
     Private Shared Function RowsOf(ByVal page As WebPage, ByVal noMinta As String) As List(Of String)
         Dim rows As New List(Of String)
@@ -66,20 +26,20 @@ Public Class StockTests
 
     ''' <summary>A request of warehouse G13 (location given) with lines (item, quantity), saved line by line.</summary>
     Private Shared Function NewRequest(ByVal lokasi As String, ByVal note As String, ByVal ParamArray lines() As String) As WebPage
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(Request)
-        Post(page, "__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G13")
+        page.Submit("__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G13")
         For i As Integer = 0 To lines.Length - 2 Step 2
-            Post(page, "__EVENTTARGET", "gridPermintaan$ctl00$lbtnAddNewRow")
-            Post(page, "__EVENTTARGET", "txtKodeItem", "txtKodeItem", lines(i))
-            Post(page, "ddlLokasi", lokasi, "txtKeterangan", note, "txtKuantitas", lines(i + 1), "btnAddNewRow", "Simpan Item")
+            page.Submit("__EVENTTARGET", "gridPermintaan$ctl00$lbtnAddNewRow")
+            page.Submit("__EVENTTARGET", "txtKodeItem", "txtKodeItem", lines(i))
+            page.Submit("ddlLokasi", lokasi, "txtKeterangan", note, "txtKuantitas", lines(i + 1), "btnAddNewRow", "Simpan Item")
         Next
         Return page
     End Function
 
     <Fact>
     Public Sub EveryPageOfTheAreaOpensFromTheMenu()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         For Each url As String In New String() {Request, "/Web/ApprovalPermintaanBarang.aspx", "/Web/kontrolPermintaan2.aspx", "/Web/KontrolPermintaan.aspx", Distribution, InitialStock, Adjustment}
             Assert.Matches("href=""/Web/secure/(\.\./)?" & Regex.Escape(url.Replace("/Web/secure/", "").Replace("/Web/", "")) & """", page.Html)
         Next
@@ -90,19 +50,19 @@ Public Class StockTests
     <Fact>
     Public Sub RequestOfTwoItemsIsSavedPostedAndUnposted()
         Dim page As WebPage = NewRequest("L01", "UNTUK STOK BANGSAL", "I13OBAT1", "10", "I13OBAT2", "20")
-        Dim noMinta As String = Field(page, "txtNoBukti")
+        Dim noMinta As String = page.Field("txtNoBukti")
         Assert.StartsWith("PR", noMinta)
-        Post(page, "btnDone", "Selesai")
-        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        page.Submit("btnDone", "Selesai")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
         Assert.Contains("SUDAH DIPOSTING", page.Html)
-        Post(page, "btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
+        page.Submit("btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
         Assert.Contains("PrintPreview.aspx?rpt=89021&par=%27" & noMinta & "%27", page.Html)
 
-        Dim again As WebPage = LogIn()
+        Dim again As WebPage = WebPage.LogIn()
         again.Open(Request & "?ID=" & noMinta)
         Assert.Contains("I13OBAT1", again.Html)
         Assert.Contains("I13OBAT2", again.Html)
-        Post(again, "btnUnposting", "Batal Posting")
+        again.Submit("btnUnposting", "Batal Posting")
         Assert.DoesNotContain("SUDAH DIPOSTING", again.Html)
     End Sub
 
@@ -110,61 +70,61 @@ Public Class StockTests
     Public Sub RequestFromALocationTheUserMayNotUseIsRefused()
         Dim page As WebPage = NewRequest("L02", "", "I13OBAT1", "5")
         Assert.Contains("Anda Tidak Memiliki Otorisasi Untuk Melakukan Transaksi Di Gudang Gudang Ruang Rawat dan Lokasi Depo Tanpa Hak", page.Html)
-        Assert.Equal("", Field(page, "txtNoBukti"))
+        Assert.Equal("", page.Field("txtNoBukti"))
     End Sub
 
     <Fact>
     Public Sub PostedRequestIsApprovedAndProcessedIntoAPostedDistribution()
         Dim page As WebPage = NewRequest("L01", "CITO UNTUK PASIEN", "I13OBAT1", "3", "I13OBAT2", "4")
-        Dim noMinta As String = Field(page, "txtNoBukti")
-        Post(page, "btnDone", "Selesai")
-        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        Dim noMinta As String = page.Field("txtNoBukti")
+        page.Submit("btnDone", "Selesai")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
         page.Open("/Web/InfoKeteranganPermintaan.aspx?nominta=" & noMinta)
         Assert.Contains("CITO UNTUK PASIEN", page.Html)
 
         page.Open("/Web/ApprovalPermintaanBarang.aspx")
-        Post(page, "__EVENTTARGET", "ddlBagian", "ddlBagian", "U13A")
+        page.Submit("__EVENTTARGET", "ddlBagian", "ddlBagian", "U13A")
         Dim rows As List(Of String) = RowsOf(page, noMinta)
         Assert.Equal(2, rows.Count)
-        Post(page, "gridPermintaan$" & rows(0) & "$_chkApproval", "on", "gridPermintaan$" & rows(1) & "$_chkApproval", "on", "btnProses", "Proses")
+        page.Submit("gridPermintaan$" & rows(0) & "$_chkApproval", "on", "gridPermintaan$" & rows(1) & "$_chkApproval", "on", "btnProses", "Proses")
         Assert.Matches("name=""gridPermintaan\$" & RowsOf(page, noMinta)(1) & "\$_chkApproval"" checked", page.Html)
 
         page.Open("/Web/kontrolPermintaan2.aspx")
-        Post(page, "__EVENTTARGET", "ddlBagian", "ddlBagian", "U13A")
+        page.Submit("__EVENTTARGET", "ddlBagian", "ddlBagian", "U13A")
         rows = RowsOf(page, noMinta)
-        Post(page, "gridPermintaan$" & rows(0) & "$_chkDistribusi", "on", "gridPermintaan$" & rows(1) & "$_chkDistribusi", "on", "btnProses", "Proses")
+        page.Submit("gridPermintaan$" & rows(0) & "$_chkDistribusi", "on", "gridPermintaan$" & rows(1) & "$_chkDistribusi", "on", "btnProses", "Proses")
         Dim noDist As String = Regex.Match(page.Html, "No. Bukti Distribusi baru: <a href=JavaScript:opendist\('(MT\w+)'\)").Groups(1).Value
         Assert.NotEqual("", noDist)
 
         page.Open(Distribution & "?ID=" & noDist)
-        Assert.Equal("G13", Field(page, "txtGudang2"))
+        Assert.Equal("G13", page.Field("txtGudang2"))
         Assert.Contains(">CETIRIZINE 10 TAB<", page.Html)
-        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
         page.Open(Distribution & "?ID=" & noDist)
         Assert.Contains("SUDAH DIPOSTING", page.Html)
     End Sub
 
     <Fact>
     Public Sub ControlOfRequestsRefusesToProcessNothing()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open("/Web/kontrolPermintaan2.aspx")
-        Post(page, "btnProses", "Proses")
+        page.Submit("btnProses", "Proses")
         Assert.Contains("alert('Anda belum memilih item!')", page.Html)
         page.Open("/Web/KontrolPermintaan.aspx")
-        Post(page, "btnRefresh", "Tampilkan")
+        page.Submit("btnRefresh", "Tampilkan")
         Assert.Contains("Maaf, Anda harus mengisi filter gudang anda jika tidak ingin melihat permintaan dari semua gudang", page.Html)
     End Sub
 
     ''' <summary>A distribution from G01/L01 to G13/L01 with lines (item, quantity), saved line by line.</summary>
     Private Shared Function NewDistribution(ByVal ParamArray lines() As String) As WebPage
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(Distribution)
-        Post(page, "__EVENTTARGET", "txtGudang1", "txtGudang1", "G01")
-        Post(page, "__EVENTTARGET", "txtGudang2", "txtGudang2", "G13")
+        page.Submit("__EVENTTARGET", "txtGudang1", "txtGudang1", "G01")
+        page.Submit("__EVENTTARGET", "txtGudang2", "txtGudang2", "G13")
         For i As Integer = 0 To lines.Length - 2 Step 2
-            Post(page, "__EVENTTARGET", "gridDistribusiDt$ctl00$lbtnAddNewRow", "ddlLokasi1", "L01", "ddlLokasi2", "L01")
-            Post(page, "__EVENTTARGET", "txtFldKdBarang", "txtFldKdBarang", lines(i))
-            Post(page, "txtFldQtyDist", lines(i + 1), "DistribusiDt_btnAddNewRow", "Simpan Item")
+            page.Submit("__EVENTTARGET", "gridDistribusiDt$ctl00$lbtnAddNewRow", "ddlLokasi1", "L01", "ddlLokasi2", "L01")
+            page.Submit("__EVENTTARGET", "txtFldKdBarang", "txtFldKdBarang", lines(i))
+            page.Submit("txtFldQtyDist", lines(i + 1), "DistribusiDt_btnAddNewRow", "Simpan Item")
         Next
         Return page
     End Function
@@ -172,17 +132,17 @@ Public Class StockTests
     <Fact>
     Public Sub DistributionOfTwoItemsIsSavedPostedPrintedAndReadBack()
         Dim page As WebPage = NewDistribution("I13OBAT1", "5", "I13OBAT2", "7")
-        Dim noDist As String = Field(page, "txtNodistribusi")
+        Dim noDist As String = page.Field("txtNodistribusi")
         Assert.StartsWith("MT", noDist)
-        Post(page, "DistribusiDt_btnDone", "Selesai")
-        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        page.Submit("DistribusiDt_btnDone", "Selesai")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
         Assert.Contains("SUDAH DIPOSTING", page.Html)
-        Post(page, "btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
+        page.Submit("btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
         Assert.Contains("PrintPreview.aspx?rpt=89022&par=%27" & noDist & "%27", page.Html)
 
-        Dim again As WebPage = LogIn()
+        Dim again As WebPage = WebPage.LogIn()
         again.Open(Distribution & "?ID=" & noDist)
-        Assert.Equal("G13", Field(again, "txtGudang2"))
+        Assert.Equal("G13", again.Field("txtGudang2"))
         Assert.Contains(">I13OBAT1<", again.Html)
         Assert.Contains(">I13OBAT2<", again.Html)
     End Sub
@@ -195,16 +155,16 @@ Public Class StockTests
 
     <Fact>
     Public Sub OutpatientUsageOfTwoItemsIsRecordedAndPosted()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open("/Web/PemakaianBarang_RJ.aspx?n=RJ13-0001&t=RJT13-0001&UID=admin")
         Assert.Contains("Dewi Kartika", page.Html)
         For Each line As String() In New String()() {New String() {"I13OBAT1", "2"}, New String() {"I13OBAT2", "3"}}
-            Post(page, "__EVENTTARGET", "section1302$btnAddNewRow")
-            Post(page, "__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", line(0))
-            Post(page, "AddNewRow_txtQty", line(1), "btnAddNewRow", "Simpan")
+            page.Submit("__EVENTTARGET", "section1302$btnAddNewRow")
+            page.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", line(0))
+            page.Submit("AddNewRow_txtQty", line(1), "btnAddNewRow", "Simpan")
         Next
         Assert.Contains("Jumlah barang yang dipakai: 2 item", page.Html)
-        Post(page, "section1302$btnPostingItem", "Posting")
+        page.Submit("section1302$btnPostingItem", "Posting")
         page.Open("/Web/PemakaianBarang_RJ.aspx?n=RJ13-0001&t=RJT13-0001&UID=admin")
         Assert.Contains("name=""section1302$btnPostingItem"" value=""Posting"" disabled", page.Html)
         Assert.Contains(">I13OBAT2<", page.Html)
@@ -212,60 +172,60 @@ Public Class StockTests
 
     ''' <summary>The initial stock page at warehouse G13, location L01, with an item (code, quantity) entered.</summary>
     Private Shared Function InitialStockOf(ByVal page As WebPage, ByVal item As String, ByVal qty As String) As WebPage
-        Post(page, "__EVENTTARGET", "gridInisialisasi$ctl00$lbtnAddNewRow")
-        Post(page, "__EVENTTARGET", "txtFldKdBarang", "txtFldKdBarang", item)
-        Post(page, "txtFldQtyDist", qty, "btnAddNewRow", "Simpan Item")
+        page.Submit("__EVENTTARGET", "gridInisialisasi$ctl00$lbtnAddNewRow")
+        page.Submit("__EVENTTARGET", "txtFldKdBarang", "txtFldKdBarang", item)
+        page.Submit("txtFldQtyDist", qty, "btnAddNewRow", "Simpan Item")
         Return page
     End Function
 
     <Fact>
     Public Sub InitialStockOfTwoItemsIsPosted()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(InitialStock)
-        Post(page, "__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G13")
+        page.Submit("__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G13")
         InitialStockOf(page, "I13INIT1", "25")
         InitialStockOf(page, "I13INIT2", "40")
         Assert.Contains(">I13INIT1<", page.Html)
         Assert.Contains(">VITAMIN C 50 TAB<", page.Html)
-        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
         Assert.DoesNotContain(">I13INIT1<", page.Html)
         Assert.DoesNotContain(">I13INIT2<", page.Html)
     End Sub
 
     <Fact>
     Public Sub InitialStockOfAnItemWithMovementsOrWithoutPriceIsRefused()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(InitialStock)
-        Post(page, "__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G13")
+        page.Submit("__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G13")
         Assert.Contains("Maaf, Barang ini telah pernah ada transaksi di gudang dan lokasi ini", InitialStockOf(page, "I13HIST", "5").Html)
         page.Open(InitialStock)
-        Post(page, "__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G13")
+        page.Submit("__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G13")
         Assert.Contains("Maaf, Barang ini belum mempunyai harga stock", InitialStockOf(page, "I13NOHRG", "5").Html)
     End Sub
 
     <Fact>
     Public Sub AdjustmentIsSavedAndPosted()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(Adjustment)
-        Post(page, "__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G01")
-        Post(page, "__EVENTTARGET", "txtKodeBarang", "txtKodeBarang", "I13OBAT1")
+        page.Submit("__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G01")
+        page.Submit("__EVENTTARGET", "txtKodeBarang", "txtKodeBarang", "I13OBAT1")
         Assert.Contains(">200<", page.Html)
-        Post(page, "lblQtyStOpname", "-5", "__EVENTTARGET", "CSSToolbar$lbtnSave")
-        Dim noAdjust As String = Field(page, "txtNoAdjust")
+        page.Submit("lblQtyStOpname", "-5", "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        Dim noAdjust As String = page.Field("txtNoAdjust")
         Assert.StartsWith("AD", noAdjust)
-        Assert.Equal("-5.00", Field(page, "lblQtyStOpname"))
-        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnApprove")
-        Post(page, "__EVENTTARGET", "txtNoAdjust", "txtNoAdjust", noAdjust)
+        Assert.Equal("-5.00", page.Field("lblQtyStOpname"))
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        page.Submit("__EVENTTARGET", "txtNoAdjust", "txtNoAdjust", noAdjust)
         Assert.Contains("SUDAH DIPOSTING", page.Html)
     End Sub
 
     <Fact>
     Public Sub AdjustmentOfNothingIsRefused()
-        Dim page As WebPage = LogIn()
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(Adjustment)
-        Post(page, "__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G01")
-        Post(page, "__EVENTTARGET", "txtKodeBarang", "txtKodeBarang", "I13OBAT2")
-        Post(page, "lblQtyStOpname", "0", "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        page.Submit("__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G01")
+        page.Submit("__EVENTTARGET", "txtKodeBarang", "txtKodeBarang", "I13OBAT2")
+        page.Submit("lblQtyStOpname", "0", "__EVENTTARGET", "CSSToolbar$lbtnSave")
         Assert.Contains("Maaf, Penyesuaian tidak bisa dilakukan, kuantitas penyesuaian anda 0", page.Html)
     End Sub
 End Class

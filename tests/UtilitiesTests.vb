@@ -12,41 +12,10 @@ Public Class UtilitiesTests
     Private Const Utl As String = "/Web/secure/utilities/"
 
     Private Shared Function Open(ByVal path As String) As WebPage
-        Dim page As New WebPage()
-        page.Open("/Web/Login.aspx")
-        page.PostBack("txtUserID", "admin", "btnLogin", "Login")
+        Dim page As WebPage = WebPage.LogIn()
         page.Open(path)
         Return page
     End Function
-
-    ''' <summary>Posts the form back as a browser does: every enabled field as shown, then the given ones.</summary>
-    Private Shared Sub Post(ByVal page As WebPage, ByVal ParamArray nameValues() As String)
-        Dim given As New HashSet(Of String)
-        For i As Integer = 0 To nameValues.Length - 2 Step 2
-            given.Add(nameValues(i))
-        Next
-        Dim fields As New List(Of String)
-        For Each m As Match In Regex.Matches(page.Html, "<input[^>]*>")
-            Dim name As String = Regex.Match(m.Value, "name=""([^""]*)""").Groups(1).Value
-            Dim type As String = Regex.Match(m.Value, "type=""([^""]*)""").Groups(1).Value
-            If name = "" OrElse name.StartsWith("__") OrElse given.Contains(name) OrElse m.Value.Contains("disabled") Then Continue For
-            Dim value As String = WebUtility.HtmlDecode(Regex.Match(m.Value, "value=""([^""]*)""").Groups(1).Value)
-            If type = "text" OrElse ((type = "checkbox" OrElse type = "radio") AndAlso m.Value.Contains("checked")) Then
-                fields.Add(name)
-                fields.Add(If(type = "checkbox", "on", value))
-            End If
-        Next
-        For Each m As Match In Regex.Matches(page.Html, "<select([^>]*)>(.*?)</select>", RegexOptions.Singleline)
-            Dim name As String = Regex.Match(m.Groups(1).Value, "name=""([^""]*)""").Groups(1).Value
-            Dim opt As Match = Regex.Match(m.Groups(2).Value, "<option selected=""selected"" value=""([^""]*)""")
-            If Not opt.Success Then opt = Regex.Match(m.Groups(2).Value, "<option[^>]*value=""([^""]*)""")
-            If name = "" OrElse given.Contains(name) OrElse m.Groups(1).Value.Contains("disabled") OrElse Not opt.Success Then Continue For
-            fields.Add(name)
-            fields.Add(WebUtility.HtmlDecode(opt.Groups(1).Value))
-        Next
-        fields.AddRange(nameValues)
-        page.PostBack(fields.ToArray())
-    End Sub
 
     ''' <summary>Ticks the check box of every grid row that shows one of <paramref name="texts"/>: name, "on", ...</summary>
     Private Shared Function Tick(ByVal page As WebPage, ByVal ParamArray texts() As String) As String()
@@ -64,29 +33,29 @@ Public Class UtilitiesTests
     Private Shared Sub PostTicked(ByVal page As WebPage, ByVal texts() As String, ByVal ParamArray nameValues() As String)
         Dim fields As New List(Of String)(Tick(page, texts))
         fields.AddRange(nameValues)
-        Post(page, fields.ToArray())
+        page.Submit(fields.ToArray())
     End Sub
 
     <Fact>
     Public Sub TransactionsAreClosedForADateAndReopened()
         Dim page As WebPage = Open(Utl & "CloseTransaksi.aspx")
-        Post(page, "__EVENTTARGET", "txtTransaksi", "txtTransaksi", "PJ", "calProses$txtDate", "01-03-2026")
+        page.Submit("__EVENTTARGET", "txtTransaksi", "txtTransaksi", "PJ", "calProses$txtDate", "01-03-2026")
         Assert.Contains("PENJUALAN RESEP", page.Html)
-        Post(page, "btnProses", "Proses")
+        page.Submit("btnProses", "Proses")
         Assert.Contains("Pernah Di Proses Pada Tanggal", page.Html)
-        Post(page, "__EVENTTARGET", "txtTransaksi", "txtTransaksi", "PB", "calProses$txtDate", "01-03-2026")
+        page.Submit("__EVENTTARGET", "txtTransaksi", "txtTransaksi", "PB", "calProses$txtDate", "01-03-2026")
         Assert.DoesNotContain("Pernah Di Proses", page.Html)
-        Post(page, "__EVENTTARGET", "txtTransaksi", "txtTransaksi", "PJ", "calProses$txtDate", "01-03-2026")
+        page.Submit("__EVENTTARGET", "txtTransaksi", "txtTransaksi", "PJ", "calProses$txtDate", "01-03-2026")
         Assert.Contains("Pernah Di Proses Pada Tanggal", page.Html)
-        Post(page, "btnUnProses", "Batal Proses")
+        page.Submit("btnUnProses", "Batal Proses")
         Assert.DoesNotContain("Pernah Di Proses", page.Html)
     End Sub
 
     <Fact>
     Public Sub UnknownTransactionTypeShowsNoName()
         Dim page As WebPage = Open(Utl & "CloseTransaksi.aspx")
-        Post(page, "__EVENTTARGET", "txtTransaksi", "txtTransaksi", "PB")
-        Post(page, "__EVENTTARGET", "txtTransaksi", "txtTransaksi", "XX")
+        page.Submit("__EVENTTARGET", "txtTransaksi", "txtTransaksi", "PB")
+        page.Submit("__EVENTTARGET", "txtTransaksi", "txtTransaksi", "XX")
         Assert.DoesNotContain("PEMBELIAN", page.Html)
     End Sub
 
@@ -94,10 +63,10 @@ Public Class UtilitiesTests
     Public Sub SettingIsChangedAndReadAgain()
         Dim page As WebPage = Open(Utl & "setting_variable.aspx")
         Dim edit As String = Regex.Match(page.Html, "maxitempo.*?__doPostBack\(&#39;([^&]*)&#39;", RegexOptions.Singleline).Groups(1).Value
-        Post(page, "__EVENTTARGET", edit)
+        page.Submit("__EVENTTARGET", edit)
         Dim box As String = Regex.Match(page.Html, "name=""([^""]*\$__txtNilai)""").Groups(1).Value
         Dim update As String = Regex.Match(page.Html, "__doPostBack\(&#39;([^&]*)&#39;,&#39;&#39;\)"">Simpan").Groups(1).Value
-        Post(page, box, "25", "__EVENTTARGET", update)
+        page.Submit(box, "25", "__EVENTTARGET", update)
         page.Open(Utl & "setting_variable.aspx")
         Assert.Matches("maxitempo</span>\s*</td><td>\s*<span[^>]*>25<", page.Html)
     End Sub
@@ -121,7 +90,7 @@ Public Class UtilitiesTests
     <Fact>
     Public Sub ConfirmationWithNothingTickedIsRefused()
         Dim page As WebPage = Open(Utl & "KonfirmKenaikanHarga/KonfirmasiKenaikanHarga.aspx")
-        Post(page, "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnSave")
         Assert.Contains("Anda belum memilih Barang yang akan dikonfirmasikan kenaikan harganya", page.Html)
     End Sub
 
@@ -139,14 +108,14 @@ Public Class UtilitiesTests
         Dim page As WebPage = Open(Utl & "KontrolSuratPesanan/maintsp.aspx")
         PostTicked(page, {"PO14000001"}, "btnGeneratedPO", "Buat PO Baru")
         Assert.Matches("SupplierID: <b>S01</b> No. Bukti PO baru: <a[^>]*><B>\w+</B>", page.Html)
-        Post(page, "btnDone", "Selesai")
+        page.Submit("btnDone", "Selesai")
         Assert.DoesNotContain("PO14000001", page.Html)
     End Sub
 
     <Fact>
     Public Sub ClosingNoPOIsRefused()
         Dim page As WebPage = Open(Utl & "KontrolSuratPesanan/maintsp.aspx")
-        Post(page, "btnClosePO", "Tutup PO")
+        page.Submit("btnClosePO", "Tutup PO")
         Assert.Contains("Anda belum memilih PO yang akan dibatalkan", page.Html)
     End Sub
 
@@ -155,7 +124,7 @@ Public Class UtilitiesTests
         Dim page As WebPage = Open(Utl & path)
         Dim compute As New List(Of String)(fields)
         compute.AddRange({"btnHitungReorder", "Hitung Reorder"})
-        Post(page, compute.ToArray())
+        page.Submit(compute.ToArray())
         PostTicked(page, {"AMO0000001", "PAR0000001"}, generate.Split("="c)(0), generate.Split("="c)(1))
         Return page
     End Function
@@ -169,7 +138,7 @@ Public Class UtilitiesTests
     <Fact>
     Public Sub PurchaseReorderWithoutLocationIsRefused()
         Dim page As WebPage = Open(Utl & "ReOrderPO/ReOrderPO.aspx")
-        Post(page, "ddlLokasi", " ", "btnHitungReorder", "Hitung Reorder")
+        page.Submit("ddlLokasi", " ", "btnHitungReorder", "Hitung Reorder")
         Assert.Contains("alert('Gudang atau Lokasi harus dipilih terlebih dahulu.')", page.Html)
     End Sub
 
@@ -194,8 +163,8 @@ Public Class UtilitiesTests
     <Fact>
     Public Sub DistributionReorderBecomesADistribution()
         Dim page As WebPage = Open(Utl & "ReOrderDist/reorderdistribusi.aspx")
-        Post(page, "__EVENTTARGET", "ddlKeGudang", "ddlKeGudang", "G14")
-        Post(page, "btnHitungReorder", "Hitung Reorder")
+        page.Submit("__EVENTTARGET", "ddlKeGudang", "ddlKeGudang", "G14")
+        page.Submit("btnHitungReorder", "Hitung Reorder")
         PostTicked(page, {"AMO0000001", "PAR0000001"}, "btnGenDistribusi", "Buat Distribusi")
         Assert.Matches("Proses ReOrder Distribusi berhasil. No. Distribusi baru : <a[^>]*><B>\w+</B>", page.Html)
     End Sub
@@ -209,11 +178,11 @@ Public Class UtilitiesTests
     ''' <summary>Recalculates both prescriptions of a registration and opens the detail of one of them from its row.</summary>
     Private Shared Function Recalculate(ByVal page As String, ByVal noreg As String, ByVal noresep As String) As WebPage
         Dim p As WebPage = Open(Utl & "Rekalkulasi/" & page)
-        Post(p, "__EVENTTARGET", "txtNoRegistrasi", "txtNoRegistrasi", noreg)
+        p.Submit("__EVENTTARGET", "txtNoRegistrasi", "txtNoRegistrasi", noreg)
         PostTicked(p, {noreg.Substring(0, 2) & "14R"}, "btnProses", "Proses Rekalkulasi")
         Assert.Contains("Rekalkulasi selesai.", p.Html)
         Dim row As String = Regex.Match(p.Html, "<tr[^>]*>(?:(?!</tr>).)*" & noresep & ".*?</tr>", RegexOptions.Singleline).Value
-        Post(p, "__EVENTTARGET", Regex.Match(row, "__doPostBack\(&#39;([^&]*__lbtnResepDt)&#39;").Groups(1).Value)
+        p.Submit("__EVENTTARGET", Regex.Match(row, "__doPostBack\(&#39;([^&]*__lbtnResepDt)&#39;").Groups(1).Value)
         p.Open(Regex.Match(p.Html, "window.open\('([^']*)'").Groups(1).Value)
         Return p
     End Function
@@ -242,8 +211,8 @@ Public Class UtilitiesTests
     <Fact>
     Public Sub UnknownRegistrationClearsThePatient()
         Dim page As WebPage = Open(Utl & "Rekalkulasi/RekalkulasiRJ.aspx")
-        Post(page, "__EVENTTARGET", "txtNoRegistrasi", "txtNoRegistrasi", "RJ14-0001")
-        Post(page, "__EVENTTARGET", "txtNoRegistrasi", "txtNoRegistrasi", "RJ14-9999")
+        page.Submit("__EVENTTARGET", "txtNoRegistrasi", "txtNoRegistrasi", "RJ14-0001")
+        page.Submit("__EVENTTARGET", "txtNoRegistrasi", "txtNoRegistrasi", "RJ14-9999")
         Assert.DoesNotContain("Rina Utami", page.Html)
         Assert.DoesNotContain("RJ14R00001", page.Html)
     End Sub
@@ -254,7 +223,7 @@ Public Class UtilitiesTests
         PostTicked(page, {"RI14R00001", "RI14R00002", "RI14B00001"}, "btnProses", "Verifikasi")
         Assert.DoesNotContain("RI14R0000", page.Html)
         Assert.DoesNotContain("RI14B00001", page.Html)
-        Post(page, "__EVENTTARGET", "ddlpilihan", "ddlpilihan", "1")
+        page.Submit("__EVENTTARGET", "ddlpilihan", "ddlpilihan", "1")
         Assert.Contains("RI14R00002", page.Html)
         Assert.Contains("RI14B00001", page.Html)
     End Sub

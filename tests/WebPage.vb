@@ -20,6 +20,55 @@ Public Class WebPage
         Return Send(Site & path, Nothing)
     End Function
 
+    ''' <summary>A browser that has logged in with the user ID (Web/Login.aspx).</summary>
+    Public Shared Function LogIn(Optional ByVal userID As String = "admin") As WebPage
+        Dim page As New WebPage()
+        page.Open("/Web/Login.aspx")
+        page.PostBack("txtUserID", userID, "btnLogin", "Login")
+        Return page
+    End Function
+
+    ''' <summary>The value of the form field <paramref name="name"/> as the page shows it.</summary>
+    Public Function Field(ByVal name As String) As String
+        Dim tag As String = Regex.Match(Html, "<input[^>]*\sname=""" & Regex.Escape(name) & """[^>]*>").Value
+        Return WebUtility.HtmlDecode(Regex.Match(tag, "\svalue=""([^""]*)""").Groups(1).Value)
+    End Function
+
+    ''' <summary>Posts the form back as a browser does: every enabled field as the page shows it (text and
+    ''' hidden inputs, ticked boxes and radio buttons, the chosen option of each list, text areas), with
+    ''' the given name/value pairs added or put in their place.</summary>
+    Public Function Submit(ByVal ParamArray nameValues() As String) As String
+        Dim fields As New Dictionary(Of String, String)
+        For Each m As Match In Regex.Matches(Html, "<input[^>]*>", RegexOptions.IgnoreCase)
+            Dim name As String = Regex.Match(m.Value, "\sname=""([^""]*)""").Groups(1).Value
+            Dim type As String = Regex.Match(m.Value, "\stype=""([^""]*)""").Groups(1).Value.ToLowerInvariant()
+            If name = "" OrElse name.StartsWith("__VIEWSTATE") OrElse name = "__EVENTVALIDATION" OrElse Regex.IsMatch(m.Value, "\sdisabled\b") Then Continue For
+            If type = "submit" OrElse type = "image" OrElse type = "button" OrElse type = "reset" Then Continue For
+            If (type = "checkbox" OrElse type = "radio") AndAlso Not Regex.IsMatch(m.Value, "\schecked\b") Then Continue For
+            Dim value As Match = Regex.Match(m.Value, "\svalue=""([^""]*)""")
+            fields(name) = If(value.Success, WebUtility.HtmlDecode(value.Groups(1).Value), If(type = "checkbox" OrElse type = "radio", "on", ""))
+        Next
+        For Each m As Match In Regex.Matches(Html, "<select([^>]*)>(.*?)</select>", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
+            Dim name As String = Regex.Match(m.Groups(1).Value, "\sname=""([^""]*)""").Groups(1).Value
+            Dim chosen As Match = Regex.Match(m.Groups(2).Value, "<option selected=""selected"" value=""([^""]*)""")
+            If Not chosen.Success Then chosen = Regex.Match(m.Groups(2).Value, "<option[^>]*value=""([^""]*)""")
+            If name = "" OrElse Regex.IsMatch(m.Groups(1).Value, "\sdisabled\b") OrElse Not chosen.Success Then Continue For
+            fields(name) = WebUtility.HtmlDecode(chosen.Groups(1).Value)
+        Next
+        For Each m As Match In Regex.Matches(Html, "<textarea([^>]*)>(.*?)</textarea>", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
+            Dim name As String = Regex.Match(m.Groups(1).Value, "\sname=""([^""]*)""").Groups(1).Value
+            If name <> "" AndAlso Not Regex.IsMatch(m.Groups(1).Value, "\sdisabled\b") Then fields(name) = WebUtility.HtmlDecode(m.Groups(2).Value.TrimStart(ControlChars.Cr, ControlChars.Lf))
+        Next
+        For i As Integer = 0 To nameValues.Length - 2 Step 2
+            fields(nameValues(i)) = nameValues(i + 1)
+        Next
+        Dim all As New List(Of String)
+        For Each kv As KeyValuePair(Of String, String) In fields
+            all.Add(kv.Key) : all.Add(kv.Value)
+        Next
+        Return PostBack(all.ToArray())
+    End Function
+
     ''' <summary>Posts the current form back: PostBack("txtUser", "admin", "btnLogin", "Login").</summary>
     Public Function PostBack(ByVal ParamArray nameValues() As String) As String
         Dim body As New StringBuilder()
