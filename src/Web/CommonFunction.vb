@@ -813,6 +813,26 @@ Public NotInheritable Class CommonFunction
         dt = Nothing
     End Sub
 
+    ''' <summary>
+    ''' The active room classes (Kelas.SelectAll): name as text, kdkelas as value.
+    ''' </summary>
+    Public Shared Sub SetDropDownListToKelas(ByVal list As DropDownList, Optional ByVal fIncludeSep As Boolean = False)
+        Dim oKelas As New Kelas
+        Dim dt As DataTable = oKelas.SelectAll
+        With list
+            .Items.Clear()
+            If fIncludeSep Then .Items.Add(New ListItem("   ", " "))
+            For Each dr As DataRow In dt.Rows
+                If ProcessNull.GetBoolean(dr.Item("aktif")) Then
+                    .Items.Add(New ListItem(ProcessNull.GetString(dr.Item("nmkelas")).Trim, ProcessNull.GetString(dr.Item("kdkelas")).Trim))
+                End If
+            Next
+        End With
+        oKelas.Dispose()
+        oKelas = Nothing
+        dt.Dispose()
+    End Sub
+
     Public Shared Sub ShowPanel(ByRef panel As Panel, ByVal visible As Boolean)
         For Each c As Control In panel.Controls
             If TypeOf c Is IValidator Then

@@ -635,10 +635,9 @@ Namespace Web
             Try
                 pdDokter.Visible = CType(Request.QueryString("pdDokter"), Boolean)
                 If pdDokter.Visible Then
-                    ' The search window opens both on click and on a key press. The two calls
-                    ' differ only in their third argument.
-                    lnkDokter.Attributes.Add("OnClick", CommonFunction.JSOpenSearchListWind("dokter", Me.txtDokter.ClientID, False, "650", "450", "no", "yes"))
-                    lnkDokter.Attributes.Add("onKeyDown", CommonFunction.JSOpenSearchListWind("dokter", Me.txtDokter.ClientID, True, "650", "450", "no", "yes"))
+                    ' The doctor dialog opens both on click and on F2 (HookKeyCode).
+                    lnkDokter.Attributes.Add("OnClick", "ShowDialogDokter('" & Me.txtDokter.ClientID & "');")
+                    lnkDokter.Attributes.Add("onKeyDown", "HookKeyCode(urlbdokter, document.getElementById('" & Me.txtDokter.ClientID & "').value, '" & Me.txtDokter.ClientID & "');")
                 End If
             Catch
 

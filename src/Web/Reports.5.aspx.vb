@@ -791,6 +791,119 @@ Namespace Web
 #End Region
 
 
+#Region "Toolbar, report explorer and the handlers of the Crystal panels"
+
+        ''' <summary>
+        ''' The toolbar shows only Print (setToolbarVisibleButton). A report of the explorer that
+        ''' names a report file (rpt) opens in the report host's print preview with its fixed
+        ''' parameters (par) and the values of the visible Crystal panels (*CR); any other report
+        ''' opens its page on the report host as btnPreview1 does.
+        ''' </summary>
+        Private Sub CSSToolbar_CSSToolbarItemClick(ByVal sender As Object, ByVal e As CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
+            Select Case e
+                Case CSSToolbarItem.tidPrint
+                    If Len(Trim(Me.Session_rpt)) > 0 Then
+                        Me._PrintPreviewCR()
+                    Else
+                        Me.btnPreview1_Click(sender, EventArgs.Empty)
+                    End If
+            End Select
+        End Sub
+
+        ''' <summary>
+        ''' The where-clause values of the Crystal report, in the order of the panels: the fixed
+        ''' parameters first, then each visible panel's choice ("%" where its "all" box is checked).
+        ''' </summary>
+        Private Sub _PrintPreviewCR()
+            Dim myRpt As New DRAVANIX.Common.BussinessRules.MyReport
+            With myRpt
+                .ReportCode = Me.Session_rpt.Trim
+                If Len(Trim(Me.Session_par)) > 0 Then .AddParameters(Me.Session_par.Trim, True)
+                If pd1.Visible Then
+                    .AddParameters(Format(Me.calStart.selectedDate, "MM/dd/yyyy"))
+                    .AddParameters(Format(Me.calEnd.selectedDate, "MM/dd/yyyy"))
+                End If
+                If pd2.Visible Then .AddParameters(Format(Me.calDate.selectedDate, "MM/dd/yyyy"))
+                If pd14CR.Visible Then
+                    .AddParameters(_AllOr(chkAllGudang1CR, ddlKdGudangCR.SelectedValue))
+                    .AddParameters(_AllOr(chkAllLokasi1CR, ddlLokasiCR.SelectedValue))
+                End If
+                If pd4aCR.Visible Then .AddParameters(_AllOr(chkAllItemCR, txtKdItemCR.Text))
+                If pdGudangSingleCR.Visible Then .AddParameters(_AllOr(chkAllGudangCR, ddlGudangSingleCR.SelectedValue))
+                If pd34CR.Visible Then .AddParameters(ddlJnsDistribusiCR.SelectedValue.Trim)
+                If pd35CR.Visible Then .AddParameters(rbPasienTypeCR.SelectedValue.Trim)
+                If pd60CR.Visible Then .AddParameters(_AllOr(chkAllGroupItemCR, ddlGroupItemCR.SelectedValue))
+                If pd96CR.Visible Then .AddParameters(_AllOr(chkAllStatusPOCR, ddlStatusPOCR.SelectedValue))
+                If pdSupplierCR.Visible Then .AddParameters(_AllOr(chkAllSupplierCR, txtSupplierCR.Text))
+                If pdPdLineCR.Visible Then .AddParameters(_AllOr(chkAllPdLineCR, ddlPdLineCR.SelectedValue))
+                Response.Write(.UrlPrintPreview(Context.Request.Url.Host, "pharmacy"))
+                .Dispose()
+            End With
+            myRpt = Nothing
+        End Sub
+
+        Private Shared Function _AllOr(ByVal chkAll As CheckBox, ByVal value As String) As String
+            If chkAll.Checked Then Return "%"
+            Return Trim(value)
+        End Function
+
+        ''' <summary>
+        ''' Fills trvReport with the reports of the user's group (Report.SelectByUserGroupID), each
+        ''' under its parent report. A header report is a folder; any other report links to this page
+        ''' with its filter panels (ReportParameter, e.g. pd1=True&amp;pd14CR=True), its caption (rc),
+        ''' its page on the report host (returnUrl) and its report file (rpt).
+        ''' </summary>
+        Private Sub GenerateReportExplorer()
+            Dim oReport As New Report
+            oReport.UserGroupID = LoggedOnUserGroupID
+            Dim dt As DataTable = oReport.SelectByUserGroupID()
+            oReport.Dispose()
+            oReport = Nothing
+
+            trvReport.Nodes.Clear()
+            If dt Is Nothing Then Exit Sub
+            Dim nodes As New Dictionary(Of String, TreeNode)
+            For Each dr As DataRow In dt.Rows
+                Dim node As New TreeNode(ProcessNull.GetString(dr("ReportCaption")).Trim, ProcessNull.GetString(dr("ReportID")).Trim)
+                If ProcessNull.GetBoolean(dr("isHeader")) Then
+                    node.SelectAction = TreeNodeSelectAction.Expand
+                Else
+                    node.NavigateUrl = UrlBase & "/Reports.aspx?" & ProcessNull.GetString(dr("ReportParameter")).Trim & _
+                        "&rc=" & HttpUtility.UrlEncode(node.Text) & _
+                        "&returnUrl=" & HttpUtility.UrlEncode(ProcessNull.GetString(dr("Url")).Trim) & _
+                        "&rpt=" & HttpUtility.UrlEncode(ProcessNull.GetString(dr("ReportFileName")).Trim)
+                End If
+                nodes(node.Value) = node
+            Next
+            For Each dr As DataRow In dt.Rows
+                Dim parentID As String = ProcessNull.GetString(dr("ParentReportID")).Trim
+                Dim node As TreeNode = nodes(ProcessNull.GetString(dr("ReportID")).Trim)
+                If parentID.Length > 0 AndAlso nodes.ContainsKey(parentID) Then
+                    nodes(parentID).ChildNodes.Add(node)
+                Else
+                    trvReport.Nodes.Add(node)
+                End If
+            Next
+            trvReport.ExpandAll()
+        End Sub
+
+        ''' <summary>
+        ''' Reloads the locations of the chosen warehouse, as ddlKdGudang does for pd14.
+        ''' </summary>
+        Private Sub ddlKdGudangCR_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ddlKdGudangCR.SelectedIndexChanged
+            CommonFunction.SetDropDownLisToLokasi(Me.ddlLokasiCR, Me.ddlKdGudangCR.SelectedValue.ToString, True)
+        End Sub
+
+        Private Sub txtInstansiAwal_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtInstansiAwal.TextChanged
+            Me._OpenInstansi(Me.txtInstansiAwal, Me.lblInstansiAwal)
+        End Sub
+
+        Private Sub txtInstansiAkhir_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtInstansiAkhir.TextChanged
+            Me._OpenInstansi(Me.txtInstansiAkhir, Me.lblInstansiAkhir)
+        End Sub
+
+#End Region
+
         ''' <summary>
         ''' Hides every editing and navigation button. This page only selects filters and opens
         ''' reports.

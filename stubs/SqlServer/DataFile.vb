@@ -43,8 +43,9 @@ Namespace SqlServerStandIn
                             c.Identity = m.Groups(7).Success
                             c.DefaultValue = If(m.Groups(8).Success, SplitValues(m.Groups(9).Value)(0), Nothing)
                         Case "also"
-                            If table Is Nothing OrElse args.Length <> 1 Then Throw New FormatException("also <name> (in a table section)")
+                            If table Is Nothing OrElse args.Length < 1 OrElse args.Length > 2 OrElse (args.Length = 2 AndAlso args(1).ToLowerInvariant() <> "rows") Then Throw New FormatException("also <name> [rows] (in a table section)")
                             Engine.TextTables(args(0)) = table
+                            If args.Length = 2 Then Engine.TextRowTables.Add(args(0))
                         Case "row"
                             If table Is Nothing Then Throw New FormatException("row outside a table section")
                             Dim values As List(Of String) = SplitValues(rest)

@@ -166,6 +166,7 @@ Namespace SqlServerStandIn
         Public ReadOnly Gate As New Object
         Public ReadOnly Tables As New Dictionary(Of String, Table)(StringComparer.OrdinalIgnoreCase)
         Public ReadOnly TextTables As New Dictionary(Of String, Table)(StringComparer.OrdinalIgnoreCase)   ' names text SQL uses
+        Public ReadOnly TextRowTables As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)   ' of those, the ones any select answers with rows
         Public ReadOnly Routes As New Dictionary(Of String, Route)(StringComparer.OrdinalIgnoreCase)
         ' Type prefixes, written in lowercase, longest first. AliasPrefixes are those the code's parameters
         ' use; str, int, mny, bln and dt begin only field names (@dtgldistribusi is d + tgldistribusi).
@@ -322,6 +323,7 @@ Namespace SqlServerStandIn
                     Case Operation.Search
                         Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) Matches(t, r, inputs, True))
                         AddSet(o, t, rows)
+                        AddResults(o, proc)
                         SetRecCount(params, rows.Count)
                     Case Operation.Max
                         AddMax(o, t, Routes(proc), t.Rows.FindAll(Function(r) Matches(t, r, inputs, False)))
@@ -695,24 +697,55 @@ Namespace SqlServerStandIn
         End Sub
 
         ''' <summary>The one-table statements the code sends as text, on a table the data file names so
-        ''' ("also <name>"): update T set c = <number> where k = @p, and select c from T where k = @p. Nothing
-        ''' for any other text.</summary>
+        ''' ("also <name>"): update T set c = <value>[, c = <value> ...] where k = @p (a value is a number, a
+        ''' 'string' or getdate()), and select c from T where k = @p; for a name given as "also <name> rows",
+        ''' any other select ... from T ... (a join too) answers T's rows that match its parameters as a
+        ''' select procedure does. Nothing for any other text.</summary>
         Private Function RunSimpleText(ByVal sql As String, ByVal params As List(Of Param)) As Outcome
-            Dim u As Match = Regex.Match(sql, "^\s*update\s+(\w+)\s+set\s+(\w+)\s*=\s*(-?\d+)\s+where\s+(\w+)\s*=\s*(@\w+)\s*$", RegexOptions.IgnoreCase)
+            Dim u As Match = Regex.Match(sql, "^\s*update\s+(\w+)\s+set\s+(.+?)\s+where\s+(\w+)\s*=\s*(@\w+)\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             Dim s As Match = Regex.Match(sql, "^\s*select\s+(\w+)\s+from\s+(\w+)\s+where\s+(\w+)\s*=\s*(@\w+)\s*$", RegexOptions.IgnoreCase)
             Dim t As Table = Nothing
+            If Not s.Success Then
+                Dim r As Match = Regex.Match(sql, "^\s*select\s.+?\sfrom\s+(\w+)\b", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+                If r.Success AndAlso TextRowTables.Contains(r.Groups(1).Value) AndAlso TextTables.TryGetValue(r.Groups(1).Value, t) Then
+                    Dim rowsOut As New Outcome
+                    SyncLock Gate
+                        AddSet(rowsOut, t, t.Rows.FindAll(Function(x) Matches(t, x, params.FindAll(Function(q) Not q.Output), False)))
+                    End SyncLock
+                    rowsOut.RowsAffected = -1
+                    rowsOut.Note = "text on " & t.Name & ": " & If(rowsOut.Sets.Count > 0, rowsOut.Sets(0).Rows.Count, 0).ToString() & " row(s)"
+                    Return rowsOut
+                End If
+            End If
             If Not (u.Success AndAlso TextTables.TryGetValue(u.Groups(1).Value, t)) AndAlso Not (s.Success AndAlso TextTables.TryGetValue(s.Groups(2).Value, t)) Then Return Nothing
-            Dim m As Match = If(u.Success, u, s)
-            Dim column As Column = t.Columns.Find(Function(c) Same(c.Name, If(u.Success, u.Groups(2).Value, s.Groups(1).Value)))
-            Dim key As String = If(u.Success, u.Groups(4).Value, s.Groups(3).Value)
-            Dim p As Param = params.Find(Function(x) Same(x.Name, If(u.Success, u.Groups(5).Value, s.Groups(4).Value)))
-            If column Is Nothing OrElse p Is Nothing Then Return Nothing
+            Dim sets As New List(Of KeyValuePair(Of Column, String))
+            If u.Success Then
+                For Each part As String In u.Groups(2).Value.Split(","c)
+                    Dim a As Match = Regex.Match(part, "^\s*(\w+)\s*=\s*(-?\d+(?:\.\d+)?|'[^']*'|getdate\(\s*\))\s*$", RegexOptions.IgnoreCase)
+                    If Not a.Success Then Return Nothing
+                    Dim c As Column = t.Columns.Find(Function(x) Same(x.Name, a.Groups(1).Value))
+                    If c Is Nothing Then Return Nothing
+                    sets.Add(New KeyValuePair(Of Column, String)(c, a.Groups(2).Value))
+                Next
+            End If
+            Dim column As Column = If(u.Success, Nothing, t.Columns.Find(Function(c) Same(c.Name, s.Groups(1).Value)))
+            Dim key As String = If(u.Success, u.Groups(3).Value, s.Groups(3).Value)
+            Dim p As Param = params.Find(Function(x) Same(x.Name, If(u.Success, u.Groups(4).Value, s.Groups(4).Value)))
+            If (s.Success AndAlso column Is Nothing) OrElse p Is Nothing Then Return Nothing
             Dim o As New Outcome
             SyncLock Gate
                 Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) r.ContainsKey(key) AndAlso SameValue(r(key).Value, p.Value))
                 If u.Success Then
                     For Each r As Dictionary(Of String, Cell) In rows
-                        r(column.Name) = New Cell With {.Type = column.Type, .Value = Convert(u.Groups(3).Value, column.Type)}
+                        For Each kv As KeyValuePair(Of Column, String) In sets
+                            Dim v As Object = kv.Value
+                            If kv.Value.StartsWith("'") Then
+                                v = kv.Value.Substring(1, kv.Value.Length - 2)
+                            ElseIf kv.Value.ToLowerInvariant().StartsWith("getdate") Then
+                                v = DateTime.Now
+                            End If
+                            r(kv.Key.Name) = New Cell With {.Type = kv.Key.Type, .Value = Convert(v, kv.Key.Type)}
+                        Next
                     Next
                     o.RowsAffected = rows.Count
                 Else

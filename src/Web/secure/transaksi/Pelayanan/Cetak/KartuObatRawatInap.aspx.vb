@@ -297,8 +297,9 @@ Public Class KartuObatRawatInap
                 mydt = mydobjDT.SelectByNoResep(BussinessRules.DRAVANIXRecStatus.CurrentRecord)
 
                 ' Prints only when the prescription is posted and has detail rows. Both sides are
-                ' always evaluated because And does not short-circuit.
-                If (mydt.Rows.Count > 0) And (.Posting.Value) Then
+                ' always evaluated because And does not short-circuit; an unknown prescription has
+                ' no posting value (IsTrue is False for it).
+                If (mydt.Rows.Count > 0) And (.Posting.IsTrue) Then
 
                     Dim sbTemp As New StringBuilder
                     sbTemp.Append(Environment.NewLine & "<script language=vbscript> " & Environment.NewLine)
@@ -430,7 +431,7 @@ Public Class KartuObatRawatInap
                         .UpdateCetakKartuObatRI()
                     End With
 
-                ElseIf Not myBusObjResep.Posting.Value Then
+                ElseIf Not myBusObjResep.Posting.IsTrue Then
                     CommonFunction.MsgBox(Me, "Maaf, Resep Belum Di Posting")
                 Else
                     CommonFunction.MsgBox(Me, "Maaf, Resep Tidak Mempunyai Detail")
