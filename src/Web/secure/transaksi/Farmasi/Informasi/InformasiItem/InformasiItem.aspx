@@ -33,6 +33,7 @@
 <asp:BoundColumn DataField="nmdesc1" HeaderText="Nama Item" SortExpression="nmdesc1" />
 <asp:BoundColumn DataField="satuankc" HeaderText="Satuan" />
 <asp:BoundColumn DataField="saldo" HeaderText="Saldo" SortExpression="saldo" DataFormatString="{0:#,##0.##}" />
+<asp:BoundColumn DataField="hargastock" HeaderText="HPR" SortExpression="hargastock" DataFormatString="{0:#,##0.00}" />
 </Columns>
 </asp:DataGrid>
 </form>
