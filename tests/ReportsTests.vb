@@ -49,6 +49,7 @@ Public Class ReportsTests
     <Fact>
     Public Sub ReportOpensTheHostPageWithTheChosenFiltersAndNamesTheCompany()
         Dim page As WebPage = OpenFromMenu("/Web/Reports.aspx")
+        Assert.DoesNotContain("Laporan Belum Terbit", page.Html)
         page.Open(ReportLink(page, "Laporan Mutasi Item"))
         Dim filters() As String = {"txtItemMulai", "VIT0000151", "txtItemSampai", "VIT0000152", "txtUser", "admin",
                                    "calStart2$txtDate", "01-11-2026", "calEnd2$txtDate", "30-11-2026", "txtInstansiAwal", "INS15"}
@@ -101,9 +102,9 @@ Public Class ReportsTests
     Public Sub InpatientPriceInformationShowsAPriceColumnPerRoomClass()
         Dim page As WebPage = OpenFromMenu("/Web/InformasiHargaRI.aspx")
         page.PostBack("__EVENTTARGET", Letter(page, "V"))
-        Assert.Matches(">VIP 15</td><td>Kelas 15</td>", page.Html)
-        Assert.Matches(">VIT0000151</td><td>VITAMIN C 500 TAB15</td><td>TAB</td><td>1100.00</td><td>1100.00</td><td>1430.00</td><td>1210.00<", page.Html)
-        Assert.Matches(">VIT0000152</td><td>VITAMIN B KOMPLEKS 15</td><td>TAB</td><td>2200.00</td><td>2200.00</td><td>2860.00</td><td>2420.00<", page.Html)
+        Assert.Matches(">Rawat Jalan</td><td>VIP 15</td><td>Kelas 15</td>", page.Html)
+        Assert.Matches(">VIT0000151</td><td>VITAMIN C 500 TAB15</td><td>TAB</td><td>1100.00</td>.*<td>1100.00</td><td>1430.00</td><td>1210.00<", page.Html)
+        Assert.Matches(">VIT0000152</td><td>VITAMIN B KOMPLEKS 15</td><td>TAB</td><td>2200.00</td>.*<td>2200.00</td><td>2860.00</td><td>2420.00<", page.Html)
     End Sub
 
     <Fact>

@@ -9,7 +9,7 @@
 <form id="Form1" runat="server">
 <h3>Informasi Harga Rawat Inap</h3>
 <asp:DataList ID="listSearch" runat="server" RepeatDirection="Horizontal" OnItemCommand="HandleItemSearchCommand">
-<ItemTemplate><asp:LinkButton ID="lbtnSearch" runat="server" CommandName='<%# Eval("searchkey") %>' Text='<%# Eval("searchkey") %>' CausesValidation="false" /></ItemTemplate>
+<ItemTemplate><asp:LinkButton ID="lbtnSearch" runat="server" CommandName='<%# Eval("huruf") %>' Text='<%# Eval("huruf") %>' CausesValidation="false" /></ItemTemplate>
 </asp:DataList>
 <%-- One price column per room class (Kelas), added by the code: the columns are generated. --%>
 <asp:DataGrid ID="gridInformasiHarga" runat="server" AutoGenerateColumns="true" />

@@ -43,9 +43,10 @@ Namespace SqlServerStandIn
                             c.Identity = m.Groups(7).Success
                             c.DefaultValue = If(m.Groups(8).Success, SplitValues(m.Groups(9).Value)(0), Nothing)
                         Case "also"
-                            If table Is Nothing OrElse args.Length < 1 OrElse args.Length > 2 OrElse (args.Length = 2 AndAlso args(1).ToLowerInvariant() <> "rows") Then Throw New FormatException("also <name> [rows] (in a table section)")
-                            Engine.TextTables(args(0)) = table
-                            If args.Length = 2 Then Engine.TextRowTables.Add(args(0))
+                            If table Is Nothing OrElse args.Length = 0 Then Throw New FormatException("also <name> [<name> ...] (in a table section)")
+                            For Each name As String In args
+                                Engine.AddAlias(name, table)
+                            Next
                         Case "row"
                             If table Is Nothing Then Throw New FormatException("row outside a table section")
                             Dim values As List(Of String) = SplitValues(rest)
@@ -61,9 +62,11 @@ Namespace SqlServerStandIn
                             Engine.FillIdentities(table, row)
                             table.Rows.Add(row)
                         Case "proc"
+                            Dim sql As Match = Regex.Match(rest, "^(\S+)\s+sql\s+(.+)$", RegexOptions.IgnoreCase)
+                            If sql.Success Then args = {args(0), "sql", ""}
                             Dim isMax As Boolean = args.Length >= 2 AndAlso args(1).ToLowerInvariant() = "max"
-                            Dim ok As Boolean = args.Length = 1 OrElse (args.Length = 3 AndAlso Not isMax) OrElse (args.Length = 2 AndAlso args(1).ToLowerInvariant() = "none") OrElse (isMax AndAlso args.Length = 6 AndAlso args(4).ToLowerInvariant() = "as")
-                            If Not ok Then Throw New FormatException("proc <name> [<operation> <table>] (none takes no table; max <table> <column> as <result>)")
+                            Dim ok As Boolean = args.Length = 1 OrElse sql.Success OrElse (args.Length = 3 AndAlso Not isMax) OrElse (args.Length = 2 AndAlso args(1).ToLowerInvariant() = "none") OrElse (isMax AndAlso args.Length = 6 AndAlso args(4).ToLowerInvariant() = "as")
+                            If Not ok Then Throw New FormatException("proc <name> [<operation> <table>] (none takes no table; max <table> <column> as <result>; sql <statement>)")
                             Dim name As String = Engine.PlainName(args(0))
                             If Not Engine.Routes.TryGetValue(name, route) Then
                                 route = New Route
@@ -73,12 +76,44 @@ Namespace SqlServerStandIn
                                 route.Op = CType([Enum].Parse(GetType(Operation), args(1), True), Operation)
                                 route.Table = If(args.Length >= 3, args(2), "")
                                 If isMax Then route.Column = args(3) : route.ResultName = args(5)
+                                If sql.Success Then route.Text = sql.Groups(2).Value
                             End If
                             table = Nothing
+                        Case "relation"
+                            Dim m As Match = Regex.Match(rest, "^(\S+)\s+([^.\s]+)\.(\S+)\s+([^.\s]+)\.(\S+)$")
+                            If Not m.Success Then Throw New FormatException("relation <name> <Parent>.<col>[+<col>...] <Child>.<col>[+<col>...]")
+                            Views.Relations.Add(New Relation With {.Name = m.Groups(1).Value, .Parent = m.Groups(2).Value, .ParentColumns = m.Groups(3).Value.Split("+"c), .Child = m.Groups(4).Value, .ChildColumns = m.Groups(5).Value.Split("+"c)})
+                        Case "view"
+                            If args.Length <> 2 Then Throw New FormatException("view <name> <table>")
+                            table = Engine.GetTable(args(0))
+                            Views.ViewBase(args(0)) = args(1)
+                            sectionColumns = New List(Of Column)
+                            route = Nothing
+                        Case "compute"
+                            If table Is Nothing Then Throw New FormatException("compute outside a table or view section")
+                            Dim m As Match = Regex.Match(rest, "^(\S+)\s+([a-z0-9]+?)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?\s+(.+)$", RegexOptions.IgnoreCase)
+                            If Not m.Success Then Throw New FormatException("compute <name> <type>[(size)] <expression>")
+                            Views.AddComputed(table, m.Groups(1).Value, ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value), m.Groups(7).Value)
+                        Case "given"
+                            If route Is Nothing Then Throw New FormatException("given outside a proc section")
+                            Dim m As Match = Regex.Match(rest, "^(@\S+)\s+([a-z0-9]+?)(\s*\(\s*(max|\d+)\s*(,\s*(\d+)\s*)?\))?\s+(.+)$", RegexOptions.IgnoreCase)
+                            If Not m.Success Then Throw New FormatException("given @<name> <type>[(size)] <value>")
+                            Dim type As SqlType = ParseType(m.Groups(2).Value, m.Groups(4).Value, m.Groups(6).Value)
+                            Dim value As Object = Engine.Convert(m.Groups(7).Value, type)
+                            If value Is Nothing Then Throw New FormatException("'" & m.Groups(7).Value & "' is no " & type.Kind.ToString())
+                            route.Sets.Add(New Param With {.Name = m.Groups(1).Value, .Type = type, .Value = value})
+                        Case "filter"
+                            If table Is Nothing OrElse Not Views.ViewBase.ContainsKey(table.Name) Then Throw New FormatException("filter outside a view section")
+                            Views.Filters(table.Name) = rest
+                        Case "by"
+                            If route Is Nothing Then Throw New FormatException("by outside a proc section")
+                            If args.Length = 0 Then Throw New FormatException("by <column> [<column> ...]")
+                            route.By.Clear()
+                            route.By.AddRange(args)
                         Case "param"
                             If route Is Nothing Then Throw New FormatException("param outside a proc section")
                             If args.Length = 3 AndAlso args(0).StartsWith("@") AndAlso args(1).ToLowerInvariant() = "as" Then
-                                route.Aliases(args(0)) = args(2)
+                                route.Renames(args(0)) = args(2)
                             Else
                                 If args.Length <> 2 OrElse Not args(0).StartsWith("@") Then Throw New FormatException("param @<name> <length> | param @<name> as <column>")
                                 route.Params.Add(New KeyValuePair(Of String, Integer)(args(0), Integer.Parse(args(1), CultureInfo.InvariantCulture)))

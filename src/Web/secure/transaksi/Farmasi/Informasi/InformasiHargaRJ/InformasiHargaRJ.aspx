@@ -17,7 +17,7 @@
 <tr><td>Rawat Jalan</td><td><asp:TextBox ID="txtRJ" runat="server" ReadOnly="true" /></td></tr>
 </table>
 <asp:DataList ID="listSearch" runat="server" RepeatDirection="Horizontal" OnItemCommand="HandleItemSearchCommand">
-<ItemTemplate><asp:LinkButton ID="lbtnSearch" runat="server" CommandName='<%# Eval("searchkey") %>' Text='<%# Eval("searchkey") %>' CausesValidation="false" /></ItemTemplate>
+<ItemTemplate><asp:LinkButton ID="lbtnSearch" runat="server" CommandName='<%# Eval("huruf") %>' Text='<%# Eval("huruf") %>' CausesValidation="false" /></ItemTemplate>
 </asp:DataList>
 <asp:DataGrid ID="gridInformasiHarga" runat="server" AutoGenerateColumns="false" AllowSorting="true">
 <Columns>
