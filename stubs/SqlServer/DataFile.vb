@@ -102,6 +102,17 @@ Namespace SqlServerStandIn
                             Dim value As Object = Engine.Convert(m.Groups(7).Value, type)
                             If value Is Nothing Then Throw New FormatException("'" & m.Groups(7).Value & "' is no " & type.Kind.ToString())
                             route.Sets.Add(New Param With {.Name = m.Groups(1).Value, .Type = type, .Value = value})
+                        Case "where", "set"
+                            If route Is Nothing Then Throw New FormatException(word & " outside a proc section")
+                            Dim isWhere As Boolean = word.ToLowerInvariant() = "where"
+                            If args.Length < 1 OrElse args.Length > 2 OrElse (isWhere AndAlso args.Length <> 2) Then Throw New FormatException(If(isWhere, "where <column> <value>", "set <column> [<value>|@<parameter>]"))
+                            Dim value As String = If(args.Length = 2, args(1), Nothing)
+                            If isWhere Then
+                                route.Where.Add(New KeyValuePair(Of String, String)(args(0), value))
+                            Else
+                                If route.SetColumns Is Nothing Then route.SetColumns = New List(Of KeyValuePair(Of String, String))
+                                route.SetColumns.Add(New KeyValuePair(Of String, String)(args(0), value))
+                            End If
                         Case "filter"
                             If table Is Nothing OrElse Not Views.ViewBase.ContainsKey(table.Name) Then Throw New FormatException("filter outside a view section")
                             Views.Filters(table.Name) = rest

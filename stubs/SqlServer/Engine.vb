@@ -153,6 +153,8 @@ Namespace SqlServerStandIn
         Public By As New List(Of String)                                   ' by: the columns that pick the rows
         Public Text As String                                              ' sql: the statement the procedure runs
         Public Results As New List(Of KeyValuePair(Of String, String()))  ' select: extra result columns, each the sum of columns
+        Public Where As New List(Of KeyValuePair(Of String, String))      ' where: select/search/max take only rows with these values
+        Public SetColumns As List(Of KeyValuePair(Of String, String))     ' set: the columns an insert/update writes (value Nothing: its parameter)
     End Class
 
     ''' <summary>An error the server reports with an ERROR token (number as SQL Server gives it).</summary>
@@ -336,26 +338,26 @@ Namespace SqlServerStandIn
                 Views.Refresh(t)
                 Select Case op
                     Case Operation.Insert
-                        o.RowsAffected = Insert(t, sent, tx)
+                        o.RowsAffected = Insert(t, sent, tx, route)
                         For Each kv As KeyValuePair(Of Param, Param) In proxies
                             If kv.Key.Output Then kv.Key.Value = kv.Value.Value
                         Next
                     Case Operation.Update
-                        o.RowsAffected = Update(t, inputs, tx, by)
+                        o.RowsAffected = Update(t, inputs, tx, by, route)
                     Case Operation.Delete
                         o.RowsAffected = Delete(t, inputs, tx, by)
                     Case Operation.SelectAll
                         AddSet(o, t, t.Rows)
                     Case Operation.Select
-                        AddSet(o, t, t.Rows.FindAll(Function(r) Matches(t, r, inputs, False)))
+                        AddSet(o, t, t.Rows.FindAll(Function(r) Matches(t, r, inputs, False) AndAlso Fixed(t, r, route)))
                         AddResults(o, proc)
                     Case Operation.Search
-                        Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) Matches(t, r, inputs, True))
+                        Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) Matches(t, r, inputs, True) AndAlso Fixed(t, r, route))
                         AddSet(o, t, rows)
                         AddResults(o, proc)
                         SetRecCount(params, rows.Count)
                     Case Operation.Max
-                        AddMax(o, t, route, t.Rows.FindAll(Function(r) Matches(t, r, inputs, False)))
+                        AddMax(o, t, route, t.Rows.FindAll(Function(r) Matches(t, r, inputs, False) AndAlso Fixed(t, r, route)))
                 End Select
                 o.Note = op.ToString().ToLowerInvariant() & " " & t.Name & ": " & If(o.Sets.Count > 0, o.Sets(0).Rows.Count, o.RowsAffected).ToString() & " row(s)"
             End SyncLock
@@ -389,7 +391,7 @@ Namespace SqlServerStandIn
             Next
         End Sub
 
-        Private Function Insert(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction) As Long
+        Private Function Insert(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction, Optional ByVal route As Route = Nothing) As Long
             Dim row As New Dictionary(Of String, Cell)(StringComparer.OrdinalIgnoreCase)
             Dim taken As HashSet(Of Column) = ColumnsNamedExactly(t, params)
             For Each p As Param In params
@@ -401,10 +403,12 @@ Namespace SqlServerStandIn
                 row(c.Name) = New Cell With {.Type = p.Type, .Value = p.Value}
                 If c.Seen Is Nothing Then c.Seen = p.Type
             Next
+            If route IsNot Nothing AndAlso route.SetColumns IsNot Nothing Then SetListed(t, row, params, route.SetColumns)
             FillIdentities(t, row)
             For Each c As Column In t.Columns
                 If c.DefaultValue IsNot Nothing AndAlso (Not row.ContainsKey(c.Name) OrElse row(c.Name).Value Is Nothing) Then
-                    row(c.Name) = New Cell With {.Type = c.Type, .Value = Convert(c.DefaultValue, c.Type)}
+                    Dim value As Object = If(Same(c.DefaultValue, "getdate()"), CObj(Date.Now), c.DefaultValue)
+                    row(c.Name) = New Cell With {.Type = c.Type, .Value = Convert(value, c.Type)}
                 End If
             Next
             If t.Key.Count > 0 AndAlso t.Key.TrueForAll(Function(k) row.ContainsKey(k) AndAlso row(k).Value IsNot Nothing) Then
@@ -477,7 +481,7 @@ Namespace SqlServerStandIn
             Return True
         End Function
 
-        Private Function Update(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction, ByVal by As List(Of String)) As Long
+        Private Function Update(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction, ByVal by As List(Of String), Optional ByVal route As Route = Nothing) As Long
             Dim keys As Dictionary(Of Param, Column) = KeyParams(t, params, False, by)
             If keys.Count = 0 Then Return 0
             Dim count As Long = 0
@@ -492,6 +496,11 @@ Namespace SqlServerStandIn
                                         target(kv.Key) = kv.Value
                                     Next
                                 End Sub)
+                End If
+                If route IsNot Nothing AndAlso route.SetColumns IsNot Nothing Then
+                    SetListed(t, row, params, route.SetColumns)
+                    count += 1
+                    Continue For
                 End If
                 Dim taken As HashSet(Of Column) = ColumnsNamedExactly(t, params)
                 For Each p As Param In params
@@ -790,6 +799,37 @@ Namespace SqlServerStandIn
             o.Note = "syscolumns: " & rs.Rows.Count & " parameter(s)"
             Return o
         End Function
+
+        ''' <summary>The fixed column values of a route (where): a row must have each of them.</summary>
+        Private Function Fixed(ByVal t As Table, ByVal row As Dictionary(Of String, Cell), ByVal route As Route) As Boolean
+            If route Is Nothing Then Return True
+            For Each w As KeyValuePair(Of String, String) In route.Where
+                Dim c As Column = t.Columns.Find(Function(x) Same(x.Name, w.Key))
+                Dim cell As Cell = Nothing
+                If c Is Nothing OrElse Not row.TryGetValue(c.Name, cell) Then Return False
+                If Not SameValue(cell.Value, If(c.Type IsNot Nothing, Convert(w.Value, c.Type), w.Value)) Then Return False
+            Next
+            Return True
+        End Function
+
+        ''' <summary>A route's set list: each listed column gets its value, the value of the parameter @name
+        ''' given, or else the value of the parameter that names it (a column no parameter names keeps its value).</summary>
+        Private Sub SetListed(ByVal t As Table, ByVal row As Dictionary(Of String, Cell), ByVal params As List(Of Param), ByVal columns As List(Of KeyValuePair(Of String, String)))
+            For Each kv As KeyValuePair(Of String, String) In columns
+                Dim c As Column = t.Columns.Find(Function(x) Same(x.Name, kv.Key))
+                If c Is Nothing Then c = t.AddColumn(kv.Key)
+                If kv.Value IsNot Nothing AndAlso Not kv.Value.StartsWith("@") Then
+                    Dim type As SqlType = If(c.Type, New SqlType(SqlKind.NVarChar))
+                    row(c.Name) = New Cell With {.Type = type, .Value = Convert(kv.Value, type)}
+                Else
+                    Dim p As Param = If(kv.Value Is Nothing, FindParam(params, c.Name), params.Find(Function(x) Same(x.Name, kv.Value)))
+                    If p IsNot Nothing Then
+                        row(c.Name) = New Cell With {.Type = p.Type, .Value = p.Value}
+                        If c.Seen Is Nothing Then c.Seen = p.Type
+                    End If
+                End If
+            Next
+        End Sub
 
         Public Sub Rollback(ByVal tx As Transaction)
             SyncLock Gate

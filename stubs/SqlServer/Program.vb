@@ -34,6 +34,8 @@
 '               string when there is none (or no table), which the number generators take for "begin at 1".
 '   search (by route only)   like Select, but string parameters match as a prefix with * and % as
 '               wildcards (empty matches all); the output parameter @recCount gets the number of rows.
+'   A route may add fixed column values to a select, search or max (where) and give an insert or update
+'   the list of columns it writes (set), as the data file describes.
 '   Anything else, an unknown procedure or a missing table answers with no result set and no error
 '   (ExecuteScalar then gives Nothing). Key values that are NULL match no row. Output parameters that
 '   nothing sets come back with the value they were sent with. Every procedure returns status 0.

@@ -505,7 +505,7 @@ Public Class pembelianCash
                 CommonFunction.ShowPanel(pnlVoid, False)
             End If
         End With
-        btnKonversiSatuan.Attributes.Add("OnClick", "javascript:hwnd=window.open('konvsat.aspx?i=" & HttpUtility.JavaScriptStringEncode(HttpUtility.UrlEncode(Trim(PembBebas_AddNewRow_txtKodeItem.Text))) & "','_konvsat', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
+        btnKonversiSatuan.Attributes.Add("OnClick", "javascript:hwnd=window.open('" & UrlBase & "/secure/master/InventoryItem/MasterItem/konversi_satuan.aspx?i=" & HttpUtility.JavaScriptStringEncode(HttpUtility.UrlEncode(Trim(PembBebas_AddNewRow_txtKodeItem.Text))) & "','_konvsat', 'height=550,width=800, status=no,toolbar=no,menubar=no,location=no,resizable=no,scrollbars=yes');hwnd.focus();window.event.returnValue=false;")
         rh.Dispose()
         rh = Nothing
         Me.Page.DataBind()
@@ -550,7 +550,7 @@ Public Class pembelianCash
                 .Nobukti = Trim(txtNoBukti.Text)
                 retVal = .SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0
                 If Len(Trim(txtNoBukti.Text)) = 0 Then
-                    informasi = .Nobukti(Now).ToString.Trim
+                    informasi = .NewTransactionNumber(Now).ToString.Trim
                     .Nobukti = Trim(informasi)
                 Else
                     .Nobukti = Trim(txtNoBukti.Text)
