@@ -354,6 +354,7 @@ Namespace SqlServerStandIn
                     Case Operation.Search
                         Dim rows As List(Of Dictionary(Of String, Cell)) = t.Rows.FindAll(Function(r) Matches(t, r, inputs, True) AndAlso Fixed(t, r, route))
                         AddSet(o, t, rows)
+                        AddResults(o, proc)
                         SetRecCount(params, rows.Count)
                     Case Operation.Max
                         AddMax(o, t, route, t.Rows.FindAll(Function(r) Matches(t, r, inputs, False) AndAlso Fixed(t, r, route)))

@@ -55,7 +55,7 @@
 '   UPDATE <table> SET <column> = <operand>, ... [WHERE <condition>]   (a column it does not have is added)
 '   DELETE [FROM] <table> [WHERE <condition>]
 '   operand: <column> | <alias>.<column> | @<parameter> | 'text' | N'text' | number | NULL | GETDATE() |
-'            ISNULL(<operand>, <operand>)
+'            ISNULL(<operand>, <operand>) | CONVERT(<type>, <operand>[, <style>]) (text; style 112: yyyymmdd)
 '   condition: comparisons <operand> =, <>, !=, <, >, <=, >= <operand> and <operand> IS [NOT] NULL, joined
 '            by AND and OR, in parentheses as needed. A comparison with NULL is false.
 ' A column is found as a parameter finds it (so noresep also reads a column snoresep); an unqualified one in

@@ -308,6 +308,11 @@ Namespace SqlServerStandIn
                     Return If(v, Evaluate(e.B, combo))
                 Case "now"
                     Return Date.Now
+                Case "convert"
+                    Dim v As Object = Evaluate(e.A, combo)
+                    If v Is Nothing Then Return Nothing
+                    If TypeOf v Is Date AndAlso CInt(e.Value) = 112 Then Return CDate(v).ToString("yyyyMMdd", CultureInfo.InvariantCulture)
+                    Return Engine.Text(v)
                 Case Else
                     Return e.Value
             End Select
@@ -343,6 +348,8 @@ Namespace SqlServerStandIn
                     Return TypeOf_(e.A)
                 Case "now"
                     Return New SqlType(SqlKind.DateTime)
+                Case "convert"
+                    Return New SqlType(SqlKind.NVarChar)
                 Case Else
                     Return e.Type
             End Select
@@ -496,7 +503,7 @@ Namespace SqlServerStandIn
             Return New Expr With {.Kind = "compare", .Op = op, .A = a, .B = Operand()}
         End Function
 
-        ''' <summary>column, table.column, @parameter, 'string', number, NULL, GETDATE(), ISNULL(a, b).</summary>
+        ''' <summary>column, table.column, @parameter, 'string', number, NULL, GETDATE(), ISNULL(a, b), CONVERT(type, a[, style]).</summary>
         Private Function Operand() As Expr
             Dim token As String = Peek()
             If token.StartsWith("@") Then
@@ -522,6 +529,16 @@ Namespace SqlServerStandIn
             If String.Equals(token, "getdate", StringComparison.OrdinalIgnoreCase) AndAlso PeekAt(1) = "(" Then
                 _pos += 1 : Expect("(") : Expect(")")
                 Return New Expr With {.Kind = "now"}
+            End If
+            If String.Equals(token, "convert", StringComparison.OrdinalIgnoreCase) AndAlso PeekAt(1) = "(" Then
+                ' CONVERT(<char type>[(n)], operand[, style]): the operand as text (style 112: a date as yyyymmdd)
+                _pos += 1 : Expect("(") : Name()
+                If Accept("(") Then _pos += 1 : Expect(")")
+                Expect(",")
+                Dim c As New Expr With {.Kind = "convert", .A = Operand(), .Value = 0}
+                If Accept(",") Then c.Value = CInt(Peek()) : _pos += 1
+                Expect(")")
+                Return c
             End If
             If String.Equals(token, "isnull", StringComparison.OrdinalIgnoreCase) AndAlso PeekAt(1) = "(" Then
                 _pos += 1 : Expect("(")
