@@ -16,9 +16,7 @@ Public Class ReportsTests
     ''' <summary>Logs in as admin and opens the page from the menu of Main.aspx (menu links climb out
     ''' of /Web/secure/ for the pages that live elsewhere).</summary>
     Private Shared Function OpenFromMenu(ByVal path As String) As WebPage
-        Dim page As New WebPage()
-        page.Open("/Web/Login.aspx")
-        page.PostBack("txtUserID", "admin", "btnLogin", "Login")
+        Dim page As WebPage = WebPage.LogIn()
         Dim href As Match = Regex.Match(page.Html, "href=""(/Web/secure/[^""]*/" & Regex.Escape(path.Substring(path.LastIndexOf("/"c) + 1)) & ")""")
         Assert.True(href.Success, path & " is not in the menu")
         Assert.Equal(path, New Uri(New Uri(WebPage.Site), href.Groups(1).Value).AbsolutePath)
