@@ -80,10 +80,10 @@ Public Class KontrolPermintaan
 				Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
 			Else
 				Me.lbtnKodeGudangDist.Attributes.Add("OnClick", "ShowDialogGudang('" & Me.txtKodeGudangDist.ClientID & "');")
-				Me.txtKodeGudangDist.Attributes.Add("OnKeyDown", "HookKeyCode(urlbGudang,document.getElementById('" & Me.txtKodeGudangDist.ClientID & "').value,'" & Me.txtKodeGudangDist.ClientID & "','kdgudang');")
+				Me.txtKodeGudangDist.Attributes.Add("OnKeyDown", "HookKeyCode(urlbgudang,document.getElementById('" & Me.txtKodeGudangDist.ClientID & "').value,'" & Me.txtKodeGudangDist.ClientID & "','kdgudang');")
 
 				Me.lbtnKodeGudangMinta.Attributes.Add("OnClick", "ShowDialogGudang('" & Me.txtKodeGudangMinta.ClientID & "');")
-				Me.txtKodeGudangMinta.Attributes.Add("OnKeyDown", "HookKeyCode(urlbGudang,document.getElementById('" & Me.txtKodeGudangMinta.ClientID & "').value,'" & Me.txtKodeGudangMinta.ClientID & "','kdgudang');")
+				Me.txtKodeGudangMinta.Attributes.Add("OnKeyDown", "HookKeyCode(urlbgudang,document.getElementById('" & Me.txtKodeGudangMinta.ClientID & "').value,'" & Me.txtKodeGudangMinta.ClientID & "','kdgudang');")
 
 				ShowPanel(Me.pnlHeader, True)
 				ShowPanel(Me.pnlMessage, False)
@@ -111,7 +111,7 @@ Public Class KontrolPermintaan
 		Else
 			Me.lbtnKodeGudangMinta.Enabled = True
 			Me.lbtnKodeGudangMinta.Attributes.Add("OnClick", "ShowDialogGudang('" & Me.txtKodeGudangMinta.ClientID & "');")
-			Me.txtKodeGudangMinta.Attributes.Add("OnKeyDown", "HookKeyCode(urlbGudang,document.getElementById('" & Me.txtKodeGudangMinta.ClientID & "').value,'" & Me.txtKodeGudangMinta.ClientID & "','kdgudang');")
+			Me.txtKodeGudangMinta.Attributes.Add("OnKeyDown", "HookKeyCode(urlbgudang,document.getElementById('" & Me.txtKodeGudangMinta.ClientID & "').value,'" & Me.txtKodeGudangMinta.ClientID & "','kdgudang');")
 			Me.txtKodeGudangMinta.Enabled = True
 			Me.ddlLokasiMinta.Enabled = True
 		End If

@@ -145,7 +145,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PembelianTunai
              Me.txtKodeSupplier.ClientID & "','kdsupplier');")
 
             Me.lbtnGudang.Attributes.Add("OnClick", "ShowDialogGudang('" & Me.txtKodeGudang.ClientID & "');")
-            Me.txtKodeGudang.Attributes.Add("OnKeyDown", "HookKeyCode(urlbGudang,document.getElementById('" & Me.txtKodeGudang.ClientID & "').value,'" + _
+            Me.txtKodeGudang.Attributes.Add("OnKeyDown", "HookKeyCode(urlbgudang,document.getElementById('" & Me.txtKodeGudang.ClientID & "').value,'" + _
              Me.txtKodeGudang.ClientID & "','kodeGudang');")
 
             Me.lbtnNoBPB.Attributes.Add("OnClick", "ShowDialogPembCashPosting('" & Me.txtNoBPB.ClientID & "',document.getElementById('" & Me.txtKodeSupplier.ClientID & "').value);")
