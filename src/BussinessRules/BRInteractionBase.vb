@@ -53,23 +53,7 @@ Namespace BussinessRules
         ''' returns its rows in a table of that name, or Nothing after the error is published.
         ''' </summary>
         Protected Function ExecuteTable(ByVal procName As String, ByVal ParamArray parameters() As SqlParameter) As DataTable
-            Dim command As New SqlCommand(procName, _mainConnection)
-            command.CommandType = CommandType.StoredProcedure
-            command.Parameters.AddRange(parameters)
-            Dim table As New DataTable(procName)
-            Dim adapter As New SqlDataAdapter(command)
-            Try
-                _mainConnection.Open()
-                adapter.Fill(table)
-                Return table
-            Catch ex As Exception
-                ExceptionManager.Publish(ex)
-                Return Nothing
-            Finally
-                _mainConnection.Close()
-                command.Dispose()
-                adapter.Dispose()
-            End Try
+            Return Methods.ExecuteTable(_mainConnection, procName, parameters)
         End Function
 
         ''' <summary>

@@ -13,19 +13,30 @@ Namespace Common
         ''' the error is published.
         ''' </summary>
         Friend Shared Function ExecuteTable(ByVal procName As String, ByVal ParamArray parameters() As SqlParameter) As DataTable
+            Using connection As New SqlConnection(HisConfiguration.ConnectionString)
+                Return ExecuteTable(connection, procName, parameters)
+            End Using
+        End Function
+
+        ''' <summary>
+        ''' Runs a stored procedure on <paramref name="connection"/> (opened for the call and closed
+        ''' after it) and returns its rows in a table of that name, or Nothing after the error is
+        ''' published.
+        ''' </summary>
+        Friend Shared Function ExecuteTable(ByVal connection As SqlConnection, ByVal procName As String, ByVal ParamArray parameters() As SqlParameter) As DataTable
             Dim table As New DataTable(procName)
-            Using connection As New SqlConnection(HisConfiguration.ConnectionString), command As New SqlCommand(procName, connection)
+            Using command As New SqlCommand(procName, connection), adapter As New SqlDataAdapter(command)
                 command.CommandType = CommandType.StoredProcedure
                 command.Parameters.AddRange(parameters)
                 Try
                     connection.Open()
-                    Using adapter As New SqlDataAdapter(command)
-                        adapter.Fill(table)
-                    End Using
+                    adapter.Fill(table)
                     Return table
                 Catch ex As Exception
                     ExceptionManager.Publish(ex)
                     Return Nothing
+                Finally
+                    connection.Close()
                 End Try
             End Using
         End Function
