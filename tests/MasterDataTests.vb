@@ -125,14 +125,15 @@ Public Class MasterDataTests
     End Sub
 
     <Fact>
-    Public Sub PurchaseContractIsAddedAndAnExistingOneOpened()
+    Public Sub PurchaseContractIsAddedAndOpenedAgain()
         Dim page As WebPage = Open(Item & "MasterItem/KontrakSupplierItem.aspx?i=AMO0000001")
         page.PostBack("__EVENTTARGET", "gridKontrakPembelian$ctl00$lbtnAddNewRow")
         page.PostBack("__EVENTTARGET", "txtKodeSupplier", "txtKodeSupplier", "S02")
         page.PostBack("calTglMulai$txtDate", "01-02-2026", "calTglAkhir$txtDate", "31-12-2026", "txtNilaiKontrak", "750000", "txtDiskonTunai", "1", "btnSave", "Simpan")
         Assert.Contains("750,000.00", page.Html)
-        page.PostBack("__EVENTTARGET", "gridKontrakPembelian$ctl01$_lbtnEdit")
-        Assert.Contains("PT SUMBER FARMA", page.Html)
+        page.PostBack("__EVENTTARGET", RowOf(page, "gridKontrakPembelian", "750,000.00") & "$_lbtnEdit")
+        Assert.Equal("PT MITRA MEDIKA", page.Field("txtNamaSupplier"))
+        Assert.Equal("750,000.00", page.Field("txtNilaiKontrak"))
         page.PostBack("btnSave", "Simpan", "txtKodeSupplier", "")
         Assert.Contains("Kode supplier harus diisi", page.Html)
     End Sub
@@ -198,6 +199,8 @@ Public Class MasterDataTests
         page.PostBack("__EVENTTARGET", "txtFldKdBarang", "txtFldKdBarang", "CTM0000001")
         page.PostBack("txtFldQtyPakai", "2", "FormulaDt_btnAddNewRow", "Simpan Bahan")
         Assert.Contains(">CTM0000001<", page.Html)
+        Assert.Contains(">CTM SALEP<", page.Html)
+        Assert.Contains(">TAB<", page.Html)
         page.PostBack("__EVENTTARGET", "gridFormulaDt$ctl01$_lbtnEdit")
         page.PostBack("txtFldQtyPakai", "3", "FormulaDt_btnAddNewRow", "Simpan Bahan")
         Assert.Contains(">3<", page.Html)
@@ -208,6 +211,7 @@ Public Class MasterDataTests
     <Fact>
     Public Sub MarkupTableAndItsBandsAreAddedChangedAndDeleted()
         Dim page As WebPage = Open("/Web/secure/master/MarkUp/markup.aspx")
+        Assert.Matches("maxlength=""5""[^>]*name=""txtKodeMarkup"" ", page.Html)
         page.PostBack("__EVENTTARGET", "txtKodeMarkup", "txtKodeMarkup", "TMU")
         page.PostBack("__EVENTTARGET", "CSSToolbar$lbtnSave", "txtNmMarkup", "")
         Assert.Contains("Nama markup harus diisi", page.Html)
@@ -227,6 +231,8 @@ Public Class MasterDataTests
     <Fact>
     Public Sub EmployeesDependantsAreListed()
         Dim page As WebPage = Open("/Web/secure/Parameter/Masterdata/pegawai/tanggungan.aspx?np=P0001")
+        Assert.Equal("AHMAD SANTOSO", page.Field("txtNmPegawai"))
+        Assert.Equal("PENATA MUDA", page.Field("txtNmGolongan"))
         Assert.Contains("SITI AMINAH", page.Html)
         Assert.Contains("BUDI SANTOSO", page.Html)
     End Sub

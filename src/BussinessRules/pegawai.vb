@@ -144,7 +144,8 @@ Namespace BussinessRules
 
         ''' <summary>
         ''' The header data of employee Nopegawai (name with titles, rank, position); the first
-        ''' row fills the name parts, the titles, Kdgolongan and the display names.
+        ''' row fills the name parts, the titles, the codes of rank, position, directorate, section
+        ''' and class, and the display names of each.
         ''' </summary>
         Public Function SelectforHeader() As DataTable
             Dim table As DataTable = ExecuteTable("sppg_pegawai_SelectforHeader", New SqlClient.SqlParameter("@nopegawai", _nopegawai))
@@ -158,6 +159,14 @@ Namespace BussinessRules
                     _kdgolongan = ProcessNull.GetString(.Item("kdgolongan"))
                     _kdjabatan = ProcessNull.GetString(.Item("kdjabatan"))
                     _kdbagian = ProcessNull.GetString(.Item("kdbagian"))
+                    _kddirektorat = ProcessNull.GetString(.Item("kddirektorat"))
+                    _kdkelas = ProcessNull.GetString(.Item("kdkelas"))
+                    _NamaPegawai = ProcessNull.GetString(.Item("NamaPegawai"))
+                    _NmGolongan = ProcessNull.GetString(.Item("NmGolongan"))
+                    _NmJabatan = ProcessNull.GetString(.Item("NmJabatan"))
+                    _NmDirektorat = ProcessNull.GetString(.Item("NmDirektorat"))
+                    _NmBagian = ProcessNull.GetString(.Item("NmBagian"))
+                    _nmkelas = ProcessNull.GetString(.Item("NmKelas"))
                 End With
             End If
             Return table

@@ -13,7 +13,7 @@
 <asp:ValidationSummary ID="ValidationSummary" runat="server" />
 <asp:Panel ID="panelHeader" runat="server">
 <table>
-<tr><td>Kode Markup</td><td><asp:TextBox ID="txtKodeMarkup" runat="server" AutoPostBack="true" MaxLength="10" /><asp:LinkButton ID="lbtnKodeMarkUp" runat="server" CausesValidation="false">...</asp:LinkButton></td></tr>
+<tr><td>Kode Markup</td><td><asp:TextBox ID="txtKodeMarkup" runat="server" AutoPostBack="true" MaxLength="5" /><asp:LinkButton ID="lbtnKodeMarkUp" runat="server" CausesValidation="false">...</asp:LinkButton></td></tr>
 <tr><td>Nama Markup</td><td><asp:TextBox ID="txtNmMarkup" runat="server" MaxLength="50" /></td></tr>
 </table>
 <asp:RequiredFieldValidator ID="rfvKodeMarkUp" runat="server" ControlToValidate="txtKodeMarkup" ErrorMessage="Kode markup harus diisi" Display="Dynamic" />
