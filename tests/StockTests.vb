@@ -105,6 +105,24 @@ Public Class StockTests
     End Sub
 
     <Fact>
+    Public Sub WarehouseControlSendsAPostedRequestAsADistribution()
+        Dim page As WebPage = NewRequest("L01", "", "I13OBAT1", "3")
+        Dim noMinta As String = page.Field("txtNoBukti")
+        page.Submit("btnDone", "Selesai")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        page.Open("/Web/KontrolPermintaan.aspx")
+        page.Submit("__EVENTTARGET", "txtKodeGudangDist", "txtKodeGudangDist", "G01")
+        page.Submit("__EVENTTARGET", "txtKodeGudangMinta", "txtKodeGudangMinta", "G13")
+        page.Submit("ddlLokasiMinta", "L01", "btnRefresh", "Tampilkan")
+        Dim row As String = Regex.Match(page.Html, "gridPermintaan_(ctl\d+)__lblNoMinta[^>]*>" & noMinta & "<").Groups(1).Value
+        page.Submit("gridPermintaan$" & row & "$_chkDistribusi", "on", "btnProcess", "Proses")
+        Dim noDist As String = Regex.Match(page.Html, "No. Bukti Distribusi baru: <a href=JavaScript:opendist\('(MT\w+)'\)").Groups(1).Value
+        page.Open(Distribution & "?ID=" & noDist)
+        Assert.Equal("G13", page.Field("txtGudang2"))
+        Assert.Contains(">ASAM MEFENAMAT 500 TAB<", page.Html)
+    End Sub
+
+    <Fact>
     Public Sub ControlOfRequestsRefusesToProcessNothing()
         Dim page As WebPage = WebPage.LogIn()
         page.Open("/Web/kontrolPermintaan2.aspx")

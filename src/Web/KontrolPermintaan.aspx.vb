@@ -277,6 +277,7 @@ Public Class KontrolPermintaan
 				row("qtyKirim") = CDbl(txtQtyKirim.Text)
 				row("satuanKc") = lblSatuan.Text
 				row("faktor") = CDbl(lblFaktor.Text)
+				row("nominta") = lblNoMinta.Text
 				dtTmpDataDist.Rows.Add(row)
 
 				Dim rowT As DataRow = dtTmpDist.NewRow
@@ -407,6 +408,7 @@ Public Class KontrolPermintaan
 					' Prices are computed per row at factor 1, the same factor written here, not
 					' the factor read from the grid.
 					rowX("faktor") = 1
+					rowX("nominta") = CType(dv.Item(ctr)("nominta"), String)
 
 					Dim distDT As New distribusiDT
 					With distDT
@@ -622,8 +624,8 @@ Public Class KontrolPermintaan
 
 	''' <summary>
 	''' Merges transfer rows keyed on store, location and item, summing both requested and sent
-	''' quantities. Prices come from the last row of each group. Example: two rows sending 4 and 6
-	''' of one item from one location give one row sending 10.
+	''' quantities. Prices and the request number come from the last row of each group. Example:
+	''' two rows sending 4 and 6 of one item from one location give one row sending 10.
 	''' </summary>
 	Private Function SumByKodeBrgDist(ByVal tbl As DataTable) As DataTable
 		Dim dtX As DataTable = Me.createTmpTableDist
@@ -673,6 +675,7 @@ Public Class KontrolPermintaan
 				rowX("harga") = CType(dv.Item(ctr)("harga"), Double)
 				rowX("hargadsr") = CType(dv.Item(ctr)("hargadsr"), Double)
 				rowX("hargastock") = CType(dv.Item(ctr)("hargastock"), Double)
+				rowX("nominta") = CType(dv.Item(ctr)("nominta"), String)
 
 				dtX.Rows.Add(rowX)
 
@@ -718,6 +721,7 @@ Public Class KontrolPermintaan
 			.Columns.Add("harga", Type.GetType("System.Double"))
 			.Columns.Add("hargadsr", Type.GetType("System.Double"))
 			.Columns.Add("hargastock", Type.GetType("System.Double"))
+			.Columns.Add("nominta", Type.GetType("System.String"))
 		End With
 
 		Return dtTable
