@@ -60,4 +60,12 @@ Public Class BusinessRulesTests
         Assert.Equal(1000D, itemPrice.dkomptr1)
         Assert.Equal(25D, itemPrice.komptr1bb)
     End Sub
+
+    <Fact>
+    Public Sub MemberPackageDiscountsTheOutpatientPrice()
+        ' Registration RJ21-0001 of member M21-0001, whose package takes 10% off AMO0000001.
+        Dim itemPrice As Price = CommonFunction_.GetPriceObatRJalan("RJ21-0001", "AMO0000001")
+        Assert.Equal(10D, itemPrice.pdiskon)
+        Assert.Equal(itemPrice.komptr1 / 10, itemPrice.komptr1bb)
+    End Sub
 End Class

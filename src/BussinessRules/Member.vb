@@ -233,6 +233,44 @@ Namespace BussinessRules
         End Function
 
         ''' <summary>
+        ''' Loads the row of the current NoMember into the fields that Update sends. Returns the
+        ''' table, empty when no row matches, or Nothing when an error was published.
+        ''' </summary>
+        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
+            Dim table As DataTable = ExecuteTable("dbo.[sprs_Member_SelectOne]", New SqlParameter("@NoMember", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, Nothing, DataRowVersion.Current, _strNoMember))
+            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
+                With table.Rows(0)
+                    If Not IsDBNull(.Item("nomember")) Then _strNoMember = CStr(.Item("nomember"))
+                    If Not IsDBNull(.Item("nmmember")) Then _strNmMember = CStr(.Item("nmmember"))
+                    If Not IsDBNull(.Item("margamember")) Then _strMargaMember = CStr(.Item("margamember"))
+                    If Not IsDBNull(.Item("norm")) Then _strNorm = CStr(.Item("norm"))
+                    If Not IsDBNull(.Item("tmplahir")) Then _strTmpLahir = CStr(.Item("tmplahir"))
+                    If Not IsDBNull(.Item("tgllahir")) Then _dtTglLahir = CDate(.Item("tgllahir"))
+                    If Not IsDBNull(.Item("kdseks")) Then _strKdSeks = CStr(.Item("kdseks"))
+                    If Not IsDBNull(.Item("jalan")) Then _strJalan = CStr(.Item("jalan"))
+                    If Not IsDBNull(.Item("gang")) Then _strGang = CStr(.Item("gang"))
+                    If Not IsDBNull(.Item("rt")) Then _strRt = CStr(.Item("rt"))
+                    If Not IsDBNull(.Item("rw")) Then _strRw = CStr(.Item("rw"))
+                    If Not IsDBNull(.Item("notelepon")) Then _strNoTelepon = CStr(.Item("notelepon"))
+                    If Not IsDBNull(.Item("nohp")) Then _strNoHP = CStr(.Item("nohp"))
+                    If Not IsDBNull(.Item("kdpos")) Then _strKdPos = CStr(.Item("kdpos"))
+                    If Not IsDBNull(.Item("kdagama")) Then _strKdAgama = CStr(.Item("kdagama"))
+                    If Not IsDBNull(.Item("ketmember")) Then _strKetMember = CStr(.Item("ketmember"))
+                    If Not IsDBNull(.Item("kdtipemember")) Then _strKdTipeMember = CStr(.Item("kdtipemember"))
+                    If Not IsDBNull(.Item("kdpaketmember")) Then _strKdPaketMember = CStr(.Item("kdpaketmember"))
+                    If Not IsDBNull(.Item("tglmulai")) Then _dtTglMulai = CDate(.Item("tglmulai"))
+                    If Not IsDBNull(.Item("tglexpired")) Then _dtTglExpired = CDate(.Item("tglexpired"))
+                    If Not IsDBNull(.Item("aktif")) Then _blnAktif = CBool(.Item("aktif"))
+                    If Not IsDBNull(.Item("rekapamountsdskg")) Then _mnyRekapAmountSdSkg = CDec(.Item("rekapamountsdskg"))
+                    If Not IsDBNull(.Item("jmldatang")) Then _intJmlDatang = CInt(.Item("jmldatang"))
+                    If Not IsDBNull(.Item("blacklist")) Then _blnBlacklist = CBool(.Item("blacklist"))
+                    If Not IsDBNull(.Item("evacuate")) Then _blnEvacuate = CBool(.Item("evacuate"))
+                End With
+            End If
+            Return table
+        End Function
+
+        ''' <summary>
         ''' Saves the full profile under _strNoMember. Only codes are sent, such as kdseks, kdpos,
         ''' kdagama, kdtipemember and kdpaketmember. The Nama* display fields and the *2 fields are
         ''' never written by this class.
