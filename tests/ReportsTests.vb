@@ -136,18 +136,31 @@ Public Class ReportsTests
     End Sub
 
     <Fact>
-    Public Sub QueueBoardShowsWaitingAndDonePrescriptions()
+    Public Sub QueueBoardShowsTodaysWaitingAndDonePrescriptions()
+        Dim sale As WebPage = WebPage.LogIn()
+        sale.Open("/Web/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRJ/reseprj.aspx?nb=RJ7-B0001&nt=&no=&kl=FAR&nr=RJ7-0001")
+        sale.Submit("__EVENTTARGET", "gridResep$ctl00$_lbtnAddNewRow")
+        sale.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", "PCT0000701")
+        sale.Submit("AddNewRow_txtJumlahObat", "1", "AddNewRow_txtAturanPakai", "3X1", "btnAddNewRow", "Simpan Item")
+        Dim noResep As String = sale.Field("txtNoResep")
         Dim page As WebPage = OpenFromMenu("/InformasiResep.aspx")
         Assert.Contains(">RS DRAVANIX<", page.Html)
-        Dim waiting As String = page.Html.Substring(0, page.Html.IndexOf("Resep Selesai"))
-        Assert.Contains(">RJ15-0002</td><td>RJ</td>", waiting)
-        Assert.Contains(">RJ15-0003</td><td>RJ</td>", page.Html.Substring(waiting.Length))
+        Assert.Contains(">" & noResep & "</td><td>RJ</td>", page.Html.Substring(0, page.Html.IndexOf("Resep Selesai")))
+        Assert.DoesNotContain(">RJ15-0002<", page.Html)
+        Dim board As WebPage = OpenFromMenu("/status_resep.aspx")
+        board.Submit("__EVENTTARGET", RowLink(board, "gridOnProgressedResep", noResep))
+        page = OpenFromMenu("/InformasiResep.aspx")
+        Assert.Contains(">" & noResep & "</td><td>RJ</td>", page.Html.Substring(page.Html.IndexOf("Resep Selesai")))
     End Sub
 
     <Fact>
     Public Sub StatusBoardMovesAPrescriptionFromProcessToDone()
         Dim page As WebPage = OpenFromMenu("/status_resep.aspx")
-        page.PostBack("__EVENTTARGET", RowLink(page, "gridOnProgressedResep", "RJ15-0001"))
+        Assert.DoesNotContain(">RJ15-0001<", page.Html)
+        page.Submit("calTglResep$txtDate", "01-12-2026", "ddlAsalPasien", "RI", "__EVENTTARGET", "lbtnRefreshResep")
+        Assert.DoesNotContain(">RJ15-0001<", page.Html)
+        page.Submit("ddlAsalPasien", "RJ", "__EVENTTARGET", "lbtnRefreshResep")
+        page.Submit("__EVENTTARGET", RowLink(page, "gridOnProgressedResep", "RJ15-0001"))
         Dim done As String = page.Html.Substring(page.Html.IndexOf("Resep Selesai"))
         Assert.Contains(">RJ15-0001</span>", done)
         Assert.DoesNotContain(">RJ15-0001</span>", page.Html.Substring(0, page.Html.Length - done.Length))
