@@ -108,6 +108,7 @@ Public Class ReportsTests
     <Fact>
     Public Sub OutpatientPriceInformationShowsAnItemAndTheItemsOfALetter()
         Dim page As WebPage = OpenFromMenu(PriceRJ)
+        Assert.Contains("<option selected=""selected"" value=""RJ"">", page.Html)
         page.PostBack("__EVENTTARGET", "txtKodeItem", "txtKodeItem", "VIT0000152", "ddlKelas", "RJ")
         Assert.Contains(">VITAMIN B KOMPLEKS 15<", page.Html)
         Assert.Matches("value=""2,600.00""[^>]*name=""txtRJ""", page.Html)
