@@ -219,6 +219,11 @@ Public Class PurchasingTests
         Assert.Equal("148,000.00", page.Field("lblTotal"))
         Post(page, "!CSSToolbar$lbtnApprove")
         Assert.True(IsPosted(page))
+        page.Open(Pembelian & "PembelianTunai/retur.aspx")
+        Post(page, "txtNoBPB", noBukti, "!txtNoBPB")
+        Post(page, "btnSalinRetur", "Salin dari pembelian")
+        Assert.Equal("1", page.Field("gridSalinPembelian$ctl01$txtQtySisa"))
+        Assert.Equal("0", page.Field("gridSalinPembelian$ctl02$txtQtySisa"))
     End Sub
 
     <Fact>
@@ -251,6 +256,7 @@ Public Class PurchasingTests
         Assert.Equal(2, orders.Count)
         page.Open(Pembelian & "PurchaseOrder/po.aspx?id=" & orders(0).Groups(1).Value)
         Assert.Contains(">Parasetamol 500 mg tablet<", page.Html)
+        Assert.Contains(">50,000.00<", page.Html)
     End Sub
 
     <Fact>
@@ -291,9 +297,18 @@ Public Class PurchasingTests
         page.Open(Pembelian & "ReturPembelian/returPemb.aspx")
         Post(page, "txtNoBPB", "BP25000040", "!txtNoBPB")
         Post(page, "!gridRetur$ctl00$__lbtnAddNewRow")
-        Post(page, "Retur_AddNewRow_txtKodeItem", "BLI0000002", "!Retur_AddNewRow_txtKodeItem")
-        Post(page, "Retur_AddNewRow_txtKuantitas", "101", "Retur_btnAddNewRow", "Simpan Item")
-        Assert.Contains("Jumlah Qty Retur tidak boleh lebih dari Qty Penerimaan !", page.Html)
+        For Each qty As String In {"60", "41"}
+            Post(page, "Retur_AddNewRow_txtKodeItem", "BLI0000002", "!Retur_AddNewRow_txtKodeItem")
+            Post(page, "Retur_AddNewRow_txtKuantitas", qty, "Retur_btnAddNewRow", "Simpan Item")
+            Assert.Equal(qty = "41", page.Html.Contains("Jumlah Qty Retur tidak boleh lebih dari Qty Penerimaan !"))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ReceiptLinesAreLookedUpForAReturn()
+        Dim page As WebPage = WebPage.LogIn()
+        page.Open("/Web/searchresults2.aspx?bt=fcnttrm&fn=kdbarang&sv=&bpb=BP25000040")
+        Assert.Contains("CloseWindow(new Array(&#39;7d7a1f3e-0b1c-4b8e-9a51-2f6c3f0e4a02&#39;, &#39;Amoksisilin 500 mg kapsul&#39;))", page.Html)
     End Sub
 
     <Fact>

@@ -210,13 +210,14 @@ Public Class StockTests
         page.Submit("__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G01")
         page.Submit("__EVENTTARGET", "txtKodeBarang", "txtKodeBarang", "I13OBAT1")
         Assert.Contains(">200<", page.Html)
-        page.Submit("lblQtyStOpname", "-5", "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        page.Submit("lblQtyStOpname", "-5", "ddlKeterangan", "SLSH", "__EVENTTARGET", "CSSToolbar$lbtnSave")
         Dim noAdjust As String = page.Field("txtNoAdjust")
         Assert.StartsWith("AD", noAdjust)
         Assert.Equal("-5.00", page.Field("lblQtyStOpname"))
         page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
         page.Submit("__EVENTTARGET", "txtNoAdjust", "txtNoAdjust", noAdjust)
         Assert.Contains("SUDAH DIPOSTING", page.Html)
+        Assert.Contains("<option selected=""selected"" value=""SLSH"">", page.Html)
     End Sub
 
     <Fact>

@@ -77,6 +77,11 @@ Public Class UtilitiesTests
         PostTicked(page, {"AMO0000001", "PAR0000001"}, "__EVENTTARGET", "CSSToolbar$lbtnSave")
         Assert.DoesNotContain("AMO0000001", page.Html)
         Assert.DoesNotContain("PAR0000001", page.Html)
+        Using d As New DRAVANIX.BussinessRules.diskonSupplier()
+            d.KdSupplier = "S01" : d.KdBarang = "AMO0000001"
+            d.SelectOne()
+            Assert.Equal(5.0, d.Diskon.Value)
+        End Using
     End Sub
 
     <Fact>
@@ -85,6 +90,11 @@ Public Class UtilitiesTests
         PostTicked(page, {"AMO0000001", "PAR0000001"}, "__EVENTTARGET", "CSSToolbar$lbtnSave")
         Assert.DoesNotContain("AMO0000001", page.Html)
         Assert.DoesNotContain("PAR0000001", page.Html)
+        Using item As New DRAVANIX.BussinessRules.inventoryItem()
+            item.KdBarang = "PAR0000001"
+            item.SelectOne()
+            Assert.Equal(450D, item.Hargadsr.Value)
+        End Using
     End Sub
 
     <Fact>
@@ -101,6 +111,8 @@ Public Class UtilitiesTests
         PostTicked(page, {"PO14000002"}, "btnClosePO", "Tutup PO")
         Assert.DoesNotContain("PO14000002", page.Html)
         Assert.Contains("PO14000001", page.Html)
+        page.Submit("ddlStatusPO", "C", "__EVENTTARGET", "CSSToolbar$lbtnNew")
+        Assert.Contains("PO14000002", page.Html)
     End Sub
 
     <Fact>
@@ -166,7 +178,9 @@ Public Class UtilitiesTests
         page.Submit("__EVENTTARGET", "ddlKeGudang", "ddlKeGudang", "G14")
         page.Submit("btnHitungReorder", "Hitung Reorder")
         PostTicked(page, {"AMO0000001", "PAR0000001"}, "btnGenDistribusi", "Buat Distribusi")
-        Assert.Matches("Proses ReOrder Distribusi berhasil. No. Distribusi baru : <a[^>]*><B>\w+</B>", page.Html)
+        Dim number As String = Regex.Match(page.Html, "Proses ReOrder Distribusi berhasil. No. Distribusi baru : <a[^>]*><B>(\w+)</B>").Groups(1).Value
+        page.Open(Regex.Match(page.Html, "var url = '(/Web/secure/transaksi/Farmasi/DistribusiBarang/Distribusi\.aspx\?id=)'").Groups(1).Value & number)
+        Assert.Equal(number, page.Field("txtNodistribusi"))
     End Sub
 
     <Fact>
@@ -220,6 +234,9 @@ Public Class UtilitiesTests
     <Fact>
     Public Sub InpatientPrescriptionsAndReturnsAreVerified()
         Dim page As WebPage = Open(Utl & "VerifikasiResepRI/Verifikasi.aspx")
+        page.Submit("caltglawal$txtDate", "01-03-2026", "caltglakhir$txtDate", "05-03-2026", "__EVENTTARGET", "lBtnRefresh")
+        Assert.DoesNotContain("RI14B00001", page.Html)
+        page.Submit("caltglakhir$txtDate", "06-03-2026", "__EVENTTARGET", "lBtnRefresh")
         PostTicked(page, {"RI14R00001", "RI14R00002", "RI14B00001"}, "btnProses", "Verifikasi")
         Assert.DoesNotContain("RI14R0000", page.Html)
         Assert.DoesNotContain("RI14B00001", page.Html)

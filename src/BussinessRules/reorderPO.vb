@@ -263,8 +263,7 @@ Public Class reorderPO
                         1, 0, "", DataRowVersion.Proposed, _bbonus))
                         .Add(New SqlParameter("@nominta", SqlDbType.Char, 10, ParameterDirection.Input, False, _
                         0, 0, "", DataRowVersion.Proposed, New SqlString(String.Empty)))
-                        ' @curharga2 is always sent as 1.
-                        .AddWithValue("@curharga2", 1)
+                        .AddWithValue("@curharga2", _hargaBsr)
                     End With
 
                     sqlComm.ExecuteNonQuery()

@@ -1,9 +1,12 @@
 ' Stand-in for Microsoft SQL Server and the DRAVANIX stored procedures: what the real procedures compute or
 ' join in their answers. A table may have computed columns (data file: compute), a view's rows are those of
 ' another table with columns of its own (view, filter); both are worked out, as System.Data.DataColumn
-' expressions, over the tables held in memory and the relations the data file declares (relation).
+' expressions, over the tables held in memory and the relations the data file declares (relation). A view's
+' compute and filter lines may also use DAYS(<expression>): the days from that date to today, as
+' DATEDIFF(day, <expression>, GETDATE()) counts them (NULL when it is no date).
 Imports System.Collections.Generic
 Imports System.Data
+Imports System.Text.RegularExpressions
 
 Namespace SqlServerStandIn
 
@@ -55,10 +58,10 @@ Namespace SqlServerStandIn
                 ' A view's columns are expressions over the base row, added under names of their own.
                 For Each c As Computed In own
                     names.Add("view:" & c.Name)
-                    dt.Columns.Add("view:" & c.Name, ClrType(c.Type), c.Expression)
+                    dt.Columns.Add("view:" & c.Name, ClrType(c.Type), WithDays(dt, c.Expression))
                 Next
                 Dim filter As String = Nothing
-                If Filters.TryGetValue(t.Name, filter) Then dt.Columns.Add("view:filter", GetType(Boolean), filter)
+                If Filters.TryGetValue(t.Name, filter) Then dt.Columns.Add("view:filter", GetType(Boolean), WithDays(dt, filter))
                 t.Rows.Clear()
                 For Each r As DataRow In dt.Rows
                     If filter IsNot Nothing AndAlso Not (TypeOf r("view:filter") Is Boolean AndAlso CBool(r("view:filter"))) Then Continue For
@@ -76,6 +79,19 @@ Namespace SqlServerStandIn
                 Next
             End If
         End Sub
+
+        ''' <summary>The expression with each DAYS(expression) in it replaced by a column of dt that holds those
+        ''' days for each row.</summary>
+        Private Function WithDays(ByVal dt As DataTable, ByVal expression As String) As String
+            Return Regex.Replace(expression, "\bDAYS\(((?:[^()]|\([^()]*\))*)\)", Function(m As Match)
+                Dim source As DataColumn = dt.Columns.Add("days:" & dt.Columns.Count, GetType(Object), m.Groups(1).Value)
+                Dim days As DataColumn = dt.Columns.Add("days:" & dt.Columns.Count, GetType(Integer))
+                For Each r As DataRow In dt.Rows
+                    If TypeOf r(source) Is Date Then r(days) = CInt((Date.Today - CDate(r(source)).Date).TotalDays)
+                Next
+                Return "[" & days.ColumnName & "]"
+            End Function, RegexOptions.IgnoreCase)
+        End Function
 
         Private Function ValueCell(ByVal v As Object, ByVal type As SqlType) As Cell
             Return New Cell With {.Type = type, .Value = If(v Is DBNull.Value, Nothing, Engine.Convert(v, type))}

@@ -31,7 +31,7 @@ Namespace Web.secure.utilities.ReOrderDist
 		Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 			Dim script As New StringBuilder()
 			script.Append("<script language=JavaScript> function opendist(querystring){" & System.Environment.NewLine)
-			script.Append("var url = '" & Me.UrlBase & "/secure/transaksi/Farmasi/DistribusiBarang/distribusi.aspx?id='+querystring;" & System.Environment.NewLine)
+			script.Append("var url = '" & Me.UrlBase & "/secure/transaksi/Farmasi/DistribusiBarang/Distribusi.aspx?id='+querystring;" & System.Environment.NewLine)
 			script.Append("var hwnd = window.open(url, '_blank', 'status=yes,toolbar=no,menubar=no,location=no,resizable=yes,scrollbars=yes');" & "}" & "<" & "/" & "script>")
 
 			' This runs on every request, postbacks included, because the links to new
