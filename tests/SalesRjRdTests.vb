@@ -1,4 +1,6 @@
+Imports System.Data.SqlClient
 Imports System.Text.RegularExpressions
+Imports DRAVANIX.Common
 Imports Xunit
 
 ''' <summary>
@@ -78,6 +80,35 @@ Public Class SalesRjRdTests
         Assert.Contains("^FDPro: " & patient, text.Substring(text.LastIndexOf(noResep)))
     End Sub
 
+    ''' <summary>A quantity typed in the add-row panel works out the line's result and total; another location
+    ''' shows the item's stock there (warehouse G15 of the report data: VIT0000152 holds 80 at L15B).</summary>
+    Private Shared Sub QuantityAndLocationFillTheAddRow(ByVal folderAndPage As String, ByVal noBukti As String, ByVal noReg As String)
+        Dim page As WebPage = OpenSale(folderAndPage, noBukti, noReg)
+        page.Submit("__EVENTTARGET", "gridResep$ctl00$_lbtnAddNewRow")
+        page.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", "PCT0000701")
+        page.Submit("__EVENTTARGET", "AddNewRow_txtJumlahObat", "AddNewRow_txtJumlahObat", "10")
+        Assert.Equal("10.00", Value(page, "AddNewRow_Hasil"))
+        Assert.Equal("10,000.00", Value(page, "AddNewRow_txtTotal"))
+        page.Submit("__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G15")
+        page.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", "VIT0000152")
+        page.Submit("__EVENTTARGET", "ddlLokasi", "ddlLokasi", "L15B")
+        Assert.Contains("id=""AddNewRow_QtyStock"">80.00<", page.Html)
+    End Sub
+
+    ''' <summary>The outpatient billing headers of a registration (what posting writes and unposting deletes).</summary>
+    Private Shared Function BillingHeaders(ByVal noReg As String) As Integer
+        Dim table As New DataTable
+        Using cn As New SqlConnection(HisConfiguration.ConnectionString), cmd As New SqlCommand("spfm_History_SelectForTransDtNull_pm", cn)
+            cmd.CommandType = CommandType.StoredProcedure
+            cmd.Parameters.AddWithValue("@md_noreg", noReg)
+            cmd.Parameters.AddWithValue("@md_kdpmedis", HisConfiguration.SetVar_kdpmedisFarmasi)
+            Using adapter As New SqlDataAdapter(cmd)
+                adapter.Fill(table)
+            End Using
+        End Using
+        Return table.Rows.Count
+    End Function
+
     Private Shared Function SrcFolder() As String
         Dim dir As New IO.DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
         Do Until IO.File.Exists(IO.Path.Combine(dir.FullName, "src", "DRAVANIX.vbproj"))
@@ -101,6 +132,12 @@ Public Class SalesRjRdTests
     <Fact>
     Public Sub RjPrescriptionIsSoldPostedAndReadBack()
         SellPostAndReadBack(RJ & "reseprj.aspx", "RJ7-B0001", "RJ7-0001", "19,000.00")
+        Assert.Equal(0, BillingHeaders("RJ7-0001"))
+    End Sub
+
+    <Fact>
+    Public Sub RjQuantityAndLocationFillTheAddRow()
+        QuantityAndLocationFillTheAddRow(RJ & "reseprj.aspx", "RJ7-B0001", "RJ7-0001")
     End Sub
 
     <Fact>
@@ -158,6 +195,11 @@ Public Class SalesRjRdTests
     <Fact>
     Public Sub RdPrescriptionIsSoldPostedAndReadBack()
         SellPostAndReadBack(RD & "reseprd.aspx", "RD7-B0001", "RD7-0001", "19,000.00")
+    End Sub
+
+    <Fact>
+    Public Sub RdQuantityAndLocationFillTheAddRow()
+        QuantityAndLocationFillTheAddRow(RD & "reseprd.aspx", "RD7-B0001", "RD7-0001")
     End Sub
 
     <Fact>
