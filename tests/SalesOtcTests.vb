@@ -49,6 +49,7 @@ Public Class SalesOtcTests
         again.Submit("__EVENTTARGET", "txtNoResep", "txtNoResep", noResep)
         Assert.Equal("4,500.00", again.Field("lblTotal"))
         Assert.Contains("I9OBAT1", again.Html)
+        Assert.Matches("_lblNamaItem[^>]*>PARASETAMOL 500 TAB<", again.Html)
         Assert.Contains("I9OBAT2", again.Html)
         Assert.Matches(PostedBox, again.Html)
     End Sub
@@ -73,7 +74,9 @@ Public Class SalesOtcTests
         page.Submit("btnRightPanelPrintEtiket.x", "1", "btnRightPanelPrintEtiket.y", "1")
         Assert.Equal(HttpStatusCode.OK, page.Status)
         Dim spool As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "src", "App_Data", "spool", "LABEL9")
-        Assert.Contains("^FO430,41^FD" & noResep & "^FS", File.ReadAllText(spool))
+        Dim text As String = File.ReadAllText(spool)
+        Assert.Contains("^FO430,41^FD" & noResep & "^FS", text)
+        Assert.Contains("^FDPARASETAMOL 500 TAB^FS", text.Substring(text.LastIndexOf(noResep)))
     End Sub
 
     <Fact>
@@ -92,13 +95,23 @@ Public Class SalesOtcTests
 
     <Fact>
     Public Sub CashierTakesACashPaymentOfAPostedSaleAndVoidsIt()
+        Dim noResep As String = SavedSale(True)
         Dim page As WebPage = WebPage.LogIn()
-        page.Open(Cashier & "?i=" & SavedSale(True))
+        page.Open(Cashier & "?i=" & noResep)
         Assert.Equal("4,500.00", page.Field("txtPembayaranPasien_Akhir"))
         page.Submit("txtTotalPembayaranCash", "5000", "__EVENTTARGET", "CSSToolbar$lbtnSave")
-        Assert.NotEqual("", page.Field("txtNobayar"))
+        Dim noBayar As String = page.Field("txtNobayar")
+        Assert.NotEqual("", noBayar)
+        Dim paid As WebPage = WebPage.LogIn()
+        paid.Open(Cashier)
+        paid.Submit("__EVENTTARGET", "txtNobayar", "txtNobayar", noBayar)
+        Assert.Equal("0.00", paid.Field("txtSisaPasien"))
         page.Submit("__EVENTTARGET", "CSSToolbar$lbtnVoid")
         Assert.Contains("PEMBAYARAN INI SUDAH DIBATALKAN", page.Html)
+        ' The voided payment no longer counts: the sale is paid again.
+        page.Open(Cashier & "?i=" & noResep)
+        page.Submit("txtTotalPembayaranCash", "5000", "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        Assert.NotEqual("", page.Field("txtNobayar"))
     End Sub
 
     <Fact>
@@ -138,6 +151,7 @@ Public Class SalesOtcTests
         page.Submit("__EVENTTARGET", "txtNoBukti", "txtNoBukti", noBukti)
         Assert.Equal("7,040.00", page.Field("lblTotal"))
         Assert.Contains("I9OBAT2", page.Html)
+        Assert.Matches("_lblNamaItem[^>]*>AMOXICILLIN 500 KAP<", page.Html)
         Assert.Matches(PostedBox, page.Html)
     End Sub
 End Class
