@@ -75,6 +75,10 @@ Public Class SalesRiTests
         Assert.Contains("CEFTRIAXONE 1 G INJ", again.Html)
         Assert.Contains("OMEPRAZOLE 20 KAP", again.Html)
         Assert.True(Posted(again))
+        ' A list row with the prescription number and no receipt number opens that prescription.
+        again.Open(RI & "resepri.aspx?nr=RI8-REG01&nb=&no=&kl=&nt=" & noResep & "&app=RI")
+        Assert.Equal(noResep, again.Field("txtNoResep"))
+        Assert.Equal("34,000.00", again.Field("lblTotal"))
     End Sub
 
     <Fact>
@@ -120,6 +124,10 @@ Public Class SalesRiTests
         page.Submit("rdbEtiket", "LABEL8", "btnRightPanelPrintEtiket.x", "1", "btnRightPanelPrintEtiket.y", "1")
         Dim spool As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "src", "App_Data", "spool", "LABEL8")
         Assert.Contains("^FO430,21^FD" & noResep & "^FS", File.ReadAllText(spool))
+        Dim luar As String = Path.Combine(Path.GetDirectoryName(spool), "ETIKET-LUAR-RI")
+        Dim printed As Long = If(File.Exists(luar), New FileInfo(luar).Length, 0)
+        page.Submit("btnObatDalamLuar", "Etiket Obat Dalam/Luar")
+        Assert.Contains("OMEPRAZOLE 20 KAP", File.ReadAllText(luar).Substring(CInt(printed)))
     End Sub
 
     <Fact>

@@ -130,7 +130,7 @@ Namespace SqlServerStandIn
                                 route.Params.Add(New KeyValuePair(Of String, Integer)(args(0), Integer.Parse(args(1), CultureInfo.InvariantCulture)))
                             End If
                         Case "result"
-                            If route Is Nothing OrElse args.Length < 2 OrElse args.Length > 3 Then Throw New FormatException("result <name> <column>[+<column>...] | result <name> <Table>.<column> <key column>[=<its column there>] (in a proc section)")
+                            If route Is Nothing OrElse args.Length < 2 OrElse args.Length > 3 Then Throw New FormatException("result <name> <column>[+<column>...] | result <name> <Table>.<column> [<key column>[=<its column there>]] (in a proc section)")
                             route.Results.Add(New KeyValuePair(Of String, String())(args(0), If(args.Length = 3, New String() {args(1), args(2)}, New String() {args(1)})))
                         Case Else
                             Throw New FormatException("unknown statement '" & word & "'")

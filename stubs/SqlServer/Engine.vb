@@ -724,7 +724,8 @@ Namespace SqlServerStandIn
 
         ''' <summary>Appends the route's result columns to the answer of a select, per row: one column copies that
         ''' column; several (a+b) hold their sum (a column the answer lacks, or NULL, counts 0); Table.column with a
-        ''' key column k (or k=kt) takes that column of the first row of Table whose k (kt) has this row's k.</summary>
+        ''' key column k (or k=kt) takes that column of the first row of Table whose k (kt) has this row's k; without
+        ''' a key, that column of the first row of Table (datars.nmrs).</summary>
         Private Sub AddResults(ByVal o As Outcome, ByVal proc As String)
             Dim r As Route = Nothing
             If o.Sets.Count = 0 OrElse Not Routes.TryGetValue(proc, r) OrElse r.Results.Count = 0 Then Return
@@ -732,6 +733,7 @@ Namespace SqlServerStandIn
             Dim number As New SqlType(SqlKind.Float)
             For Each result As KeyValuePair(Of String, String()) In r.Results
                 Dim spec As String() = result.Value
+                Dim firstRow As Boolean = spec.Length = 1 AndAlso spec(0).Contains(".")
                 Dim sources As New List(Of Integer)
                 Dim keyHere As String = If(spec.Length = 2, spec(1).Split("="c)(0), Nothing)
                 Dim keyThere As String = If(spec.Length = 2, spec(1).Split("="c).Last(), Nothing)
@@ -741,7 +743,7 @@ Namespace SqlServerStandIn
                 Dim other As Table = Nothing
                 Dim otherColumn As String = Nothing
                 Dim type As SqlType = number
-                If spec.Length = 2 Then
+                If spec.Length = 2 OrElse firstRow Then
                     Dim dot As Integer = spec(0).IndexOf("."c)
                     Tables.TryGetValue(spec(0).Substring(0, dot), other)
                     otherColumn = spec(0).Substring(dot + 1)
@@ -753,7 +755,9 @@ Namespace SqlServerStandIn
                 rs.Names.Add(result.Key) : rs.Types.Add(type)
                 For i As Integer = 0 To rs.Rows.Count - 1
                     Dim value As Object = Nothing
-                    If spec.Length = 2 Then
+                    If firstRow Then
+                        If other IsNot Nothing AndAlso other.Rows.Count > 0 AndAlso other.Rows(0).ContainsKey(otherColumn) Then value = Convert(other.Rows(0)(otherColumn).Value, type)
+                    ElseIf spec.Length = 2 Then
                         Dim key As Object = If(sources(0) >= 0, rs.Rows(i)(sources(0)), Nothing)
                         If other IsNot Nothing AndAlso key IsNot Nothing Then
                             Dim match As Dictionary(Of String, Cell) = other.Rows.Find(Function(x) x.ContainsKey(keyThere) AndAlso SameValue(x(keyThere).Value, key))

@@ -75,7 +75,7 @@ End Sub
             Me.txtNoJO.Text = _nojo.Trim
             Me.txtKdLayan.Text = _kdlayan.Trim
 
-            If Me.OpenByNobukti = True Then
+            If Len(_nobuktiri.Trim) > 0 AndAlso Me.OpenByNobukti = True Then
                 Me._OpenRegistrasiRI()
                 OpenResep()
             End If
