@@ -32,10 +32,13 @@ Public Class BusinessRulesTests
     <Fact>
     Public Sub PostingTypeOfTheReturnPageReachesThePrescriptionReturnPosting()
         Dim noBukti As String = "RT" & DateTime.Now.ToString("HHmmssfff")
+        Execute("spfm_ReturResepHd_Insert", New SqlParameter("@nobukti", noBukti), New SqlParameter("@kdgudang", "G01"), New SqlParameter("@kdlokasi", "L01"))
+        Execute("spfm_ReturResepDt_Insert", New SqlParameter("@nobukti", noBukti), New SqlParameter("@kdbarang", noBukti), New SqlParameter("@qtysatuan", 3.0))
         Using history As New History
             Assert.True(history.DoPosting(transType.PostingReturRadjualRsp, noBukti))
         End Using
-        Assert.Equal(1, Rows("spfm_History_ReturRsp_SelectByNoBukti", New SqlParameter("@snobukti", noBukti)).Rows.Count)
+        Dim stock As DataTable = Rows("spfm_SaldoInventoryByGdLokasi", New SqlParameter("@skdBarang", noBukti), New SqlParameter("@skdgudang", "G01"), New SqlParameter("@skdlokasi", "L01"))
+        Assert.Equal(3.0, CDbl(stock.Rows(0)("saldo")))
     End Sub
 
     <Fact>

@@ -52,10 +52,12 @@ Public Class ReceivingTests
     <Fact>
     Public Sub ReceiptOfTwoOrderLinesIsSavedPostedAndReadBack()
         Dim supplier As String = NewOrder("I12OB01", "VIAL", "1", "10", "I12OB02", "BOX", "100", "5")
+        Dim before() As Double = {WebPage.Stock("I12OB01", "G01"), WebPage.Stock("I12OB02", "G01")}
         Dim page As WebPage = ReceiveOrder(supplier, "10", "B-OB1", "31-12-2027", "5", "B-OB2", "30-06-2027")
         Dim noTerima As String = page.Field("txtNoPenerimaan")
         Assert.Matches("^TR\d{8}$", noTerima)
         page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        Assert.Equal({before(0) + 10, before(1) + 5 * 100}, {WebPage.Stock("I12OB01", "G01"), WebPage.Stock("I12OB02", "G01")})
 
         Dim again As WebPage = WebPage.LogIn()
         Assert.Contains("href=""" & Receipt & """", again.Html)

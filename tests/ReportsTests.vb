@@ -100,7 +100,7 @@ Public Class ReportsTests
     Public Sub InpatientPriceInformationShowsAPriceColumnPerRoomClass()
         Dim page As WebPage = OpenFromMenu("/Web/InformasiHargaRI.aspx")
         page.PostBack("__EVENTTARGET", Letter(page, "V"))
-        Assert.Matches(">Rawat Jalan</td><td>VIP 15</td><td>Kelas 15</td>", page.Html)
+        Assert.Matches("<tr>\s*<td>kode</td><td>nama</td><td>satuan</td><td>hna\+ppn</td><td>[^<]*</td>.*>Rawat Jalan</td><td>VIP 15</td><td>Kelas 15</td>", page.Html)
         Assert.Matches(">VIT0000151</td><td>VITAMIN C 500 TAB15</td><td>TAB</td><td>1100.00</td>.*<td>1100.00</td><td>1430.00</td><td>1210.00<", page.Html)
         Assert.Matches(">VIT0000152</td><td>VITAMIN B KOMPLEKS 15</td><td>TAB</td><td>2200.00</td>.*<td>2200.00</td><td>2860.00</td><td>2420.00<", page.Html)
     End Sub
@@ -128,11 +128,13 @@ Public Class ReportsTests
     Public Sub ItemInformationShowsTheStockAndTheRecomputedStockCost()
         OpenFromMenu("/Web/InformasiHarga.aspx").PostBack("btnCountHpr", "Hitung HPR")
         Dim page As WebPage = OpenFromMenu(ItemInfo)
-        page.PostBack("__EVENTTARGET", "txtKdGudangA", "txtKdGudangA", "G15")
+        page.Submit("__EVENTTARGET", "txtKdGudangA", "txtKdGudangA", "G15")
         Assert.Contains("value=""Gudang Laporan 15""", page.Html)
-        page.PostBack("btnQuery", "Tampilkan", "txtKdGudangA", "000", "txtKdGudangB", "ZZZ")
+        page.Submit("btnQuery", "Tampilkan", "ddlLokasiB", "L15B")
         Assert.Contains(">G15</td><td>L15A</td><td>VIT0000151</td><td>VITAMIN C 500 TAB15</td><td>TAB</td><td>120</td><td>1,050.00<", page.Html)
         Assert.Contains(">G15</td><td>L15B</td><td>VIT0000152</td><td>VITAMIN B KOMPLEKS 15</td><td>TAB</td><td>80</td><td>2,000.00<", page.Html)
+        page.Submit("btnQuery", "Tampilkan", "txtKdBarangA", "VIT0000152", "txtKdBarangB", "VIT0000152")
+        Assert.Equal(1, Regex.Matches(page.Html, "<td>G\w+</td><td>L\w+</td>").Count)
     End Sub
 
     <Fact>

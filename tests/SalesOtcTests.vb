@@ -40,8 +40,10 @@ Public Class SalesOtcTests
 
     <Fact>
     Public Sub OtcSaleOfTwoLinesIsSavedPostedAndReadBack()
+        Dim before() As Double = {WebPage.Stock("I9OBAT1", "G01"), WebPage.Stock("I9OBAT2", "G01")}
         Dim noResep As String = SavedSale(True)
         Assert.NotEqual("", noResep)
+        Assert.Equal({before(0) - 2, before(1) - 1}, {WebPage.Stock("I9OBAT1", "G01"), WebPage.Stock("I9OBAT2", "G01")})
 
         Dim again As WebPage = WebPage.LogIn()
         Assert.Contains("href=""/Web/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObat/resepBebas.aspx""", again.Html)
@@ -57,10 +59,12 @@ Public Class SalesOtcTests
     Public Sub PostedOtcSaleIsUnposted()
         Dim page As WebPage = WebPage.LogIn()
         page.Open(Otc)
+        Dim before As Double = WebPage.Stock("I9OBAT1", "G01")
         page.Submit("__EVENTTARGET", "txtNoResep", "txtNoResep", SavedSale(True))
         Assert.Matches(PostedBox, page.Html)
         page.Submit("btnUnposting", "Batal Posting")
         Assert.DoesNotMatch(PostedBox, page.Html)
+        Assert.Equal(before, WebPage.Stock("I9OBAT1", "G01"))
         Assert.Contains("Anda harus posting transaksi untuk membatalkan posting", page.Html)
     End Sub
 

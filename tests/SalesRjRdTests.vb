@@ -46,9 +46,11 @@ Public Class SalesRjRdTests
         Assert.Equal({"PCT0000701", "AMX0000702", "VTC0000703"}, ItemCodes(page))
         page.Submit("gridResep$ctl03$__ibtnDelete.x", "1", "gridResep$ctl03$__ibtnDelete.y", "1")
         Assert.Equal({"PCT0000701", "AMX0000702"}, ItemCodes(page))
+        Dim before As Double = WebPage.Stock("PCT0000701", "G01")
         page.Submit("btnDone", "Selesai")
         page.Submit("__EVENTTARGET", "CSSToolbar$lbtnSave")
         page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        Assert.Equal(before - 10, WebPage.Stock("PCT0000701", "G01"))
 
         Dim again As WebPage = WebPage.LogIn()
         again.Open(folderAndPage & "?nb=&nt=" & noResep & "&no=&kl=&nr=")
@@ -58,6 +60,7 @@ Public Class SalesRjRdTests
         Assert.Equal(total, Value(again, "lblTotal"))
         again.Submit("__EVENTTARGET", "CSSToolbar$lbtnVoid")
         Assert.DoesNotContain("checked=""checked""", Regex.Match(again.Html, "<input id=""chkPosting""[^>]*>").Value)
+        Assert.Equal(before, WebPage.Stock("PCT0000701", "G01"))
     End Sub
 
     Private Shared Sub UnknownItemIsRefused(ByVal folderAndPage As String, ByVal noBukti As String, ByVal noReg As String)
@@ -140,7 +143,7 @@ Public Class SalesRjRdTests
     Public Sub RjQuantityAboveTheStockIsRefused()
         Dim page As WebPage = OpenSale(RJ & "reseprj.aspx", "RJ7-B0001", "RJ7-0001")
         AddLine(page, "PCT0000701", "600")
-        Assert.Contains("Parasetamol 500 mg pada gudang dan lokasi ini hanya ada 500, tidak mencukupi untuk transaksi ini", page.Html)
+        Assert.Contains("Parasetamol 500 mg pada gudang dan lokasi ini hanya ada " & WebPage.Stock("PCT0000701", "G01") & ", tidak mencukupi untuk transaksi ini", page.Html)
     End Sub
 
     <Fact>

@@ -131,12 +131,14 @@ Public Class StockTests
 
     <Fact>
     Public Sub DistributionOfTwoItemsIsSavedPostedPrintedAndReadBack()
+        Dim before() As Double = {WebPage.Stock("I13OBAT1", "G01"), WebPage.Stock("I13OBAT2", "G13")}
         Dim page As WebPage = NewDistribution("I13OBAT1", "5", "I13OBAT2", "7")
         Dim noDist As String = page.Field("txtNodistribusi")
         Assert.StartsWith("MT", noDist)
         page.Submit("DistribusiDt_btnDone", "Selesai")
         page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
         Assert.Contains("SUDAH DIPOSTING", page.Html)
+        Assert.Equal({before(0) - 5, before(1) + 7}, {WebPage.Stock("I13OBAT1", "G01"), WebPage.Stock("I13OBAT2", "G13")})
         page.Submit("btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
         Assert.Contains("PrintPreview.aspx?rpt=89022&par=%27" & noDist & "%27", page.Html)
 
@@ -203,20 +205,37 @@ Public Class StockTests
         Assert.Contains("Maaf, Barang ini belum mempunyai harga stock", InitialStockOf(page, "I13NOHRG", "5").Html)
     End Sub
 
-    <Fact>
-    Public Sub AdjustmentIsSavedAndPosted()
+    ''' <summary>An adjustment of an item at G01/L01 by a quantity, saved and approved; the page opened
+    ''' again by its number.</summary>
+    Private Shared Function ApprovedAdjustment(ByVal item As String, ByVal qty As String) As WebPage
         Dim page As WebPage = WebPage.LogIn()
         page.Open(Adjustment)
         page.Submit("__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G01")
-        page.Submit("__EVENTTARGET", "txtKodeBarang", "txtKodeBarang", "I13OBAT1")
-        Assert.Contains(">200<", page.Html)
-        page.Submit("lblQtyStOpname", "-5", "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        page.Submit("__EVENTTARGET", "txtKodeBarang", "txtKodeBarang", item)
+        Assert.Contains(">" & WebPage.Stock(item, "G01") & "<", page.Html)
+        page.Submit("lblQtyStOpname", qty, "__EVENTTARGET", "CSSToolbar$lbtnSave")
         Dim noAdjust As String = page.Field("txtNoAdjust")
         Assert.StartsWith("AD", noAdjust)
-        Assert.Equal("-5.00", page.Field("lblQtyStOpname"))
         page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
         page.Submit("__EVENTTARGET", "txtNoAdjust", "txtNoAdjust", noAdjust)
+        Return page
+    End Function
+
+    <Fact>
+    Public Sub AdjustmentIsSavedAndPosted()
+        Dim before As Double = WebPage.Stock("I13OBAT1", "G01")
+        Dim page As WebPage = ApprovedAdjustment("I13OBAT1", "-5")
+        Assert.Equal("-5.00", page.Field("lblQtyStOpname"))
         Assert.Contains("SUDAH DIPOSTING", page.Html)
+        Assert.Equal(before - 5, WebPage.Stock("I13OBAT1", "G01"))
+    End Sub
+
+    <Fact>
+    Public Sub AdjustmentThatLeavesANegativeStockIsNotPosted()
+        Dim before As Double = WebPage.Stock("I13OBAT2", "G01")
+        Dim page As WebPage = ApprovedAdjustment("I13OBAT2", CStr(-before - 1))
+        Assert.DoesNotContain("SUDAH DIPOSTING", page.Html)
+        Assert.Equal(before, WebPage.Stock("I13OBAT2", "G01"))
     End Sub
 
     <Fact>

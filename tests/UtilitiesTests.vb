@@ -161,6 +161,20 @@ Public Class UtilitiesTests
     End Sub
 
     <Fact>
+    Public Sub StoreReorderProposesAnItemOnceItsStockIsUnderItsReorderPoint()
+        Dim stock As Double = WebPage.Stock("VTC0000703", "G01")
+        Dim page As WebPage = Open(Utl & "ReOrderSR/ReOrderSR.aspx")
+        page.Submit("btnHitungReorder", "Hitung Reorder")
+        Assert.DoesNotContain(">VTC0000703<", page.Html)
+        Dim rop As WebPage = Open("/Web/secure/master/ROP/rop.aspx?g=G01&l=L01")
+        rop.Submit("__EVENTTARGET", "lBtnAddNewRow")
+        rop.Submit("__EVENTTARGET", "ROP_AddNewRow_txtKodeBarang", "ROP_AddNewRow_txtKodeBarang", "VTC0000703")
+        rop.Submit("ROP_AddNewRow_txtStockMin", CStr(stock + 1), "ROP_AddNewRow_txtStockMax", CStr(stock + 100), "ROP_btnAddNewRow", "Simpan")
+        page.Submit("btnHitungReorder", "Hitung Reorder")
+        Assert.Matches("(?s)>VTC0000703</td>.*?<td>" & stock & "</td><td>[\d.]+</td><td><input type=""text"" value=""100""", page.Html)
+    End Sub
+
+    <Fact>
     Public Sub DistributionReorderBecomesADistribution()
         Dim page As WebPage = Open(Utl & "ReOrderDist/reorderdistribusi.aspx")
         page.Submit("__EVENTTARGET", "ddlKeGudang", "ddlKeGudang", "G14")

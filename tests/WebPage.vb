@@ -28,6 +28,16 @@ Public Class WebPage
         Return page
     End Function
 
+    ''' <summary>The stock of an item in a warehouse (its first location) as Informasi Item shows it; 0 when
+    ''' it shows none.</summary>
+    Public Shared Function Stock(ByVal item As String, ByVal gudang As String) As Double
+        Dim page As WebPage = LogIn()
+        page.Open("/Web/secure/transaksi/Farmasi/Informasi/InformasiItem/InformasiItem.aspx")
+        page.Submit("txtKdGudangA", gudang, "txtKdGudangB", gudang, "txtKdBarangA", item, "txtKdBarangB", item, "btnQuery", "Tampilkan")
+        Dim m As Match = Regex.Match(page.Html, ">" & gudang & "</td><td>[^<]*</td><td>" & item & "</td><td>[^<]*</td><td>[^<]*</td><td>([^<]*)<")
+        Return If(m.Success, Double.Parse(m.Groups(1).Value, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture), 0)
+    End Function
+
     ''' <summary>The value of the form field <paramref name="name"/> as the page shows it.</summary>
     Public Function Field(ByVal name As String) As String
         Dim tag As String = Regex.Match(Html, "<input[^>]*\sname=""" & Regex.Escape(name) & """[^>]*>").Value

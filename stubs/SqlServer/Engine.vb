@@ -391,7 +391,7 @@ Namespace SqlServerStandIn
             Next
         End Sub
 
-        Private Function Insert(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction, Optional ByVal route As Route = Nothing) As Long
+        Friend Function Insert(ByVal t As Table, ByVal params As List(Of Param), ByVal tx As Transaction, Optional ByVal route As Route = Nothing) As Long
             Dim row As New Dictionary(Of String, Cell)(StringComparer.OrdinalIgnoreCase)
             Dim taken As HashSet(Of Column) = ColumnsNamedExactly(t, params)
             For Each p As Param In params

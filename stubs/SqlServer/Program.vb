@@ -50,19 +50,26 @@
 ' declares for that procedure (type 39, their length). Other text is interpreted when it is one of these
 ' statements (words in any case, an optional ";" at the end):
 '   SELECT <item>, ... FROM <table> [[AS] <alias>] {[INNER | LEFT [OUTER]] JOIN <table> [<alias>] ON <condition>}
-'          [WHERE <condition>]
-'          item: * | <alias>.* | <operand> [[AS] <name>]; * gives the columns as a procedure's select does.
+'          [WHERE <condition>] [GROUP BY <operand>, ...] [HAVING <condition>]
+'          item: * | <alias>.* | <operand> [[AS] <name>]; * gives the columns as a procedure's select does. With
+'          GROUP BY, or an aggregate, one row per group (of all rows without GROUP BY): its aggregates over the
+'          group's rows, its other items as of the group's first row. Computed columns and views are read as
+'          a procedure reads them.
 '   UPDATE <table> SET <column> = <operand>, ... [WHERE <condition>]   (a column it does not have is added)
 '   DELETE [FROM] <table> [WHERE <condition>]
+'   INSERT [INTO] <table> [(<column>, ...)] SELECT ...   (each row of the SELECT stored as an Insert procedure
+'          stores its parameters: into the columns listed, else into those the SELECT names)
 '   operand: <column> | <alias>.<column> | @<parameter> | 'text' | N'text' | number | NULL | GETDATE() |
-'            ISNULL(<operand>, <operand>) | CONVERT(<type>, <operand>[, <style>]) (text; style 112: yyyymmdd)
-'   condition: comparisons <operand> =, <>, !=, <, >, <=, >= <operand> and <operand> IS [NOT] NULL, joined
-'            by AND and OR, in parentheses as needed. A comparison with NULL is false.
+'            ISNULL(<operand>, <operand>) | CONVERT(<type>, <operand>[, <style>]) (text; style 112: yyyymmdd) |
+'            <operand> + - * / <operand> (numbers; + joins two texts) | (<operand>) |
+'            SUM, MIN, MAX, COUNT(<operand>) (aggregates, NULLs left out) | ABS(<operand>) | CEILING(<operand>)
+'   condition: comparisons <operand> =, <>, !=, <, >, <=, >=, LIKE (% and _) <operand> and <operand> IS [NOT]
+'            NULL, joined by AND and OR, in parentheses as needed. A comparison with NULL is false.
 ' A column is found as a parameter finds it (so noresep also reads a column snoresep); an unqualified one in
 ' the first table that has it; one that the table lacks reads NULL. A table that does not exist has no
 ' rows. A value stored by UPDATE takes the column's declared type, else the type of its values so far.
 ' UPDATE and DELETE answer the rows affected. A parameter the text names that was not sent is error 137,
-' as SQL Server gives it. Anything else (several statements, DECLARE, INSERT, functions other than these)
+' as SQL Server gives it. Anything else (several statements, DECLARE, INSERT ... VALUES, other functions)
 ' is answered with no rows and 0 rows affected, and the log says it was not interpreted.
 '
 ' Columns. A parameter names a column when both names are equal (case aside) once a known type prefix,

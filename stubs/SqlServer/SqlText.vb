@@ -1,7 +1,7 @@
 ' Stand-in for Microsoft SQL Server and the DRAVANIX stored procedures: the small interpreter of the SQL
 ' text that the program sends (CommandType.Text) and of the data file's sql routes. It runs one SELECT,
-' UPDATE or DELETE statement on the tables held in memory; the forms it takes are described at the top
-' of Program.vb.
+' UPDATE, DELETE or INSERT ... SELECT statement on the tables held in memory; the forms it takes are
+' described at the top of Program.vb.
 Imports System.Collections.Generic
 Imports System.Globalization
 Imports System.Text.RegularExpressions
@@ -29,8 +29,8 @@ Namespace SqlServerStandIn
             Public Outer As Boolean
         End Class
 
-        ''' <summary>An operand (column, parameter, literal, GETDATE(), ISNULL) or a condition (comparison,
-        ''' IS [NOT] NULL, AND, OR).</summary>
+        ''' <summary>An operand (column, parameter, literal, GETDATE(), ISNULL, CONVERT, + - * /, ABS, CEILING,
+        ''' SUM/MIN/MAX/COUNT) or a condition (comparison, LIKE, IS [NOT] NULL, AND, OR).</summary>
         Private Class Expr
             Public Kind As String
             Public Qualifier As String, Name As String
@@ -55,6 +55,7 @@ Namespace SqlServerStandIn
         Private _tokens As List(Of String)
         Private _pos As Integer
         Private _params As List(Of Param)
+        Private _group As List(Of Dictionary(Of String, Cell)())   ' the rows an aggregate of a grouped SELECT adds up
 
         ''' <summary>Runs the text: one statement, optionally followed by ";". Any other text gets no rows and
         ''' 0 rows affected, and the note says why.</summary>
@@ -71,8 +72,10 @@ Namespace SqlServerStandIn
                         o = RunUpdate(tx)
                     ElseIf AcceptWord("delete") Then
                         o = RunDelete(tx)
+                    ElseIf AcceptWord("insert") Then
+                        o = RunInsert(tx)
                     Else
-                        Throw New NotInterpreted("no SELECT, UPDATE or DELETE")
+                        Throw New NotInterpreted("no SELECT, UPDATE, DELETE or INSERT")
                     End If
                     Return o
                 Catch ex As NotInterpreted
@@ -123,12 +126,28 @@ Namespace SqlServerStandIn
                 s.On = Condition()
             Loop
             Dim where As Expr = If(AcceptWord("where"), Condition(), Nothing)
+            Dim groupBy As New List(Of Expr)
+            If AcceptWord("group") Then
+                ExpectWord("by")
+                Do
+                    groupBy.Add(Operand())
+                Loop While Accept(",")
+            End If
+            Dim having As Expr = If(AcceptWord("having"), Condition(), Nothing)
             [End]()
 
+            ' Computed columns and views hold what they show now, as a procedure reads them.
+            For Each s As Source In sources
+                If s.Table IsNot Nothing Then Views.Refresh(s.Table)
+            Next
             For i As Integer = 0 To sources.Count - 1
                 If sources(i).On IsNot Nothing Then Bind(sources(i).On, sources, i)
             Next
             If where IsNot Nothing Then Bind(where, sources, sources.Count - 1)
+            For Each g As Expr In groupBy
+                Bind(g, sources, sources.Count - 1)
+            Next
+            Bind(having, sources, sources.Count - 1)
             For Each item As SelectItem In items
                 If item.E IsNot Nothing Then Bind(item.E, sources, sources.Count - 1)
             Next
@@ -188,15 +207,84 @@ Namespace SqlServerStandIn
                 o.RowsAffected = 0
                 Return o
             End If
-            For Each combo As Dictionary(Of String, Cell)() In combos
+            ' GROUP BY (or an aggregate without it): one row per group, its other items as of the group's first row.
+            Dim groups As New List(Of List(Of Dictionary(Of String, Cell)()))
+            If groupBy.Count > 0 OrElse having IsNot Nothing OrElse items.Exists(Function(x) HasAggregate(x.E)) Then
+                Dim byKey As New Dictionary(Of String, List(Of Dictionary(Of String, Cell)()))(StringComparer.OrdinalIgnoreCase)
+                If groupBy.Count = 0 Then groups.Add(New List(Of Dictionary(Of String, Cell)()))
+                For Each combo As Dictionary(Of String, Cell)() In combos
+                    Dim key As New System.Text.StringBuilder
+                    For Each g As Expr In groupBy
+                        Dim v As Object = Evaluate(g, combo)
+                        key.Append(If(v Is Nothing, ChrW(0), Engine.Text(v).TrimEnd())).Append(ChrW(1))
+                    Next
+                    Dim group As List(Of Dictionary(Of String, Cell)()) = Nothing
+                    If groupBy.Count = 0 Then
+                        group = groups(0)
+                    ElseIf Not byKey.TryGetValue(key.ToString(), group) Then
+                        group = New List(Of Dictionary(Of String, Cell)())
+                        byKey(key.ToString()) = group
+                        groups.Add(group)
+                    End If
+                    group.Add(combo)
+                Next
+            Else
+                For Each combo As Dictionary(Of String, Cell)() In combos
+                    groups.Add(New List(Of Dictionary(Of String, Cell)()) From {combo})
+                Next
+            End If
+            Dim none(sources.Count - 1) As Dictionary(Of String, Cell)
+            For Each group As List(Of Dictionary(Of String, Cell)()) In groups
+                _group = group
+                If having IsNot Nothing AndAlso Not IsTrue(having, If(group.Count > 0, group(0), none)) Then Continue For
                 Dim values(getters.Count - 1) As Object
                 For k As Integer = 0 To getters.Count - 1
-                    values(k) = getters(k)(combo)
+                    values(k) = getters(k)(If(group.Count > 0, group(0), none))
                 Next
                 rs.Rows.Add(values)
             Next
+            _group = Nothing
             o.Sets.Add(rs)
             Return o
+        End Function
+
+        ''' <summary>INSERT [INTO] table [(column, ...)] SELECT ...: each row of the SELECT becomes a row of the
+        ''' table, its values going to the columns listed (else to the columns the SELECT names), as an Insert
+        ''' procedure stores its parameters.</summary>
+        Private Function RunInsert(ByVal tx As Transaction) As Outcome
+            AcceptWord("into")
+            Dim written As String = Name()
+            While Accept(".")
+                written = Name()
+            End While
+            Dim columns As New List(Of String)
+            If Accept("(") Then
+                Do
+                    columns.Add(Name())
+                Loop While Accept(",")
+                Expect(")")
+            End If
+            ExpectWord("select")
+            Dim selected As Outcome = RunSelect()
+            Dim o As New Outcome With {.RowsAffected = 0}
+            If selected.Sets.Count = 0 Then Return o
+            Dim rs As ResultSet = selected.Sets(0)
+            If columns.Count > 0 AndAlso columns.Count <> rs.Names.Count Then Throw New NotInterpreted(columns.Count & " columns for " & rs.Names.Count & " values")
+            Dim t As Table = GetTable(written)
+            For Each values As Object() In rs.Rows
+                Dim params As New List(Of Param)
+                For k As Integer = 0 To values.Length - 1
+                    params.Add(New Param With {.Name = "@" & If(columns.Count > 0, columns(k), rs.Names(k)), .Type = rs.Types(k), .Value = values(k)})
+                Next
+                o.RowsAffected += Engine.Insert(t, params, tx)
+            Next
+            o.Note = "insert " & written & " (" & t.Name & "): " & o.RowsAffected & " row(s)"
+            Return o
+        End Function
+
+        Private Function HasAggregate(ByVal e As Expr) As Boolean
+            If e Is Nothing Then Return False
+            Return e.Kind = "agg" OrElse HasAggregate(e.A) OrElse HasAggregate(e.B)
         End Function
 
         Private Function RunUpdate(ByVal tx As Transaction) As Outcome
@@ -306,6 +394,40 @@ Namespace SqlServerStandIn
                 Case "isnull"
                     Dim v As Object = Evaluate(e.A, combo)
                     Return If(v, Evaluate(e.B, combo))
+                Case "+", "-", "*", "/"
+                    Dim a As Object = Evaluate(e.A, combo), b As Object = Evaluate(e.B, combo)
+                    If a Is Nothing OrElse b Is Nothing Then Return Nothing
+                    If e.Kind = "+" AndAlso TypeOf a Is String AndAlso TypeOf b Is String Then Return CStr(a) & CStr(b)
+                    Dim x As Double = CDbl(Engine.Convert(a, New SqlType(SqlKind.Float))), y As Double = CDbl(Engine.Convert(b, New SqlType(SqlKind.Float)))
+                    Select Case e.Kind
+                        Case "+" : Return x + y
+                        Case "-" : Return x - y
+                        Case "*" : Return x * y
+                        Case Else : Return If(y = 0, Nothing, CObj(x / y))
+                    End Select
+                Case "fn"
+                    ' ABS, CEILING of a number
+                    Dim v As Object = Evaluate(e.A, combo)
+                    If v Is Nothing Then Return Nothing
+                    Dim x As Double = CDbl(Engine.Convert(v, New SqlType(SqlKind.Float)))
+                    Return If(CStr(e.Value) = "abs", Math.Abs(x), Math.Ceiling(x))
+                Case "agg"
+                    ' SUM, MIN, MAX, COUNT of the operand over the rows of the group (NULLs left out)
+                    Dim found As New List(Of Object)
+                    If _group IsNot Nothing Then
+                        For Each c As Dictionary(Of String, Cell)() In _group
+                            Dim v As Object = Evaluate(e.A, c)
+                            If v IsNot Nothing Then found.Add(v)
+                        Next
+                    End If
+                    If CStr(e.Value) = "count" Then Return found.Count
+                    If found.Count = 0 Then Return Nothing
+                    If CStr(e.Value) = "sum" Then Return found.Sum(Function(v) CDbl(Engine.Convert(v, New SqlType(SqlKind.Float))))
+                    Dim best As Object = found(0)
+                    For Each v As Object In found
+                        If (Engine.Compare(v, best) < 0) = (CStr(e.Value) = "min") AndAlso Engine.Compare(v, best) <> 0 Then best = v
+                    Next
+                    Return best
                 Case "now"
                     Return Date.Now
                 Case "convert"
@@ -330,6 +452,7 @@ Namespace SqlServerStandIn
             Select Case e.Op
                 Case "=" : Return SameValue(a, b)
                 Case "<>", "!=" : Return Not SameValue(a, b)
+                Case "like" : Return Regex.IsMatch(Engine.Text(a).TrimEnd(), "^" & Regex.Escape(Engine.Text(b).TrimEnd()).Replace("%", ".*").Replace("_", ".") & "$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
                 Case "<" : Return Engine.Compare(a, b) < 0
                 Case ">" : Return Engine.Compare(a, b) > 0
                 Case "<=" : Return Engine.Compare(a, b) <= 0
@@ -350,6 +473,15 @@ Namespace SqlServerStandIn
                     Return New SqlType(SqlKind.DateTime)
                 Case "convert"
                     Return New SqlType(SqlKind.NVarChar)
+                Case "+", "-", "*", "/"
+                    If e.Kind = "+" AndAlso TypeOf_(e.A).IsString AndAlso TypeOf_(e.B).IsString Then Return New SqlType(SqlKind.NVarChar)
+                    Return New SqlType(SqlKind.Float)
+                Case "fn"
+                    Return New SqlType(SqlKind.Float)
+                Case "agg"
+                    If CStr(e.Value) = "count" Then Return New SqlType(SqlKind.Int)
+                    If CStr(e.Value) = "sum" Then Return New SqlType(SqlKind.Float)
+                    Return TypeOf_(e.A)
                 Case Else
                     Return e.Type
             End Select
@@ -394,7 +526,7 @@ Namespace SqlServerStandIn
         ''' <summary>The words, @parameters, numbers, 'strings' (kept with their quotes) and signs of the text.</summary>
         Private Function Tokens(ByVal sql As String) As List(Of String)
             Dim result As New List(Of String)
-            Dim rx As String = "\s+|--[^\n]*|(N?'(?:[^']|'')*'|\[[^\]]*\]|@@?\w+|\d+(?:\.\d+)?|[A-Za-z_#][\w$#]*|<>|!=|<=|>=|[=<>(),.*;\-])|(.)"
+            Dim rx As String = "\s+|--[^\n]*|(N?'(?:[^']|'')*'|\[[^\]]*\]|@@?\w+|\d+(?:\.\d+)?|[A-Za-z_#][\w$#]*|<>|!=|<=|>=|[=<>(),.*;+/\-])|(.)"
             For Each m As Match In Regex.Matches(sql, rx, RegexOptions.Singleline)
                 If m.Groups(2).Success Then Throw New NotInterpreted("'" & m.Value & "'")
                 If m.Groups(1).Success Then result.Add(m.Groups(1).Value)
@@ -497,15 +629,55 @@ Namespace SqlServerStandIn
                 ExpectWord("null")
                 Return New Expr With {.Kind = If(negated, "is not null", "is null"), .A = a}
             End If
-            Dim op As String = Peek()
-            If Array.IndexOf({"=", "<>", "!=", "<", ">", "<=", ">="}, op) < 0 Then Throw New NotInterpreted("comparison expected at '" & op & "'")
+            Dim op As String = Peek().ToLowerInvariant()
+            If Array.IndexOf({"=", "<>", "!=", "<", ">", "<=", ">=", "like"}, op) < 0 Then Throw New NotInterpreted("comparison expected at '" & op & "'")
             _pos += 1
             Return New Expr With {.Kind = "compare", .Op = op, .A = a, .B = Operand()}
         End Function
 
-        ''' <summary>column, table.column, @parameter, 'string', number, NULL, GETDATE(), ISNULL(a, b), CONVERT(type, a[, style]).</summary>
+        ''' <summary>Terms joined by + and -, each factors joined by * and /.</summary>
         Private Function Operand() As Expr
+            Dim e As Expr = Term()
+            While Peek() = "+" OrElse Peek() = "-"
+                Dim op As String = Peek()
+                _pos += 1
+                e = New Expr With {.Kind = op, .A = e, .B = Term()}
+            End While
+            Return e
+        End Function
+
+        Private Function Term() As Expr
+            Dim e As Expr = Factor()
+            While Peek() = "*" OrElse Peek() = "/"
+                Dim op As String = Peek()
+                _pos += 1
+                e = New Expr With {.Kind = op, .A = e, .B = Factor()}
+            End While
+            Return e
+        End Function
+
+        ''' <summary>column, table.column, @parameter, 'string', number, NULL, GETDATE(), ISNULL(a, b), CONVERT(type, a[, style]),
+        ''' SUM/MIN/MAX/COUNT(a), ABS(a), CEILING(a), (a).</summary>
+        Private Function Factor() As Expr
             Dim token As String = Peek()
+            If token = "(" Then
+                _pos += 1
+                Dim inner As Expr = Operand()
+                Expect(")")
+                Return inner
+            End If
+            If Array.IndexOf({"sum", "min", "max", "count"}, token.ToLowerInvariant()) >= 0 AndAlso PeekAt(1) = "(" Then
+                _pos += 2
+                Dim agg As New Expr With {.Kind = "agg", .Value = token.ToLowerInvariant(), .A = Operand()}
+                Expect(")")
+                Return agg
+            End If
+            If Array.IndexOf({"abs", "ceiling"}, token.ToLowerInvariant()) >= 0 AndAlso PeekAt(1) = "(" Then
+                _pos += 2
+                Dim fn As New Expr With {.Kind = "fn", .Value = token.ToLowerInvariant(), .A = Operand()}
+                Expect(")")
+                Return fn
+            End If
             If token.StartsWith("@") Then
                 _pos += 1
                 Return New Expr With {.Kind = "parameter", .Name = token}
