@@ -17,7 +17,7 @@ Public Class BusinessRulesTests
         End Using
     End Sub
 
-    Private Shared Function Rows(ByVal procName As String, ByVal ParamArray parameters() As SqlParameter) As DataTable
+    Friend Shared Function Rows(ByVal procName As String, ByVal ParamArray parameters() As SqlParameter) As DataTable
         Dim table As New DataTable
         Using cn As New SqlConnection(HisConfiguration.ConnectionString), cmd As New SqlCommand(procName, cn)
             cmd.CommandType = CommandType.StoredProcedure

@@ -100,16 +100,7 @@ Public Class SalesRjRdTests
 
     ''' <summary>The outpatient billing headers of a registration (what posting writes and unposting deletes).</summary>
     Private Shared Function BillingHeaders(ByVal noReg As String) As Integer
-        Dim table As New DataTable
-        Using cn As New SqlConnection(HisConfiguration.ConnectionString), cmd As New SqlCommand("spfm_History_SelectForTransDtNull_pm", cn)
-            cmd.CommandType = CommandType.StoredProcedure
-            cmd.Parameters.AddWithValue("@md_noreg", noReg)
-            cmd.Parameters.AddWithValue("@md_kdpmedis", HisConfiguration.SetVar_kdpmedisFarmasi)
-            Using adapter As New SqlDataAdapter(cmd)
-                adapter.Fill(table)
-            End Using
-        End Using
-        Return table.Rows.Count
+        Return BusinessRulesTests.Rows("spfm_History_SelectForTransDtNull_pm", New SqlParameter("@md_noreg", noReg), New SqlParameter("@md_kdpmedis", HisConfiguration.SetVar_kdpmedisFarmasi)).Rows.Count
     End Function
 
     Private Shared Function SrcFolder() As String

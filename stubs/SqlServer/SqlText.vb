@@ -425,7 +425,8 @@ Namespace SqlServerStandIn
                     If CStr(e.Value) = "sum" Then Return found.Sum(Function(v) CDbl(Engine.Convert(v, New SqlType(SqlKind.Float))))
                     Dim best As Object = found(0)
                     For Each v As Object In found
-                        If (Engine.Compare(v, best) < 0) = (CStr(e.Value) = "min") AndAlso Engine.Compare(v, best) <> 0 Then best = v
+                        Dim order As Integer = Engine.Compare(v, best)
+                        If If(CStr(e.Value) = "min", order < 0, order > 0) Then best = v
                     Next
                     Return best
                 Case "now"
@@ -666,15 +667,11 @@ Namespace SqlServerStandIn
                 Expect(")")
                 Return inner
             End If
-            If Array.IndexOf({"sum", "min", "max", "count"}, token.ToLowerInvariant()) >= 0 AndAlso PeekAt(1) = "(" Then
+            Dim fnName As String = token.ToLowerInvariant()
+            Dim fnKind As String = If(Array.IndexOf({"sum", "min", "max", "count"}, fnName) >= 0, "agg", If(Array.IndexOf({"abs", "ceiling"}, fnName) >= 0, "fn", Nothing))
+            If fnKind IsNot Nothing AndAlso PeekAt(1) = "(" Then
                 _pos += 2
-                Dim agg As New Expr With {.Kind = "agg", .Value = token.ToLowerInvariant(), .A = Operand()}
-                Expect(")")
-                Return agg
-            End If
-            If Array.IndexOf({"abs", "ceiling"}, token.ToLowerInvariant()) >= 0 AndAlso PeekAt(1) = "(" Then
-                _pos += 2
-                Dim fn As New Expr With {.Kind = "fn", .Value = token.ToLowerInvariant(), .A = Operand()}
+                Dim fn As New Expr With {.Kind = fnKind, .Value = fnName, .A = Operand()}
                 Expect(")")
                 Return fn
             End If
