@@ -94,6 +94,7 @@ Public Class UtilitiesTests
             item.KdBarang = "PAR0000001"
             item.SelectOne()
             Assert.Equal(450D, item.Hargadsr.Value)
+            Assert.Equal(45000D, item.Hargadsrb.Value)
         End Using
     End Sub
 

@@ -55,7 +55,9 @@
 '          GROUP BY, or an aggregate, one row per group (of all rows without GROUP BY): its aggregates over the
 '          group's rows, its other items as of the group's first row. Computed columns and views are read as
 '          a procedure reads them.
-'   UPDATE <table> SET <column> = <operand>, ... [WHERE <condition>]   (a column it does not have is added)
+'   UPDATE <table> SET <column> = <operand>, ... [FROM <table> [<alias>] {... JOIN ...}] [WHERE <condition>]
+'          (a column it does not have is added; with FROM, UPDATE names a table of the FROM, by its alias, and
+'          its rows are updated with the rows they join, as a SELECT joins them)
 '   DELETE [FROM] <table> [WHERE <condition>]
 '   INSERT [INTO] <table> [(<column>, ...)] SELECT ...   (each row of the SELECT stored as an Insert procedure
 '          stores its parameters: into the columns listed, else into those the SELECT names)

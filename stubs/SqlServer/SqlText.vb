@@ -109,22 +109,7 @@ Namespace SqlServerStandIn
                 items.Add(item)
             Loop While Accept(",")
             ExpectWord("from")
-            Dim sources As New List(Of Source)
-            sources.Add(TableRef())
-            Do
-                Dim outer As Boolean = False
-                If AcceptWord("left") Then
-                    AcceptWord("outer") : outer = True
-                Else
-                    AcceptWord("inner")
-                End If
-                If Not AcceptWord("join") Then Exit Do
-                Dim s As Source = TableRef()
-                s.Outer = outer
-                sources.Add(s)
-                ExpectWord("on")
-                s.On = Condition()
-            Loop
+            Dim sources As List(Of Source) = FromClause()
             Dim where As Expr = If(AcceptWord("where"), Condition(), Nothing)
             Dim groupBy As New List(Of Expr)
             If AcceptWord("group") Then
@@ -152,29 +137,7 @@ Namespace SqlServerStandIn
                 If item.E IsNot Nothing Then Bind(item.E, sources, sources.Count - 1)
             Next
 
-            ' The rows: each row of the first table, joined with the matching rows of each next table.
-            Dim combos As New List(Of Dictionary(Of String, Cell)())
-            If sources(0).Table IsNot Nothing Then
-                For Each r As Dictionary(Of String, Cell) In sources(0).Table.Rows
-                    Dim combo(sources.Count - 1) As Dictionary(Of String, Cell)
-                    combo(0) = r
-                    combos.Add(combo)
-                Next
-            End If
-            For i As Integer = 1 To sources.Count - 1
-                Dim joined As New List(Of Dictionary(Of String, Cell)())
-                Dim rows As List(Of Dictionary(Of String, Cell)) = If(sources(i).Table Is Nothing, New List(Of Dictionary(Of String, Cell)), sources(i).Table.Rows)
-                For Each combo As Dictionary(Of String, Cell)() In combos
-                    Dim matched As Boolean = False
-                    For Each r As Dictionary(Of String, Cell) In rows
-                        Dim c As Dictionary(Of String, Cell)() = CType(combo.Clone(), Dictionary(Of String, Cell)())
-                        c(i) = r
-                        If IsTrue(sources(i).On, c) Then joined.Add(c) : matched = True
-                    Next
-                    If Not matched AndAlso sources(i).Outer Then joined.Add(combo)
-                Next
-                combos = joined
-            Next
+            Dim combos As List(Of Dictionary(Of String, Cell)()) = JoinedRows(sources)
             If where IsNot Nothing Then combos = combos.FindAll(Function(c) IsTrue(where, c))
 
             ' The result set: the columns named, or every column of the tables (of one table for "a.*").
@@ -282,6 +245,54 @@ Namespace SqlServerStandIn
             Return o
         End Function
 
+        ''' <summary>The tables after FROM: the first, then each [INNER | LEFT [OUTER]] JOIN with its ON condition.</summary>
+        Private Function FromClause() As List(Of Source)
+            Dim sources As New List(Of Source)
+            sources.Add(TableRef())
+            Do
+                Dim outer As Boolean = False
+                If AcceptWord("left") Then
+                    AcceptWord("outer") : outer = True
+                Else
+                    AcceptWord("inner")
+                End If
+                If Not AcceptWord("join") Then Exit Do
+                Dim s As Source = TableRef()
+                s.Outer = outer
+                sources.Add(s)
+                ExpectWord("on")
+                s.On = Condition()
+            Loop
+            Return sources
+        End Function
+
+        ''' <summary>The rows: each row of the first table, joined with the matching rows of each next table.</summary>
+        Private Function JoinedRows(ByVal sources As List(Of Source)) As List(Of Dictionary(Of String, Cell)())
+            Dim combos As New List(Of Dictionary(Of String, Cell)())
+            If sources(0).Table IsNot Nothing Then
+                For Each r As Dictionary(Of String, Cell) In sources(0).Table.Rows
+                    Dim combo(sources.Count - 1) As Dictionary(Of String, Cell)
+                    combo(0) = r
+                    combos.Add(combo)
+                Next
+            End If
+            For i As Integer = 1 To sources.Count - 1
+                Dim joined As New List(Of Dictionary(Of String, Cell)())
+                Dim rows As List(Of Dictionary(Of String, Cell)) = If(sources(i).Table Is Nothing, New List(Of Dictionary(Of String, Cell)), sources(i).Table.Rows)
+                For Each combo As Dictionary(Of String, Cell)() In combos
+                    Dim matched As Boolean = False
+                    For Each r As Dictionary(Of String, Cell) In rows
+                        Dim c As Dictionary(Of String, Cell)() = CType(combo.Clone(), Dictionary(Of String, Cell)())
+                        c(i) = r
+                        If IsTrue(sources(i).On, c) Then joined.Add(c) : matched = True
+                    Next
+                    If Not matched AndAlso sources(i).Outer Then joined.Add(combo)
+                Next
+                combos = joined
+            Next
+            Return combos
+        End Function
+
         Private Function HasAggregate(ByVal e As Expr) As Boolean
             If e Is Nothing Then Return False
             Return e.Kind = "agg" OrElse HasAggregate(e.A) OrElse HasAggregate(e.B)
@@ -297,21 +308,30 @@ Namespace SqlServerStandIn
                 Expect("=")
                 targets.Add(New KeyValuePair(Of String, Expr)(column, Operand()))
             Loop While Accept(",")
+            ' UPDATE a SET ... FROM <table> a JOIN ...: the rows of the table that UPDATE names (by its alias), each
+            ' with the rows it joins, as a SELECT joins them.
+            Dim sources As New List(Of Source) From {s}
+            If AcceptWord("from") Then sources = FromClause()
+            Dim at As Integer = Math.Max(0, sources.FindIndex(Function(x) Names(x, s.Written)))
             Dim where As Expr = If(AcceptWord("where"), Condition(), Nothing)
             [End]()
-            Dim sources As New List(Of Source) From {s}
-            If where IsNot Nothing Then Bind(where, sources, 0)
+            For i As Integer = 0 To sources.Count - 1
+                If i <> at AndAlso sources(i).Table IsNot Nothing Then Views.Refresh(sources(i).Table)
+                If sources(i).On IsNot Nothing Then Bind(sources(i).On, sources, i)
+            Next
+            If where IsNot Nothing Then Bind(where, sources, sources.Count - 1)
             For Each kv As KeyValuePair(Of String, Expr) In targets
-                Bind(kv.Value, sources, 0)
+                Bind(kv.Value, sources, sources.Count - 1)
             Next
             Dim o As New Outcome With {.RowsAffected = 0}
-            If s.Table Is Nothing Then
+            If sources(at).Table Is Nothing Then
                 o.Note = "update " & s.Written & ": no such table, 0 row(s)"
                 Return o
             End If
-            Dim t As Table = s.Table
-            For Each row As Dictionary(Of String, Cell) In t.Rows.ToArray()
-                Dim combo As Dictionary(Of String, Cell)() = {row}
+            Dim t As Table = sources(at).Table
+            For Each combo As Dictionary(Of String, Cell)() In JoinedRows(sources)
+                Dim row As Dictionary(Of String, Cell) = combo(at)
+                If row Is Nothing Then Continue For
                 If where IsNot Nothing AndAlso Not IsTrue(where, combo) Then Continue For
                 ' Every new value is worked out from the row as it was, then stored.
                 Dim values As New List(Of Object)
