@@ -125,9 +125,6 @@ Namespace SqlServerStandIn
             For Each s As Source In sources
                 If s.Table IsNot Nothing Then Views.Refresh(s.Table)
             Next
-            For i As Integer = 0 To sources.Count - 1
-                If sources(i).On IsNot Nothing Then Bind(sources(i).On, sources, i)
-            Next
             If where IsNot Nothing Then Bind(where, sources, sources.Count - 1)
             For Each g As Expr In groupBy
                 Bind(g, sources, sources.Count - 1)
@@ -268,6 +265,9 @@ Namespace SqlServerStandIn
 
         ''' <summary>The rows: each row of the first table, joined with the matching rows of each next table.</summary>
         Private Function JoinedRows(ByVal sources As List(Of Source)) As List(Of Dictionary(Of String, Cell)())
+            For i As Integer = 1 To sources.Count - 1
+                Bind(sources(i).On, sources, i)
+            Next
             Dim combos As New List(Of Dictionary(Of String, Cell)())
             If sources(0).Table IsNot Nothing Then
                 For Each r As Dictionary(Of String, Cell) In sources(0).Table.Rows
@@ -317,7 +317,6 @@ Namespace SqlServerStandIn
             [End]()
             For i As Integer = 0 To sources.Count - 1
                 If i <> at AndAlso sources(i).Table IsNot Nothing Then Views.Refresh(sources(i).Table)
-                If sources(i).On IsNot Nothing Then Bind(sources(i).On, sources, i)
             Next
             If where IsNot Nothing Then Bind(where, sources, sources.Count - 1)
             For Each kv As KeyValuePair(Of String, Expr) In targets
