@@ -63,6 +63,14 @@ Public Class ReturnsTests
         Assert.DoesNotContain("btnUnposting", page.Html)
     End Sub
 
+    ''' <summary>Opens the over-the-counter return from the menu, returns one of each of the two lines of
+    ''' the sale noResep and posts the return (for SalesOtcTests).</summary>
+    Friend Shared Sub PostOverTheCounterReturn(ByVal noResep As String)
+        Dim page As WebPage = OpenFromMenu(Bebas)
+        CopyAndSave(page, noResep, "1", "1")
+        page.PostBack(Header(page).Concat({"__EVENTTARGET", "CSSToolbar$lbtnApprove"}).ToArray())
+    End Sub
+
     ''' <summary>Opens the first line of the return for editing and saves it with the quantity given.</summary>
     Private Shared Sub EditFirstLine(ByVal page As WebPage, ByVal qty As String, ByVal ParamArray more() As String)
         Dim shown() As String = Header(page, more)

@@ -56,17 +56,39 @@ Public Class SalesOtcTests
         Assert.Matches(PostedBox, again.Html)
     End Sub
 
-    <Fact>
-    Public Sub PostedOtcSaleIsUnposted()
+    ''' <summary>Opens the OTC sale noResep on a page of its own (a browser window).</summary>
+    Private Shared Function OpenSale(ByVal noResep As String) As WebPage
         Dim page As WebPage = WebPage.LogIn()
         page.Open(Otc)
+        page.Submit("__EVENTTARGET", "txtNoResep", "txtNoResep", noResep)
+        Return page
+    End Function
+
+    <Fact>
+    Public Sub PostedOtcSaleIsUnposted()
         Dim before As Double = WebPage.Stock("I9OBAT1", "G01")
-        page.Submit("__EVENTTARGET", "txtNoResep", "txtNoResep", SavedSale(True))
+        Dim noResep As String = SavedSale(True)
+        Dim page As WebPage = OpenSale(noResep)
+        Dim second As WebPage = OpenSale(noResep)
         Assert.Matches(PostedBox, page.Html)
         page.Submit("btnUnposting", "Batal Posting")
         Assert.DoesNotMatch(PostedBox, page.Html)
         Assert.Equal(before, WebPage.Stock("I9OBAT1", "G01"))
         Assert.Contains("Anda harus posting transaksi untuk membatalkan posting", page.Html)
+        ' Batal Posting again in a second window, opened while the sale was posted, gives nothing back.
+        second.Submit("btnUnposting", "Batal Posting")
+        Assert.Equal(before, WebPage.Stock("I9OBAT1", "G01"))
+    End Sub
+
+    <Fact>
+    Public Sub OtcSaleWithAPostedReturnIsNotUnposted()
+        Dim noResep As String = SavedSale(True)
+        ReturnsTests.PostOverTheCounterReturn(noResep)
+        Dim before As Double = WebPage.Stock("I9OBAT1", "G01")
+        Dim page As WebPage = OpenSale(noResep)
+        page.Submit("btnUnposting", "Batal Posting")
+        Assert.Matches(PostedBox, page.Html)
+        Assert.Equal(before, WebPage.Stock("I9OBAT1", "G01"))
     End Sub
 
     <Fact>

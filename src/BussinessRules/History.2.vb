@@ -492,7 +492,7 @@ Partial Public Class History
                 ' The error applies when the prescription is not posted or a posted return already
                 ' points at it.
                 If Not (.Posting.Value AndAlso Not fReturnResepBBSExists()) Then
-                    ExceptionManager.Publish(New Exception(errMsg))
+                    Throw New Exception(errMsg)
                 End If
 
                 Dim dbConn As SqlConnection = New SqlConnection(HisConfiguration.ConnectionString)
