@@ -50,11 +50,11 @@
 ' declares for that procedure (type 39, their length). Other text is interpreted when it is one of these
 ' statements (words in any case, an optional ";" at the end):
 '   SELECT <item>, ... FROM <table> [[AS] <alias>] {[INNER | LEFT [OUTER]] JOIN <table> [<alias>] ON <condition>}
-'          [WHERE <condition>] [GROUP BY <operand>, ...] [HAVING <condition>]
+'          [WHERE <condition>] [GROUP BY <operand>, ...] [HAVING <condition>] [UNION ALL SELECT ...]
 '          item: * | <alias>.* | <operand> [[AS] <name>]; * gives the columns as a procedure's select does. With
 '          GROUP BY, or an aggregate, one row per group (of all rows without GROUP BY): its aggregates over the
 '          group's rows, its other items as of the group's first row. Computed columns and views are read as
-'          a procedure reads them.
+'          a procedure reads them. UNION ALL: the next SELECT's rows follow, by position, in the first one's columns.
 '   UPDATE <table> SET <column> = <operand>, ... [FROM <table> [<alias>] {... JOIN ...}] [WHERE <condition>]
 '          (a column it does not have is added; with FROM, UPDATE names a table of the FROM, by its alias, and
 '          its rows are updated with the rows they join, as a SELECT joins them)

@@ -119,7 +119,14 @@ Namespace SqlServerStandIn
                 Loop While Accept(",")
             End If
             Dim having As Expr = If(AcceptWord("having"), Condition(), Nothing)
-            [End]()
+            ' UNION ALL SELECT ...: the rows of the next SELECT follow this one's, by position, in its columns.
+            Dim unionAll As Outcome = Nothing
+            If AcceptWord("union") Then
+                ExpectWord("all") : ExpectWord("select")
+                unionAll = RunSelect()
+            Else
+                [End]()
+            End If
 
             ' Computed columns and views hold what they show now, as a procedure reads them.
             For Each s As Source In sources
@@ -204,6 +211,11 @@ Namespace SqlServerStandIn
                 rs.Rows.Add(values)
             Next
             _group = Nothing
+            If unionAll IsNot Nothing AndAlso unionAll.Sets.Count > 0 Then
+                If unionAll.Sets(0).Names.Count <> rs.Names.Count Then Throw New NotInterpreted("UNION ALL of " & rs.Names.Count & " and " & unionAll.Sets(0).Names.Count & " columns")
+                rs.Rows.AddRange(unionAll.Sets(0).Rows.Select(Function(r) r.Select(Function(v, k) Engine.Convert(v, rs.Types(k))).ToArray()))
+                o.Note &= ", " & unionAll.Note
+            End If
             o.Sets.Add(rs)
             Return o
         End Function
