@@ -49,6 +49,20 @@ Public Class SalesRiTests
         Return page.Html.Contains("<b>POSTED</b>")
     End Function
 
+    ''' <summary>A quantity typed in the add-row panel works out the line's result and total; another location
+    ''' shows the item's stock there (warehouse G15 of the report data: VIT0000152 holds 80 at L15B).</summary>
+    Private Shared Sub QuantityAndLocationFillTheAddRow(ByVal page As WebPage)
+        page.Submit("__EVENTTARGET", Regex.Match(page.Html, "gridResep\$ctl\d+\$__lbtnAddNewRow").Value)
+        page.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", "PCT0000701")
+        page.Submit("__EVENTTARGET", "AddNewRow_txtJumlahObat", "AddNewRow_txtJumlahObat", "10")
+        Assert.Equal("10.00", page.Field("AddNewRow_Hasil"))
+        Assert.Equal("10,000.00", page.Field("AddNewRow_txtTotal"))
+        page.Submit("__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G15")
+        page.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", "VIT0000152")
+        page.Submit("__EVENTTARGET", "ddlLokasi", "ddlLokasi", "L15B")
+        Assert.Contains("id=""AddNewRow_QtyStock"">80.00<", page.Html)
+    End Sub
+
     <Fact>
     Public Sub PickerListsTheInpatientsAndOpensTheSaleOfARegistration()
         Dim page As WebPage = WebPage.LogIn()
@@ -136,6 +150,16 @@ Public Class SalesRiTests
         page.Open(RI & "resepri.aspx?nr=RI8-REG01&nb=&no=&kl=&nt=&app=RI_")
         AddLine(page, "XXX0000899", "1")
         Assert.Contains("Maaf, Kuantitas barang anda kurang atau sama dengan nol", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub QuantityAndLocationFillTheAddRowOfTheSale()
+        QuantityAndLocationFillTheAddRow(Sale("RI8-REG01"))
+    End Sub
+
+    <Fact>
+    Public Sub QuantityAndLocationFillTheAddRowOfTheSecondEntry()
+        QuantityAndLocationFillTheAddRow(SecondEntry("RI8-REG01"))
     End Sub
 
     <Fact>

@@ -91,6 +91,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
         End Sub
 
         Private Sub AddNewRow_txtJumlahObat_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddNewRow_txtJumlahObat.TextChanged
+            HitungHasil()
+            hitungTotaldt()
         End Sub
 
         Private Sub AddNewRow_txtJumlahR_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddNewRow_txtJumlahR.TextChanged
@@ -137,6 +139,13 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
         End Sub
 
         Private Sub ddlLokasi_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ddlLokasi.SelectedIndexChanged
+            Using hp As New DRAVANIX.BussinessRules.inventoryItem
+                If hp.CountSaldoByGdLokasi(Trim(AddNewRow_txtKodeBarang.Text), Trim(txtKodeGudang.Text), Trim(ddlLokasi.SelectedItem.Value)).Rows.Count > 0 Then
+                    AddNewRow_QtyStock.Text = Format(hp.Saldo.Value, "#,##0.00")
+                Else
+                    AddNewRow_QtyStock.Text = "0.00"
+                End If
+            End Using
         End Sub
 
         Private Sub AddNewRow_txtKodeBarang_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddNewRow_txtKodeBarang.TextChanged

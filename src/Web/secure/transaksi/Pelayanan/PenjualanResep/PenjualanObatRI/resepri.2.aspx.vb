@@ -141,7 +141,8 @@ End Sub
     End Sub
 
     Private Sub AddNewRow_txtJumlahObat_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddNewRow_txtJumlahObat.TextChanged
-
+        HitungHasil()
+        hitungTotaldt()
     End Sub
 
     ''' <summary>
@@ -201,7 +202,13 @@ End Sub
     End Sub
 
     Private Sub ddlLokasi_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ddlLokasi.SelectedIndexChanged
-
+        Using hp As New DRAVANIX.BussinessRules.inventoryItem
+            If hp.CountSaldoByGdLokasi(Trim(AddNewRow_txtKodeBarang.Text), Trim(txtKodeGudang.Text), Trim(ddlLokasi.SelectedItem.Value)).Rows.Count > 0 Then
+                AddNewRow_QtyStock.Text = Format(hp.Saldo.Value, "#,##0.00")
+            Else
+                AddNewRow_QtyStock.Text = "0.00"
+            End If
+        End Using
     End Sub
 
     Private Sub AddNewRow_txtKodeBarang_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddNewRow_txtKodeBarang.TextChanged
