@@ -31,13 +31,14 @@ Public Class ReturnsTests
         Return fields.ToArray()
     End Function
 
-    ''' <summary>Picks the prescription, copies its two lines with the quantities given and saves the
-    ''' return; returns its number.</summary>
+    ''' <summary>Picks the prescription, copies its (first) two lines of the copy grid with the quantities
+    ''' given and saves the return; returns its number.</summary>
     Private Shared Function CopyAndSave(ByVal page As WebPage, ByVal noResep As String, ByVal qty1 As String, ByVal qty2 As String, ByVal ParamArray more() As String) As String
         page.PostBack("__EVENTTARGET", "txtNoResep", "txtNoResep", noResep)
         page.PostBack(Header(page, more).Concat({"btnSalinRetur", "Salin Resep"}).ToArray())
-        page.PostBack("btnSaveRetur", "Simpan Retur", "gridSalinRetur$ctl01$_chkPesan", "on", "gridSalinRetur$ctl01$txtQtyRetur", qty1,
-                      "gridSalinRetur$ctl02$_chkPesan", "on", "gridSalinRetur$ctl02$txtQtyRetur", qty2)
+        Dim rows As MatchCollection = Regex.Matches(page.Html, "gridSalinRetur_(ctl\d+)__lblNoResep_\d+"">" & noResep & "<")
+        page.PostBack("btnSaveRetur", "Simpan Retur", "gridSalinRetur$" & rows(0).Groups(1).Value & "$_chkPesan", "on", "gridSalinRetur$" & rows(0).Groups(1).Value & "$txtQtyRetur", qty1,
+                      "gridSalinRetur$" & rows(1).Groups(1).Value & "$_chkPesan", "on", "gridSalinRetur$" & rows(1).Groups(1).Value & "$txtQtyRetur", qty2)
         Assert.Equal(Net.HttpStatusCode.OK, page.Status)
         Return page.Field("txtNoBukti")
     End Function
@@ -128,8 +129,13 @@ Public Class ReturnsTests
 
     <Fact>
     Public Sub InpatientReturnIsPostedAndUnposted()
+        Dim sale As WebPage = SalesRiTests.Sale("RI10-REG01", "CFT0000801", "1", "OMZ0000802", "1")
+        sale.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        Dim noResep As String = sale.Field("txtNoResep")
         Dim page As WebPage = OpenInpatientReturnFromThePicker()
-        PostAndUnpost(page, CopyAndSave(page, "RI10-0001", "1", "1", "ddlLokPemb", "0"), "ddlLokPemb", "0")
+        Dim noBukti As String = CopyAndSave(page, noResep, "1", "1", "ddlLokPemb", "0")
+        Assert.Equal(2, Regex.Matches(page.Html, "_lblBuktiRsp[^>]*>" & noResep & "<").Count)
+        PostAndUnpost(page, noBukti, "ddlLokPemb", "0")
     End Sub
 
     <Fact>

@@ -23,7 +23,7 @@ Public Class SalesRiTests
     End Sub
 
     ''' <summary>resepri of a registration as the picker's row opens it, with the given lines.</summary>
-    Private Shared Function Sale(ByVal noReg As String, ByVal ParamArray lines() As String) As WebPage
+    Friend Shared Function Sale(ByVal noReg As String, ByVal ParamArray lines() As String) As WebPage
         Dim page As WebPage = WebPage.LogIn()
         page.Open(RI & "resepri.aspx?nr=" & noReg & "&nb=&no=&kl=&nt=&app=RI_")
         For i As Integer = 0 To lines.Length - 2 Step 2

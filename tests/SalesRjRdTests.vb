@@ -81,6 +81,11 @@ Public Class SalesRjRdTests
         Dim text As String = IO.File.ReadAllText(spool)
         Assert.Contains("^FD" & noResep & "^FS", text)
         Assert.Contains("^FDPro: " & patient, text.Substring(text.LastIndexOf(noResep)))
+        ' The "Etiket Obat" labels begin with the hospital's name.
+        Dim luar As String = IO.Path.Combine(IO.Path.GetDirectoryName(spool), "ETIKET-LUAR")
+        Dim printed As Long = If(IO.File.Exists(luar), New IO.FileInfo(luar).Length, 0)
+        page.Submit("btnObatDalamLuar", "Etiket Obat")
+        Assert.StartsWith(Chr(27) & "@" & Chr(15) & "RS DRAVANIX" & vbCrLf, IO.File.ReadAllText(luar).Substring(CInt(printed)))
     End Sub
 
     ''' <summary>A quantity typed in the add-row panel works out the line's result and total; another location
