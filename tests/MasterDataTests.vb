@@ -140,6 +140,7 @@ Public Class MasterDataTests
 
     <Fact>
     Public Sub MonthlyUsageIsAddedChangedAndDeleted()
+        Assert.DoesNotContain("MasterItem/Pemakaian.aspx", WebPage.LogIn().Html)
         Dim page As WebPage = Open(Item & "MasterItem/Pemakaian.aspx?i=CTM0000001")
         page.PostBack("__EVENTTARGET", "txtGudang", "txtGudang", "G01")
         page.PostBack("__EVENTTARGET", "dgPemakaian$ctl00$lbtnAddNewRow")

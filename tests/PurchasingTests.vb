@@ -309,6 +309,11 @@ Public Class PurchasingTests
         Dim page As WebPage = WebPage.LogIn()
         page.Open("/Web/searchresults2.aspx?bt=fcnttrm&fn=kdbarang&sv=&bpb=BP25000040")
         Assert.Contains("CloseWindow(new Array(&#39;7d7a1f3e-0b1c-4b8e-9a51-2f6c3f0e4a02&#39;, &#39;Amoksisilin 500 mg kapsul&#39;))", page.Html)
+        page.Open(Pembelian & "ReturPembelian/returPemb.aspx")
+        Post(page, "txtNoBPB", "BP25000040", "!txtNoBPB")
+        Post(page, "!gridRetur$ctl00$__lbtnAddNewRow")
+        Post(page, "Retur_AddNewRow_txtCounter", "7d7a1f3e-0b1c-4b8e-9a51-2f6c3f0e4a02", "!Retur_AddNewRow_txtCounter")
+        Assert.Equal({"BLI0000002", "95,000.00", "100", "B2512C"}, {page.Field("Retur_AddNewRow_txtKodeItem"), page.Field("Retur_AddNewRow_txtharga"), page.Field("Retur_AddNewRow_txtFaktor"), page.Field("Retur_AddnewRow_txtNoBatch")})
     End Sub
 
     <Fact>

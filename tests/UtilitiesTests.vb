@@ -168,6 +168,16 @@ Public Class UtilitiesTests
     End Sub
 
     <Fact>
+    Public Sub PurchaseReordersProposeTheBalanceInformasiItemShows()
+        Dim stock As Double = WebPage.Stock("AMO0000001", "G01")
+        For Each path As String In {"ReOrderPO/ReOrderPO.aspx", "ReOrderPermintaanPemb/reorderPO2.aspx", "ReOrderPermintaanPemb/reorderpo_StatisDinamis.aspx"}
+            Dim page As WebPage = Open(Utl & path)
+            page.Submit("btnHitungReorder", "Hitung Reorder")
+            Assert.Matches("(?s)>AMO0000001<.*?_lblSaldo_0"">" & stock & "</span> / <[^>]*_lblSaldoAll_0"">" & stock & "<", page.Html)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub StoreReorderBecomesAStockRequest()
         Dim page As WebPage = Reorder("ReOrderSR/ReOrderSR.aspx", "btnGenSR=Buat Permintaan", "ddlPemakai", "APT", "ddlDeskripsi", "RUT")
         Assert.Matches("Proses ReOrder Permintaan Barang berhasil. No. Permintaan baru : <a[^>]*><B>\w+</B>", page.Html)

@@ -73,7 +73,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
 #Region "control event"
 
         Private Sub Retur_AddNewRow_txtCounter_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Retur_AddNewRow_txtCounter.TextChanged
-            Page.Validate()
+            Page.Validate("nilai")
             If Not Page.IsValid Then
                 Exit Sub
             End If
