@@ -31,6 +31,15 @@ Public Class ReportsTests
         Return Regex.Match(row, "__doPostBack\(&#39;(" & grid & "\$[^&]*)&#39;").Groups(1).Value
     End Function
 
+    ''' <summary>Follows the grid's next-page link (10 rows a page) until the page shows the text.</summary>
+    Private Shared Sub PageUntil(ByVal page As WebPage, ByVal grid As String, ByVal text As String)
+        Dim nextPage As String = "x"
+        Do Until page.Html.Contains(text) OrElse nextPage = ""
+            nextPage = Regex.Match(page.Html, "__doPostBack\(&#39;(" & grid & "\$ctl\d+\$ctl\d+)&#39;,&#39;&#39;\)"">&gt;<").Groups(1).Value
+            If nextPage <> "" Then page.Submit("__EVENTTARGET", nextPage)
+        Loop
+    End Sub
+
     ''' <summary>The postback link of the letter of the search list.</summary>
     Private Shared Function Letter(ByVal page As WebPage, ByVal text As String) As String
         Return Regex.Match(page.Html, "__doPostBack\(&#39;(listSearch\$[^&]*)&#39;,&#39;&#39;\)"">" & text & "</a>").Groups(1).Value
@@ -153,8 +162,9 @@ Public Class ReportsTests
         Dim page As WebPage = OpenFromMenu("/InformasiResep.aspx")
         Assert.Contains(">RS DRAVANIX<", page.Html)
         Assert.Contains(">" & noResep & "</td><td>RJ</td>", page.Html.Substring(0, page.Html.IndexOf("Resep Selesai")))
-        Assert.Contains(">" & sale.Field("txtNoResep") & "</td><td>FM</td>", page.Html.Substring(0, page.Html.IndexOf("Resep Selesai")))
         Assert.DoesNotContain(">RJ15-0002<", page.Html)
+        PageUntil(page, "gridOnProgressedResep", ">" & sale.Field("txtNoResep") & "<")
+        Assert.Contains(">" & sale.Field("txtNoResep") & "</td><td>FM</td>", page.Html.Substring(0, page.Html.IndexOf("Resep Selesai")))
         Dim board As WebPage = OpenFromMenu("/status_resep.aspx")
         board.Submit("__EVENTTARGET", RowLink(board, "gridOnProgressedResep", noResep))
         page = OpenFromMenu("/InformasiResep.aspx")
