@@ -115,16 +115,7 @@ Public Class SalesOtcTests
     ''' shows the item's stock there (warehouse G15 of the report data: VIT0000152 holds 80 at L15B).</summary>
     <Fact>
     Public Sub QuantityAndLocationFillTheLinePanel()
-        Dim page As WebPage = OtcSale()
-        page.Submit("__EVENTTARGET", Regex.Match(page.Html, "gridResep\$ctl\d+\$__lbtnAddNewRow").Value)
-        page.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", "I9OBAT1")
-        page.Submit("__EVENTTARGET", "AddNewRow_txtJumlahObat", "AddNewRow_txtJumlahObat", "3")
-        Assert.Equal("3.00", page.Field("AddNewRow_Hasil"))
-        Assert.Equal("3,000.00", page.Field("AddNewRow_txtTotal"))
-        page.Submit("__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G15")
-        page.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", "VIT0000152")
-        page.Submit("__EVENTTARGET", "ddlLokasi", "ddlLokasi", "L15B")
-        Assert.Contains("id=""AddNewRow_QtyStock"">80.00<", page.Html)
+        SalesRiTests.QuantityAndLocationFillTheAddRow(OtcSale(), "I9OBAT1")
     End Sub
 
     <Fact>

@@ -51,9 +51,9 @@ Public Class SalesRiTests
 
     ''' <summary>A quantity typed in the add-row panel works out the line's result and total; another location
     ''' shows the item's stock there (warehouse G15 of the report data: VIT0000152 holds 80 at L15B).</summary>
-    Private Shared Sub QuantityAndLocationFillTheAddRow(ByVal page As WebPage)
+    Friend Shared Sub QuantityAndLocationFillTheAddRow(ByVal page As WebPage, Optional ByVal item As String = "PCT0000701")
         page.Submit("__EVENTTARGET", Regex.Match(page.Html, "gridResep\$ctl\d+\$__lbtnAddNewRow").Value)
-        page.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", "PCT0000701")
+        page.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", item)
         page.Submit("__EVENTTARGET", "AddNewRow_txtJumlahObat", "AddNewRow_txtJumlahObat", "10")
         Assert.Equal("10.00", page.Field("AddNewRow_Hasil"))
         Assert.Equal("10,000.00", page.Field("AddNewRow_txtTotal"))
