@@ -687,6 +687,14 @@ Public NotInheritable Class CommonFunction
         End With
     End Sub
 
+    ''' <summary>The item's stock at the warehouse and location as the add-row panels show it, 0.00 where it has none.</summary>
+    Public Shared Function StockText(ByVal kdbarang As String, ByVal kdgudang As String, ByVal kdlokasi As String) As String
+        Using itm As New inventoryItem()
+            If itm.CountSaldoByGdLokasi(Trim(kdbarang), Trim(kdgudang), Trim(kdlokasi)).Rows.Count > 0 Then Return Format(itm.Saldo.Value, "#,##0.00")
+        End Using
+        Return "0.00"
+    End Function
+
     Public Shared Sub cekExpired(ByVal kdbarang As String, ByVal expired As String)
         If Len(Trim(kdbarang)) = 0 Then
             Throw New Exception("Maaf, Cek kembali Kode Item anda")

@@ -202,13 +202,7 @@ End Sub
     End Sub
 
     Private Sub ddlLokasi_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ddlLokasi.SelectedIndexChanged
-        Using hp As New DRAVANIX.BussinessRules.inventoryItem
-            If hp.CountSaldoByGdLokasi(Trim(AddNewRow_txtKodeBarang.Text), Trim(txtKodeGudang.Text), Trim(ddlLokasi.SelectedItem.Value)).Rows.Count > 0 Then
-                AddNewRow_QtyStock.Text = Format(hp.Saldo.Value, "#,##0.00")
-            Else
-                AddNewRow_QtyStock.Text = "0.00"
-            End If
-        End Using
+        AddNewRow_QtyStock.Text = CommonFunction.StockText(AddNewRow_txtKodeBarang.Text, txtKodeGudang.Text, ddlLokasi.SelectedItem.Value)
     End Sub
 
     Private Sub AddNewRow_txtKodeBarang_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddNewRow_txtKodeBarang.TextChanged
