@@ -14,7 +14,7 @@ Public Class MasterDataTests
     End Function
 
     ''' <summary>Clicks the image button of a grid row: "grid$ctl01$__ibtnDelete".</summary>
-    Private Shared Sub ClickImage(ByVal page As WebPage, ByVal name As String)
+    Friend Shared Sub ClickImage(ByVal page As WebPage, ByVal name As String)
         page.PostBack(name & ".x", "1", name & ".y", "1")
     End Sub
 
@@ -247,7 +247,7 @@ Public Class MasterDataTests
     Private Const LetterQ As String = "listSearch$ctl16$lbtnSearch"
 
     ''' <summary>The name of the grid row that shows the text, e.g. "gridROP$ctl03".</summary>
-    Private Shared Function RowOf(ByVal page As WebPage, ByVal grid As String, ByVal shown As String) As String
+    Friend Shared Function RowOf(ByVal page As WebPage, ByVal grid As String, ByVal shown As String) As String
         For Each row As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(page.Html, "<tr.*?</tr>", Text.RegularExpressions.RegexOptions.Singleline)
             Dim name As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(row.Value, grid & "\$ctl\d+")
             If name.Success AndAlso row.Value.Contains(shown) Then Return name.Value

@@ -91,6 +91,7 @@ Public Class ReturnsTests
         Dim noReg As String = Regex.Match(page.Html, "openreturResepRI\(&#39;(RI10-REG01)&#39;\)").Groups(1).Value
         page.Open(url & noReg)
         Assert.Equal("RI10-REG01", page.Field("txtNoReg"))
+        Assert.Contains("lblNamaKelas"">Kelas 1</span> / <span id=""PatientBanner_lblNamaKelasCharge"">Kelas 1<", page.Html)
         Return page
     End Function
 

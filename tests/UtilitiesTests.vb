@@ -170,12 +170,28 @@ Public Class UtilitiesTests
     <Fact>
     Public Sub PurchaseReordersProposeTheBalanceInformasiItemShows()
         Dim stock As Double = WebPage.Stock("AMO0000001", "G01")
-        For Each path As String In {"ReOrderPO/ReOrderPO.aspx", "ReOrderPermintaanPemb/reorderPO2.aspx", "ReOrderPermintaanPemb/reorderpo_StatisDinamis.aspx"}
-            Dim page As WebPage = Open(Utl & path)
-            page.Submit("btnHitungReorder", "Hitung Reorder")
-            Assert.Matches("(?s)>AMO0000001<.*?_lblSaldo_0"">" & stock & "</span> / <[^>]*_lblSaldoAll_0"">" & stock & "<", page.Html)
-        Next
+        Dim rop As WebPage = AddReorderPoint("QNN0000511", 20, 200)
+        Try
+            For Each path As String In {"ReOrderPO/ReOrderPO.aspx", "ReOrderPermintaanPemb/reorderPO2.aspx", "ReOrderPermintaanPemb/reorderpo_StatisDinamis.aspx"}
+                Dim page As WebPage = Open(Utl & path)
+                page.Submit("btnHitungReorder", "Hitung Reorder")
+                Assert.Matches("(?s)>AMO0000001<.*?_lblSaldo_0"">" & stock & "</span> / <[^>]*_lblSaldoAll_0"">" & stock & "<", page.Html)
+                Assert.Matches("(?s)>QNN0000511<.*?_lblSaldo_\d+"">0</span>.*?<input type=""text"" value=""2""", page.Html)
+            Next
+        Finally
+            rop.Submit("__EVENTTARGET", "lBtnLihatData")
+            MasterDataTests.ClickImage(rop, MasterDataTests.RowOf(rop, "gridROP", "QNN0000511") & "$__ibtnDelete")
+        End Try
     End Sub
+
+    ''' <summary>Adds the item's reorder point at G01/L01 on rop.aspx and returns that page.</summary>
+    Private Shared Function AddReorderPoint(ByVal item As String, ByVal min As Double, ByVal max As Double) As WebPage
+        Dim rop As WebPage = Open("/Web/secure/master/ROP/rop.aspx?g=G01&l=L01")
+        rop.Submit("__EVENTTARGET", "lBtnAddNewRow")
+        rop.Submit("__EVENTTARGET", "ROP_AddNewRow_txtKodeBarang", "ROP_AddNewRow_txtKodeBarang", item)
+        rop.Submit("ROP_AddNewRow_txtStockMin", CStr(min), "ROP_AddNewRow_txtStockMax", CStr(max), "ROP_btnAddNewRow", "Simpan")
+        Return rop
+    End Function
 
     <Fact>
     Public Sub StoreReorderBecomesAStockRequest()
@@ -189,10 +205,7 @@ Public Class UtilitiesTests
         Dim page As WebPage = Open(Utl & "ReOrderSR/ReOrderSR.aspx")
         page.Submit("btnHitungReorder", "Hitung Reorder")
         Assert.DoesNotContain(">VTC0000703<", page.Html)
-        Dim rop As WebPage = Open("/Web/secure/master/ROP/rop.aspx?g=G01&l=L01")
-        rop.Submit("__EVENTTARGET", "lBtnAddNewRow")
-        rop.Submit("__EVENTTARGET", "ROP_AddNewRow_txtKodeBarang", "ROP_AddNewRow_txtKodeBarang", "VTC0000703")
-        rop.Submit("ROP_AddNewRow_txtStockMin", CStr(stock + 1), "ROP_AddNewRow_txtStockMax", CStr(stock + 100), "ROP_btnAddNewRow", "Simpan")
+        AddReorderPoint("VTC0000703", stock + 1, stock + 100)
         page.Submit("btnHitungReorder", "Hitung Reorder")
         Assert.Matches("(?s)>VTC0000703</td>.*?<td>" & stock & "</td><td>[\d.]+</td><td><input type=""text"" value=""100""", page.Html)
     End Sub
