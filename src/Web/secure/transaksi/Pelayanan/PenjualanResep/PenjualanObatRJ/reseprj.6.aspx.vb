@@ -300,39 +300,46 @@ Partial Public Class reseprj
         If Len(AddNewRow_txtKodeBarang.Text) > 0 Then
             _OpenItem(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord, AddNewRow_txtSubsBarang.Text.Trim, True, AddNewRow_chkCito.Checked, True)
         Else
-            AddNewRow_lblNamaBarang.Text = String.Empty
-            ' Count-like labels reset to "0" and amount boxes to "0.00" rather than to empty text.
-            lblKadar.Text = "0"
-            lblKdSatuan.Text = String.Empty
-            lblSatuanKc.Text = String.Empty
-            lblPotong.Text = "0"
-
-            AddNewRow_rbtnSatuan.Enabled = True
-            AddNewRow_rbtnKadar.Enabled = True
-            ' Entry returns to unit mode with both modes selectable again. The discount box
-            ' becomes editable and its checkbox is cleared.
-            AddNewRow_rbtnSatuan.Checked = True
-            AddNewRow_rbtnKadar.Checked = False
-            AddNewRow_txtJumlahObat.Text = "0.00"
-
-            AddNewRow_txtJumlahR.Enabled = True
-            AddNewRow_txtJumlahR.Text = "0.00"
-            AddNewRow_Satuan.Text = String.Empty
-            AddNewRow_Satuan_code.Text = String.Empty
-            AddNewRow_txtDiskon.Text = "0.00"
-            chkdiskon.Checked = False
-            AddNewRow_txtDiskon.ReadOnly = False
-
-            AddNewRow_txtHarga.Text = "0.00"
-            AddNewRow_txtSelisih.Text = "0.00"
-            AddNewRow_txtJumlahR.Text = "0.00"
-            AddNewRow_Hasil.Text = "0.00"
-            AddNewRow_txtTotal.Text = "0.00"
-            AddNewRow_txtHpr.Text = "0.00"
-            AddNewRow_txtHargaDsr.Text = "0.00"
-            AddNewRow_txtMarkUp.Text = "0.00"
-            AddNewRow_txtCoverage.Text = "0.00"
+            ClearItemFields()
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Back to no item: unit mode, discount off and editable, every amount 0.00.
+    ''' </summary>
+    Private Sub ClearItemFields()
+        AddNewRow_lblNamaBarang.Text = String.Empty
+        ' Count-like labels reset to "0" and amount boxes to "0.00" rather than to empty text.
+        lblKadar.Text = "0"
+        lblKdSatuan.Text = String.Empty
+        lblSatuanKc.Text = String.Empty
+        lblPotong.Text = "0"
+
+        AddNewRow_rbtnSatuan.Enabled = True
+        AddNewRow_rbtnKadar.Enabled = True
+        ' Entry returns to unit mode with both modes selectable again. The discount box
+        ' becomes editable and its checkbox is cleared.
+        AddNewRow_rbtnSatuan.Checked = True
+        AddNewRow_rbtnKadar.Checked = False
+        AddNewRow_txtJumlahObat.Text = "0.00"
+
+        AddNewRow_txtJumlahR.Enabled = True
+        AddNewRow_txtJumlahR.Text = "0.00"
+        AddNewRow_Satuan.Text = String.Empty
+        AddNewRow_Satuan_code.Text = String.Empty
+        AddNewRow_txtDiskon.Text = "0.00"
+        chkdiskon.Checked = False
+        AddNewRow_txtDiskon.ReadOnly = False
+
+        AddNewRow_txtHarga.Text = "0.00"
+        AddNewRow_txtSelisih.Text = "0.00"
+        AddNewRow_txtJumlahR.Text = "0.00"
+        AddNewRow_Hasil.Text = "0.00"
+        AddNewRow_txtTotal.Text = "0.00"
+        AddNewRow_txtHpr.Text = "0.00"
+        AddNewRow_txtHargaDsr.Text = "0.00"
+        AddNewRow_txtMarkUp.Text = "0.00"
+        AddNewRow_txtCoverage.Text = "0.00"
     End Sub
 
 #End Region

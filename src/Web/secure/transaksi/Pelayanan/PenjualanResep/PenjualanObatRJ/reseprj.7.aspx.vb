@@ -143,34 +143,7 @@ Partial Public Class reseprj
             cSubsObat.Dispose()
             cSubsObat = Nothing
         Else
-            AddNewRow_lblNamaBarang.Text = String.Empty
-            lblKadar.Text = "0"
-            lblKdSatuan.Text = String.Empty
-            lblSatuanKc.Text = String.Empty
-            lblPotong.Text = "0"
-
-            AddNewRow_rbtnSatuan.Enabled = True
-            AddNewRow_rbtnKadar.Enabled = True
-            AddNewRow_rbtnSatuan.Checked = True
-            AddNewRow_rbtnKadar.Checked = False
-            AddNewRow_txtJumlahObat.Text = "0.00"
-
-            AddNewRow_txtJumlahR.Enabled = True
-            AddNewRow_txtJumlahR.Text = "0.00"
-            AddNewRow_Satuan.Text = String.Empty
-            AddNewRow_Satuan_code.Text = String.Empty
-            AddNewRow_txtDiskon.Text = "0.00"
-            chkdiskon.Checked = False
-            AddNewRow_txtDiskon.ReadOnly = False
-
-            AddNewRow_txtHarga.Text = "0.00"
-            AddNewRow_txtSelisih.Text = "0.00"
-            AddNewRow_Hasil.Text = "0.00"
-            AddNewRow_txtTotal.Text = "0.00"
-            AddNewRow_txtHpr.Text = "0.00"
-            AddNewRow_txtHargaDsr.Text = "0.00"
-            AddNewRow_txtMarkUp.Text = "0.00"
-            AddNewRow_txtCoverage.Text = "0.00"
+            ClearItemFields()
         End If
     End Sub
 
