@@ -208,10 +208,11 @@ Namespace BussinessRules
 
         ''' <summary>
         ''' Builds the next member number for the institution in KdInstansi. It is six digits of
-        ''' today's date as yyMMdd, then a counter: the last four characters of the highest stored
-        ''' number plus one. For example, if the stored maximum ends in 0041, the result is today's
-        ''' date followed by 0042. The counter does not restart with a new day, because only the
-        ''' last four characters of the previous number are read, whatever its date part. Returns
+        ''' today's date as yyMMdd, then a counter: the characters after the six-digit date of the
+        ''' highest stored number (at least its last four) plus one. For example, if the stored
+        ''' maximum ends in 0041, the result is today's date followed by 0042. The counter does not
+        ''' restart with a new day, because only the counter part of the previous number is read,
+        ''' whatever its date part. Returns
         ''' Nothing when the procedure yields no row or when an error is published.
         ''' </summary>
         Public Function SelectNewNoAnggotaInst() As String
@@ -236,9 +237,9 @@ Namespace BussinessRules
                         If Len(Trim(currContent)) > 0 Then
                             ' "0###" pads the counter to four digits, so 42 becomes 0042. Past
                             ' 9999 the counter takes five digits and the whole number becomes one
-                            ' character longer. If the last four characters are not numeric, CInt
+                            ' character longer. If the counter characters are not numeric, CInt
                             ' throws and the error is published.
-                            newContent = Format(currTime, "yyMMdd") & Format((CInt(Right(currContent.Trim, 4)) + 1), "0###")
+                            newContent = Format(currTime, "yyMMdd") & Format((CInt(Right(currContent.Trim, Math.Max(4, Len(currContent.Trim) - 6))) + 1), "0###")
                         Else
                             ' A blank or null stored maximum starts the counter at 0001.
                             newContent = Format(currTime, "yyMMdd") & Format(1, "0###")
