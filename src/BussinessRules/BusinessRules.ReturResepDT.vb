@@ -224,6 +224,7 @@ Namespace BussinessRules
 
             Catch ex As Exception
                 ExceptionManager.Publish(ex)
+                Throw
             Finally
                 _mainConnection.Close()
                 cmdToExecute.Dispose()
@@ -252,6 +253,7 @@ Namespace BussinessRules
 
             Catch ex As Exception
                 ExceptionManager.Publish(ex)
+                Throw
             Finally
                 _mainConnection.Close()
                 cmdToExecute.Dispose()
