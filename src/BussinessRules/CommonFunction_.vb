@@ -112,9 +112,9 @@ Namespace BussinessRules
                 MyPrice.dkomptr1 = MyPrice.komptr1
 
                 MyPrice.komptr1sl = 0
-                ' pdiskon takes the item's own rate here. That rate is 0 when diskon came from the
-                ' setting.
-                MyPrice.pdiskon = diskonObat
+                ' pdiskon records the effective rate diskon, whether it came from the item or from
+                ' the setting.
+                MyPrice.pdiskon = diskon
 
                 Dim noMember As String = [MyClass].Nomember.Value.Trim
                 ' Without a member number the general discount set above is dropped. If the number
@@ -228,12 +228,12 @@ Namespace BussinessRules
                 If blacklist Then
                     Throw New ArgumentOutOfRangeException("Instansi", "Status black-list instansi: <B>" & UCase(kdInstansi.Trim) & "</B> aktif, transaksi tidak bisa dilanjutkan.")
                 Else
-                    ' All four conditions must hold. Date.Now carries the time of day, so the
-                    ' window is compared against the current instant. An end date stored at
-                    ' midnight stops matching from that midnight on.
+                    ' All four conditions must hold. The start is compared against the current
+                    ' instant and the end against today's date, so an end date stored at
+                    ' midnight still matches for that whole day.
                     If aktif = True _
                     And Date.Now >= tglMulai _
-                    And Date.Now <= tglAkhir _
+                    And Date.Today <= tglAkhir _
                     And kontrak = True Then
                         kontrakAktif = True
                     Else
@@ -388,7 +388,7 @@ Namespace BussinessRules
                                                     MyPrice.komptr1 = .NilaiRp1.Value
                                                     MyPrice.komptr1sl = MyPrice.dkomptr1 - .NilaiRp1.Value
                                                 Else
-                                                    MyPrice.komptr1 = .NilaiRp1.Value
+                                                    MyPrice.komptr1 = MyPrice.dkomptr1
                                                     MyPrice.komptr1sl = 0
                                                 End If
                                             End If
@@ -438,7 +438,7 @@ Namespace BussinessRules
 
                             'Jika harga jual tidak 0, maka nilai markup diambil dari selisih harga jual dengan harga beli.
                             If MyClass2.Hrgjual.Value > 0 Then
-                                MyPrice.dkomptr1 = MyClass2.Hrgjual.Value
+                                MyPrice.komptr1dtd = MyClass2.Hrgjual.Value
                             Else
 
                                 If kdInstansi.Trim.ToUpper = MyClass1.GetValue("INSTANSIRS", "RS_").Trim.ToUpper Then
@@ -449,12 +449,12 @@ Namespace BussinessRules
                                         nilaiMarkup = markupInstansi
                                     Else
                                         If kdMarkup.Trim.Length > 0 Then
-                                            nilaiMarkup = GetMarkUpObat(kdMarkup.Trim, MyPrice.komptr1)
+                                            nilaiMarkup = GetMarkUpObat(kdMarkup.Trim, MyPrice.komptr1dtd)
                                         Else
                                             If MyClass2.Markup.Value > 0 Then
                                                 nilaiMarkup = MyClass2.Markup.Value
                                             ElseIf MyClass2.Kdmarkup.Value.Trim.Length > 0 Then
-                                                nilaiMarkup = GetMarkUpObat(MyClass2.Kdmarkup.Value.Trim, MyPrice.komptr1)
+                                                nilaiMarkup = GetMarkUpObat(MyClass2.Kdmarkup.Value.Trim, MyPrice.komptr1dtd)
                                             Else
                                                 Dim MyClassKelas As Kelas = New Kelas
                                                 With MyClassKelas
@@ -832,7 +832,7 @@ Namespace BussinessRules
                 Else
                     If aktif = True _
                     And Date.Now >= tglMulai _
-                    And Date.Now <= tglAkhir _
+                    And Date.Today <= tglAkhir _
                     And kontrak = True Then
                         kontrakAktif = True
                     Else
@@ -955,7 +955,7 @@ Namespace BussinessRules
                                                     MyPrice.komptr1 = .NilaiRp1.Value
                                                     MyPrice.komptr1sl = MyPrice.dkomptr1 - .NilaiRp1.Value
                                                 Else
-                                                    MyPrice.komptr1 = .NilaiRp1.Value
+                                                    MyPrice.komptr1 = MyPrice.dkomptr1
                                                     MyPrice.komptr1sl = 0
                                                 End If
                                             End If
@@ -1292,7 +1292,7 @@ Namespace BussinessRules
                 Else
                     If aktif = True _
                     And Date.Now >= tglMulai _
-                    And Date.Now <= tglAkhir _
+                    And Date.Today <= tglAkhir _
                     And kontrak = True Then
                         kontrakAktif = True
                     Else
@@ -1412,7 +1412,7 @@ Namespace BussinessRules
                                                     MyPrice.komptr1 = .NilaiRp1.Value
                                                     MyPrice.komptr1sl = MyPrice.dkomptr1 - .NilaiRp1.Value
                                                 Else
-                                                    MyPrice.komptr1 = .NilaiRp1.Value
+                                                    MyPrice.komptr1 = MyPrice.dkomptr1
                                                     MyPrice.komptr1sl = 0
                                                 End If
                                             End If
