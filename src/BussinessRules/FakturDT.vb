@@ -120,6 +120,7 @@ Namespace BussinessRules
                 ' The Finally block still runs before this value is returned.
                 Return True
             Catch e As Exception
+                _Ex = TryCast(e, SqlException)
                 ExceptionManager.Publish(e)
             Finally
                 ' This runs on both success and failure, so the connection is closed again for the
@@ -167,6 +168,7 @@ Namespace BussinessRules
                 Return True
 
             Catch e As Exception
+                _Ex = TryCast(e, SqlException)
                 ExceptionManager.Publish(e)
             Finally
                 _mainConnection.Close()
@@ -192,6 +194,7 @@ Namespace BussinessRules
                 _cmd.ExecuteNonQuery()
                 Return True
             Catch e As Exception
+                _Ex = TryCast(e, SqlException)
                 ExceptionManager.Publish(e)
             Finally
                 _mainConnection.Close()
@@ -218,6 +221,7 @@ Namespace BussinessRules
                 _cmd.ExecuteNonQuery()
                 Return True
             Catch e As Exception
+                _Ex = TryCast(e, SqlException)
                 ExceptionManager.Publish(e)
             Finally
                 _mainConnection.Close()
@@ -245,6 +249,7 @@ Namespace BussinessRules
                 oAdapter.Fill(oTable)
                 Return oTable
             Catch e As Exception
+                _Ex = TryCast(e, SqlException)
                 ExceptionManager.Publish(e)
             Finally
                 _mainConnection.Close()
