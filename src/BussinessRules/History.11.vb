@@ -396,10 +396,12 @@ Partial Public Class History
         Catch ex As Exception
             transaction.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
-            ' Only the transaction is disposed here.
+            ' The transaction and the connection are disposed here.
             transaction.Dispose()
             transaction = Nothing
+            conn.Dispose()
         End Try
     End Sub
 
