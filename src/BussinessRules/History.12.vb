@@ -116,7 +116,7 @@ Partial Public Class History : Inherits BRInteractionBase
                     ' 6, which passes. qtyKeluar 3 gives -6, which throws and rolls back the whole
                     ' document.
                     If (saldoAwal - qtyKeluarC * faktorC + qtyMasukC * faktorC) < 0 Then
-                        Throw New Exception(nmbarangC & " adjustment tidak boleh menghasilkan saldo minus " & saldoAwal + qtyKeluarC * faktorC & ".")
+                        Throw New Exception(nmbarangC & " adjustment tidak boleh menghasilkan saldo minus " & (saldoAwal - qtyKeluarC * faktorC + qtyMasukC * faktorC) & ".")
                     End If
 
                     Dim _commExp As SqlCommand
@@ -286,12 +286,14 @@ Partial Public Class History : Inherits BRInteractionBase
             _sTransAdj.Commit()
         Catch ex As Exception
             ' Rollback undoes the expiry and history writes of all earlier lines. The exception is
-            ' published and not rethrown, so the caller returns normally.
+            ' published and then passed on to the caller.
             _sTransAdj.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             _sTransAdj.Dispose()
             _sTransAdj = Nothing
+            _AdjustConnect.Dispose()
         End Try
 
     End Sub
