@@ -184,7 +184,7 @@ Partial Public Class History
                                     SaldoEX2 = saldoEx + qtyMasuk * faktor - saldoEx1
                                     cOnhandEX2 = 0
                                 Else
-                                    qtyM1 = qtyM + saldoEx + qtyMasuk * faktor
+                                    qtyM1 = qtyM
                                     qtyK1 = qtyK + saldoEx1 - (saldoEx + qtyMasuk * faktor)
                                     cOnhandEX2 = saldoEx1 - (saldoEx + qtyMasuk * faktor)
                                     SaldoEX2 = 0
@@ -381,13 +381,15 @@ Partial Public Class History
 
             dbTrans.Commit()
         Catch ex As Exception
-            ' The exception is published and not rethrown. The method returns normally whether or
-            ' not the posting was committed.
+            ' The exception is published and rethrown, so the caller learns that the posting was
+            ' not committed.
             dbTrans.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             dbTrans.Dispose()
             dbTrans = Nothing
+            dbConn.Dispose()
         End Try
 
     End Sub
