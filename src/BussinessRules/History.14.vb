@@ -89,15 +89,20 @@ Partial Public Class History
                     If dtCekSaldo5.Rows.Count > 0 Then
                         SaldoBrg = ProcessNull.GetDouble(dtCekSaldo5.Rows(0).Item("saldo"))
                     End If
-                    QtyBrg = ProcessNull.GetDouble(dr2.Item("qty"))
+                    For Each drSama As DataRow In drdt
+                        If ProcessNull.GetString(drSama.Item("kdBarang")) = ProcessNull.GetString(dr2.Item("kdBarang")) AndAlso ProcessNull.GetString(drSama.Item("kdgudang")) = ProcessNull.GetString(dr2.Item("kdgudang")) AndAlso ProcessNull.GetString(drSama.Item("kdlokasi")) = ProcessNull.GetString(dr2.Item("kdlokasi")) Then
+                            QtyBrg = QtyBrg + ProcessNull.GetDouble(drSama.Item("qty"))
+                        End If
+                    Next
                     nmBrg = ProcessNull.GetString(dr2.Item("nmdesc1"))
-                    ' Each line is compared alone against the location balance. Quantities of the
-                    ' same item on several lines are not added up. Example: balance 3 and qty 5
+                    ' Each line is compared against the location balance using the total quantity
+                    ' of the same item over all lines. Example: balance 3 and qty 5
                     ' throws a message that names the item and 3.
                     If SaldoBrg < QtyBrg Then
                         ' This throw comes before BeginTransaction and outside the Try, so nothing
                         ' is written. The exception goes to the caller instead of
                         ' ExceptionManager.
+                        conn.Close()
                         Throw New Exception(nmBrg & " pada gudang dan lokasi ini hanya ada " & SaldoBrg & ", tidak mencukupi untuk transaksi ini")
                     End If
                 End With
@@ -117,9 +122,11 @@ Partial Public Class History
         Catch ex As Exception
             sqlTransaction.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             sqlTransaction.Dispose()
             sqlTransaction = Nothing
+            conn.Close()
         End Try
     End Sub
 
@@ -206,8 +213,13 @@ Partial Public Class History
                         If dtCekSaldo5.Rows.Count > 0 Then
                             SaldoBrg = ProcessNull.GetDouble(dtCekSaldo5.Rows(0).Item("saldo"))
                         End If
-                        ' For a sale, the quantity checked is the "hasil" column, not "qty".
-                        QtyBrg = ProcessNull.GetDouble(dr2.Item("hasil"))
+                        ' For a sale, the quantity checked is the "hasil" column, not "qty", added
+                        ' up over all lines of the same item, warehouse and location.
+                        For Each drSama As DataRow In drdt
+                            If ProcessNull.GetString(drSama.Item("kdBarang")) = ProcessNull.GetString(dr2.Item("kdBarang")) AndAlso ProcessNull.GetString(drSama.Item("kdgudang")) = ProcessNull.GetString(dr2.Item("kdgudang")) AndAlso ProcessNull.GetString(drSama.Item("kdlokasi")) = ProcessNull.GetString(dr2.Item("kdlokasi")) Then
+                                QtyBrg = QtyBrg + ProcessNull.GetDouble(drSama.Item("hasil"))
+                            End If
+                        Next
                         nmBrg = ProcessNull.GetString(dr2.Item("nmdesc1"))
                         If SaldoBrg < QtyBrg Then
                             Throw New Exception(nmBrg & " pada gudang dan lokasi ini hanya ada " & SaldoBrg & ", tidak mencukupi untuk transaksi ini")
@@ -258,9 +270,11 @@ Partial Public Class History
         Catch ex As Exception
             sqlTransaction.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             sqlTransaction.Dispose()
             sqlTransaction = Nothing
+            conn.Close()
         End Try
     End Sub
 
@@ -281,7 +295,11 @@ Partial Public Class History
         Dim spsbb As New StringBuilder
         Dim spkstok As New StringBuilder
         Dim sqlCommand1 As New SqlCommand
-        If fResepExists() = False Then ExceptionManager.Publish(New Exception(msg))
+        If fResepExists() = False Then
+            Dim exResep As New Exception(msg)
+            ExceptionManager.Publish(exResep)
+            Throw exResep
+        End If
 
 
         spsbb.Append("spfm_History_UpdateReturRspPosting")
@@ -315,9 +333,11 @@ Partial Public Class History
         Catch ex As Exception
             sqlTransaction.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             sqlTransaction.Dispose()
             sqlTransaction = Nothing
+            conn.Close()
         End Try
     End Sub
 
