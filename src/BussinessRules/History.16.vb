@@ -19,7 +19,7 @@ Partial Public Class History
         Dim sSQL = "Retur Resep tidak bisa di-posting; resep tidak ditemukan atau belum di posting atau status pasien sudah ditutup"
         ' Passes only when a return header with this nobukti joins its prescription and that
         ' prescription has posting = 1.
-        If Not Me.fResepRDExists Then ExceptionManager.Publish(New Exception(sSQL))
+        If Not Me.fResepRDExists Then Throw New Exception(sSQL)
 
         oSQLe.Append("spfm_History_UpdateReturRspRdPosting")
         oSQLe1.Append("spfm_History_ReturRspRd_InsertHistory")
@@ -96,6 +96,7 @@ Partial Public Class History
         Finally
             oTransaction.Dispose()
             oTransaction = Nothing
+            oConn.Close()
         End Try
     End Sub
 
@@ -120,6 +121,7 @@ Partial Public Class History
         Dim oSQLe, oSQLe1 As New StringBuilder
         Dim oParamCmd As New SqlCommand
         Dim sSQL = "Retur Resep tidak bisa di-posting; resep tidak ditemukan atau belum di posting"
+        If Not Me.fResepRiExists Then Throw New Exception(sSQL)
 
         ' The registration number is trimmed before the open check; _noReg.Value raises
         ' SqlNullValueException if _noReg is null.
@@ -163,6 +165,7 @@ Partial Public Class History
         Finally
             oTransaction.Dispose()
             oTransaction = Nothing
+            oConn.Close()
         End Try
     End Sub
 
@@ -187,7 +190,7 @@ Partial Public Class History
         Dim oSQLe, oSQLe1 As New StringBuilder
         Dim sSQL = "Retur Resep tidak bisa di-posting; resep tidak ditemukan atau belum di posting"
         ' Requires the prescription in fm_hdresepodc with posting = 1 and joined through buktirsp.
-        If Not Me.fResepOdcExists Then ExceptionManager.Publish(New Exception(sSQL))
+        If Not Me.fResepOdcExists Then Throw New Exception(sSQL)
 
         oSQLe.Append("spfm_History_UpdateReturRspOdcPosting")
         oSQLe1.Append("spfm_History_ReturRspOdc_InsertHistory")
@@ -196,7 +199,7 @@ Partial Public Class History
             .CommandText = oSQLe.ToString
             .CommandType = Data.CommandType.StoredProcedure
             .Connection = oConn
-            .Parameters.Add(New Data.SqlClient.SqlParameter("@snobukti", Data.SqlDbType.Char, 10, Data.ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", Data.DataRowVersion.Proposed, Me._noTransaksi))
+            .Parameters.Add(New Data.SqlClient.SqlParameter("@snobukti", Data.SqlDbType.Char, 15, Data.ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", Data.DataRowVersion.Proposed, Me._noTransaksi))
         End With
         With oParamCmd
             .CommandText = oSQLe1.ToString
@@ -220,6 +223,7 @@ Partial Public Class History
         Finally
             oTransaction.Dispose()
             oTransaction = Nothing
+            oConn.Close()
         End Try
     End Sub
 
@@ -244,7 +248,7 @@ Partial Public Class History
         Dim oSQLe, oSQLe1 As New StringBuilder
         Dim sSQL = "Retur Resep tidak bisa di-posting; resep tidak ditemukan atau belum di posting"
         ' Requires the fm_hdbebas record with posting = 1 and joined through buktirsp.
-        If Not Me.fBebasExists Then ExceptionManager.Publish(New Exception(sSQL))
+        If Not Me.fBebasExists Then Throw New Exception(sSQL)
 
         oSQLe.Append("spfm_History_UpdateReturBebasPosting")
         oSQLe1.Append("spfm_History_ReturBebas_InsertHistory")
@@ -277,6 +281,7 @@ Partial Public Class History
         Finally
             oTransaction.Dispose()
             oTransaction = Nothing
+            oConn.Close()
         End Try
     End Sub
 
@@ -369,7 +374,10 @@ Partial Public Class History
                     Dim sDeskripsi As String = Common.ProcessNull.GetString(oDrPakai("nmdesc1"))
                     ' Each line is compared on its own: saldo 3 with qtypakai 5 throws; saldo 5
                     ' with qtypakai 5 passes.
-                    If nSaldo < nQtyPakai Then Throw New Exception(sDeskripsi & " pada gudang dan lokasi ini hanya ada " & nSaldo & ", tidak mencukupi untuk transaksi ini")
+                    If nSaldo < nQtyPakai Then
+                        oConn.Close()
+                        Throw New Exception(sDeskripsi & " pada gudang dan lokasi ini hanya ada " & nSaldo & ", tidak mencukupi untuk transaksi ini")
+                    End If
 
                 End With
             Next
@@ -391,6 +399,7 @@ Partial Public Class History
         Finally
             oTransaction.Dispose()
             oTransaction = Nothing
+            oConn.Close()
         End Try
     End Sub
 
