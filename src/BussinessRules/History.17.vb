@@ -130,6 +130,7 @@ Partial Public Class History : Inherits BRInteractionBase
                 ' Equal stock and quantity pass. Only a strictly smaller balance stops the
                 ' posting.
                 If saldoinv < qtykirim Then
+                    myConn.Close()
                     Throw New Exception(nmbrg & " pada gudang dan lokasi ini hanya ada " & saldoinv & ", tidak mencukupi untuk transaksi ini")
                 End If
 
@@ -180,7 +181,7 @@ Partial Public Class History : Inherits BRInteractionBase
                         .Parameters.Add(New SqlParameter("@hprppn_i", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, New SqlMoney(ProcessNull.GetDecimal(dritem("hprppn")))))
                         .Parameters.Add(New SqlParameter("@harga_i", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, New SqlMoney(ProcessNull.GetDecimal(dritem("harga")))))
                         .Parameters.Add(New SqlParameter("@hargaSatKcl_i", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, New SqlMoney(ProcessNull.GetDecimal(dritem("hargaSatKcl")))))
-                        .Parameters.Add(New SqlParameter("@Keterangan_i", SqlDbType.NVarChar, 255, ParameterDirection.Input, True, 0, 0, "", DataRowVersion.Proposed, New SqlString(CStr(dritem("Keterangan")))))
+                        .Parameters.Add(New SqlParameter("@Keterangan_i", SqlDbType.NVarChar, 255, ParameterDirection.Input, True, 0, 0, "", DataRowVersion.Proposed, New SqlString(ProcessNull.GetString(dritem("Keterangan")))))
                         .Parameters.Add(New SqlParameter("@updater_i", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, New SqlString(CStr(dritem("updater")))))
                         ' The new history counter comes back through this output parameter. It is
                         ' read with CInt, so it must fit in a 32-bit integer.
@@ -234,6 +235,13 @@ Partial Public Class History : Inherits BRInteractionBase
                                 _HprppnStock = ProcessNull.GetDouble(dtSaldoInventory.Rows(0).Item("hprppn"))
                                 _hargaDsr = ProcessNull.GetDecimal(dtSaldoInventory.Rows(0).Item("hargadsr"))
                                 satuanbesar = ProcessNull.GetString(dtSaldoInventory.Rows(0).Item("satuanbs"))
+                            Else
+                                _hargaAkh = 0
+                                _stock = 0
+                                _HargaStock = 0
+                                _HprppnStock = 0
+                                _hargaDsr = 0
+                                satuanbesar = SqlString.Null
                             End If
 
                             'Update Inventory balik
@@ -352,14 +360,16 @@ Partial Public Class History : Inherits BRInteractionBase
             tx.Commit()
 
         Catch ex As Exception
-            ' Any failure after the transaction began is rolled back and published. It is not
-            ' rethrown, so the caller returns normally.
+            ' Any failure after the transaction began is rolled back and published. It is then
+            ' rethrown to the caller.
             tx.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             ' The transaction is disposed on both the success and failure paths.
             tx.Dispose()
             tx = Nothing
+            myConn.Close()
         End Try
     End Sub
 
