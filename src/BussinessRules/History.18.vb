@@ -50,9 +50,11 @@ Namespace BussinessRules
             Catch ex As Exception
                 trans.Rollback()
                 ExceptionManager.Publish(ex)
+                Throw
             Finally
                 trans.Dispose()
                 trans = Nothing
+                cnPosting.Dispose()
             End Try
         End Sub
 
@@ -162,6 +164,7 @@ Namespace BussinessRules
                         ' such as 5 against 5, passes. The throw comes before any transaction
                         ' begins, so one short line stops the whole purchase from being posted.
                         If saldoAfter < qty Then
+                            cnPosting.Dispose()
                             Throw New Exception(namaBarang & " pada gudang dan lokasi ini hanya ada " & saldoAfter & ", tidak mencukupi untuk transaksi ini")
                         End If
                     End With
@@ -185,9 +188,11 @@ Namespace BussinessRules
                 ' Rollback comes first, so no partial posting remains when the error is reported.
                 trans.Rollback()
                 ExceptionManager.Publish(ex)
+                Throw
             Finally
                 trans.Dispose()
                 trans = Nothing
+                cnPosting.Dispose()
             End Try
 
         End Sub
@@ -290,9 +295,11 @@ Namespace BussinessRules
             Catch ex As Exception
                 trans.Rollback()
                 ExceptionManager.Publish(ex)
+                Throw
             Finally
                 trans.Dispose()
                 trans = Nothing
+                cnPosting.Dispose()
             End Try
         End Sub
 
