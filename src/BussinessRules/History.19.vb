@@ -262,6 +262,7 @@ Namespace BussinessRules
             Finally
                 trans.Dispose()
                 trans = Nothing
+                cn.Dispose()
             End Try
 
         End Sub
