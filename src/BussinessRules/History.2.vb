@@ -39,19 +39,22 @@ Partial Public Class History
 
         hasRec = False
         dbConn.Open()
+        Try
+            cmd.Parameters.Add("@noreg", Trim(noreg))
+            ' Only payments booked under the service code from the "kdlayanfm" setting count.
+            cmd.Parameters.Add("@kdlayan", Methods.GetSettingParameter("kdlayanfm", HisConfiguration.AppId))
+            cmd.Parameters.Add("@noresep", Trim(noresep))
 
-        cmd.Parameters.Add("@noreg", Trim(noreg))
-        ' Only payments booked under the service code from the "kdlayanfm" setting count.
-        cmd.Parameters.Add("@kdlayan", Methods.GetSettingParameter("kdlayanfm", HisConfiguration.AppId))
-        cmd.Parameters.Add("@noresep", Trim(noresep))
+            ' CloseConnection ties the connection to the reader, so closing the reader below also
+            ' closes the connection.
+            dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
 
-        ' CloseConnection ties the connection to the reader, so closing the reader below also
-        ' closes the connection.
-        dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
-
-        ' Only existence matters: one row is enough to report true.
-        hasRec = dbReader.Read
-        dbReader.Close()
+            ' Only existence matters: one row is enough to report true.
+            hasRec = dbReader.Read
+            dbReader.Close()
+        Finally
+            dbConn.Close()
+        End Try
 
         fPaymentExists_pm = hasRec
     End Function
@@ -76,15 +79,18 @@ Partial Public Class History
 
         hasRec = False
         dbConn.Open()
+        Try
+            cmd.Parameters.Add("@noreg", Trim(noreg))
+            cmd.Parameters.Add("@kdlayan", Methods.GetSettingParameter("kdlayanfm", HisConfiguration.AppId))
+            cmd.Parameters.Add("@noresep", Trim(noresep))
 
-        cmd.Parameters.Add("@noreg", Trim(noreg))
-        cmd.Parameters.Add("@kdlayan", Methods.GetSettingParameter("kdlayanfm", HisConfiguration.AppId))
-        cmd.Parameters.Add("@noresep", Trim(noresep))
+            dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
 
-        dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
-
-        hasRec = dbReader.Read
-        dbReader.Close()
+            hasRec = dbReader.Read
+            dbReader.Close()
+        Finally
+            dbConn.Close()
+        End Try
 
         fPaymentExistsRd_pm = hasRec
     End Function
@@ -105,15 +111,18 @@ Partial Public Class History
 
         hasRec = False
         dbConn.Open()
+        Try
+            ' The match uses the _noTransaksi field rather than an argument, so it must be set before
+            ' the call. The value is sent untrimmed, unlike the parameters in the payment checks.
+            cmd.Parameters.Add("@noresep", _noTransaksi.Value)
 
-        ' The match uses the _noTransaksi field rather than an argument, so it must be set before
-        ' the call. The value is sent untrimmed, unlike the parameters in the payment checks.
-        cmd.Parameters.Add("@noresep", _noTransaksi.Value)
+            dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
 
-        dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
-
-        hasRec = dbReader.Read
-        dbReader.Close()
+            hasRec = dbReader.Read
+            dbReader.Close()
+        Finally
+            dbConn.Close()
+        End Try
 
         fReturnResepExists = hasRec
     End Function
@@ -131,13 +140,16 @@ Partial Public Class History
 
         hasRec = False
         dbConn.Open()
+        Try
+            cmd.Parameters.Add("@noresep", _noTransaksi.Value)
 
-        cmd.Parameters.Add("@noresep", _noTransaksi.Value)
+            dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
 
-        dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
-
-        hasRec = dbReader.Read
-        dbReader.Close()
+            hasRec = dbReader.Read
+            dbReader.Close()
+        Finally
+            dbConn.Close()
+        End Try
 
         fReturnResepRdExists = hasRec
     End Function
@@ -282,7 +294,12 @@ Partial Public Class History
                 ' that delete, the list would be empty and no header would be removed.
                 Dim daPenjualan As New SqlDataAdapter(cmdTmpPenjualan)
                 Dim dtTmpPenjualan As New DataTable("md_dttransaksi")
-                daPenjualan.Fill(dtTmpPenjualan)
+                Try
+                    daPenjualan.Fill(dtTmpPenjualan)
+                Catch
+                    dbConn.Close()
+                    Throw
+                End Try
                 Dim intCounter As Integer = dtTmpPenjualan.Rows.Count
                 Dim strNoBukti As String
 
@@ -291,7 +308,12 @@ Partial Public Class History
                 ' Once the transaction starts, SqlClient rejects any command on this connection
                 ' that has no Transaction set. Every command run from here on is enlisted; the
                 ' lookup command ran earlier and needs none.
-                myTrans = dbConn.BeginTransaction
+                Try
+                    myTrans = dbConn.BeginTransaction
+                Catch
+                    dbConn.Close()
+                    Throw
+                End Try
 
                 cmdresepriHD.Transaction = myTrans
                 cmdresepriDT.Transaction = myTrans
@@ -386,14 +408,17 @@ Partial Public Class History
 
         hasRec = False
         dbConn.Open()
+        Try
+            cmd.Parameters.Add("@noresep", Trim(noresep))
+            cmd.Parameters.Add("@jnjual", Trim(jnjual))
 
-        cmd.Parameters.Add("@noresep", Trim(noresep))
-        cmd.Parameters.Add("@jnjual", Trim(jnjual))
+            dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
 
-        dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
-
-        hasRec = dbReader.Read
-        dbReader.Close()
+            hasRec = dbReader.Read
+            dbReader.Close()
+        Finally
+            dbConn.Close()
+        End Try
 
         fPaymentExistsRI = hasRec
     End Function
@@ -413,14 +438,17 @@ Partial Public Class History
 
         hasRec = False
         dbConn.Open()
+        Try
+            cmd.Parameters.Add("@noreg", Trim(noreg))
+            cmd.Parameters.Add("@noresep", Trim(noresep))
 
-        cmd.Parameters.Add("@noreg", Trim(noreg))
-        cmd.Parameters.Add("@noresep", Trim(noresep))
+            dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
 
-        dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
-
-        hasRec = dbReader.Read
-        dbReader.Close()
+            hasRec = dbReader.Read
+            dbReader.Close()
+        Finally
+            dbConn.Close()
+        End Try
 
         fPostingExistsRI = hasRec
     End Function
@@ -440,13 +468,16 @@ Partial Public Class History
 
         hasRec = False
         dbConn.Open()
+        Try
+            cmd.Parameters.Add("@noresep", _noTransaksi.Value)
 
-        cmd.Parameters.Add("@noresep", _noTransaksi.Value)
+            dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
 
-        dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
-
-        hasRec = dbReader.Read
-        dbReader.Close()
+            hasRec = dbReader.Read
+            dbReader.Close()
+        Finally
+            dbConn.Close()
+        End Try
 
         fReturnResepRIExists = hasRec
     End Function
@@ -467,13 +498,16 @@ Partial Public Class History
 
         hasRec = False
         dbConn.Open()
+        Try
+            cmd.Parameters.Add("@noresep", _noTransaksi.Value)
 
-        cmd.Parameters.Add("@noresep", _noTransaksi.Value)
+            dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
 
-        dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
-
-        hasRec = dbReader.Read
-        dbReader.Close()
+            hasRec = dbReader.Read
+            dbReader.Close()
+        Finally
+            dbConn.Close()
+        End Try
 
         fReturnResepRIDBCExists = hasRec
     End Function
@@ -580,13 +614,16 @@ Partial Public Class History
 
         hasRec = False
         dbConn.Open()
+        Try
+            cmd.Parameters.Add("@noresep", _noTransaksi.Value)
 
-        cmd.Parameters.Add("@noresep", _noTransaksi.Value)
+            dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
 
-        dbReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
-
-        hasRec = dbReader.Read
-        dbReader.Close()
+            hasRec = dbReader.Read
+            dbReader.Close()
+        Finally
+            dbConn.Close()
+        End Try
 
         fReturnResepBBSExists = hasRec
     End Function
