@@ -172,8 +172,8 @@ Namespace BussinessRules
                         cmdHead.Transaction = transaction
                         cmdHead.Connection = sourceConnection
                         ' String parameters carry fixed sizes (Char 5 or 10, NVarChar 15 or 255).
-                        ' Keterangan and updater go through CStr, so a null value in either
-                        ' throws.
+                        ' Updater goes through CStr, so a null value throws; a null Keterangan
+                        ' goes through ProcessNull and is sent as an empty string.
                         cmdHead.Parameters.Add(New SqlParameter("@kdTransaksi_i", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, New SqlTypes.SqlString(CStr(row_Stokin.Item("kdTransaksi")))))
                         cmdHead.Parameters.Add(New SqlParameter("@noTransaksi_i", SqlDbType.NVarChar, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, New SqlTypes.SqlString(ProcessNull.GetString(row_Stokin.Item("noTransaksi")))))
                         cmdHead.Parameters.Add(New SqlParameter("@tglTransaksi_i", SqlDbType.DateTime, 8, ParameterDirection.Input, False, 23, 3, "", DataRowVersion.Proposed, New SqlTypes.SqlDateTime(CDate(row_Stokin.Item("tglTransaksi")))))
@@ -189,7 +189,7 @@ Namespace BussinessRules
                         cmdHead.Parameters.Add(New SqlParameter("@hprppn_i", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, New SqlTypes.SqlMoney(ProcessNull.GetDecimal(row_Stokin.Item("hprppn")))))
                         cmdHead.Parameters.Add(New SqlParameter("@harga_i", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, New SqlTypes.SqlMoney(ProcessNull.GetDecimal(row_Stokin.Item("harga")))))
                         cmdHead.Parameters.Add(New SqlParameter("@hargaSatKcl_i", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, New SqlTypes.SqlMoney(ProcessNull.GetDecimal(row_Stokin.Item("hargaSatKcl")))))
-                        cmdHead.Parameters.Add(New SqlParameter("@Keterangan_i", SqlDbType.NVarChar, 255, ParameterDirection.Input, True, 0, 0, "", DataRowVersion.Proposed, New SqlTypes.SqlString(CStr(row_Stokin.Item("Keterangan")))))
+                        cmdHead.Parameters.Add(New SqlParameter("@Keterangan_i", SqlDbType.NVarChar, 255, ParameterDirection.Input, True, 0, 0, "", DataRowVersion.Proposed, New SqlTypes.SqlString(ProcessNull.GetString(row_Stokin.Item("Keterangan")))))
                         cmdHead.Parameters.Add(New SqlParameter("@updater_i", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, New SqlTypes.SqlString(CStr(row_Stokin.Item("updater")))))
                         ' @icounter is an output parameter. Whatever objCounter holds when it is
                         ' added is only an initial value, and the procedure returns the counter of
@@ -644,6 +644,7 @@ Namespace BussinessRules
                 ' Runs on success and on failure alike.
                 transaction.Dispose()
                 transaction = Nothing
+                sourceConnection.Dispose()
             End Try
         End Sub
 
