@@ -3,6 +3,7 @@
 Imports System
 Imports System.Data
 Imports System.Data.SqlClient
+Imports System.Collections.Generic
 Imports System.Text
 Imports DRAVANIX.Common
 Imports DRAVANIX.SystemFrameWork
@@ -193,17 +194,17 @@ Namespace BussinessRules
                 ' no exchange rows were found.
                 sqlCmdPosting.ExecuteNonQuery()
 
-                If lb_status = False Then
-                    sqlTrans.Commit()
-                End If
+                sqlTrans.Commit()
 
             Catch ex As Exception
                 ' Any error rolls back every qtytf update and the posting flag together.
                 sqlTrans.Rollback()
                 ExceptionManager.Publish(ex)
+                Throw
             Finally
                 sqlTrans.Dispose()
                 sqlTrans = Nothing
+                cnPosting.Close()
             End Try
         End Sub
 
@@ -280,6 +281,7 @@ Namespace BussinessRules
                 Dim ld_qtyUpdate As Double = 0
                 Dim dr As DataRow()
                 Dim dritem As DataRow()
+                Dim dicQtyLokasi As New Dictionary(Of String, Double)
 
 
                 sqlDA.Fill(dt)
@@ -319,9 +321,15 @@ Namespace BussinessRules
                         End If
                         db_qtyPengembalian = ProcessNull.GetDouble(dr(i_index - 1).Item("qtyback"))
                         ls_namabarang = ProcessNull.GetString(dr(i_index - 1).Item("nmbarang1"))
-                        ' Each row is compared with the balance on its own. Rows that share an
-                        ' item, warehouse and location are not added together.
-                        If db_saldoQty < db_qtyPengembalian Then  'Melakukan cek qty sisa history, inventory pada lokasi
+                        ' Rows that share an item, warehouse and location are added together
+                        ' before they are compared with the balance.
+                        Dim ls_keyLokasi As String = Trim(ProcessNull.GetString(dr(i_index - 1).Item("kdBarang"))) & "|" & Trim(ProcessNull.GetString(dr(i_index - 1).Item("kdgudang"))) & "|" & Trim(ProcessNull.GetString(dr(i_index - 1).Item("kdlokasi")))
+                        If dicQtyLokasi.ContainsKey(ls_keyLokasi) Then
+                            db_qtyLokasi = dicQtyLokasi(ls_keyLokasi)
+                        End If
+                        db_qtyLokasi = db_qtyLokasi + db_qtyPengembalian
+                        dicQtyLokasi(ls_keyLokasi) = db_qtyLokasi
+                        If db_saldoQty < db_qtyLokasi Then  'Melakukan cek qty sisa history, inventory pada lokasi
                             Throw New Exception(ls_namabarang + " pada gudang dan lokasi ini hanya ada " + CStr(db_saldoQty) + ", tidak mencukupi untuk transaksi ini.")
                         End If
                         i_index = i_index + 1
@@ -356,6 +364,10 @@ Namespace BussinessRules
                         Dim sqlDaItem As New SqlDataAdapter(sqlCmdItem)
                         Dim dtItem As New DataTable("konsinyasiTmp")
                         sqlDaItem.Fill(dtItem)
+                        ld_qtyTerimaTmp = 0
+                        ld_faktorTmp = 0
+                        ld_qtyTmp = 0
+                        ld_qtyBackTmp = 0
 
                         If dtItem.Rows.Count > 0 Then
                             ls_noTerimaTmp = ProcessNull.GetString(dtItem.Rows(0).Item("noterima"))
@@ -410,9 +422,11 @@ Namespace BussinessRules
                 ' return is either posted in full or not at all.
                 sqlTrans.Rollback()
                 ExceptionManager.Publish(ex)
+                Throw
             Finally
                 sqlTrans.Dispose()
                 sqlTrans = Nothing
+                cnPosting.Close()
             End Try
         End Sub
 
