@@ -119,6 +119,8 @@ Partial Public Class History
 
                         If _dtbO.Rows.Count > 0 Then
                             _saldo = ProcessNull.GetDouble(_dtbO.Rows(0)("saldo"))
+                        Else
+                            _saldo = 0
                         End If
 
                         _hasil = ProcessNull.GetDouble(_row("hasil"))
@@ -170,13 +172,15 @@ Partial Public Class History
             _trans.Commit()
 
         Catch ex As Exception
-            ' The error is published and not rethrown, so the caller returns normally whether or
-            ' not the posting committed.
+            ' The error is published and rethrown, so the caller learns when the posting did not
+            ' commit.
             _trans.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             _trans.Dispose()
             _trans = Nothing
+            _cnLog.Dispose()
         End Try
     End Sub
 
@@ -247,9 +251,11 @@ Partial Public Class History
         Catch ex As Exception
             _trans.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             _trans.Dispose()
             _trans = Nothing
+            _cnLog.Dispose()
         End Try
     End Sub
 
@@ -321,9 +327,11 @@ Partial Public Class History
         Catch ex As Exception
             _trans.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             _trans.Dispose()
             _trans = Nothing
+            _cnLog.Dispose()
         End Try
     End Sub
 
@@ -388,6 +396,7 @@ Partial Public Class History
                 End Select
             Catch ex As Exception
                 ExceptionManager.Publish(ex)
+                Throw
             End Try
 
             Return (fNoBukti)
