@@ -200,12 +200,8 @@ Namespace BussinessRules
                 ' header change too.
                 iCommand.ExecuteNonQuery()
 
-                ' The flag is reset to True for every transfer line, so only the last line decides
-                ' here. Commit runs only when that line's quantity ended inside a consignment row.
-                ' Otherwise the Finally block disposes the transaction without a Commit.
-                If Not boolPenguranganRebateTFK = True Then
-                    trans.Commit()
-                End If
+                ' The rebate updates and the header change are committed together.
+                trans.Commit()
 
             Catch ex As Exception
                 trans.Rollback()
@@ -213,6 +209,8 @@ Namespace BussinessRules
             Finally
                 trans.Dispose()
                 trans = Nothing
+                cnUnposting.Close()
+                cnUnposting = Nothing
             End Try
         End Sub
         ' Ditambahkan 18 Mar 2011 End. ====================================================
@@ -307,13 +305,17 @@ Namespace BussinessRules
             exists = False
 
             Sqlconnection.Open()
-            sqlcommand.Parameters.Add("@nobukti", _noTransaksi.Value)
-            oSQLTable = sqlcommand.ExecuteReader(CommandBehavior.CloseConnection)
+            Try
+                sqlcommand.Parameters.Add("@nobukti", _noTransaksi.Value)
+                oSQLTable = sqlcommand.ExecuteReader(CommandBehavior.CloseConnection)
 
-            ' Read returns True as soon as one payment row exists. Closing the reader also closes
-            ' the connection because of CommandBehavior.CloseConnection.
-            exists = oSQLTable.Read()
-            oSQLTable.Close()
+                ' Read returns True as soon as one payment row exists. Closing the reader also
+                ' closes the connection because of CommandBehavior.CloseConnection.
+                exists = oSQLTable.Read()
+                oSQLTable.Close()
+            Finally
+                Sqlconnection.Close()
+            End Try
             Return exists
         End Function
 
