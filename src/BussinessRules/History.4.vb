@@ -64,7 +64,6 @@ Namespace BussinessRules
                 .Parameters.Add(New SqlClient.SqlParameter("@snoTransaksi", SqlDbType.NVarChar, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noTransaksi))
             End With
 
-            connPostingReturn.Open()
             Dim oData As New DataTable("fm_dtreturcash")
             oAdapter = New SqlClient.SqlDataAdapter(sqlcmd)
             oAdapter.Fill(oData)
@@ -118,6 +117,7 @@ Namespace BussinessRules
 
             ' ------- SAMPAI DI SINI -------
 
+            connPostingReturn.Open()
             trans = connPostingReturn.BeginTransaction
             cmdPosting.Transaction = trans
             cmdInsertHistoryPosting.Transaction = trans
@@ -130,9 +130,11 @@ Namespace BussinessRules
             Catch ex As Exception
                 trans.Rollback()
                 ExceptionManager.Publish(ex)
+                Throw
             Finally
                 trans.Dispose()
                 trans = Nothing
+                connPostingReturn.Close()
             End Try
         End Sub
 #End Region
@@ -259,8 +261,6 @@ Namespace BussinessRules
                 .Parameters.Add(New SqlClient.SqlParameter("@sNotranDt", SqlDbType.NVarChar, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noTransaksi))
             End With
 
-            connPosting.Open()
-
             Dim oData As New DataTable("fm_resepdt")
             Dim oAdapter As SqlClient.SqlDataAdapter
             oAdapter = New SqlClient.SqlDataAdapter(sqlCommandUpdateDtTrans)
@@ -270,6 +270,7 @@ Namespace BussinessRules
             Dim rowData() As DataRow = oData.Select
             Dim dRow As DataRow
             Dim trans As SqlClient.SqlTransaction
+            connPosting.Open()
             trans = connPosting.BeginTransaction
             sqlCommandInsertHistory.Transaction = trans
             Try
@@ -371,9 +372,11 @@ Namespace BussinessRules
             Catch ex As Exception
                 trans.Rollback()
                 ExceptionManager.Publish(ex)
+                Throw
             Finally
                 trans.Dispose()
                 trans = Nothing
+                connPosting.Close()
             End Try
         End Sub
 
