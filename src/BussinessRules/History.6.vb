@@ -58,7 +58,6 @@ Partial Public Class History : Inherits BRInteractionBase
             .Parameters.Add(New SqlParameter("@sNotranDt", SqlDbType.NVarChar, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noTransaksi))
         End With
 
-        cn.Open()
         Dim ds As DataTable = New DataTable("fm_dtreseprd")
         Dim da As SqlDataAdapter = New SqlDataAdapter(cmdDS)
         da.Fill(ds)
@@ -68,6 +67,7 @@ Partial Public Class History : Inherits BRInteractionBase
         ' The detail rows are read before the transaction begins because ADO.NET rejects a command
         ' on this connection that has no Transaction set once a local transaction is pending.
         ' These rows are therefore not read inside the transaction.
+        cn.Open()
         sqlTrans = cn.BeginTransaction
         cmdHead.Transaction = sqlTrans
         Try
@@ -171,9 +171,11 @@ Partial Public Class History : Inherits BRInteractionBase
         Catch ex As Exception
             sqlTrans.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             sqlTrans.Dispose()
             sqlTrans = Nothing
+            cn.Close()
         End Try
     End Sub
 End Class
