@@ -59,8 +59,6 @@ Partial Public Class History
             .Parameters.Add(New SqlParameter("@sNotranDt", SqlDbType.NVarChar, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noTransaksi))
         End With
 
-        _connGet.Open()
-
         'Buat datasource 
         Dim _tableDt As New DataTable("fm_resepdtodc")
         Dim _adapterDt As New SqlDataAdapter(_commandDt)
@@ -71,6 +69,7 @@ Partial Public Class History
         Dim _rowsDt() As DataRow = _tableDt.Select
 
         Dim transaction As SqlTransaction
+        _connGet.Open()
         transaction = _connGet.BeginTransaction()
         _commandHd.Transaction = transaction
 
@@ -167,9 +166,11 @@ Partial Public Class History
             ' updates, the history insert and the journal writes.
             transaction.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             transaction.Dispose()
             transaction = Nothing
+            _connGet.Dispose()
         End Try
 
     End Sub
@@ -208,6 +209,7 @@ Partial Public Class History
         Finally
             transaction.Dispose()
             transaction = Nothing
+            _connGet.Dispose()
         End Try
 
     End Sub
