@@ -195,12 +195,11 @@ Partial Public Class History
                     'FM 451-Begin
                     If (IsFaktorSame_TR_F(noTransaksi.Trim, kdBarang.Trim) = False) Then
                         ' The unit check runs for each row before that row writes anything. On
-                        ' failure, Exit Sub still runs the Finally block, which disposes the
-                        ' transaction without Commit. History and expiry rows already written for
-                        ' earlier lines of this receipt are therefore rolled back and nothing is
-                        ' posted. The message is only published, so the caller gets no exception.
-                        ExceptionManager.Publish(New Exception("Faktor untuk Kode Item: " & kdBarang.Trim & " tidak sesuai dengan Konversi Satuan; data tidak bisa di posting"))
-                        Exit Sub
+                        ' failure, the exception goes to the Catch block, which rolls back the
+                        ' transaction. History and expiry rows already written for earlier lines
+                        ' of this receipt are therefore rolled back and nothing is posted. The
+                        ' Catch block publishes the message and passes the exception to the caller.
+                        Throw New Exception("Faktor untuk Kode Item: " & kdBarang.Trim & " tidak sesuai dengan Konversi Satuan; data tidak bisa di posting")
                     End If
                     'FM 451-End
 
@@ -914,13 +913,14 @@ Partial Public Class History
 
         Catch ex As Exception
             ' Any failure rolls back all stock, price, discount and posting changes. The exception
-            ' is published and not rethrown, so the caller carries on as if the call returned
-            ' normally.
+            ' is published and rethrown, so the caller learns that nothing was posted.
             Transaction.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             Transaction.Dispose()
             Transaction = Nothing
+            myConnection.Close()
 
         End Try
     End Sub
