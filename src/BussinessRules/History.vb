@@ -306,7 +306,6 @@ Partial Public Class History
             End If
 
             Dim dbConn As New SqlClient.SqlConnection(HisConfiguration.ConnectionString)
-            dbConn.Open()
 
             Dim query As String
 
@@ -375,6 +374,7 @@ Partial Public Class History
             Dim tr1 As SqlClient.SqlTransaction
             ' These commands were built before the transaction existed and are bound to it here.
             ' Every command run on dbConn until Commit or Rollback must carry tr1.
+            dbConn.Open()
             tr1 = dbConn.BeginTransaction()
             mycommandapres.Transaction = tr1
             cmdDelHis.Transaction = tr1
@@ -474,7 +474,6 @@ Partial Public Class History
             End If
 
             Dim dbConn As New SqlClient.SqlConnection(HisConfiguration.ConnectionString)
-            dbConn.Open()
 
             Dim query As String
 
@@ -531,6 +530,7 @@ Partial Public Class History
             k = dtt.Rows.Count
 
             Dim tr1 As SqlClient.SqlTransaction
+            dbConn.Open()
             tr1 = dbConn.BeginTransaction()
             mycommandapres.Transaction = tr1
             cmdDelHis.Transaction = tr1
@@ -616,7 +616,6 @@ Partial Public Class History
             End If
 
             Dim dbConn As New SqlClient.SqlConnection(HisConfiguration.ConnectionString)
-            dbConn.Open()
 
             Dim query As String
 
@@ -675,6 +674,7 @@ Partial Public Class History
             k = dtt.Rows.Count
 
             Dim tr1 As SqlClient.SqlTransaction
+            dbConn.Open()
             tr1 = dbConn.BeginTransaction()
             mycommandapres.Transaction = tr1
             cmdDelHis.Transaction = tr1
@@ -745,7 +745,6 @@ Partial Public Class History
             End If
 
             Dim dbConn As New SqlClient.SqlConnection(HisConfiguration.ConnectionString)
-            dbConn.Open()
 
             Dim query As String
 
@@ -792,6 +791,7 @@ Partial Public Class History
 
             'delete rj_transhd and rj_transdt 
             Dim tr1 As SqlClient.SqlTransaction
+            dbConn.Open()
             tr1 = dbConn.BeginTransaction()
             mycommandapres.Transaction = tr1
             cmdDelHis.Transaction = tr1
@@ -862,13 +862,18 @@ Partial Public Class History
         Dim rdr As SqlClient.SqlDataReader
 
         cn.Open()
-        With cmd.Parameters
-            .Add("@noreg", Trim(noreg))
-            .Add("@kddokter", Trim(_kddokter.Value))
-            .Add("@kdlayan", Common.Methods.GetSettingParameter("kdlayanfm", (HisConfiguration.AppId)))
-            ' CloseConnection closes cn when rdr is closed, so no separate cn.Close is needed.
-            rdr = cmd.ExecuteReader(CommandBehavior.CloseConnection)
-        End With
+        Try
+            With cmd.Parameters
+                .Add("@noreg", Trim(noreg))
+                .Add("@kddokter", Trim(_kddokter.Value))
+                .Add("@kdlayan", Common.Methods.GetSettingParameter("kdlayanfm", (HisConfiguration.AppId)))
+                ' CloseConnection closes cn when rdr is closed, so no separate cn.Close is needed.
+                rdr = cmd.ExecuteReader(CommandBehavior.CloseConnection)
+            End With
+        Catch
+            cn.Close()
+            Throw
+        End Try
         ' Read returns True on the first matching row, so one paid line is enough to block.
         fPayment = rdr.Read
         rdr.Close()
