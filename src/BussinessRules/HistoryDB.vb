@@ -126,9 +126,9 @@ Partial Public Class History
                         .Parameters.Add(New SqlParameter("@hprppn_i", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, New SqlMoney(ProcessNull.GetDecimal(dRow0("hprppn")))))
                         .Parameters.Add(New SqlParameter("@harga_i", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, New SqlMoney(ProcessNull.GetDecimal(dRow0("harga")))))
                         .Parameters.Add(New SqlParameter("@hargaSatKcl_i", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, New SqlMoney(ProcessNull.GetDecimal(dRow0("hargaSatKcl")))))
-                        ' CStr throws on DBNull. A null Keterangan, NoBatch, satuan or other CStr
-                        ' field aborts and rolls back the posting.
-                        .Parameters.Add(New SqlParameter("@Keterangan_i", SqlDbType.NVarChar, 255, ParameterDirection.Input, True, 0, 0, "", DataRowVersion.Proposed, New SqlString(CStr(dRow0("Keterangan")))))
+                        ' CStr throws on DBNull. A null NoBatch, satuan or other CStr field aborts
+                        ' and rolls back the posting; Keterangan goes through ProcessNull instead.
+                        .Parameters.Add(New SqlParameter("@Keterangan_i", SqlDbType.NVarChar, 255, ParameterDirection.Input, True, 0, 0, "", DataRowVersion.Proposed, New SqlString(ProcessNull.GetString(dRow0("Keterangan")))))
                         .Parameters.Add(New SqlParameter("@NoBatch_i", SqlDbType.Char, 20, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, New SqlString(CStr(dRow0("NoBatch")))))
                         .Parameters.Add(New SqlParameter("@updater_i", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, New SqlString(CStr(dRow0("updater")))))
                         .Parameters.Add(New SqlParameter("@icounter", SqlDbType.BigInt, 8, ParameterDirection.Output, True, 19, 0, "", DataRowVersion.Proposed, retVal))
@@ -552,6 +552,7 @@ Partial Public Class History
         Finally
             trans.Dispose()
             trans = Nothing
+            cnn.Dispose()
         End Try
 
 
