@@ -113,7 +113,7 @@ Namespace BussinessRules
 
             Dim oCommand As New SqlCommand
             With oCommand
-                .CommandText = "spfm_History_Delete"
+                .CommandText = "spfm_HistoryExpired_Delete"
                 .CommandType = CommandType.StoredProcedure
                 .Connection = _mainConnection
                 Try
