@@ -64,6 +64,7 @@ Public Class HistorySaldo
             End With
             _mainConnection.Open()
             _command.ExecuteNonQuery()
+            _Counter = CType(_command.Parameters("@counter").SqlValue, SqlDecimal)
             _result = True
         Catch _ex As Exception
             ExceptionManager.Publish(_ex)
@@ -306,7 +307,7 @@ Public Class HistorySaldo
                             .Parameters.Add(New SqlParameter("@hpr", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, _Hpr))
                             .Parameters.Add(New SqlParameter("@hprppn", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, _HprPpn))
                             .Parameters.Add(New SqlParameter("@hna", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, _Hna))
-                            .Parameters.Add(New SqlParameter("@updater", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _Updater))
+                            .Parameters.Add(New SqlParameter("@updater", SqlDbType.VarChar, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _Updater))
                             .ExecuteNonQuery()
                         End With
                     Else
@@ -331,7 +332,7 @@ Public Class HistorySaldo
                             .Parameters.Add(New SqlParameter("@hpr", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, _Hpr))
                             .Parameters.Add(New SqlParameter("@hprppn", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, _HprPpn))
                             .Parameters.Add(New SqlParameter("@hna", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, _Hna))
-                            .Parameters.Add(New SqlParameter("@updater", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _Updater))
+                            .Parameters.Add(New SqlParameter("@updater", SqlDbType.VarChar, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _Updater))
                             .ExecuteNonQuery()
                         End With
                     End If
