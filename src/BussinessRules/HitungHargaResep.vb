@@ -471,7 +471,7 @@ Namespace BussinessRules
                     Me._JmDiscObatRJ = .Jmdiscobat.Value
                     Me._MarkUpRJ = .Markupri.Value
 
-                    If (.KdMarkUpRJ.Value > 0) Then
+                    If (.KdMarkUpRJ.IsNull = False AndAlso .KdMarkUpRJ.Value.Trim.Length > 0) Then
                         kdmarkup = .KdMarkUpRJ.Value
                     Else
                         kdmarkup = kdmarkup
@@ -491,7 +491,7 @@ Namespace BussinessRules
                                     Me._SellPriceValue = _RetValSellPrice
                                     Me._MarkUpValue = _RetValMarkUp
                                 Else
-                                    If (.KdMarkUpRJ.Value <> String.Empty) Then
+                                    If (.KdMarkUpRJ.IsNull = False AndAlso .KdMarkUpRJ.Value <> String.Empty) Then
                                         AdditionalFunctionForCheckRange(markupsatuan, kdmarkup, hargadsrppn, hargajual)
                                         Me._SellPriceValue = _RetValSellPrice
                                         Me._MarkUpValue = _RetValMarkUp
@@ -765,28 +765,32 @@ Namespace BussinessRules
         ''' </summary>
         Public Function GetMarkUpRIByCompanySimple(ByVal kdinstansi As String) As Double
             Dim instansi As New Instansi
+            Dim toReturn As Double = 0
             With instansi
                 .Kdinstansi = Trim(kdinstansi)
                 If (.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0) Then
-                    Return .Markupri.Value
+                    toReturn = .Markupri.Value
                 End If
             End With
             instansi.Dispose()
             instansi = Nothing
+            Return toReturn
         End Function
         ''' <summary>
         ''' Returns the company's Markuprj percent, or 0 when no company row exists.
         ''' </summary>
         Public Function GetMarkUpRJByCompanySimple(ByVal kdinstansi As String) As Double
             Dim instansi As New Instansi
+            Dim toReturn As Double = 0
             With instansi
                 .Kdinstansi = Trim(kdinstansi)
                 If (.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0) Then
-                    Return .Markuprj.Value
+                    toReturn = .Markuprj.Value
                 End If
             End With
             instansi.Dispose()
             instansi = Nothing
+            Return toReturn
         End Function
         ''' <summary>
         ''' The price goes to SellPriceValue only when cekJamin is set and the company guarantees
@@ -944,7 +948,7 @@ Namespace BussinessRules
 
                                     ' A non-empty company code is resolved through CekRange for
                                     ' the base price.
-                                    If (.KdMarkUpRI.Value.Trim.Length > 0) Then
+                                    If (.KdMarkUpRI.IsNull = False AndAlso .KdMarkUpRI.Value.Trim.Length > 0) Then
                                         AdditionalFunctionForCheckRange(markupsatuan, kdmarkup, hargadsrppn, hargajual)
                                         Me._SellPriceValue = _RetValSellPrice
                                         Me._MarkUpValue = _RetValMarkUp
@@ -1801,15 +1805,17 @@ Namespace BussinessRules
         ''' </summary>
         Private Function GetKdMarkUpFromJnPasien(ByVal jnpasien As String) As String
             Dim stdfield As New StdfieldDT
+            Dim toReturn As String = Nothing
             With stdfield
                 .KdField = Methods.GetSettingParameter("fldjnpsnrs", HisConfiguration.AppId)
                 .KdUser = Trim(jnpasien)
                 If .SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
-                    Return Trim(.Keterangan.Value)
+                    toReturn = Trim(.Keterangan.Value)
                 End If
             End With
             stdfield.Dispose()
             stdfield = Nothing
+            Return toReturn
         End Function
 
         ''' <summary>
@@ -1954,6 +1960,7 @@ Namespace BussinessRules
             Finally
                 smcencounter.Dispose()
                 smcencounter = Nothing
+                connection.Dispose()
             End Try
 
             Return response
@@ -2058,6 +2065,7 @@ Namespace BussinessRules
             Finally
                 smcencounter.Dispose()
                 smcencounter = Nothing
+                connection.Dispose()
             End Try
 
             Return response
@@ -2157,6 +2165,7 @@ Namespace BussinessRules
             Finally
                 smcencounter.Dispose()
                 smcencounter = Nothing
+                connection.Dispose()
             End Try
 
             Return response
