@@ -114,7 +114,7 @@ Public Class Kelas
 
         ' create object command, dengan memberikan informasi nama stored procedure
         Dim cmdToExecute As SqlCommand = New SqlCommand()
-        cmdToExecute.CommandText = "spfm_Gudang_Delete"
+        cmdToExecute.CommandText = "spfm_Kelas_Delete"
         cmdToExecute.CommandType = CommandType.StoredProcedure
         cmdToExecute.Connection = _mainConnection
 
