@@ -182,10 +182,10 @@ Namespace BussinessRules
             Return True
 
          Catch ex As Exception
-            ' Only an error whose Err.Number is 5 reaches the caller. It arrives as a new
+            ' Only a SQL Server constraint conflict (error 547) reaches the caller. It arrives as a new
             ' exception asking that detail rows be deleted before the header, and the original
             ' exception is not attached. Any other error is published and Delete returns False.
-            If Err.Number = 5 Then
+            If TypeOf ex Is SqlException AndAlso DirectCast(ex, SqlException).Number = 547 Then
                Throw New Exception("Maaf, Data detil harus dihapus lebih dahulu untuk menghapus header")
             Else
                ExceptionManager.Publish(ex)
