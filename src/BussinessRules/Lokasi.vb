@@ -625,9 +625,8 @@ Namespace BussinessRules
             Dim da As SqlDataAdapter = New SqlDataAdapter(cmdToExecute)
             cmdToExecute.Connection = _mainConnection
             Try
-                ' This parameter is sized 5, while the other markup calls use 10. The value sent
-                ' here is cut at 5 characters.
-                cmdToExecute.Parameters.Add(New SqlParameter("@skdMarkUp", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdmarkup))
+                ' This parameter is sized 10, like the other markup calls.
+                cmdToExecute.Parameters.Add(New SqlParameter("@skdMarkUp", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdmarkup))
                 _mainConnection.Open()
                 da.Fill(dt)
                 SelectByKdMarkUp = dt
