@@ -63,6 +63,7 @@ Namespace BussinessRules.MTX
 
 				'menjalankan SqlCommand
 				cmdToExecute.ExecuteNonQuery()
+				_Counter = CType(cmdToExecute.Parameters("@counter").SqlValue, SqlTypes.SqlDecimal)
 
 				Return True
 			Catch ex As Exception
