@@ -328,9 +328,10 @@ Public Class MatriksSupplierItem
             _result = True
         Catch ex As Exception
             transSQL.Rollback()
-            ' Errors here are not published: a SqlException is kept in _Ex, and any other
-            ' exception leaves _Ex as Nothing. The caller only sees False.
+            ' Errors here are published; a SqlException is also kept in _Ex, and any other
+            ' exception leaves _Ex as Nothing. The caller sees False.
             _Ex = TryCast(ex, SqlException)
+            ExceptionManager.Publish(ex)
 
         Finally
             ' The caller's table is disposed here on every path, success or failure, so it should
