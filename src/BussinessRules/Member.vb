@@ -160,6 +160,7 @@ Namespace BussinessRules
                     _mainConnection.Open()
 
                     .ExecuteNonQuery()
+                    Return True
                 Catch ex As Exception
                     ExceptionManager.Publish(ex)
                 Finally
@@ -361,6 +362,7 @@ Namespace BussinessRules
 
                     _mainConnection.Open()
                     .ExecuteNonQuery()
+                    Return True
 
                 Catch ex As Exception
                     ExceptionManager.Publish(ex)
@@ -746,7 +748,7 @@ Namespace BussinessRules
                 Return _strnorm2
             End Get
             Set(ByVal Value As SqlString)
-                If NamaKodePos.IsNull Then Throw New ArgumentOutOfRangeException("norm2 Can't be Null")
+                If Value.IsNull Then Throw New ArgumentOutOfRangeException("norm2 Can't be Null")
 
                 _strnorm2 = Value
             End Set
@@ -757,7 +759,7 @@ Namespace BussinessRules
                 Return _strtpmember2
             End Get
             Set(ByVal Value As SqlString)
-                If NamaKodePos.IsNull Then Throw New ArgumentOutOfRangeException("TpMember2 Can't be Null")
+                If Value.IsNull Then Throw New ArgumentOutOfRangeException("TpMember2 Can't be Null")
 
                 _strtpmember2 = Value
             End Set
