@@ -311,6 +311,7 @@ Namespace BussinessRules
 
 				' Commit is reached only after every enabled step has succeeded.
 				SqlTran.Commit()
+				Return True
 
 			Catch ex As Exception
 				' Rollback covers both commands. The note update and the history row are saved
