@@ -128,14 +128,14 @@ Public Class ProsesROP
             .Transaction = sqlTrans
         End With
 
-        Dim dtbCekROP As DataTable = New DataTable("ROP")
-        Dim dapCekROP As SqlDataAdapter = New SqlDataAdapter(myCommand)
-        dapCekROP.Fill(dtbCekROP)
-
-        Dim dataROP As DataRow()
-        dataROP = dtbCekROP.Select()
-
         Try
+            Dim dtbCekROP As DataTable = New DataTable("ROP")
+            Dim dapCekROP As SqlDataAdapter = New SqlDataAdapter(myCommand)
+            dapCekROP.Fill(dtbCekROP)
+
+            Dim dataROP As DataRow()
+            dataROP = dtbCekROP.Select()
+
             Dim i As Integer = 1
             ' Do...Loop Until always runs its body once, so without this check an empty result
             ' would still read dataROP(0) and throw.
