@@ -179,7 +179,7 @@ Namespace BussinessRules.RawatDarurat
             strSQL_UpdateBayarVoidLogistikTransaksiRD.Append("spmd_dttrlogistikrd_UpdateBayarVoid")
 
             conn.Open()
-            Dim trans As SqlClient.SqlTransaction
+            Dim trans As SqlClient.SqlTransaction = Nothing
 
             Try
 
@@ -340,7 +340,12 @@ Namespace BussinessRules.RawatDarurat
                 ' deposit insert, so a failure in any later void step never leaves a
                 ' half-cancelled payment. The exception is published and not rethrown, so the
                 ' caller sees only False.
-                trans.Rollback()
+                If trans IsNot Nothing Then
+                    Try
+                        trans.Rollback()
+                    Catch
+                    End Try
+                End If
                 DRAVANIX.Common.ExceptionManager.Publish(ex)
             Finally
                 If conn IsNot Nothing Then
