@@ -294,10 +294,9 @@ Namespace BussinessRules.RawatDarurat
                                 .Add(New SqlParameter("@noReg", SqlDbType.VarChar, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, noReg))
                                 .Add(New SqlParameter("@tglBayar", SqlDbType.DateTime, 8, ParameterDirection.Input, False, 23, 3, "", DataRowVersion.Proposed, tglBayar))
                                 .Add(New SqlParameter("@jamBayar", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, jamBayar))
-                                ' This parameter is sized 5 here but 10 for the patient payment,
-                                ' so only the first five characters of a guarantor row's shift are
-                                ' sent.
-                                .Add(New SqlParameter("@shift", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, shift))
+                                ' This parameter is sized 10, the same as for the patient payment,
+                                ' so a guarantor row's shift is sent like a patient row's.
+                                .Add(New SqlParameter("@shift", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, shift))
                                 .Add(New SqlParameter("@kdStatusBayar", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, kdStatusBayar))
                                 .Add(New SqlParameter("@totalTagihan", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, totalTagihan))
                                 .Add(New SqlParameter("@totalTagihan2", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, totalTagihan2))
