@@ -200,7 +200,9 @@ Namespace BussinessRules.RawatDarurat
             Catch ex As Exception
                 ' Undoes the header void, the receivable delete and every item update done so far.
                 ' The exception is published, not rethrown.
-                sqlTrans.Rollback()
+                If Not sqlTrans Is Nothing AndAlso Not sqlTrans.Connection Is Nothing Then
+                    sqlTrans.Rollback()
+                End If
                 ExceptionManager.Publish(ex)
             Finally
                 ' Runs on both success and failure, so the connection is closed and disposed
@@ -387,7 +389,9 @@ Namespace BussinessRules.RawatDarurat
                 isSuccess = True
 
             Catch ex As Exception
-                sqlTrans.Rollback()
+                If Not sqlTrans Is Nothing AndAlso Not sqlTrans.Connection Is Nothing Then
+                    sqlTrans.Rollback()
+                End If
                 ExceptionManager.Publish(ex)
             Finally
                 If Not sqlConn Is Nothing Then
