@@ -73,6 +73,7 @@ Namespace BussinessRules.RawatDarurat
                 .CommandType = CommandType.StoredProcedure
                 .Connection = _mainConnection
             End With
+            Try
             ' Opened before the transaction starts and closed only in the Finally block.
             _mainConnection.Open()
 
@@ -112,14 +113,14 @@ Namespace BussinessRules.RawatDarurat
             ' the other amounts.
             objUpdateCommand.Parameters.Add(New SqlParameter("@Voucher", _voucher))
             ' _kdStatusBayar must be set before this call, because reading Value on a Null
-            ' SqlString throws and this line runs outside the Try. Both sides are trimmed because
+            ' SqlString throws and the save then fails. Both sides are trimmed because
             ' Char values come back padded with spaces.
             If _kdStatusBayar.Value.Trim = strKdPiutPbd.Trim Then
                 ' The payment number is reused as the receivable number, so a patient receivable
                 ' and its payment share one key.
                 objInsPiutang.Parameters.Add(New SqlParameter("@nopiutang", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noBayar))
                 objInsPiutang.Parameters.Add(New SqlParameter("@tglpiutang", SqlDbType.DateTime, 8, ParameterDirection.Input, False, 23, 3, "", DataRowVersion.Proposed, _tglBayar))
-                objInsPiutang.Parameters.Add(New SqlParameter("@noreg", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noReg))
+                objInsPiutang.Parameters.Add(New SqlParameter("@noreg", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noReg))
                 objInsPiutang.Parameters.Add(New SqlParameter("@totpiutang", SqlDbType.Money, 8, ParameterDirection.Input, False, 18, 2, "", DataRowVersion.Proposed, _totpiutang))
                 objInsPiutang.Parameters.Add(New SqlParameter("@tempo", SqlDbType.Int, 4, ParameterDirection.Input, False, 10, 0, "", DataRowVersion.Proposed, _tempo))
                 objInsPiutang.Parameters.Add(New SqlParameter("@noInvoice", SqlDbType.Char, 15, ParameterDirection.Input, True, 0, 0, "", DataRowVersion.Proposed, _noinvoice))
@@ -150,13 +151,12 @@ Namespace BussinessRules.RawatDarurat
             objUpdateCommand.Transaction = _transaction
             objInsPiutang.Transaction = _transaction
             objInsiatPiutang.Transaction = _transaction
-            Try
 
-                ' The payment row is written first, then the patient receivable, then the
-                ' institution receivable.
+                ' The payment row is written first, then the patient or the institution
+                ' receivable, whichever the status code gave parameters.
                 objUpdateCommand.ExecuteNonQuery()
-                objInsPiutang.ExecuteNonQuery()
-                objInsiatPiutang.ExecuteNonQuery()
+                If objInsPiutang.Parameters.Count > 0 Then objInsPiutang.ExecuteNonQuery()
+                If objInsiatPiutang.Parameters.Count > 0 Then objInsiatPiutang.ExecuteNonQuery()
 
                 ' Returning True happens only after the commit succeeds.
                 CommitTrans()
