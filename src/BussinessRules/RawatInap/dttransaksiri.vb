@@ -784,8 +784,8 @@ Namespace BussinessRules.RawatInap
         ''' <summary>
         ''' Expects the caller to have opened _mainConnection and begun _transaction, as Delete
         ''' does. The command must carry _transaction because SqlClient refuses to execute a command
-        ''' without it on a connection with a pending local transaction. Any error here is swallowed
-        ''' and read as "no header", which makes Delete commit the detail delete alone.
+        ''' without it on a connection with a pending local transaction. Any error here is rethrown
+        ''' to the caller, so Delete rolls back the detail delete as well.
         ''' </summary>
         Function fHeaderExists() As Boolean
 
@@ -808,7 +808,7 @@ Namespace BussinessRules.RawatInap
                     Return (dt.Rows.Count > 0)
                 Catch ex As Exception
                     ' Errors here are not published, unlike in the other methods.
-                    Return False
+                    Throw
                 Finally
                     SqlCmd.Dispose()
                     da.Dispose()
