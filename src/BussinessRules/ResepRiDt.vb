@@ -384,7 +384,7 @@ Namespace BussinessRules
                         ' The row's own noresep and counter pick the item to update. The delete
                         ' after the loop uses the Noresep field instead, so the rows are expected
                         ' to belong to that prescription.
-                        counter = If(.Rows(iLoop).Item("counter"), emptyCounter)
+                        counter = If(IsDBNull(.Rows(iLoop).Item("counter")), emptyCounter, CType(.Rows(iLoop).Item("counter"), Guid))
                         markup = .Rows(iLoop).Item("markup")
                         hargaJual = .Rows(iLoop).Item("harga")
                         selisih = .Rows(iLoop).Item("selisih")
