@@ -35,7 +35,7 @@ Namespace BussinessRules
         Public Overrides Function Insert() As Boolean
             Dim cmdToExecute As SqlCommand = New SqlCommand
 
-            cmdToExecute.CommandText = "sprs_StdField_Header_Update"
+            cmdToExecute.CommandText = "sprs_StdField_Header_Insert"
             cmdToExecute.CommandType = CommandType.StoredProcedure
 
             ' Make use of base class' Connection object
