@@ -403,10 +403,17 @@ Namespace BussinessRules
                 oSqlCommand.ExecuteNonQuery()
                 trans.Commit()
                 blnSuccess = True
+                Return New DataTable
             Catch ex As Exception
                 ' On any failure inside the Try, everything the procedure wrote is undone before
                 ' the error is published.
-                trans.Rollback()
+                If Not trans Is Nothing Then
+                    Try
+                        trans.Rollback()
+                    Catch exRollback As Exception
+                        ExceptionManager.Publish(exRollback)
+                    End Try
+                End If
                 ExceptionManager.Publish(ex)
             Finally
                 If (Not cn Is Nothing) Then
@@ -472,6 +479,7 @@ Namespace BussinessRules
 
                 _mainConnection.Open()
                 oSqlCommand.ExecuteNonQuery()
+                Return New DataTable
             Catch ex As Exception
                 ExceptionManager.Publish(ex)
             Finally
@@ -715,6 +723,7 @@ Namespace BussinessRules
 
                 _mainConnection.Open()
                 oSqlCommand.ExecuteNonQuery()
+                Return New DataTable
             Catch ex As Exception
                 ExceptionManager.Publish(ex)
             Finally
@@ -756,6 +765,7 @@ Namespace BussinessRules
 
                 _mainConnection.Open()
                 oSqlCommand.ExecuteNonQuery()
+                Return New DataTable
             Catch ex As Exception
                 ExceptionManager.Publish(ex)
             Finally
