@@ -67,8 +67,8 @@ Public Class SuratPermintaan
             dbCommand = New SqlCommand
 
             ' The header and every item line are keyed by snopesan, which is built from the
-            ' current time. NewPONumber below is built separately from tglTrans and is only
-            ' exposed through the property.
+            ' current time. NewPONumber below takes the same value and is only exposed through
+            ' the property.
             Dim snopesan As SqlTypes.SqlString = (New pesananHD)(DateTime.Now)
             ' The supplier is taken from the first row only. Every line is saved under it, and all
             ' matrix and supplier-discount lookups use it, whatever pbf the other rows carry.
@@ -91,7 +91,7 @@ Public Class SuratPermintaan
             Dim bposting As SqlTypes.SqlBoolean = 0
             Dim dalupdate1 As SqlTypes.SqlDateTime = DateTime.Now
             Dim supdater As SqlTypes.SqlString = updater
-            Dim NewPONumber As SqlTypes.SqlString = (New pesananHD)(tglTrans)
+            Dim NewPONumber As SqlTypes.SqlString = snopesan
             ' This is set before the header is written, so NewPONumber holds a value even when the
             ' save later rolls back.
             _NewPONumber = NewPONumber.Value
@@ -290,7 +290,7 @@ NoMatriks:
             Dim bposting As SqlTypes.SqlBoolean = 0
             Dim dalupdate1 As SqlTypes.SqlDateTime = DateTime.Now
             Dim supdater As SqlTypes.SqlString = updater
-            Dim NewPONumber As SqlTypes.SqlString = (New pesananHD)(tglTrans)
+            Dim NewPONumber As SqlTypes.SqlString = snopesan
             _NewPONumber = NewPONumber.Value
 
             With dbCommand
@@ -333,6 +333,7 @@ NoMatriks:
                 Dim curharga As New SqlTypes.SqlMoney(CDbl(detilRowCopy.Rows(i)("harga")))
                 Dim fqtypesan As SqlTypes.SqlDouble = CDbl(detilRowCopy.Rows(i)("qtyproses"))
                 Dim scatatan2 As SqlTypes.SqlString = String.Empty
+                fdiskonpc = SqlDouble.Null
                 Dim obarang As New inventoryItem
                 obarang.KdBarang = kdbarang
                 If obarang.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
