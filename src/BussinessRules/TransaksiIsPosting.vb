@@ -52,7 +52,7 @@ Public Class TransaksiIsPosting : Inherits BRInteractionBase
             ExceptionManager.Publish(ex)
         Finally
             sqlCmd.Dispose()
-            Me._mainConnection.Dispose()
+            Me._mainConnection.Close()
 
         End Try
     End Function
@@ -81,7 +81,7 @@ Public Class TransaksiIsPosting : Inherits BRInteractionBase
             ExceptionManager.Publish(ex)
         Finally
             sqlCmd.Dispose()
-            Me._mainConnection.Dispose()
+            Me._mainConnection.Close()
 
         End Try
     End Function
