@@ -246,6 +246,7 @@ Namespace BussinessRules
                 ' so the next method can open it again.
                 _mainConnection.Open()
                 oSQLCommand.ExecuteNonQuery()
+                _counter = CType(oSQLCommand.Parameters("@counter").SqlValue, SqlDecimal)
                 Return True
 
             Catch ex As Exception
