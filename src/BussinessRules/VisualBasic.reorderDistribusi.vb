@@ -88,9 +88,9 @@ Public Class reorderDistribusi
                 Dim lupdate1 As New SqlDateTime(DateTime.Now)
                 Dim posting As New SqlBoolean(False)
                 Dim ppn As New SqlDouble(CDbl(DRAVANIX.Common.HisConfiguration.SetVar_PPn))
-                Dim newNumber As SqlString = (New DistribusiHd())(tglTrans)
-                ' The number generated from tglTrans is what NewDistribusiNumber reports after the
-                ' call.
+                Dim newNumber As SqlString = nodistribusi
+                ' The number the header and lines are saved under is what NewDistribusiNumber
+                ' reports after the call.
                 _NewDistribusiNumber = newNumber.Value
 
                 .CommandText = strSQL.ToString
