@@ -409,10 +409,10 @@ Namespace BussinessRules
                 ' the header as it was.
                 If IsDelete Then
                     If fHeaderNotExistsDT() Then
-                        UpdateHDNoTransaksi()
+                        If Not UpdateHDNoTransaksi() Then Throw New Exception("spmd_WorkListHD_UpdateNoTransaksi did not complete.")
                     End If
                 Else
-                    UpdateHDNoTransaksi()
+                    If Not UpdateHDNoTransaksi() Then Throw New Exception("spmd_WorkListHD_UpdateNoTransaksi did not complete.")
                 End If
 
 
@@ -901,20 +901,20 @@ Namespace BussinessRules
                         Dim MaxNoJOBefore As String
                         MaxNoJOBefore = ProcessNull.GetString(dt.Rows(0).Item("NoJOMax"))
                         If Len(Trim(MaxNoJOBefore)) > 0 Then
-                            ' The first eight characters are compared with today's date string. A
+                            ' The first eight characters are compared with the order date string. A
                             ' highest number from another day, or an empty one, restarts the
                             ' counter at 0001.
-                            If Format(DateTime.Now(), "yyyyMMdd") = Left(MaxNoJOBefore, 8) Then
+                            If Format(TglOrder, "yyyyMMdd") = Left(MaxNoJOBefore, 8) Then
                                 ' The "0###" format pads to at least four digits, so a counter
                                 ' above 9999 widens the suffix to five digits. A last four
                                 ' characters that are not numeric make CType throw, and the
                                 ' property returns Nothing.
-                                MaxNoJOAfter = Format(DateTime.Now(), "yyyyMMdd") + Format(CType(Right(MaxNoJOBefore, 4), Integer) + 1, "0###")
+                                MaxNoJOAfter = Format(TglOrder, "yyyyMMdd") + Format(CType(Right(MaxNoJOBefore, 4), Integer) + 1, "0###")
                             Else
-                                MaxNoJOAfter = Format(DateTime.Now(), "yyyyMMdd") + Format(1, "0###")
+                                MaxNoJOAfter = Format(TglOrder, "yyyyMMdd") + Format(1, "0###")
                             End If
                         Else
-                            MaxNoJOAfter = Format(DateTime.Now(), "yyyyMMdd") + Format(1, "0###")
+                            MaxNoJOAfter = Format(TglOrder, "yyyyMMdd") + Format(1, "0###")
                         End If
 
                         ' Assigning to the property name sets its return value. When the procedure
