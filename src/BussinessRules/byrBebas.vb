@@ -209,7 +209,7 @@ Namespace BussinessRules
                 Return True
             Catch ex As Exception
                 ExceptionManager.Publish(ex)
-                Trans.Rollback()
+                If Not Trans Is Nothing Then Trans.Rollback()
             Finally
                 _mainConnection.Close()
                 cmdToExecute.Dispose()
@@ -231,7 +231,7 @@ Namespace BussinessRules
 
             Try
                 With cmdToExecute.Parameters
-                    .Add(New SqlParameter("@nopiutang", SqlDbType.VarChar, 15, ParameterDirection.Input, False, 0, 0, Nothing, DataRowVersion.Proposed, _nobayar.Value.Trim))
+                    .Add(New SqlParameter("@nopiutang", SqlDbType.VarChar, 18, ParameterDirection.Input, False, 0, 0, Nothing, DataRowVersion.Proposed, _nobayar.Value.Trim))
                 End With
 
                 _mainConnection.Open()
@@ -242,7 +242,7 @@ Namespace BussinessRules
                 Return True
             Catch ex As Exception
                 ExceptionManager.Publish(ex)
-                Trans.Rollback()
+                If Not Trans Is Nothing Then Trans.Rollback()
             Finally
                 _mainConnection.Close()
                 cmdToExecute.Dispose()
@@ -285,7 +285,7 @@ Namespace BussinessRules
                 Return True
             Catch ex As Exception
                 ExceptionManager.Publish(ex)
-                Trans.Rollback()
+                If Not Trans Is Nothing Then Trans.Rollback()
             Finally
                 _mainConnection.Close()
                 cmdToExecute.Dispose()
@@ -307,7 +307,7 @@ Namespace BussinessRules
 
             Try
                 With cmdToExecute.Parameters
-                    .Add(New SqlParameter("@nopiutang", SqlDbType.VarChar, 15, ParameterDirection.Input, False, 0, 0, Nothing, DataRowVersion.Proposed, _nobayar.Value.Trim))
+                    .Add(New SqlParameter("@nopiutang", SqlDbType.VarChar, 18, ParameterDirection.Input, False, 0, 0, Nothing, DataRowVersion.Proposed, _nobayar.Value.Trim))
                 End With
 
                 _mainConnection.Open()
@@ -318,7 +318,7 @@ Namespace BussinessRules
                 Return True
             Catch ex As Exception
                 ExceptionManager.Publish(ex)
-                Trans.Rollback()
+                If Not Trans Is Nothing Then Trans.Rollback()
             Finally
                 _mainConnection.Close()
                 cmdToExecute.Dispose()
@@ -363,7 +363,7 @@ Namespace BussinessRules
 
             cmdInsert.Parameters.Add(New SqlParameter("@nobayar", SqlDbType.Char, 16, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _nobayar))
             cmdInsert.Parameters.Add(New SqlParameter("@kdresep", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _kdresep))
-            cmdInsert.Parameters.Add(New SqlParameter("@noresep", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _noresep))
+            cmdInsert.Parameters.Add(New SqlParameter("@noresep", SqlDbType.Char, 15, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _noresep))
             cmdInsert.Parameters.Add(New SqlParameter("@tglbayar", SqlDbType.DateTime, 8, ParameterDirection.Input, False, CType(23, Byte), CType(3, Byte), "", DataRowVersion.Proposed, _tglbayar))
             cmdInsert.Parameters.Add(New SqlParameter("@bayar1", SqlDbType.Money, 8, ParameterDirection.Input, False, CType(19, Byte), CType(4, Byte), "", DataRowVersion.Proposed, _bayar1))
             cmdInsert.Parameters.Add(New SqlParameter("@kartu1", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _kartu1))
@@ -400,6 +400,7 @@ Namespace BussinessRules
             cmdInsert.Parameters.Add(New SqlParameter("@selisih", SqlDbType.Money, 8, ParameterDirection.Input, False, CType(19, Byte), CType(4, Byte), "", DataRowVersion.Proposed, _selisih))
             cmdInsert.Parameters.Add(New SqlParameter("@voucher", _voucher))
             cmdInsert.Parameters.Add(New SqlParameter("@gratisvoucher", _gratisvoucher))
+            cmdInsert.Parameters.Add(New SqlParameter("@pembulatan", _pembulatan))
             cmdInsert.Connection = mcn
 
             ' The connection is opened outside the Try. An open failure surfaces as an exception,
@@ -591,11 +592,15 @@ Namespace BussinessRules
             Dim uConnection As New SqlConnection(HisConfiguration.ConnectionString)
             Dim uCommand As New SqlCommand(sSQL, uConnection)
             Dim result As Boolean = False
-            uConnection.Open()
-            uCommand.Parameters.Add("@noresep", _noresep.Value)
-            oData = uCommand.ExecuteReader(CommandBehavior.CloseConnection)
-            result = oData.Read
-            oData.Close()
+            Try
+                uConnection.Open()
+                uCommand.Parameters.Add("@noresep", _noresep.Value)
+                oData = uCommand.ExecuteReader(CommandBehavior.CloseConnection)
+                result = oData.Read
+                oData.Close()
+            Finally
+                uConnection.Dispose()
+            End Try
             Return result
         End Function
 
@@ -610,11 +615,15 @@ Namespace BussinessRules
             Dim uConnection As New SqlConnection(HisConfiguration.ConnectionString)
             Dim uCommand As New SqlCommand(sSQL, uConnection)
             Dim result As Boolean = False
-            uConnection.Open()
-            uCommand.Parameters.Add("@noresep", _noresep.Value)
-            oData = uCommand.ExecuteReader(CommandBehavior.CloseConnection)
-            result = oData.Read
-            oData.Close()
+            Try
+                uConnection.Open()
+                uCommand.Parameters.Add("@noresep", _noresep.Value)
+                oData = uCommand.ExecuteReader(CommandBehavior.CloseConnection)
+                result = oData.Read
+                oData.Close()
+            Finally
+                uConnection.Dispose()
+            End Try
             Return result
         End Function
 
@@ -628,11 +637,15 @@ Namespace BussinessRules
             Dim uConnection As New SqlConnection(HisConfiguration.ConnectionString)
             Dim uCommand As New SqlCommand(sSQL, uConnection)
             Dim result As Boolean = False
-            uConnection.Open()
-            uCommand.Parameters.Add("@noresep", _noresep.Value)
-            oData = uCommand.ExecuteReader(CommandBehavior.CloseConnection)
-            result = oData.Read
-            oData.Close()
+            Try
+                uConnection.Open()
+                uCommand.Parameters.Add("@noresep", _noresep.Value)
+                oData = uCommand.ExecuteReader(CommandBehavior.CloseConnection)
+                result = oData.Read
+                oData.Close()
+            Finally
+                uConnection.Dispose()
+            End Try
             Return result
         End Function
 
