@@ -268,12 +268,12 @@ Namespace BussinessRules
             Catch ex As Exception
                 ' some error occured. Publish the Exception object
                 ExceptionManager.Publish(ex)
+                result.Dispose()
             Finally
                 ' Close connection.
                 _mainConnection.Close()
                 cmdToExecute.Dispose()
                 adapter.Dispose()
-                result.Dispose()
             End Try
         End Function
 
