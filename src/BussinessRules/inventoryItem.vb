@@ -1387,6 +1387,10 @@ Public Class inventoryItem
                                     ' under three characters throws here and rolls back the batch.
                                     newitemcode_2 = (nmitem_2.ToUpper.Substring(0, 3) & Format(1, "0######"))
                                 End If
+                            Else
+                                ' No row means no earlier code for this prefix, so it starts at
+                                ' 0000001 as well.
+                                newitemcode_2 = (nmitem_2.ToUpper.Substring(0, 3) & Format(1, "0######"))
                             End If
 
                             Dim cmdUpdate_2 As New SqlCommand
@@ -1415,6 +1419,7 @@ Public Class inventoryItem
                         ' Undoes every code assigned in this run.
                         tran.Rollback()
                         ExceptionManager.Publish(ex)
+                        Return False
                     End Try
 
                 End If
