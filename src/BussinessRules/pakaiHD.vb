@@ -124,10 +124,11 @@ Namespace BussinessRules
                 .Parameters.Add(New SqlParameter("@snopakai", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _nopakai))
                 .Parameters.Add(New SqlParameter("@datgpakai", SqlDbType.DateTime, 8, ParameterDirection.Input, False, 23, 3, "", DataRowVersion.Proposed, _tgpakai))
                 .Parameters.Add(New SqlParameter("@skdpemakai", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdpemakai))
+                .Parameters.Add(New SqlParameter("@sketerangan", SqlDbType.Char, 75, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _keterangan))
                 .Parameters.Add(New SqlParameter("@dalupdate1", SqlDbType.DateTime, 8, ParameterDirection.Input, False, 23, 3, "", DataRowVersion.Proposed, _lupdate1))
                 .Parameters.Add(New SqlParameter("@supdater", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _updater))
             End With
-            ' The history command gets the same values as the header except the updater.
+            ' The history command gets the same values as the header except the description and the updater.
             With cmdToExecuteHistory
                 .CommandText = "spfm_PemakaianHD_UpdateHistory"
                 .CommandType = CommandType.StoredProcedure
@@ -156,6 +157,7 @@ Namespace BussinessRules
                 ' Commit runs only after both commands succeed. Any exception before it rolls back
                 ' the header change together with the history entry.
                 objTrans.Commit()
+                Return True
             Catch ex As Exception
                 objTrans.Rollback()
                 ExceptionManager.Publish(ex)
