@@ -194,10 +194,10 @@ Namespace BussinessRules
 
         ''' <summary>
         ''' Proposes the next employee number. It is the entry date as eight digits (yyyyMMdd)
-        ''' followed by a four-digit sequence one above the last four digits of the highest stored
-        ''' number. Example: a stored maximum ending in "0041" gives the suffix "0042", and an empty
-        ''' maximum gives "0001". Reading this property neither saves nor reserves the number, so
-        ''' repeated reads before a save return the same proposal.
+        ''' followed by a four-digit sequence one above the digits after the date (at least the last
+        ''' four) of the highest stored number. Example: a stored maximum ending in "0041" gives the
+        ''' suffix "0042", and an empty maximum gives "0001". Reading this property neither saves nor
+        ''' reserves the number, so repeated reads before a save return the same proposal.
         ''' </summary>
         Public ReadOnly Property NewNoPegawai() As System.Data.SqlTypes.SqlString
             Get
@@ -220,13 +220,13 @@ Namespace BussinessRules
                 Try
                     Dim mystrNoPegMax As String
 
-                    ' Opening inside Try means a connection failure is published instead of
-                    ' reaching the caller.
+                    ' Opening inside Try means a connection failure is published before it
+                    ' reaches the caller.
                     _mainConnection.Open()
                     mySQLDataAdapter.Fill(myDataTable)
 
 
-                    ' With no rows, control also leaves the Try without a Return, and the caller
+                    ' With no rows, control leaves the Try without a Return, and the caller
                     ' gets the default SqlString value.
                     If myDataTable.Rows.Count > 0 Then
                         mystrNoPegMax = ProcessNull.GetString(myDataTable.Rows(0)("NoPegMax"))
@@ -240,9 +240,9 @@ Namespace BussinessRules
                             ' exception is published like any other. The "0###" format pads to at
                             ' least four digits: 41 + 1 gives "0042". A suffix of 9999 gives
                             ' 10000, which is five digits, so the whole number grows to thirteen
-                            ' characters. If _tglmasuk is null, .Value throws and the same publish
-                            ' path is taken.
-                            mystrReturn = Format(_tglmasuk.Value, "yyyyMMdd") & Format(CInt(Microsoft.VisualBasic.Right(mystrNoPegMax.Trim, 4)) + 1, "0###")
+                            ' characters, and the next call reads all five. If _tglmasuk is null,
+                            ' .Value throws and the same publish path is taken.
+                            mystrReturn = Format(_tglmasuk.Value, "yyyyMMdd") & Format(CInt(Microsoft.VisualBasic.Right(mystrNoPegMax.Trim, Math.Max(4, Len(mystrNoPegMax.Trim) - 8))) + 1, "0###")
                         Else
                             mystrReturn = Format(_tglmasuk.Value, "yyyyMMdd") & Format(1, "0###")
                         End If
@@ -253,10 +253,10 @@ Namespace BussinessRules
                     End If
 
                 Catch ex As Exception
-                    ' The exception is published and not rethrown. The getter then ends without a
-                    ' Return, so the caller receives the default SqlString value and never sees
-                    ' the error.
+                    ' The exception is published and then rethrown, so the caller sees the error
+                    ' instead of an empty value.
                     ExceptionManager.Publish(ex)
+                    Throw
                 Finally
                     ' Closing on every path, including after an exception, leaves _mainConnection
                     ' ready for later calls. Close on a SqlConnection that is already closed does
