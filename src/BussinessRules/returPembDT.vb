@@ -12,7 +12,7 @@ Namespace BussinessRules
 ''' <summary>
 ''' Holds one detail line of a purchase return in SqlTypes fields and passes them to stored
 ''' procedures. Every call opens and closes the inherited _mainConnection itself, and errors are
-''' published through ExceptionManager instead of being rethrown.
+''' published through ExceptionManager; only the two lookups below also rethrow them.
 ''' </summary>
 Public Class returPembDT
     Inherits BRInteractionBase
@@ -178,8 +178,8 @@ Public Class returPembDT
         End Try
     End Function
     ''' <summary>
-    ''' True only when the procedure returns at least one row for CNote. No rows, or a published
-    ''' error, leave the default False, so a failed lookup reads the same as an unused credit note.
+    ''' True only when the procedure returns at least one row for CNote. No rows leave the default
+    ''' False. A published error is rethrown to the caller.
     ''' </summary>
     Public Function IsNoCNoteExistInRetur() As Boolean
         Dim cmdToExecute As SqlCommand = New SqlCommand
@@ -212,6 +212,7 @@ Public Class returPembDT
         Catch ex As Exception
             ' Some error occured. Publish the exception
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             _mainConnection.Close()
             cmdToExecute.Dispose()
@@ -324,8 +325,7 @@ Public Class returPembDT
     ''' <summary>
     ''' _kdbarang here is the argument and hides the field of the same name, so the KdBarang
     ''' property has no effect on this call. The result is the first column of the first row, or 0.0
-    ''' when no row comes back. It is also 0.0 after a published error, because the function then
-    ''' ends without assigning a result.
+    ''' when no row comes back. A published error is rethrown to the caller.
     ''' </summary>
     Public Function SelectQtyRetur(ByVal _nominta As String, ByVal _kdbarang As String, Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As Double
         Dim cmdToExecute As SqlCommand = New SqlCommand
@@ -361,6 +361,7 @@ Public Class returPembDT
         Catch ex As Exception
             ' Some error occured. Publish the exception
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             _mainConnection.Close()
             cmdToExecute.Dispose()
