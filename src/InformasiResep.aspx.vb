@@ -19,8 +19,8 @@ Partial Class InformasiResep
                 curDepartmentID = String.Empty
             End If
             initCompanyInfo()
-            ' hh is the 12-hour hour with no AM/PM marker, so 14:05 shows as 02:05.
-            lblDateTime.Text = Format(DateTime.Now, "dd-MMM-yyyy hh:mm")
+            ' HH is the 24-hour hour, so 14:05 shows as 14:05.
+            lblDateTime.Text = Format(DateTime.Now, "dd-MMM-yyyy HH:mm")
             CompletedGridDataBinding()
             OnProgressGridDataBinding()
         End If
