@@ -117,7 +117,7 @@ Public MustInherit Class PatientBanner
                                 Me._OpenPasien(lblNoRM.Text.Trim)
                                 lblTglRegistrasi.Text = Format(.TglReg.Value, "dd-MMM-yyyy")
                                 lblJamRegistrasi.Text = .JamReg.Value.ToString.Trim()
-                                lblPengirim.Text = Me._OpenPengirim(.KdPerusahaan.Value.ToString.Trim(), .NoPengirim.Value.ToString.Trim())
+                                lblPengirim.Text = Me._OpenPengirim(.KdPengirim.Value.ToString.Trim(), .NoPengirim.Value.ToString.Trim())
                                 lblPenjamin.Text = Me._OpenInstansi(.KdJmBayar.Value.ToString.Trim(), _AppID.Trim, .KdPerusahaan.Value.ToString.Trim)
                                 lblSMF.Text = Me._OpenSMFByDokter(.KdDokter.Value.ToString.Trim)
                                 lblNamaUnit.Text = Me._OpenPoliklinik(.KdPoli.Value.ToString.Trim)
