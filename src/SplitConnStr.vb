@@ -14,11 +14,11 @@ Public Class SplitConnStr
         Dim myconnstr() As String = connstr.Split(";")
         For Each mystr As String In myconnstr
             If mystr.Trim <> "" Then
-                ' Only the text between the first and second "=" is kept. Keys are not trimmed, so
-                ' " Server" does not match. A matching key without "=" throws here. When a key
+                ' All text after the first "=" is kept. Keys are trimmed, so
+                ' " Server" matches. A matching key without "=" throws here. When a key
                 ' repeats, the last one wins.
-                Dim pairval() As String = mystr.Split("=")
-                Dim param As String = UCase(pairval(0))
+                Dim pairval() As String = mystr.Split(New Char() {"="c}, 2)
+                Dim param As String = UCase(pairval(0).Trim)
                 If param = "SERVER" Then
                     DBServer = pairval(1)
                 End If
