@@ -177,9 +177,10 @@ Public NotInheritable Class CommonFunction
             .Append("Dim iYear, iMonth, iDay " & Environment.NewLine)
             .Append("dim selDay, selMonth, selYear" & Environment.NewLine)
             .Append("dim fDate" & Environment.NewLine)
-            .Append("iYear = Year(Now) - intAgeInYears" & Environment.NewLine)
-            .Append("iMonth = month(dateadd(""m"", -intAgeInMonths, now)) 'iMonth = Month(Month(Now)-intAgeInMonths)" & Environment.NewLine)
-            .Append("iDay = Day(Now) - intAgeInDays" & Environment.NewLine)
+            .Append("dtTglLahir = DateAdd(""d"", -intAgeInDays, DateAdd(""m"", -intAgeInMonths, DateAdd(""yyyy"", -intAgeInYears, Now)))" & Environment.NewLine)
+            .Append("iYear = Year(dtTglLahir)" & Environment.NewLine)
+            .Append("iMonth = Month(dtTglLahir)" & Environment.NewLine)
+            .Append("iDay = Day(dtTglLahir)" & Environment.NewLine)
 
             .Append("if len(iday)=1  then" & Environment.NewLine)
             .Append("fdate=""0""+cstr(iday)+""-""" & Environment.NewLine)
@@ -296,17 +297,17 @@ Public NotInheritable Class CommonFunction
             Dim lMonth As Integer = Convert.ToInt32([Date].Substring(3, 2))
             Dim lYear As Integer = Convert.ToInt32([Date].Substring(6, 4))
 
-            If lMonth > 12 Then ExceptionManager.Publish(New Exception(msgError))
+            If lMonth > 12 Then Throw New Exception(msgError)
             Select Case lMonth
                 Case 1, 3, 5, 7, 8, 10, 12
-                    If lDay > 31 Then ExceptionManager.Publish(New Exception(msgError))
+                    If lDay > 31 Then Throw New Exception(msgError)
                 Case 4, 6, 9, 11
-                    If lDay > 30 Then ExceptionManager.Publish(New Exception(msgError))
+                    If lDay > 30 Then Throw New Exception(msgError)
                 Case 2
                     If (lYear Mod 4 = 0) Then
-                        If lDay > 29 Then ExceptionManager.Publish(New Exception(msgError))
+                        If lDay > 29 Then Throw New Exception(msgError)
                     Else
-                        If lDay > 28 Then ExceptionManager.Publish(New Exception(msgError))
+                        If lDay > 28 Then Throw New Exception(msgError)
                     End If
             End Select
 
@@ -335,6 +336,7 @@ Public NotInheritable Class CommonFunction
                 Bulat = Int(nilai) + 1
             End If
         Else
+            Bulat = -Math.Ceiling(-nilai)
         End If
     End Function
 
@@ -366,7 +368,7 @@ Public NotInheritable Class CommonFunction
     Public Shared Function NumberAlignment(ByVal value As Double, Optional ByVal size As Integer = 10) As String
         Dim s As String
 
-        If value > 0 Then
+        If value <> 0 Then
             s = Format(value, "#,##0")
         Else
             s = " "
@@ -632,24 +634,23 @@ Public NotInheritable Class CommonFunction
 
     Public Shared Sub CheckPaymentResepExist(ByVal JenisPenjualan As String, ByVal NoResep As String)
         Dim JmlRec As Integer
-        Dim HistResep As HistoryResep = New HistoryResep
-        With HistResep
-            .KdResep = Trim(JenisPenjualan)
-            .NoResep = Trim(NoResep)
-            JmlRec = .SelectByKdResepNoResep().Rows.Count
-            If JmlRec = 0 Then
-                Throw New Exception("Maaf, Transaksi anda belum diposting")
-            End If
-        End With
-        HistResep.Dispose()
-        HistResep = Nothing
+        Using HistResep As HistoryResep = New HistoryResep
+            With HistResep
+                .KdResep = Trim(JenisPenjualan)
+                .NoResep = Trim(NoResep)
+                JmlRec = .SelectByKdResepNoResep().Rows.Count
+                If JmlRec = 0 Then
+                    Throw New Exception("Maaf, Transaksi anda belum diposting")
+                End If
+            End With
+        End Using
 
-        Dim pembayaran As New byrBebas()
-
-        With pembayaran
-            .Noresep = Trim(NoResep)
-            JmlRec = .SelectByNoResepNotVoid().Rows.Count
-        End With
+        Using pembayaran As New byrBebas()
+            With pembayaran
+                .Noresep = Trim(NoResep)
+                JmlRec = .SelectByNoResepNotVoid().Rows.Count
+            End With
+        End Using
 
         If JmlRec > 0 Then
             Throw New Exception("Maaf, Transaksi anda sudah dibayar dan tidak bisa dibatal posting")
@@ -670,21 +671,22 @@ Public NotInheritable Class CommonFunction
         End If
 
 
-        Dim itm As New inventoryItem()
-        With itm
-            If .CountSaldoByGdLokasi(Trim(kdbarang), Trim(kdgudang), Trim(kdlokasi)).Rows.Count > 0 Then
+        Using itm As New inventoryItem()
+            With itm
+                If .CountSaldoByGdLokasi(Trim(kdbarang), Trim(kdgudang), Trim(kdlokasi)).Rows.Count > 0 Then
 
-                Dim stock As Double = 0
-                Dim nmbrg As String = String.Empty
-                stock = .Saldo.Value()
-                nmbrg = Trim(.Nmdesc1.Value)
-                If stock < jumlah Then
-                    Throw New Exception(nmbrg + " pada gudang dan lokasi ini hanya ada " + CStr(stock) + ", tidak mencukupi untuk transaksi ini")
+                    Dim stock As Double = 0
+                    Dim nmbrg As String = String.Empty
+                    stock = .Saldo.Value()
+                    nmbrg = Trim(.Nmdesc1.Value)
+                    If stock < jumlah Then
+                        Throw New Exception(nmbrg + " pada gudang dan lokasi ini hanya ada " + CStr(stock) + ", tidak mencukupi untuk transaksi ini")
+                    End If
+                Else
+                    Throw New Exception("Maaf, Barang ini tidak ada di gudang dan lokasi ini")
                 End If
-            Else
-                Throw New Exception("Maaf, Barang ini tidak ada di gudang dan lokasi ini")
-            End If
-        End With
+            End With
+        End Using
     End Sub
 
     ''' <summary>The item's stock at the warehouse and location as the add-row panels show it, 0.00 where it has none.</summary>
@@ -1385,7 +1387,7 @@ Public NotInheritable Class CommonFunction
     End Function
     Public Shared Function CurrencyAlignment(ByVal value As Double, Optional ByVal size As Integer = 10) As String
         Dim s As String
-        If value > 0 Then
+        If value <> 0 Then
             s = Format(value, "#,##0")
         Else
             s = "0"
@@ -1441,7 +1443,7 @@ Public NotInheritable Class CommonFunction
         Dim lenBlank As Integer = 0
         lenBlank = -Len(s) + size
         If lenBlank > 0 Then
-            For i As Integer = 1 To (lenBlank / 2) Step 2
+            For i As Integer = 1 To lenBlank \ 2
                 s = blank & s & blank
             Next
         End If
@@ -1608,14 +1610,15 @@ Public NotInheritable Class CommonFunction
         End With
     End Sub
     Public Shared Function GetNmUserFromSTDFIELDDT(ByVal kdFields As String, ByVal kdUser As SqlTypes.SqlString) As String
-        Dim oStdField As New StdfieldDT()
-        With oStdField
-            .KdField = kdFields
-            .KdUser = kdUser
+        Using oStdField As New StdfieldDT()
+            With oStdField
+                .KdField = kdFields
+                .KdUser = kdUser
 
-            .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
-            Return .NmKdUser.Value.Trim()
-        End With
+                .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
+                Return .NmKdUser.Value.Trim()
+            End With
+        End Using
     End Function
 
     Public Shared Function GetKdSatuanBarang(ByVal kdBarang As SqlTypes.SqlString, ByVal flag As String) As SqlTypes.SqlString
