@@ -35,7 +35,7 @@ Public Class InfoKeteranganPermintaan
         Dim status As Boolean = ReadQueryString()
         '=============================
         txtKeterangan.Text = String.Empty
-        txtNoPermintaan.Text = _nopermintaan.Trim
+        txtNoPermintaan.Text = Trim(_nopermintaan)
 
         ' The note is looked up only when a request number was passed.
         If status Then _Open()
