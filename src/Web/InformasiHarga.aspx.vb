@@ -91,6 +91,7 @@ Public Class InformasiHarga
                 ' use hppv_Ppn, not this cell.
                 dtrItem(i - 1).Item("hna+ppn") = Format(hppv_Ppn, "#,##0.00")
 
+                headerMount = 0
                 Dim oItemBaru As New BussinessRules.inventoryItem
                 With oItemBaru
                     .KdBarang = Trim(kode)
@@ -108,6 +109,8 @@ Public Class InformasiHarga
 
                                 Else
                                     kodemarkupbaru = .Kdmarkup.Value.Trim
+                                    ' A price outside every band of the code gets no markup.
+                                    headerMount = hppv_Ppn
 
                                     Dim oMarkup As New BussinessRules.markupDt
                                     Dim dtb As DataTable
@@ -153,6 +156,7 @@ Public Class InformasiHarga
 
                 ' This repeats the cash rules for the credit price. The only difference is the
                 ' default band code, which comes from the kdmkhutang setting.
+                headerMount = 0
                 Dim oItemBaruHutang As New BussinessRules.inventoryItem
                 With oItemBaruHutang
                     .KdBarang = Trim(kode)
@@ -167,6 +171,8 @@ Public Class InformasiHarga
 
                                 Else
                                     kodemarkupbaru = .Kdmarkup.Value.Trim
+                                    ' A price outside every band of the code gets no markup.
+                                    headerMount = hppv_Ppn
 
                                     Dim oMarkup As New BussinessRules.markupDt
                                     Dim dtb As DataTable
@@ -335,6 +341,7 @@ Public Class InformasiHarga
                     End If
                     ' For example, receipts of 10 at 5,000 and 30 at 6,000 give (50,000 + 180,000)
                     ' / 40 = 5,750.
+                    If hargarerata <> 0 Then
                     Dim hargabeli As New SqlTypes.SqlMoney(hargaqty / hargarerata)
 
 
@@ -353,6 +360,7 @@ Public Class InformasiHarga
 
                         .ExecuteNonQuery()
                     End With
+                    End If
                     i = i + 1
                 Loop
 
@@ -360,9 +368,10 @@ Public Class InformasiHarga
 
 
         Catch ex As Exception
-            ' The error is published but not rethrown. Items updated before the failure stay
-            ' updated, because no transaction wraps the loop.
+            ' The error is published and passed on to the caller. Items updated before the
+            ' failure stay updated, because no transaction wraps the loop.
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             cnEtc.Close()
         End Try
@@ -393,18 +402,19 @@ Public Class InformasiHarga
                 Do While i <= dtr.Length
                     min = CDbl(dtr(i - 1).Item("min_"))
                     max = CDbl(dtr(i - 1).Item("max_"))
-                    pctMarkUp = CDbl(dtr(i - 1).Item("markup"))
                     If hargadsrppn > min And hargadsrppn < max Then
-                        Return pctMarkUp
+                        pctMarkUp = CDbl(dtr(i - 1).Item("markup"))
+                        Exit Do
                     End If
                     i = i + 1
                 Loop
             Else
-                Return 0
+                pctMarkUp = 0
             End If
         End With
         oMarkup.Dispose()
         oMarkup = Nothing
+        Return pctMarkUp
     End Function
 
 End Class
