@@ -180,7 +180,7 @@ Public Class InformasiHargaRI
         sqlDA = New SqlDataAdapter(sqlcmd)
 
         ' The connection is opened outside the Try, so a failed open propagates to the caller.
-        ' Failures inside the Try are published and swallowed.
+        ' Failures inside the Try are published and then passed on to the caller.
         conn.Open()
         Try
             sqlDA.Fill(dt)
@@ -248,6 +248,7 @@ Public Class InformasiHargaRI
                         Next
                     End If
 
+                    If nDouble <> 0 Then
                     hlast = New SqlTypes.SqlMoney(hDouble / nDouble)
 
                     Dim cmd As SqlCommand
@@ -266,6 +267,7 @@ Public Class InformasiHargaRI
 
                         .ExecuteNonQuery()
                     End With
+                    End If
                 Next
             End If
 
@@ -273,6 +275,7 @@ Public Class InformasiHargaRI
             ' A failure stops the remaining items. Updates already executed stay in place, because
             ' each one runs on its own.
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             conn.Close()
         End Try
