@@ -208,12 +208,12 @@ Public Class KontrolPermintaan
 
 	Private Sub PrepareScreen()
 		Me.txtKodeGudangDist.Text = _kdgudang
+		Me.ddlLokasiDist.Items.Clear()
 		' Called directly, with Nothing as arguments, to fill the store name and locations from
 		' the default store code.
 		txtKodeGudangDist_TextChanged(Nothing, Nothing)
 		SelectListItem(Me.ddlLokasiDist, _kdlokasi)
 		Me.txtKodeGudangMinta.Text = String.Empty
-		Me.ddlLokasiDist.Items.Clear()
 		Me.ddlLokasiMinta.Items.Clear()
 		Me.txtKodeGudangMinta.Enabled = True
 		Me.ddlLokasiMinta.Enabled = True
