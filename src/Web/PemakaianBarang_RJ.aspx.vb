@@ -108,18 +108,24 @@ Public Class PemakaianBarang_RJ
             .Updater = New SqlString(Request.QueryString("UID"))
         End With
         BRGTransHD.CreatePemakaianBarang()
+        BRGTransHD.Dispose()
+        BRGTransHD = Nothing
         Dim brg As New BussinessRules.Gateway.pakaiObatHD
         With brg
             .Noreg = New SqlString(NoRegistrasi)
             .NoTransaksiFm = New SqlString(NoTransaksi)
         End With
         Dim dtHD As DataTable = brg.SelectByNoregNotransaksi
+        brg.Dispose()
+        brg = Nothing
         Dim brgDT As New BussinessRules.Gateway.pakaiObatDT
         With brgDT
             .Noreg = New SqlString(NoRegistrasi)
             .NoTransaksiFm = New SqlString(NoTransaksi)
         End With
         Dim dtDT As DataTable = brgDT.SelectByNoregNotransaksi
+        brgDT.Dispose()
+        brgDT = Nothing
         Dim rows As Integer = dtHD.Rows.Count
         panelPemakaianBarang.Controls.Clear()
         If rows > 0 Then
@@ -217,6 +223,10 @@ Public Class PemakaianBarang_RJ
                 btnDelete.Visible = True
                 lbtnKodeBarang.Enabled = False
                 AddNewRow_txtKodeBarang.ReadOnly = True
+                brg.Dispose()
+                brg = Nothing
+                persediaan.Dispose()
+                persediaan = Nothing
         End Select
     End Sub
 
@@ -255,6 +265,10 @@ Public Class PemakaianBarang_RJ
     Private Sub btnAddNewRow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddNewRow.Click
         Page.Validate()
         If Not Page.IsValid Then Exit Sub
+        If Not IsNumeric(AddNewRow_txtQty.Text) Then
+            CommonFunction.MsgBox(Me, "Kuantitas harus berupa angka")
+            Exit Sub
+        End If
         Dim brg As New BussinessRules.Gateway.pakaiObatDT
         With brg
             .IDPakaiObat = New SqlDecimal(CInt(AddNewRow_txtID.Text))
@@ -269,6 +283,8 @@ Public Class PemakaianBarang_RJ
                 .Update()
             End If
         End With
+        brg.Dispose()
+        brg = Nothing
         LoadData()
     End Sub
 
@@ -285,6 +301,8 @@ Public Class PemakaianBarang_RJ
             .KDBarang = New SqlString(AddNewRow_txtKodeBarang.Text)
             .Delete()
         End With
+        brg.Dispose()
+        brg = Nothing
         LoadData()
         btnDone_Click(sender, e)
     End Sub
