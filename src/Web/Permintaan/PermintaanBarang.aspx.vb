@@ -101,13 +101,13 @@ Public Class PermintaanBarang
             lBtnKodeItem.Attributes.Add("OnClick", "ShowDialogItemPerLine('" & txtKodeItem.ClientID & "', '" & System.Web.HttpUtility.JavaScriptStringEncode(ddlLineItem.SelectedItem.Value) & "');")
             txtKodeItem.Attributes.Add( _
             "OnKeyDown", _
-             "HookKeyCode(urlbitemperline, '" + System.Web.HttpUtility.JavaScriptStringEncode(txtKodeItem.Text) + "', '" + txtKodeItem.ClientID + "', 'kditem', '&gp=" + System.Web.HttpUtility.JavaScriptStringEncode(ddlLineItem.SelectedItem.Value) + "');" _
+             "HookKeyCode(urlbitemperline, document.getElementById('" + txtKodeItem.ClientID + "').value, '" + txtKodeItem.ClientID + "', 'kditem', '&gp=" + System.Web.HttpUtility.JavaScriptStringEncode(ddlLineItem.SelectedItem.Value) + "');" _
              )
         Else
             lBtnKodeItem.Attributes.Add("OnClick", "ShowDialogItemPerLine('" & txtKodeItem.ClientID & "', '%');")
             txtKodeItem.Attributes.Add( _
                         "OnKeyDown", _
-                         "HookKeyCode(urlbitemperline, '" + System.Web.HttpUtility.JavaScriptStringEncode(txtKodeItem.Text) + "', '" + txtKodeItem.ClientID + "', 'kditem', '&gp=%');" _
+                         "HookKeyCode(urlbitemperline, document.getElementById('" + txtKodeItem.ClientID + "').value, '" + txtKodeItem.ClientID + "', 'kditem', '&gp=%');" _
                          )
         End If
     End Sub
@@ -305,6 +305,8 @@ Public Class PermintaanBarang
                 _inventoryItem.KdBarang = New SqlTypes.SqlString(txtKodeItem.Text.Trim)
                 _inventoryItem.SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
                 txtJenisItem.Text = CommonFunction.GetNmUserFromSTDFIELDDT("JNITEMFM", _inventoryItem.Jenis.ToSqlString)
+                _inventoryItem.Dispose()
+                _inventoryItem = Nothing
                 CommonFunction.SelectListItem(ddlSatuan, Trim(_lblSatuan.Text))
         End Select
 
@@ -658,6 +660,9 @@ Public Class PermintaanBarang
         _CekPerItem()
 
         _save()
+        If Len(Trim(txtNoBukti.Text)) = 0 Then
+            Exit Sub
+        End If
         Dim _PermintaanBarangDT As New PermintaanBarangDT
         Dim _isSuccess As Boolean = False
         Dim _isContinue As Boolean = False
@@ -725,6 +730,8 @@ Public Class PermintaanBarang
 
                 If .Disctn.Value Then
                     clearAddNewRow()
+                    _inventoryItem.Dispose()
+                    _inventoryItem = Nothing
                     Exit Sub
                 End If
 
@@ -875,7 +882,7 @@ Public Class PermintaanBarang
 
         If _dataview.Length > 0 Then
             If Len(Trim(txtCounter.Text)) = 0 Then
-                If _dataview.Length < 2 Then
+                If _dataview.Length > 0 Then
                     _i = 1
                     Do While _i <= _dataview.Length
                         Throw New Exception("Anda telah memasukkan Item Permintaan Pembelian untuk Kode Item ini!")
@@ -950,6 +957,8 @@ Public Class PermintaanBarang
                 _dtb.Clear()
             End If
         End With
+        _inventoryItem.Dispose()
+        _inventoryItem = Nothing
         gridCLPermintaan.DataSource = _dtb.DefaultView
         gridCLPermintaan.DataBind()
         Session("DictatedDVCL") = _dtb.DefaultView
@@ -1006,6 +1015,11 @@ Public Class PermintaanBarang
         CommonFunction.ShowPanel(panelHeader, True)
         CommonFunction.ShowPanel(panelPermintaanAddNewRow, False)
         CommonFunction.ShowPanel(PanelCLPermintaan, False)
+
+        If Not DRAVANIX.Common.Methods.OtorisasiUserGroupGudangLokasi(LoggedOnUserGroupID.Trim, txtKodeGudang.Text.Trim, ddlLokasi.SelectedItem.Value.Trim, "FM_") Then
+            CommonFunction.MsgBox(Me, "Anda Tidak Memiliki Otorisasi Untuk Melakukan Transaksi Di Gudang " & lblNamaGudang.Text.Trim & " dan Lokasi " & ddlLokasi.SelectedItem.Text.Trim)
+            Exit Sub
+        End If
 
         _save()
         Dim _PermintaanBarangDT As New PermintaanBarangDT
@@ -1091,8 +1105,8 @@ Public Class PermintaanBarang
     End Sub
 
     Private Sub gridCLPermintaan_SortCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles gridCLPermintaan.SortCommand
-        Dim SortField As String = Session("SortExp")
-        Dim SortDir As String = Session("SortDir")
+        Dim SortField As String = Session("SortExpCL")
+        Dim SortDir As String = Session("SortDirCL")
 
         If Not SortField = e.SortExpression Then
             SortField = e.SortExpression
@@ -1104,8 +1118,8 @@ Public Class PermintaanBarang
                 SortDir = "asc"
             End If
         End If
-        Session("SortExp") = SortField
-        Session("SortDir") = SortDir
+        Session("SortExpCL") = SortField
+        Session("SortDirCL") = SortDir
         BindDataGrid(SortField & " " & SortDir, "CL")
     End Sub
 
