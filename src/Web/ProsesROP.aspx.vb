@@ -114,6 +114,9 @@ Public Class ProsesROP
                 txtPBF = CType(dgItem.FindControl("txtPBF"), TextBox)
 
                 If cbPesan.Checked = True Then
+                    If Not IsNumeric(txtQtyPesan.Text) Or GetSupplierID(txtPBF.Text) = "" Then
+                        strMessage.Append("Item " & CStr(DgList.DataKeys(dgItem.ItemIndex)) & " skipped: invalid order quantity or supplier.<br />")
+                    Else
                     ctrPesan = ctrPesan + 1
 
                     row = tbl.NewRow
@@ -123,6 +126,7 @@ Public Class ProsesROP
                     row("faktor") = CDbl(lblFaktor.Text)
                     row("pbf") = GetSupplierID(txtPBF.Text)
                     tbl.Rows.Add(row)
+                    End If
 
                 End If
             Next
@@ -180,6 +184,10 @@ Public Class ProsesROP
                 ctrRec += 1
             End While
 
+            lblMessage.Text = strMessage.ToString
+            CommonFunction.ShowPanel(pnlGrid, False)
+            CommonFunction.ShowPanel(pnlMesage, True)
+        ElseIf strMessage.Length > 0 Then
             lblMessage.Text = strMessage.ToString
             CommonFunction.ShowPanel(pnlGrid, False)
             CommonFunction.ShowPanel(pnlMesage, True)
@@ -247,6 +255,7 @@ Public Class ProsesROP
         Dim s As String = Trim([string])
         Dim splitter() As Char = {"["c, "]"c}
         Dim str() As String = s.Split(splitter)
+        If str.Length < 2 Then Return ""
         Return str(1)
     End Function
     Private Sub btnDone_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDone.Click
@@ -278,7 +287,10 @@ Public Class ProsesROP
         myReorder.Lupdate = Date.Now
         myReorder.Updater = Trim(LoggedOnUserID)
 
-        If myReorder.SelectByMonthYear() = True Then
+        If myReorder.SelectByMonthYear() = False Then
+            lblMessage.Text = "Reorder calculation failed.<br />"
+            CommonFunction.ShowPanel(pnlGrid, False)
+            CommonFunction.ShowPanel(pnlMesage, True)
         End If
     End Sub
 End Class
