@@ -21,7 +21,7 @@ Partial Class ProsesROP_ByPemakaian
                 Dim txtQtyPesan As TextBox = CType(e.Item.FindControl("txtQtyPesan"), TextBox)
 
                 Dim ddlSatuan As DropDownList = CType(e.Item.FindControl("_ddlSatuan"), DropDownList)
-                ddlSatuan.Attributes.Add("OnChange", "javascript:alert(document.getElementById('" & txtQtyPesan.ID & "').value);")
+                ddlSatuan.Attributes.Add("OnChange", "javascript:alert(document.getElementById(this.id.replace('" & ddlSatuan.ID & "', '" & txtQtyPesan.ID & "')).value);")
 
                 Dim objfaktor As New BussinessRules.faktor
                 Dim dt As DataTable
