@@ -34,7 +34,7 @@ Public Class ProsesROP_List
                 Dim satuanBeli As String = CType(oRowView.Row("satuankc"), String).Trim
                 Dim txtQtyPesan As TextBox = CType(e.Item.FindControl("txtQtyPesan"), TextBox)
                 Dim _ddlSatuan As DropDownList = CType(e.Item.FindControl("_ddlSatuan"), DropDownList)
-                _ddlSatuan.Attributes.Add("OnChange", "javascript:alert(document.getElementById('" & txtQtyPesan.ID & "').value);")
+                _ddlSatuan.Attributes.Add("OnChange", "javascript:alert(document.getElementById(this.id.replace('" & _ddlSatuan.ID & "', '" & txtQtyPesan.ID & "')).value);")
 
                 Dim oArgleft As New DRAVANIX.BussinessRules.faktor
                 oArgleft.KdBarang = CType(Trim(kdbarang), SqlTypes.SqlString)
@@ -65,7 +65,7 @@ Public Class ProsesROP_List
 
     Private Sub gridReorderPO_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles gridReorderPO.PageIndexChanged
         gridReorderPO.CurrentPageIndex = e.NewPageIndex
-        gridReorderPO.DataBind()
+        BindDataGrid("")
     End Sub
 
     Private Sub gridReorderPO_SortCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles gridReorderPO.SortCommand
