@@ -45,8 +45,8 @@ Namespace Web
                 If pd4.Visible Then
 
                     ''Item Start and End
-                    .Append("il=" & txtItemMulai.Text.Trim)
-                    .Append("&ir=" & txtItemSampai.Text.Trim)
+                    .Append("il=" & HttpUtility.UrlEncode(txtItemMulai.Text.Trim))
+                    .Append("&ir=" & HttpUtility.UrlEncode(txtItemSampai.Text.Trim))
                     .Append("&")
 
                 End If
@@ -65,7 +65,7 @@ Namespace Web
                 End If
 
                 If pd8.Visible Then
-                    .Append("usr=" & Me.txtUser.Text.Trim)
+                    .Append("usr=" & HttpUtility.UrlEncode(Me.txtUser.Text.Trim))
                     .Append("&")
                 End If
 
@@ -87,8 +87,8 @@ Namespace Web
                 End If
 
                 If pd10.Visible Then
-                    .Append("gasl=" + Me.txtGudangAsal.Text.Trim)
-                    .Append("&gtuj=" + Me.txtGudangTujuan.Text.Trim)
+                    .Append("gasl=" + HttpUtility.UrlEncode(Me.txtGudangAsal.Text.Trim))
+                    .Append("&gtuj=" + HttpUtility.UrlEncode(Me.txtGudangTujuan.Text.Trim))
                     .Append("&")
                 End If
 
@@ -126,8 +126,8 @@ Namespace Web
                 If pd17.Visible Then
 
                     ' - Gudang Awal dan Gudang Akhir txtGudangStart, txtGudangEnd
-                    .Append("gaw=" + Me.txtGudangStart.Text.Trim)
-                    .Append("&gak=" + Me.txtGudangEnd.Text.Trim)
+                    .Append("gaw=" + HttpUtility.UrlEncode(Me.txtGudangStart.Text.Trim))
+                    .Append("&gak=" + HttpUtility.UrlEncode(Me.txtGudangEnd.Text.Trim))
                     .Append("&")
 
                 End If
@@ -228,8 +228,8 @@ Namespace Web
                 If pd29.Visible Then
 
                     ' - Field CabangAwal dan Cabang Akhir txtCabangAsal, txtCabangTujuan
-                    .Append("casl=" + Me.txtCabangAsal.Text.Trim)
-                    .Append("&ctuj=" + Me.txtCabangTujuan.Text.Trim)
+                    .Append("casl=" + HttpUtility.UrlEncode(Me.txtCabangAsal.Text.Trim))
+                    .Append("&ctuj=" + HttpUtility.UrlEncode(Me.txtCabangTujuan.Text.Trim))
                     .Append("&")
 
                 End If
@@ -238,8 +238,8 @@ Namespace Web
                 If pd99.Visible Then
 
                     ' - Unit bagian awal dan akhir
-                    .Append("ubl=" + Me.txtdataunitbagianawal.Text.Trim)
-                    .Append("&ubr=" + Me.txtdataunitbagianakhir.Text.Trim)
+                    .Append("ubl=" + HttpUtility.UrlEncode(Me.txtdataunitbagianawal.Text.Trim))
+                    .Append("&ubr=" + HttpUtility.UrlEncode(Me.txtdataunitbagianakhir.Text.Trim))
                     .Append("&")
 
                 End If
@@ -258,7 +258,7 @@ Namespace Web
                 If pd31.Visible Then
 
                     ' - Field Cabang Header txtCabang
-                    .Append("cab=" + Me.txtCabang.Text.Trim)
+                    .Append("cab=" + HttpUtility.UrlEncode(Me.txtCabang.Text.Trim))
                     .Append("&")
 
                 End If
@@ -313,7 +313,7 @@ Namespace Web
             End With
 
             ' JavaScriptStringEncode escapes quotes and backslashes so the URL cannot end the
-            ' single-quoted JavaScript string early. It does not URL-encode the query values.
+            ' single-quoted JavaScript string early. The typed codes were URL-encoded above.
             Response.Write("<script language=javascript>window.open('" & HttpUtility.JavaScriptStringEncode(str.ToString) & "',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
 
 
