@@ -62,6 +62,7 @@ Namespace Web
 
         Public Sub gridSalinPesanan_OnCancelCommand(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs)
             Me.gridSalinPesanan.EditItemIndex = CType(-1, Integer)
+            Me._Open()
         End Sub
 
         Public Sub gridSalinPesanan_OnDeleteCommand(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs)
@@ -74,6 +75,7 @@ Namespace Web
 
         Public Sub gridSalinPesanan_OnPageIndexChanged(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs)
             Me.gridSalinPesanan.CurrentPageIndex = e.NewPageIndex
+            Me._Open()
         End Sub
 #End Region
 
