@@ -124,8 +124,10 @@ Partial Class byrBebas2
                         Exit Sub
                     End If
                     ' Ambil no bayar baru dan langsung ditampilkan di textbox
-                    .NoBayar = bebas("KW", "", DateSerial(System.DateTime.Now.Year, System.DateTime.Now.Month, System.DateTime.Now.Day))
-                    txtNobayar.Text = .NoBayar.Value.Trim()
+                    If Not isExist Then
+                        .NoBayar = bebas("KW", "", DateSerial(System.DateTime.Now.Year, System.DateTime.Now.Month, System.DateTime.Now.Day))
+                        txtNobayar.Text = .NoBayar.Value.Trim()
+                    End If
                     ' Cash goes in Bayar1, and cards 1 to 4 go in Bayar2 to Bayar5.
                     .Bayar1 = totalBayar
                     .Selisih = totalKembalian
@@ -151,9 +153,8 @@ Partial Class byrBebas2
                     Catch
                         .Tglkartu1 = Date.Now
                     End Try
-                    ' These boxes must hold numbers. CDec raises an exception on empty or
-                    ' non-numeric text, unlike the guarded reads above.
-                    .Bayar2 = CDec(txtTotalBayarKartu1.Text)
+                    ' The amounts are the guarded reads above, so a blank box counts as 0.
+                    .Bayar2 = totalBayarKartu1
 
                     Try
                         .Kartu2 = listJenisKartu2.SelectedItem.Value
@@ -171,7 +172,7 @@ Partial Class byrBebas2
                     Catch
                         .Tglkartu2 = Date.Now
                     End Try
-                    .Bayar3 = CDec(txtTotalBayarKartu2.Text)
+                    .Bayar3 = totalBayarKartu2
 
                     Try
                         .Kartu3 = listJenisKartu3.SelectedItem.Value
@@ -189,7 +190,7 @@ Partial Class byrBebas2
                     Catch
                         .Tglkartu3 = Date.Now
                     End Try
-                    .Bayar4 = CDec(txtTotalBayarKartu3.Text)
+                    .Bayar4 = totalBayarKartu3
 
                     ' Card 4 stores no card type and no card date.
                     .Kartu4 = String.Empty
@@ -199,15 +200,15 @@ Partial Class byrBebas2
                         .Bank4 = String.Empty
                     End Try
                     .Nokartu4 = txtNomorKartu4.Text
-                    .Bayar5 = CDec(txtTotalBayarKartu4.Text)
-                    .Diskon = CDec(txtDiskon.Text)
+                    .Bayar5 = totalBayarKartu4
+                    .Diskon = diskon
 
                     .Keterangan = txtKeterangan.Text
                     .Kdtrans = "T"
                     .kdperusahaan = txtKdPerusahaan.Text.Trim
 
-                    .Voucher = CDec(txtTotalBayarVoucher.Text)
-                    .gratisvoucher = CDec(txtGratisVoucher.Text)
+                    .Voucher = totalBayarVoucher
+                    .gratisvoucher = CDec(IIf(IsNumeric(txtGratisVoucher.Text), txtGratisVoucher.Text, 0))
 
 
                     .Noresep = Trim(txtNoResep.Text.ToUpper())
@@ -218,10 +219,10 @@ Partial Class byrBebas2
 
                     .Pembayar = txtPembayar.Text
 
-                    .FeeKartu1 = CDec(txtFeeKartu1.Text.Trim)
-                    .FeeKartu2 = CDec(txtFeeKartu2.Text.Trim)
-                    .FeeKartu3 = CDec(txtFeeKartu3.Text.Trim)
-                    .FeeKartu4 = CDec(txtFeeKartu4.Text.Trim)
+                    .FeeKartu1 = feeKartu1
+                    .FeeKartu2 = feeKartu2
+                    .FeeKartu3 = feeKartu3
+                    .FeeKartu4 = feeKartu4
 
 
                     If isExist Then
