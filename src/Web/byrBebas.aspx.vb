@@ -267,10 +267,10 @@ Namespace Web
                         If txtTipePasien.Text.Trim.Equals(Methods.GetSettingParameter("kdjmbayarins", "RS_")) Then
                             txtTotalPasien.Text = Format(.amount.Value + .AmountInstansi.Value, "#,##0.00")
                             txtTotalInstansi.Text = Format(0, "#,##0.00")
-                            ' The insurer share moves onto the patient, but the rounding term is
-                            ' still computed from the patient amount alone, not from the combined
-                            ' total.
-                            txtPembayaranPasien_Akhir.Text = Format(((.amount.Value) + (.AmountInstansi.Value) - CDec(txtDiskon.Text.Trim)) + (Pembulatan(.amount.Value) - .amount.Value), "#,##0.00")
+                            ' The insurer share moves onto the patient, and the rounding term is
+                            ' computed from the combined total.
+                            txtPembayaranPasien_NominalPembulatan.Text = Format((Pembulatan(.amount.Value + .AmountInstansi.Value) - (.amount.Value + .AmountInstansi.Value)), "#,##0.00")
+                            txtPembayaranPasien_Akhir.Text = Format(((.amount.Value) + (.AmountInstansi.Value) - CDec(txtDiskon.Text.Trim)) + (Pembulatan(.amount.Value + .AmountInstansi.Value) - (.amount.Value + .AmountInstansi.Value)), "#,##0.00")
                             txtPembayaranInstansi_Akhir.Text = Format(0, "#,##0.00")
 
                             txtCoverageLimit.Enabled = False
