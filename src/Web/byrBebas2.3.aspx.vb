@@ -72,7 +72,10 @@ Partial Public Class byrBebas2
 
     Private Function Pembulatan(ByVal Nominal As Decimal) As Decimal
         Dim BusinessPembulatan As New Pembulatan
-        Return BusinessPembulatan.GetRoundValue(Nominal)
+        Dim NilaiBulat As Decimal = BusinessPembulatan.GetRoundValue(Nominal)
+        BusinessPembulatan.Dispose()
+        BusinessPembulatan = Nothing
+        Return NilaiBulat
     End Function
 
     ''' <summary>
@@ -262,10 +265,10 @@ Partial Public Class byrBebas2
         ' The shift is picked by string comparison of txtJam against the configured start times,
         ' and the first matching branch wins. Night is also picked for times before the morning
         ' start. If no branch matches, ddlShift keeps its current selection.
-        If JamBayar >= Values.GetValue("shiftpagi", "FM_") Then
+        If JamBayar >= Values.GetValue("shiftpagi", "FM_") And JamBayar < Values.GetValue("shiftsore", "FM_") Then
             CommonFunction.SelectListItem(ddlShift, Values.GetValue("shiftpagi", "RS_"))
         Else
-            If JamBayar >= Values.GetValue("shiftsore", "FM_") Then
+            If JamBayar >= Values.GetValue("shiftsore", "FM_") And JamBayar < Values.GetValue("shiftmalam", "FM_") Then
                 CommonFunction.SelectListItem(ddlShift, Values.GetValue("shiftsore", "RS_"))
             Else
                 If JamBayar >= Values.GetValue("shiftmalam", "FM_") Or JamBayar < Values.GetValue("shiftpagi", "FM_") Then
@@ -336,11 +339,11 @@ Partial Public Class byrBebas2
 
     ''' <summary>
     ''' Passes when the amount is zero or less; otherwise both the card type and the bank must be
-    ''' chosen, and neither may be blank or "none". A non-numeric amount throws in CDec.
+    ''' chosen, and neither may be blank or "none". A blank or non-numeric amount counts as 0.
     ''' </summary>
     Private Function validasicc(ByVal txtBayar As System.Web.UI.WebControls.TextBox, ByVal ddlKartu As System.Web.UI.WebControls.DropDownList, ByVal ddlEDC As System.Web.UI.WebControls.DropDownList) As Boolean
         validasicc = True
-        If CDec(txtBayar.Text) > 0 Then
+        If CDec(IIf(IsNumeric(txtBayar.Text), txtBayar.Text, 0)) > 0 Then
             If ddlKartu.SelectedItem.Value = String.Empty.Trim _
                     Or ddlKartu.SelectedItem.Value.Trim = "none" _
                     Or ddlEDC.SelectedItem.Value.Trim = String.Empty _
@@ -357,7 +360,7 @@ Partial Public Class byrBebas2
     ''' </summary>
     Private Function validasidc(ByVal TxtBayar As System.Web.UI.WebControls.TextBox, ByVal ddlbank As System.Web.UI.WebControls.DropDownList) As Boolean
         validasidc = True
-        If CDec(TxtBayar.Text) > 0 Then
+        If CDec(IIf(IsNumeric(TxtBayar.Text), TxtBayar.Text, 0)) > 0 Then
             If ddlbank.SelectedItem.Value.Trim = String.Empty _
                     Or ddlbank.SelectedItem.Value.Trim = "none" Then
                 validasidc = False
@@ -446,7 +449,9 @@ Partial Public Class byrBebas2
             If .SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
                 lblNmPerusahaan.Text = .Nminstansi.Value
             End If
+            .Dispose()
         End With
+        [myClass] = Nothing
     End Sub
 
 #End Region
