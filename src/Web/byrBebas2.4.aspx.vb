@@ -169,7 +169,7 @@ Partial Public Class byrBebas2
                 s.Append("obj.PrintString ""Perusahaan          : " & VbsText(Trim(nmperusahaan)) & """" + Environment.NewLine)
             Else
                 If bayar1 > 0 Then
-                    s.Append("obj.PrintString ""                     Cash  : " & CommonFunction.NumberAlignment(bayar1 + bayar2 + bayar3 + bayar4 + bayar5 + kembali, 10) & """" + Environment.NewLine)
+                    s.Append("obj.PrintString ""                     Cash  : " & CommonFunction.NumberAlignment(bayar1, 10) & """" + Environment.NewLine)
                 End If
                 If bayar2 > 0 Then
                     s.Append("obj.PrintString ""           Kartu Kredit 1  : " & CommonFunction.NumberAlignment(bayar2, 10) & """" + Environment.NewLine)
@@ -217,18 +217,18 @@ Partial Public Class byrBebas2
     Private Sub lBtnRePrintKwitansiDet_ServerClick()
         Dim FreeFileNo As Integer
         FreeFileNo = FreeFile()
-        FileOpen(1, "c:\test\escapes.txt", OpenMode.Output)
-        PrintLine(1, Chr(27) & "p" & Chr(0) & Chr(25) & Chr(250))
-        FileClose(1)
+        FileOpen(FreeFileNo, "c:\test\escapes.txt", OpenMode.Output)
+        PrintLine(FreeFileNo, Chr(27) & "p" & Chr(0) & Chr(25) & Chr(250))
+        FileClose(FreeFileNo)
 
-        Shell("print /192.168.0.23/epsontm- c:\test\escapes.txt", AppWinStyle.NormalFocus)
+        Shell("print /d:\\192.168.0.23\epsontm- c:\test\escapes.txt", AppWinStyle.NormalFocus)
 
         Beep()
 
     End Sub
 
     Private Sub GetAndUpdateGratisVoucher()
-        If CDec(txtDiskon.Text.Trim) = 0 And CDec(txtTotalBayarVoucher.Text.Trim) = 0 Then
+        If CDec(IIf(IsNumeric(txtDiskon.Text), txtDiskon.Text, 0)) = 0 And CDec(IIf(IsNumeric(txtTotalBayarVoucher.Text), txtTotalBayarVoucher.Text, 0)) = 0 Then
             Dim oRuleByr As New BussinessRules.byrBebas
 
             oRuleByr.Noresep = txtNoResep.Text
