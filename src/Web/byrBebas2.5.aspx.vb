@@ -10,6 +10,7 @@ Partial Public Class byrBebas2
         Dim jnRsp As String = txtJnResep.Text.Trim()
         Dim objbyrbebas As New byrBebas
         Dim istransaksiposting As Boolean = objbyrbebas.IsFMBebasPosting(txtNoResep.Text)
+        objbyrbebas.Dispose()
         If (istransaksiposting = False) Then
             CommonFunction.MsgBox(Me, "Maaf anda belum melakukan posting di transaksi resep")
 
@@ -93,7 +94,9 @@ Partial Public Class byrBebas2
 
             Dim objByrRsp As New byrBebas
             Dim isByrExist As Boolean = False
+            Dim noBayarAwal As String = Trim(txtNobayar.Text)
 
+            Try
             With objByrRsp
 
                 'jika semuanya dipembayaran kasir
@@ -104,7 +107,7 @@ Partial Public Class byrBebas2
                     isByrExist = (.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0)
 
                     .Tglbayar = CommonFunction.CDate(txtTanggal.Text, "dd-MM-yyyy")
-                    .NoBayar = .NewTransactionNumber("KW", "", DateSerial(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day))
+                    If Not isByrExist Then .NoBayar = .NewTransactionNumber("KW", "", DateSerial(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day))
 
                     .Bayar1 = bayar1
                     .Selisih = CDec(selisih)
@@ -136,7 +139,7 @@ Partial Public Class byrBebas2
                     End Try
 
                     'Bayar2
-                    .Bayar2 = CDec(txtTotalBayarKartu1.Text)
+                    .Bayar2 = bayar2
 
                     'Kartu2
                     Try
@@ -163,7 +166,7 @@ Partial Public Class byrBebas2
                     End Try
 
                     'Bayar3
-                    .Bayar3 = CDec(txtTotalBayarKartu2.Text)
+                    .Bayar3 = bayar3
 
                     'Kartu3
                     Try
@@ -190,7 +193,7 @@ Partial Public Class byrBebas2
                     End Try
 
                     'Bayar4
-                    .Bayar4 = CDec(txtTotalBayarKartu3.Text)
+                    .Bayar4 = bayar4
 
                     'Kartu4
                     .Kartu4 = String.Empty
@@ -206,14 +209,14 @@ Partial Public Class byrBebas2
                     .Nokartu4 = txtNomorKartu4.Text
 
                     'Bayar5
-                    .Bayar5 = CDec(txtTotalBayarKartu4.Text)
+                    .Bayar5 = bayar5
 
-                    .Diskon = CDec(txtDiskon.Text)
+                    .Diskon = FDiskon
                     .Keterangan = txtKeterangan.Text
                     .Kdtrans = "T"
                     .kdperusahaan = txtKdPerusahaan.Text
-                    .Voucher = CDec(txtTotalBayarVoucher.Text)
-                    .gratisvoucher = CDec(txtGratisVoucher.Text)
+                    .Voucher = TotalBayarVocuher
+                    .gratisvoucher = CDec(IIf(IsNumeric(txtGratisVoucher.Text), txtGratisVoucher.Text, 0))
                     .Noresep = Trim(txtNoResep.Text.ToUpper())
                     .KdResep = jnRsp.Trim
                     .Tglbayar = CommonFunction.CDate(txtTanggal.Text, "dd-MM-yyyy")
@@ -223,10 +226,10 @@ Partial Public Class byrBebas2
                     .Pembayar = txtPembayar.Text
 
                     'Cast Fee Kartu
-                    .FeeKartu1 = CDec(txtFeeKartu1.Text.Trim)
-                    .FeeKartu2 = CDec(txtFeeKartu2.Text.Trim)
-                    .FeeKartu3 = CDec(txtFeeKartu3.Text.Trim)
-                    .FeeKartu4 = CDec(txtFeeKartu4.Text.Trim)
+                    .FeeKartu1 = FeeKartu1
+                    .FeeKartu2 = FeeKartu2
+                    .FeeKartu3 = FeeKartu3
+                    .FeeKartu4 = FeeKartu4
 
                     If isByrExist = True Then
                         .Update()
@@ -251,7 +254,7 @@ Partial Public Class byrBebas2
                     isByrExist = (.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0)
 
                     .Tglbayar = CommonFunction.CDate(txtTanggal.Text, "dd-MM-yyyy")
-                    .NoBayar = .NewTransactionNumberPiutangPribadi
+                    If Not isByrExist Then .NoBayar = .NewTransactionNumberPiutangPribadi
                     .Kdtrans = "T"
                     .Bayar1 = PiutangPasien
                     .Selisih = 0
@@ -314,10 +317,10 @@ Partial Public Class byrBebas2
                     'Bayar5
                     .Bayar5 = Decimal.Zero
 
-                    .Diskon = CDec(txtDiskon.Text)
+                    .Diskon = FDiskon
                     .Keterangan = txtKeterangan.Text
                     .kdperusahaan = txtKdPerusahaan.Text.Trim
-                    .Voucher = CDec(txtTotalBayarVoucher.Text)
+                    .Voucher = TotalBayarVocuher
                     .gratisvoucher = 0
                     .Noresep = Trim(txtNoResep.Text.ToUpper())
                     .KdResep = jnRsp.Trim
@@ -354,11 +357,11 @@ Partial Public Class byrBebas2
                 If PiutangPerusahaan > 0 Then
 
                     'cek data di header berdasarkan NoBayar
-                    .NoBayar = Trim(txtNobayar.Text)
+                    .NoBayar = noBayarAwal
                     isByrExist = (.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0)
 
                     .Tglbayar = CommonFunction.CDate(txtTanggal.Text, "dd-MM-yyyy")
-                    .NoBayar = .NewTransactionNumberPiutangInstansi
+                    If Not isByrExist Then .NoBayar = .NewTransactionNumberPiutangInstansi
 
                     .Kdtrans = "T"
                     .Bayar1 = PiutangPerusahaan
@@ -422,10 +425,10 @@ Partial Public Class byrBebas2
                     'Bayar5
                     .Bayar5 = Decimal.Zero
 
-                    .Diskon = CDec(txtDiskon.Text)
+                    .Diskon = FDiskon
                     .Keterangan = txtKeterangan.Text
                     .kdperusahaan = txtKdPerusahaan.Text.Trim
-                    .Voucher = CDec(txtTotalBayarVoucher.Text)
+                    .Voucher = TotalBayarVocuher
                     .gratisvoucher = 0
                     .Noresep = Trim(txtNoResep.Text.ToUpper())
                     .KdResep = jnRsp.Trim
@@ -465,8 +468,10 @@ Partial Public Class byrBebas2
                     txtNobayar.Text = dView.Rows(0)("nobayar")
                 End If
 
-                .Dispose()
             End With
+            Finally
+                objByrRsp.Dispose()
+            End Try
 
             objByrRsp = Nothing
 
