@@ -41,7 +41,7 @@ Partial Public Class byrBebas2
     ''' share.
     ''' </summary>
     Private Sub txtCoverageLimit_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtCoverageLimit.TextChanged
-        txtCoverageLimit.Text = Format(CDbl(txtCoverageLimit.Text), "#,##0.00")
+        If IsNumeric(txtCoverageLimit.Text.Trim) Then txtCoverageLimit.Text = Format(CDbl(txtCoverageLimit.Text), "#,##0.00")
         Dim nominalPembulatan As Decimal
         Dim nominaldiskon As Decimal
         Dim totCoverage As Decimal = IIf(IsNumeric(txtCoverageLimit.Text.Trim), txtCoverageLimit.Text.Trim, 0)
@@ -138,6 +138,7 @@ Partial Public Class byrBebas2
             .Noresep = NoResep.Trim
             ' True when at least one non-voided payment exists for the prescription.
             If .SelectByNoResepNotVoid().Rows.Count > 0 Then
+                .Dispose()
                 Return True
             End If
             .Dispose()
@@ -152,10 +153,10 @@ Partial Public Class byrBebas2
             .NoBayar = Trim(txtNobayar.Text)
             .Noresep = Trim(txtNoResep.Text)
             Dim objType As DataTable = myBusRule.SelectByNoResepNotVoid
-            ' Voiding runs only when more than one non-voided payment exists. Every one of them is
+            ' Voiding runs when at least one non-voided payment exists. Every one of them is
             ' voided, not just the payment shown.
             If CInt(objType.Rows.Count) > 0 Then
-                If CInt(objType.Rows.Count) > 1 Then
+                If CInt(objType.Rows.Count) > 0 Then
                     For Each myByrNontunaiDetailRows In objType.Rows
                         ' NoBayar is repointed per row so SelectOne loads that payment. After the
                         ' loop it holds the last row's number.
