@@ -99,7 +99,7 @@ Public Class InformasiHargaBeliItem
 
         Me.gridInformasiHarga.DataSource = dt.DefaultView
         Me.gridInformasiHarga.DataBind()
-        ' The view is cached in session so sort postbacks can rebind without querying again.
+        ' The view is cached in session for the sort postback that follows it.
         Me.Session("DictatedDV") = CType(dt.DefaultView, DataView)
 
     End Sub
@@ -129,11 +129,12 @@ Public Class InformasiHargaBeliItem
     End Sub
 
     ''' <summary>
-    ''' Depends on the view cached by UpdateViewgridInformasiHarga. An empty expression rebinds with
-    ''' the view's current order.
+    ''' Requeries this page's item first, because the session's cached view may belong to another
+    ''' window or be gone. An empty expression rebinds in the query's order.
     ''' </summary>
     Private Sub BindDataGrid(ByVal sortExpression As String)
 
+        UpdateViewgridInformasiHarga()
         Dim dv As DataView = CType(Session("DictatedDV"), DataView)
         If (sortExpression.Length > 0) Then
             dv.Sort = sortExpression
