@@ -152,6 +152,7 @@ Partial Class AnggotaInstansi
             .ParentNoAnggota = txtNoAnggotaParent.Text.Trim()
 
             .StatusHubungan = ddlStatusHubungan.SelectedItem.Value.Trim()
+            .Aktif = chkAktif.Checked
             .Keterangan = txtKeterangan.Text.Trim
             .NoMembership = txtNoMembership.Text.Trim()
             .NamaAnggota = txtNamaAnggota.Text.Trim()
@@ -221,6 +222,8 @@ Partial Class AnggotaInstansi
             .Kdinstansi = _sKdinstansi.Trim()
             If .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then open_instansi = .Nminstansi.Value.Trim()
         End With
+        [myClass].Dispose()
+        [myClass] = Nothing
 
     End Function
     ''' <summary>
@@ -234,6 +237,8 @@ Partial Class AnggotaInstansi
             .NoAnggotaInst = _sNoanggota.Trim()
             If .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then open_AnggotaParentName = .NamaAnggota.Value.Trim()
         End With
+        [myclass].Dispose()
+        [myclass] = Nothing
     End Function
     Private Sub UpdateGrdView()
         Dim [myClass] As New DRAVANIX.BussinessRules.AnggotaInstansi
