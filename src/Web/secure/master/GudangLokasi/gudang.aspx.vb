@@ -273,6 +273,7 @@ Public Class gudang
                 ' Browsing past the first or last record leaves the form and the grid as they are,
                 ' because this exits before the grid refresh.
                 If recStatus <> DRAVANIXRecStatus.CurrentRecord Then
+                    .Dispose()
                     Exit Sub
                 End If
                 ' An unknown code for the current record clears the other fields but keeps the
@@ -350,6 +351,7 @@ Public Class gudang
         With objLokasi
             .KdGudang = Trim(Me.txtKodeGudang.Text)
             If .DeleteByKdGudang() Then
+                .Dispose()
                 Return True
             Else
                 .Dispose()
