@@ -117,6 +117,7 @@ Partial Class aturanpakai
             Else
                 ' With no next or previous record, the form keeps what it shows.
                 If recStatus <> DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord Then
+                    .Dispose()
                     Exit Sub
                 End If
 
