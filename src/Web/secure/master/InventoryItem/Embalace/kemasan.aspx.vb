@@ -274,6 +274,7 @@ Namespace Web.secure.master.InventoryItem.Embalace
                     txtNamaKemasan.Text = .NmKemasan.Value.Trim()
                     txtInisial.Text = .Inisial.Value
                     txtKodeBarang.Text = .KdBarang.Value.Trim()
+                    _OpenItem(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
                     CommonFunction.SelectListItem(ddlJenisHarga, .JenisHarga.Value)
 
                     If (.JenisHarga.Value = "1") Then
@@ -290,6 +291,7 @@ Namespace Web.secure.master.InventoryItem.Embalace
                     If (recStatus <> DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord) Then
                         ' No record before or after the current one, so the screen keeps what it
                         ' shows.
+                        oKemasanHd.Dispose()
                         Exit Sub
                     End If
                     ' A typed code with no record: the other fields are cleared but the code is
@@ -353,6 +355,7 @@ Namespace Web.secure.master.InventoryItem.Embalace
             Dim oKemasanHd As DRAVANIX.BussinessRules.kemasanHd
             oKemasanHd = New DRAVANIX.BussinessRules.kemasanHd()
             Dim IsAvail As Boolean = False
+            Try
             With oKemasanHd
                 .KdKemasan = Trim(txtKodeKemasan.Text)
                 ' Whether the code already exists decides between Update and Insert below.
@@ -377,8 +380,10 @@ Namespace Web.secure.master.InventoryItem.Embalace
 
             End With
 
-            oKemasanHd.Dispose()
-            oKemasanHd = Nothing
+            Finally
+                oKemasanHd.Dispose()
+                oKemasanHd = Nothing
+            End Try
             ' Reloads so the screen shows the values as stored, including the upper-cased text.
             _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
 
