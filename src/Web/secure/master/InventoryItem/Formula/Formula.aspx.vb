@@ -50,6 +50,9 @@ Partial Public Class Formula
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Setup runs only on the first request; on postbacks the controls keep their state through
         ' view state, and the event handlers do the work.
+        If IsPostBack AndAlso Not Me(MODULE_ID) Then
+            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        End If
         If (IsPostBack) Then Return
 
         CSSToolbar.UserGroupID = Me.LoggedOnUserGroupID
@@ -162,7 +165,6 @@ Partial Public Class Formula
         If Not Page.IsValid Then Return
 
         AddNewBahanBaku()
-        clearAddNewRow()
     End Sub
 
 
@@ -258,7 +260,11 @@ Partial Public Class Formula
         Else
             ' When Next or Previous finds no record, the screen is left unchanged and the grid is
             ' not refreshed.
-            If Not recStatus = DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord Then Exit Sub
+            If Not recStatus = DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord Then
+                formula.Dispose()
+                inventor.Dispose()
+                Exit Sub
+            End If
 
             'Clear screen, data tidak ada.
             txtKeterangan.text = String.Empty
