@@ -153,11 +153,13 @@ Partial Public Class KontrakSupplierItem
                 CommonFunction.ShowPanel(panelPemesananAddNewRow, True)
 
             Case "__delete"
-                ' lblID keeps the selected contract ID across postbacks for the delete or edit
-                ' that follows.
+                ' lblID carries the row's contract ID to the delete, then gets back the contract of
+                ' the entry panel (empty while adding), so a save after the delete still goes to it.
+                Dim panelID As String = lblID.Text
                 lblID.Text = CType(gridKontrakPembelian.DataKeys(e.Item.ItemIndex), Integer).ToString()
 
                 _DeleteKontrakPembelian()
+                lblID.Text = panelID
                 _UpdateGridView()
 
             Case "__edit"
@@ -171,6 +173,9 @@ Partial Public Class KontrakSupplierItem
 
     Private Sub btnSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSave.Click
         Page.Validate()
+        If Not Page.IsValid Then
+            Exit Sub
+        End If
         ' An empty lblID means a new contract; _PrepareEntryScreen clears it, and the grid's edit
         ' command sets it.
         Dim IsAdd As Boolean = (Len(lblID.Text) = 0)
