@@ -99,6 +99,7 @@ Namespace Web.secure.master.InventoryItem.MasterItem
             setToolbarVisibleButton()
         End Sub
         Private Sub btnAddNewRow_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAddNewRow.Click
+            If Not AllowEdit(MODULE_ID) Then Exit Sub
             _update()
         End Sub
         Private Sub txtGudang_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtGudang.TextChanged
@@ -139,6 +140,7 @@ Namespace Web.secure.master.InventoryItem.MasterItem
                     CSSToolbar(CSSToolbarItem.tidSave) = True
                     CSSToolbar(CSSToolbarItem.tidDelete) = True
                 Case "__delete"
+                    If Not AllowEdit(MODULE_ID) Then Exit Sub
                     Dim _bulan As Label = e.Item.FindControl("_lblBulan")
                     Dim _tahun As Label = e.Item.FindControl("_lblTahun")
 
@@ -287,9 +289,11 @@ Namespace Web.secure.master.InventoryItem.MasterItem
             Dim _rec As DataTable
             With _Pemakaian
                 .KdGudang = New SqlTypes.SqlString(Trim(txtGudang.Text))
-                ' Requires ddlLokasi to have a selected item; with an empty list SelectedItem is
-                ' Nothing and reading Value throws.
-                .KdLokasi = New SqlTypes.SqlString(Trim(ddlLokasi.SelectedItem.Value))
+                ' With an empty ddlLokasi list SelectedItem is Nothing, so an empty location code
+                ' is used.
+                Dim _lokasi As String = String.Empty
+                If Not ddlLokasi.SelectedItem Is Nothing Then _lokasi = Trim(ddlLokasi.SelectedItem.Value)
+                .KdLokasi = New SqlTypes.SqlString(_lokasi)
                 .kdBarang = New SqlTypes.SqlString(Trim(Me.lblKodeBarang.Text))
                 _rec = .SelectByKdGudangKdLokasiKdBarang()
             End With
