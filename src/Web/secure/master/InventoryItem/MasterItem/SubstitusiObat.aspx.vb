@@ -152,9 +152,8 @@ Public Class SubstitusiObat : Inherits PageBase
         Dim ValidKodeRek As Boolean = True
         With oGenerik
             Dim kdBrg As SqlString
-            ' The parent code is read back from the label, not from _kodeBrg, so the label must
-            ' hold exactly the HtmlEncoded code set in _Open.
-            kdBrg = Server.HtmlDecode(lblKodeBarang.Text).Trim
+            ' The parent code is taken from _kodeBrg, which ReadQueryString fills on every request.
+            kdBrg = Trim(_kodeBrg)
             .KdBarang = kdBrg
 
             kdBrg = AddNewRow_txtKodeBrgGen.Text.Trim
@@ -168,6 +167,7 @@ Public Class SubstitusiObat : Inherits PageBase
                 .Insert()
             Else
                 CommonFunction.MsgBox(Me, "Data Sudah Ada")
+                .Dispose()
                 Exit Sub
             End If
             .Dispose()
@@ -188,7 +188,7 @@ Public Class SubstitusiObat : Inherits PageBase
                     Dim oGenerik As New BussinessRules.SubstitusiObat
                     With oGenerik
                         Dim kdBrg As SqlString
-                        kdBrg = Server.HtmlDecode(lblKodeBarang.Text).Trim
+                        kdBrg = Trim(_kodeBrg)
                         .KdBarang = kdBrg
 
                         kdBrg = sender.Text.Trim
@@ -196,8 +196,8 @@ Public Class SubstitusiObat : Inherits PageBase
 
                         If .Delete Then
                             prepareScreen()
-                            .Dispose()
                         End If
+                        .Dispose()
                     End With
                     gridGenerik.SelectedIndex = -1
                     prepareScreen()
