@@ -116,7 +116,7 @@ Partial Class konvsat
                 If MyInvItem.Satuankc.Value = AddNewRow_txtKodeSatuan.Text.Trim Then
                     _update()
                 Else
-                    Throw New Exception("Maaf, Konversi Satuan Kecil Anda Belum Ada.")
+                    CommonFunction.MsgBox(Me, "Maaf, Konversi Satuan Kecil Anda Belum Ada.")
                 End If
             End If
 
@@ -140,7 +140,7 @@ Partial Class konvsat
                 CommonFunction.Focus(Me, AddNewRow_txtKodeSatuan.ClientID)
             Case "__delete"
                 Dim lblKodeSatuanAlt As Label = CType(e.Item.FindControl("_lblSatuanAlt"), Label)
-                If Not lblKodeSatuanAlt Is Nothing Then
+                If Not lblKodeSatuanAlt Is Nothing AndAlso Me.AllowEdit(MODULE_ID) Then
                     _delete(lblKodeSatuanAlt.Text)
                 End If
         End Select
@@ -268,7 +268,13 @@ Partial Class konvsat
 
             .Faktor = DblFaktor
 
-            If .SelectBykdBarangFaktor.Rows.Count > 0 Then
+            Dim rowCount As Integer = .SelectBykdBarangFaktor.Rows.Count
+            .Satuanalt = Trim(AddNewRow_txtKodeSatuan.Text)
+            If rowCount > 0 AndAlso .SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 AndAlso CDbl(.Faktor.Value) = DblFaktor Then
+                rowCount -= 1
+            End If
+
+            If rowCount > 0 Then
                 bSuccess = True
             Else
                 bSuccess = False
@@ -367,6 +373,7 @@ Partial Class konvsat
 
         End With
         faktor.Dispose()
+        stdfield.Dispose()
         stdfield = Nothing
         faktor = Nothing
     End Sub
@@ -437,9 +444,8 @@ Partial Class konvsat
             .Satuanalt = MyKdSatuan
             If .Delete Then
                 Me.prepareScreen()
-                .Dispose()
-
             End If
+            .Dispose()
         End With
         gridKonvSat.SelectedIndex = -1
         myFaktor = Nothing
