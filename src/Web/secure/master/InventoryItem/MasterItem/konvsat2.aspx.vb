@@ -191,7 +191,7 @@ Partial Public Class konvsat2
 
         Dim FaktorBO As New DRAVANIX.BussinessRules.faktor
         ' cek apakah sudah ada kode nama satuan di database
-        FaktorBO.KdBarang = New SqlTypes.SqlString(_kodeBrg)
+        FaktorBO.KdBarang = New SqlTypes.SqlString(Trim(_kodeBrg))
         FaktorBO.Satuanalt = New SqlTypes.SqlString(Trim(Me.AddNewRow_txtKodeSatuan.Text))
         If FaktorBO.SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
             ' Shown with a thousands separator and two decimals, for example 1500 becomes
@@ -203,12 +203,14 @@ Partial Public Class konvsat2
         End If
         FaktorBO.Dispose()
 
+        boStdField.Dispose()
         boStdField = Nothing
         FaktorBO = Nothing
 
     End Sub
 
     Private Sub _update()
+        If Len(_kodeBrg) = 0 Then Exit Sub
         Dim bo As New DRAVANIX.BussinessRules.faktor
 
         Dim sqlKdSat As SqlTypes.SqlString = New SqlTypes.SqlString(Trim(Me.AddNewRow_txtKodeSatuan.Text))
@@ -253,7 +255,7 @@ Partial Public Class konvsat2
         Dim dt As DataTable
 
         With KonvSat
-            .KdBarang = New SqlTypes.SqlString(_kodeBrg)
+            .KdBarang = New SqlTypes.SqlString(Trim(_kodeBrg))
             dt = .SelectBykdBarang
         End With
 
@@ -274,8 +276,8 @@ Partial Public Class konvsat2
             .Satuanalt = New SqlTypes.SqlString(Trim(kdSatuan))
             If .Delete Then
                 Me.prepareScreen()
-                .Dispose()
             End If
+            .Dispose()
         End With
 
         ' The selection is cleared and the screen reset whether or not the delete succeeded.
