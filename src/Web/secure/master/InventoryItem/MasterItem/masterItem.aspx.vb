@@ -52,9 +52,6 @@ Public Class masterItem
 #Region " Page Event Handlers "
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Setup below runs only on the first request. Postbacks keep the list items and client
-        ' attributes from that first render.
-        If IsPostBack Then Exit Sub
         CSSToolbar.UserGroupID = LoggedOnUserGroupID
         CSSToolbar.MenuID = MODULE_ID.Trim
         setToolbarVisibleButton()
@@ -62,6 +59,9 @@ Public Class masterItem
         If Me.Item(MODULE_ID) = False Then
             Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
         End If
+        ' Setup below runs only on the first request. Postbacks keep the list items and client
+        ' attributes from that first render.
+        If IsPostBack Then Exit Sub
 
         Dim fRead As Boolean
         fRead = ReadQueryString()
@@ -71,6 +71,8 @@ Public Class masterItem
 
         ' Without an "i" parameter the screen starts from the new-item defaults.
         If fRead Then
+            prepareScreen()
+            txtKodeItem.Text = _kodeItem.Trim
         Else
             prepareScreen()
         End If
@@ -107,6 +109,7 @@ Public Class masterItem
         ' initField never fills this list. It is loaded here once, and _Open later selects the
         ' stored item type from it.
         CommonFunction.SetDropDownLisToStdData(ddlJenisItem, "JNITEMFM", False)
+        If fRead Then _Open(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
 
         DataBind()
         CommonFunction.Focus(Me, txtKodeItem.ClientID)
@@ -572,8 +575,8 @@ Public Class masterItem
             ' The grid is rebound below whether or not the delete succeeded.
             If .DeleteBykdIndikasi Then
                 prepareScreenIndikasi()
-                .Dispose()
             End If
+            .Dispose()
 
         End With
         dgIndikasi.SelectedIndex = -1
@@ -593,8 +596,8 @@ Public Class masterItem
             If .DeleteBykdZatAktif Then
 
                 prepareScreenZatAktif()
-                .Dispose()
             End If
+            .Dispose()
 
         End With
         dgZatAktif.SelectedIndex = -1
@@ -723,6 +726,7 @@ Public Class masterItem
                 ' A failed previous or next lookup keeps the current screen. Only a failed
                 ' CurrentRecord lookup clears it.
                 If recStatus <> DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord Then
+                    .Dispose()
                     Exit Sub
                 End If
 
@@ -732,6 +736,9 @@ Public Class masterItem
                 chkdiskontrans.Checked = False
                 txtNamaItem.Text = String.Empty
                 txtNamaItem2.Text = String.Empty
+                txtBarcodeID.Text = String.Empty
+                txtKodeTherapi.Text = String.Empty
+                txtKodeDtTherapi.Text = String.Empty
                 txtUserPJ.Text = String.Empty
                 txtKadar.Text = "0.00"
                 rbtnSK.Checked = False
@@ -773,6 +780,8 @@ Public Class masterItem
                 lblPBF2.Text = String.Empty
                 txtBackward.Text = "0"
                 txtForward.Text = "0"
+                chkDiscountGetVoucher.Checked = False
+                chkVoucher.Checked = False
                 ddlLokasi.Items.Clear()
             End If
 
