@@ -58,6 +58,9 @@ Public Class markup
         ' Setup runs only on the first request. On postbacks the controls keep their state, and
         ' the grid is rebound only by the handlers below.
         If IsPostBack Then
+            If Not Me(MODULE_ID) Then
+                Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+            End If
             Exit Sub
         End If
 
@@ -237,6 +240,7 @@ Public Class markup
         Else
             If recStatus <> DRAVANIXRecStatus.CurrentRecord Then
                 ' Browsing past the first or last scheme leaves the screen unchanged.
+                markup.Dispose()
                 Exit Sub
             Else
                 ' An unknown code clears the name so a new scheme can be entered under that code.
@@ -345,7 +349,7 @@ Public Class markup
         With markupDt
             _updated = False
             _result = False
-            .Kdmarkup = Trim(txtKodeMarkup.Text)
+            .Kdmarkup = Trim(txtKodeMarkup.Text.ToUpper)
             .Max_ = txtFldMaximum.Text
             .Min_ = txtFldMinimum.Text
 
@@ -354,7 +358,7 @@ Public Class markup
 
             ' SelectOne writes the found row back into the object (as _Open relies on), so the key
             ' is set again before the percentage is added.
-            .Kdmarkup = Trim(txtKodeMarkup.Text)
+            .Kdmarkup = Trim(txtKodeMarkup.Text.ToUpper)
             .Max_ = txtFldMaximum.Text
             .Min_ = txtFldMinimum.Text
             .Markup = txtFldPersen.Text
