@@ -293,13 +293,13 @@ Public Class MatriksSupplierItem
             .Kdsupplier = Trim(txtSupplier.Text)
             .KdBarang = Trim(kdbarang)
             tmpTable = .SelectForMatriksSupplierItem()
+            .Dispose()
         End With
         If IsNew Then
             gridCheckList.CurrentPageIndex = 0
-        Else
-            gridCheckList.DataSource = tmpTable.DefaultView
-            gridCheckList.DataBind()
         End If
+        gridCheckList.DataSource = tmpTable.DefaultView
+        gridCheckList.DataBind()
     End Sub
 
     ''' <summary>
