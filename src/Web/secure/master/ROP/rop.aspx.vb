@@ -278,6 +278,7 @@ Public Class rop
                 ROP_AddNewRow_txtStockMin.Text = "0"
                 ROP_AddNewRow_txtStockMax.Text = "0"
             End If
+            .Dispose()
         End With
     End Sub
 
@@ -380,8 +381,8 @@ Public Class rop
 
             If .Delete() Then
                 prepareScreen()
-                .Dispose()
             End If
+            .Dispose()
 
         End With
 
@@ -398,6 +399,7 @@ Public Class rop
             .Kdlokasi = New SqlString(Trim(_kodeLokasi))
             .KdBarang = New SqlString(Trim(kdbarang))
             dt = .SelectForROP()
+            .Dispose()
         End With
 
         ' Same rule as UpdateViewGridROP: isNew only rewinds the page, and only the other branch
