@@ -293,6 +293,7 @@ Partial Class tarifObat
             Else
                 Me.ROP_AddNewRow_txtQty.Text = "0.00"
             End If
+            .Dispose()
         End With
     End Sub
 
@@ -367,8 +368,8 @@ Partial Class tarifObat
             .KdItem = New SqlTypes.SqlString(Trim(kdBarang))
             If .Delete Then
                 Me.prepareScreen()
-                .Dispose()
             End If
+            .Dispose()
         End With
 
         _Tarif_Obat = Nothing
@@ -388,6 +389,7 @@ Partial Class tarifObat
             .KdBarang = New SqlTypes.SqlString(Trim(kdbarang))
             ' The check-list lookup is also given the service code along with the item code.
             _dataTable = .SelectForTarifObat(_kodePelayanan)
+            .Dispose()
         End With
 
         Me.gridCheckTarifObat.DataSource = _dataTable.DefaultView
