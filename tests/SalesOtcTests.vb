@@ -155,6 +155,34 @@ Public Class SalesOtcTests
         Assert.Contains("Proses Piutang Pribadi dibatalkan, Pasien tidak memiliki no. rekam medis", page.Html)
     End Sub
 
+    ''' <summary>Card, fee and discount boxes the cashier cleared count as 0: the cash payment is saved.</summary>
+    <Fact>
+    Public Sub CashierTakesACashPaymentWithClearedCardAndDiscountBoxes()
+        Dim page As WebPage = WebPage.LogIn()
+        page.Open(Cashier & "?i=" & SavedSale(True))
+        page.Submit("txtTotalPembayaranCash", "5000", "txtTotalBayarKartu1", "", "txtFeeKartu1", "", "txtDiskon", "", "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        Assert.Equal(HttpStatusCode.OK, page.Status)
+        Assert.NotEqual("", page.Field("txtNobayar"))
+    End Sub
+
+    ''' <summary>Saving a payment opened by its number again keeps that number and stores the change.</summary>
+    <Fact>
+    Public Sub CashierSavesTheEditOfAnOpenedPayment()
+        Dim page As WebPage = WebPage.LogIn()
+        page.Open(Cashier & "?i=" & SavedSale(True))
+        page.Submit("txtTotalPembayaranCash", "5000", "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        Dim noBayar As String = page.Field("txtNobayar")
+        Dim edit As WebPage = WebPage.LogIn()
+        edit.Open(Cashier)
+        edit.Submit("__EVENTTARGET", "txtNobayar", "txtNobayar", noBayar)
+        edit.Submit("txtPembayar", "BUDI SANTOSO", "__EVENTTARGET", "CSSToolbar$lbtnSave")
+        Assert.Equal(noBayar, edit.Field("txtNobayar"))
+        Dim again As WebPage = WebPage.LogIn()
+        again.Open(Cashier)
+        again.Submit("__EVENTTARGET", "txtNobayar", "txtNobayar", noBayar)
+        Assert.Equal("BUDI SANTOSO", again.Field("txtPembayar"))
+    End Sub
+
     <Fact>
     Public Sub CashierPrintsTheReceiptOfAPayment()
         Dim page As WebPage = WebPage.LogIn()
