@@ -260,6 +260,17 @@ Public Class PurchasingTests
     End Sub
 
     <Fact>
+    Public Sub UsageItemWithoutQuantityIsSkippedAndTheOthersOrdered()
+        Dim page As WebPage = WebPage.LogIn()
+        page.Open("/Web/ProsesROP.aspx")
+        Post(page, "btnProsesROP", "Proses ROP")
+        Post(page, "btnHitungReorder", "Hitung Reorder")
+        Post(page, "all:$_chkPesan", "section1$gridReorderPO$ctl01$txtQtyPesan", "", "btnGeneratedPO", "Buat PO")
+        Assert.Contains("skipped: invalid order quantity or supplier.", page.Html)
+        Assert.Equal(1, Regex.Matches(page.Html, "New PO number just created: <a href=JavaScript:openpo\('PS\d{8}'\)").Count)
+    End Sub
+
+    <Fact>
     Public Sub PurchasePricesOfAnItemAreShown()
         Dim page As WebPage = WebPage.LogIn()
         page.Open("/Web/secure/InformasiHargaBeliItem.aspx?i=BLI0000001")
