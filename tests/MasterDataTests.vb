@@ -336,6 +336,14 @@ Public Class MasterDataTests
     End Sub
 
     <Fact>
+    Public Sub SupplierItemMatrixCheckListOpensOnTheItemsOfLetterA()
+        Dim page As WebPage = Open(Matriks)
+        page.PostBack("__EVENTTARGET", "txtSupplier", "txtSupplier", "S02")
+        page.PostBack("__EVENTTARGET", "gridMatriksSupplier$ctl00$lbtnAddNewRow")
+        Assert.Contains("AMOXICILLIN 500 MG", page.Html)
+    End Sub
+
+    <Fact>
     Public Sub SupplierItemMatrixNeedsASupplierAndATickedItem()
         Dim page As WebPage = Open(Matriks)
         page.PostBack("__EVENTTARGET", "gridMatriksSupplier$ctl00$lbtnAddNewRow")
