@@ -86,6 +86,9 @@ Public Class MasterDataTests
         page.PostBack("AddNewRow_txtFaktor", "100", "btnAddNewRow", "Simpan")
         Assert.Contains(">BOX<", page.Html)
         page.PostBack("__EVENTTARGET", "gridKonvSat$ctl02$_lbtnSelect")
+        page.PostBack("AddNewRow_txtKdProduksi", "KP-BOX", "btnAddNewRow", "Simpan")
+        Assert.Contains(">KP-BOX<", page.Html)
+        page.PostBack("__EVENTTARGET", "gridKonvSat$ctl02$_lbtnSelect")
         page.PostBack("AddNewRow_txtFaktor", "50", "btnAddNewRow", "Simpan")
         Assert.Contains(">50<", page.Html)
         ClickImage(page, "gridKonvSat$ctl02$__ibtnDelete")
@@ -136,6 +139,12 @@ Public Class MasterDataTests
         Assert.Equal("750,000.00", page.Field("txtNilaiKontrak"))
         page.PostBack("btnSave", "Simpan", "txtKodeSupplier", "")
         Assert.Contains("Kode supplier harus diisi", page.Html)
+        page.PostBack("__EVENTTARGET", "gridKontrakPembelian$ctl00$lbtnAddNewRow")
+        page.PostBack("__EVENTTARGET", "txtKodeSupplier", "txtKodeSupplier", "S02")
+        page.PostBack("__EVENTTARGET", RowOf(page, "gridKontrakPembelian", "750,000.00") & "$_lbtnDelete")
+        page.PostBack("calTglMulai$txtDate", "01-02-2026", "calTglAkhir$txtDate", "31-12-2026", "txtNilaiKontrak", "820000", "txtDiskonTunai", "1", "btnSave", "Simpan")
+        Assert.DoesNotContain("750,000.00", page.Html)
+        Assert.Contains("820,000.00", page.Html)
     End Sub
 
     <Fact>
