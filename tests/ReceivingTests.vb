@@ -118,6 +118,26 @@ Public Class ReceivingTests
     End Sub
 
     <Fact>
+    Public Sub ReceiptWhoseFactorDiffersFromTheUnitConversionIsNotPostedAndKeepsTheQuantityOnOrder()
+        ' The order's box holds 50 tablets where Konversi Satuan says 100: the posting refuses it.
+        Dim supplier As String = NewOrder("I12OB02", "BOX", "50", "2")
+        Using item As New inventoryItem()
+            item.KdBarang = "I12OB02" : item.Qtyoo = 100
+            Assert.True(item.UpdateQtyOnOrder(True))
+        End Using
+        Dim before As Double = WebPage.Stock("I12OB02", "G01")
+        Dim page As WebPage = ReceiveOrder(supplier, "2", "B-OB6", "")
+        Dim noTerima As String = page.Field("txtNoPenerimaan")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        Assert.Equal(before, WebPage.Stock("I12OB02", "G01"))
+        page.Open(Receipt & "?ID=" & noTerima)
+        Assert.DoesNotContain("Penerimaan ini sudah di-approve.", page.Html)
+        page.Open("/Web/secure/master/InventoryItem/MasterItem/masterItem.aspx")
+        page.PostBack("__EVENTTARGET", "txtKodeItem", "txtKodeItem", "I12OB02")
+        Assert.Contains("id=""lblQtyOnOrder"">100<", page.Html)
+    End Sub
+
+    <Fact>
     Public Sub UnknownOrderLineLeavesNoLineToSave()
         Dim page As WebPage = WebPage.LogIn()
         page.Open(Receipt)
