@@ -32,12 +32,40 @@ Public Class BusinessRulesTests
     <Fact>
     Public Sub PostingTypeOfTheReturnPageReachesThePrescriptionReturnPosting()
         Dim noBukti As String = "RT" & DateTime.Now.ToString("HHmmssfff")
-        Execute("spfm_ReturResepHd_Insert", New SqlParameter("@nobukti", noBukti), New SqlParameter("@kdgudang", "G01"), New SqlParameter("@kdlokasi", "L01"))
+        ' The return is of posted prescription RJ10-0001 of the data file.
+        Execute("spfm_ReturResepHd_Insert", New SqlParameter("@nobukti", noBukti), New SqlParameter("@kdgudang", "G01"), New SqlParameter("@kdlokasi", "L01"), New SqlParameter("@buktirsp", "RJ10-0001"))
         Execute("spfm_ReturResepDt_Insert", New SqlParameter("@nobukti", noBukti), New SqlParameter("@kdbarang", noBukti), New SqlParameter("@qtysatuan", 3.0))
         Using history As New History
             Assert.True(history.DoPosting(transType.PostingReturRadjualRsp, noBukti))
         End Using
         Dim stock As DataTable = Rows("spfm_SaldoInventoryByGdLokasi", New SqlParameter("@skdBarang", noBukti), New SqlParameter("@skdgudang", "G01"), New SqlParameter("@skdlokasi", "L01"))
+        Assert.Equal(3.0, CDbl(stock.Rows(0)("saldo")))
+    End Sub
+
+    <Fact>
+    Public Sub ReturnOfAPrescriptionThatIsNotThereIsNotPosted()
+        Dim noBukti As String = "RX" & DateTime.Now.ToString("HHmmssfff")
+        Execute("spfm_ReturResepHd_Insert", New SqlParameter("@nobukti", noBukti), New SqlParameter("@kdgudang", "G01"), New SqlParameter("@kdlokasi", "L01"), New SqlParameter("@buktirsp", "XX10-9999"))
+        Execute("spfm_ReturResepDt_Insert", New SqlParameter("@nobukti", noBukti), New SqlParameter("@kdbarang", noBukti), New SqlParameter("@qtysatuan", 3.0))
+        Using history As New History
+            Assert.False(history.DoPosting(transType.PostingReturRadjualRsp, noBukti))
+        End Using
+        Assert.Equal(0, Rows("spfm_SaldoInventoryByGdLokasi", New SqlParameter("@skdBarang", noBukti), New SqlParameter("@skdgudang", "G01"), New SqlParameter("@skdlokasi", "L01")).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub PurchaseReturnOfOneItemOnTwoLinesIsCheckedAgainstTheStockOnce()
+        ' Stock 3; two lines of 2 each pass alone but take 4 together.
+        Dim noRetur As String = "RP" & DateTime.Now.ToString("HHmmssff")
+        Execute("spfm_History_Insert", New SqlParameter("@kdtransaksi", "1007"), New SqlParameter("@notransaksi", noRetur), New SqlParameter("@kdgudang", "G01"), New SqlParameter("@kdlokasi", "L01"), New SqlParameter("@kdbarang", noRetur), New SqlParameter("@qtymasuk", 3.0))
+        Execute("spfm_ReturPembHD_Insert", New SqlParameter("@noretur", noRetur), New SqlParameter("@kdgudang", "G01"), New SqlParameter("@kdlokasi", "L01"))
+        For line As Integer = 1 To 2
+            Execute("spfm_ReturPembDT_Insert", New SqlParameter("@noretur", noRetur), New SqlParameter("@kdbarang", noRetur), New SqlParameter("@qty", 2.0), New SqlParameter("@faktor", 1.0))
+        Next
+        Using history As New History
+            Assert.False(history.DoPosting(transType.returpembelian, noRetur))
+        End Using
+        Dim stock As DataTable = Rows("spfm_SaldoInventoryByGdLokasi", New SqlParameter("@skdBarang", noRetur), New SqlParameter("@skdgudang", "G01"), New SqlParameter("@skdlokasi", "L01"))
         Assert.Equal(3.0, CDbl(stock.Rows(0)("saldo")))
     End Sub
 
