@@ -74,6 +74,24 @@ Public Class StockTests
     End Sub
 
     <Fact>
+    Public Sub ItemPickedAgainFromTheListIsNotAddedAThirdTime()
+        Dim page As WebPage = NewRequest("L01", "", "I13OBAT1", "2")
+        Dim noMinta As String = page.Field("txtNoBukti")
+        page.Submit("btnDone", "Selesai")
+        page.Submit("btnCLPermintaan", "Pilih Barang")
+        page.Submit("__EVENTTARGET", Regex.Match(page.Html, "__doPostBack\(&#39;(listSearch\$[^&]*)&#39;,&#39;&#39;\)"">A<").Groups(1).Value)
+        Dim row As String = Regex.Match(page.Html, "gridCLPermintaan_(ctl\d+)__lblKdBarang[^>]*>I13OBAT1<").Groups(1).Value
+        page.Submit("gridCLPermintaan$" & row & "$_chkPesan", "on", "gridCLPermintaan$" & row & "$txtQtySisa", "3", "btnSavePermintaan", "Simpan Permintaan")
+        Assert.Equal(2, Regex.Matches(page.Html, "_lblKodeItem[^>]*>I13OBAT1<").Count)
+        page.Submit("__EVENTTARGET", "gridPermintaan$ctl00$lbtnAddNewRow")
+        page.Submit("__EVENTTARGET", "txtKodeItem", "txtKodeItem", "I13OBAT1")
+        page.Submit("txtKuantitas", "4", "btnAddNewRow", "Simpan Item")
+        Assert.Contains("Anda telah memasukkan Item Permintaan Pembelian untuk Kode Item ini!", page.Html)
+        page.Open(Request & "?ID=" & noMinta)
+        Assert.Equal(2, Regex.Matches(page.Html, "_lblKodeItem[^>]*>I13OBAT1<").Count)
+    End Sub
+
+    <Fact>
     Public Sub PostedRequestIsApprovedAndProcessedIntoAPostedDistribution()
         Dim page As WebPage = NewRequest("L01", "CITO UNTUK PASIEN", "I13OBAT1", "3", "I13OBAT2", "4")
         Dim noMinta As String = page.Field("txtNoBukti")
