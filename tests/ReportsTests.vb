@@ -67,6 +67,15 @@ Public Class ReportsTests
     End Sub
 
     <Fact>
+    Public Sub ReportGetsAFilterCodeWithAnAmpersandWhole()
+        Dim page As WebPage = OpenFromMenu("/Web/Reports.aspx")
+        page.Open(ReportLink(page, "Laporan Mutasi Item"))
+        page.PostBack("txtItemMulai", "VIT&0151", "txtItemSampai", "VIT0000152", "txtUser", "admin", "calStart2$txtDate", "01-11-2026",
+                      "calEnd2$txtDate", "30-11-2026", "__EVENTTARGET", "CSSToolbar$lbtnPrint")
+        Assert.EndsWith("&il=VIT%260151&ir=VIT0000152&usr=admin", Opened(page))
+    End Sub
+
+    <Fact>
     Public Sub CrystalReportOpensThePreviewWithTheChosenWarehouseAndLocation()
         Dim page As WebPage = OpenFromMenu("/Web/Reports.aspx")
         page.Open(ReportLink(page, "Laporan Stok per Lokasi"))
