@@ -397,4 +397,17 @@ Public Class MasterDataTests
         page.PostBack("__EVENTTARGET", "txtNoAnggotaParent", "txtNoAnggotaParent", "2612010001")
         Assert.Contains("No. Anggota Parent Tidak Boleh Sama Dengan No. Anggota Instansi", page.Html)
     End Sub
+
+    <Fact>
+    Public Sub MemberNumberCounterGoesOnPastNineThousandNineHundredNinetyNine()
+        Dim institution As String = "N" & Guid.NewGuid().ToString("N").Substring(0, 6).ToUpperInvariant()
+        Using a As New DRAVANIX.BussinessRules.AnggotaInstansi()
+            a.Norm = "00009999" : a.KdInstansi = institution : a.NoAnggotaInst = "26113010000" : a.NamaAnggota = "Anggota Ke-10000"
+            Assert.True(a.Insert())
+        End Using
+        Dim page As WebPage = Open(Anggota)
+        page.PostBack("__EVENTTARGET", "txtkdinstansi", "txtkdinstansi", institution)
+        page.PostBack("__EVENTTARGET", "CSSToolbar$lbtnSave", "txtNoMembership", "M-9003", "txtNamaAnggota", "Sari Wulandari", "txtnorm", "00001236")
+        Assert.Matches("value=""" & Date.Now.ToString("yyMMdd") & "10001""[^>]*name=""txtNoAnggotaInstansi""", page.Html)
+    End Sub
 End Class
