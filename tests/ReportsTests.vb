@@ -115,6 +115,15 @@ Public Class ReportsTests
     End Sub
 
     <Fact>
+    Public Sub PriceInformationGivesAPriceOutsideTheItemsBandsNoMarkup()
+        ' WX32 SIRUP B's band code MU32 ends at 1,000, below its 2,200 with VAT; the item before it costs 1,320.
+        Dim page As WebPage = OpenFromMenu("/Web/InformasiHarga.aspx")
+        page.PostBack("__EVENTTARGET", Letter(page, "W"))
+        Assert.Matches(">SRP0003201</td><td>WX32 SIRUP A</td><td>BTL</td><td>[^<]*</td><td>1,320.00</td><td>1,320.00<", page.Html)
+        Assert.Matches(">SRP0003202</td><td>WX32 SIRUP B</td><td>BTL</td><td>[^<]*</td><td>2,200.00</td><td>2,200.00<", page.Html)
+    End Sub
+
+    <Fact>
     Public Sub InpatientPriceInformationShowsAPriceColumnPerRoomClass()
         Dim page As WebPage = OpenFromMenu("/Web/InformasiHargaRI.aspx")
         page.PostBack("__EVENTTARGET", Letter(page, "V"))
