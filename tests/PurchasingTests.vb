@@ -282,6 +282,18 @@ Public Class PurchasingTests
     End Sub
 
     <Fact>
+    Public Sub SortingAnItemsPurchasePricesKeepsItsItemWhileAnotherWindowShowsAnother()
+        Dim page As WebPage = WebPage.LogIn()
+        page.Open("/Web/secure/InformasiHargaBeliItem.aspx?i=BLI0000001")
+        Dim firstWindow As String = page.Html, firstUrl As String = page.Url
+        page.Open("/Web/secure/InformasiHargaBeliItem.aspx?i=BLI0000002")
+        page.Html = firstWindow : page.Url = firstUrl
+        Post(page, "!gridInformasiHarga$ctl00$ctl03")
+        Assert.Contains("48,000.00", page.Html)
+        Assert.DoesNotContain("95,000.00", page.Html)
+    End Sub
+
+    <Fact>
     Public Sub OrderWithoutSupplierIsRefused()
         Dim page As WebPage = WebPage.LogIn()
         Dim noMinta As String = PostedRequest(page)
