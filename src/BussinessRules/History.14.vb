@@ -89,11 +89,7 @@ Partial Public Class History
                     If dtCekSaldo5.Rows.Count > 0 Then
                         SaldoBrg = ProcessNull.GetDouble(dtCekSaldo5.Rows(0).Item("saldo"))
                     End If
-                    For Each drSama As DataRow In drdt
-                        If ProcessNull.GetString(drSama.Item("kdBarang")) = ProcessNull.GetString(dr2.Item("kdBarang")) AndAlso ProcessNull.GetString(drSama.Item("kdgudang")) = ProcessNull.GetString(dr2.Item("kdgudang")) AndAlso ProcessNull.GetString(drSama.Item("kdlokasi")) = ProcessNull.GetString(dr2.Item("kdlokasi")) Then
-                            QtyBrg = QtyBrg + ProcessNull.GetDouble(drSama.Item("qty"))
-                        End If
-                    Next
+                    QtyBrg = QtyOfSameItem(drdt, dr2, "qty")
                     nmBrg = ProcessNull.GetString(dr2.Item("nmdesc1"))
                     ' Each line is compared against the location balance using the total quantity
                     ' of the same item over all lines. Example: balance 3 and qty 5
@@ -215,11 +211,7 @@ Partial Public Class History
                         End If
                         ' For a sale, the quantity checked is the "hasil" column, not "qty", added
                         ' up over all lines of the same item, warehouse and location.
-                        For Each drSama As DataRow In drdt
-                            If ProcessNull.GetString(drSama.Item("kdBarang")) = ProcessNull.GetString(dr2.Item("kdBarang")) AndAlso ProcessNull.GetString(drSama.Item("kdgudang")) = ProcessNull.GetString(dr2.Item("kdgudang")) AndAlso ProcessNull.GetString(drSama.Item("kdlokasi")) = ProcessNull.GetString(dr2.Item("kdlokasi")) Then
-                                QtyBrg = QtyBrg + ProcessNull.GetDouble(drSama.Item("hasil"))
-                            End If
-                        Next
+                        QtyBrg = QtyOfSameItem(drdt, dr2, "hasil")
                         nmBrg = ProcessNull.GetString(dr2.Item("nmdesc1"))
                         If SaldoBrg < QtyBrg Then
                             Throw New Exception(nmBrg & " pada gudang dan lokasi ini hanya ada " & SaldoBrg & ", tidak mencukupi untuk transaksi ini")
@@ -340,6 +332,19 @@ Partial Public Class History
             conn.Close()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The column's total over the lines of rows that hold row's item, warehouse and location.
+    ''' </summary>
+    Private Shared Function QtyOfSameItem(ByVal rows() As DataRow, ByVal row As DataRow, ByVal column As String) As Double
+        Dim total As Double = 0
+        For Each drSama As DataRow In rows
+            If ProcessNull.GetString(drSama.Item("kdBarang")) = ProcessNull.GetString(row.Item("kdBarang")) AndAlso ProcessNull.GetString(drSama.Item("kdgudang")) = ProcessNull.GetString(row.Item("kdgudang")) AndAlso ProcessNull.GetString(drSama.Item("kdlokasi")) = ProcessNull.GetString(row.Item("kdlokasi")) Then
+                total = total + ProcessNull.GetDouble(drSama.Item(column))
+            End If
+        Next
+        Return total
+    End Function
 
     ''' <summary>
     ''' True only when the return's nobukti is linked, through buktirsp, to a prescription header

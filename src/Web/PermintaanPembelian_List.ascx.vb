@@ -23,8 +23,7 @@ Partial Public Class PermintaanPembelian_List
 
                 Dim _ddlSatuan As DropDownList = CType(e.Item.FindControl("_ddlSatuan"), DropDownList)
 
-                ' The row is not yet in the grid here, so the rendered client ID is read at PreRender.
-                AddHandler _ddlSatuan.PreRender, AddressOf ddlSatuan_PreRender
+                _ddlSatuan.Attributes.Add("OnChange", "javascript:alert(document.getElementById(this.id.replace('" & _ddlSatuan.ID & "', '" & _qtyMinta.ID & "')).value);")
 
                 Dim _int As New faktor()
                 _int.KdBarang = Trim(kdBarang)
@@ -50,12 +49,6 @@ Partial Public Class PermintaanPembelian_List
                 End With
         End Select
 
-    End Sub
-
-    Private Sub ddlSatuan_PreRender(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim _ddlSatuan As DropDownList = CType(sender, DropDownList)
-        Dim _qtyMinta As TextBox = CType(_ddlSatuan.NamingContainer.FindControl("txtQtyMinta"), TextBox)
-        _ddlSatuan.Attributes.Add("OnChange", "javascript:alert(document.getElementById('" & _qtyMinta.ClientID & "').value);")
     End Sub
 
 End Class

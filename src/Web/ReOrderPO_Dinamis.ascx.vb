@@ -31,7 +31,7 @@ Partial Class ReOrderPO_Dinamis
                 _txQtyPesan = CType(e.Item.FindControl("txtQtyPesan"), TextBox)
 
                 _ddlSatuan = CType(e.Item.FindControl("_ddlSatuan"), DropDownList)
-                AddHandler _ddlSatuan.PreRender, AddressOf SetSatuanOnChange
+                _ddlSatuan.Attributes.Add("OnChange", "javascript:alert(document.getElementById(this.id.replace('" & _ddlSatuan.ID & "', '" & _txQtyPesan.ID & "')).value);")
                 _faktor = New BussinessRules.faktor
                 _faktor.KdBarang = Trim(_kodeBarang)
                 _dtb = _faktor.SelectBykdBarang()
@@ -66,12 +66,6 @@ Partial Class ReOrderPO_Dinamis
                 Exit Select
         End Select
     End Sub
-    Private Sub SetSatuanOnChange(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim _ddl As DropDownList = CType(sender, DropDownList)
-        Dim _tx As Control = _ddl.NamingContainer.FindControl("txtQtyPesan")
-        _ddl.Attributes("OnChange") = "javascript:alert(document.getElementById('" & _tx.ClientID & "').value);"
-    End Sub
-
     Private Sub gridReorderPO_SortCommand(ByVal source As Object, ByVal e As DataGridSortCommandEventArgs) Handles gridReorderPO.SortCommand
         Dim sortExp As String
         Dim sortDir As String

@@ -269,8 +269,10 @@ Namespace Web
                             txtTotalInstansi.Text = Format(0, "#,##0.00")
                             ' The insurer share moves onto the patient, and the rounding term is
                             ' computed from the combined total.
-                            txtPembayaranPasien_NominalPembulatan.Text = Format((Pembulatan(.amount.Value + .AmountInstansi.Value) - (.amount.Value + .AmountInstansi.Value)), "#,##0.00")
-                            txtPembayaranPasien_Akhir.Text = Format(((.amount.Value) + (.AmountInstansi.Value) - CDec(txtDiskon.Text.Trim)) + (Pembulatan(.amount.Value + .AmountInstansi.Value) - (.amount.Value + .AmountInstansi.Value)), "#,##0.00")
+                            Dim totalBersama As Decimal = .amount.Value + .AmountInstansi.Value
+                            Dim nominalPembulatan As Decimal = Pembulatan(totalBersama) - totalBersama
+                            txtPembayaranPasien_NominalPembulatan.Text = Format(nominalPembulatan, "#,##0.00")
+                            txtPembayaranPasien_Akhir.Text = Format((totalBersama - CDec(txtDiskon.Text.Trim)) + nominalPembulatan, "#,##0.00")
                             txtPembayaranInstansi_Akhir.Text = Format(0, "#,##0.00")
 
                             txtCoverageLimit.Enabled = False

@@ -340,11 +340,8 @@ Namespace BussinessRules.RawatDarurat
                 ' deposit insert, so a failure in any later void step never leaves a
                 ' half-cancelled payment. The exception is published and not rethrown, so the
                 ' caller sees only False.
-                If trans IsNot Nothing Then
-                    Try
-                        trans.Rollback()
-                    Catch
-                    End Try
+                If trans IsNot Nothing AndAlso trans.Connection IsNot Nothing Then
+                    trans.Rollback()
                 End If
                 DRAVANIX.Common.ExceptionManager.Publish(ex)
             Finally
