@@ -77,12 +77,8 @@ Public Class pengembalianBrgKonsi
     End Sub
 
     Private Sub txtMaterai_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtMaterai.TextChanged
-        Dim vTotalAkhir = 0.0
-        vTotalAkhir = CDbl(Me.lblTotalAkhir.Text)
-        vTotalAkhir += CDbl(Me.txtMaterai.Text)
-
         Me.txtMaterai.Text = Format(CDbl(txtMaterai.Text), "#,##0.00")
-        Me.lblTotalAkhir.Text = Format(vTotalAkhir, "#,##0.00")
+        txtHdDiskonPc_TextChanged(sender, e)
     End Sub
 
     Private Sub txtHdDiskonPc_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtHdDiskonPc.TextChanged
@@ -129,12 +125,13 @@ Public Class pengembalianBrgKonsi
 
         vTtlPenerimaan = vTotalJumlahDT - vTotalDiskDt
         If vTtlPenerimaan < vDiskonrp Then
-            Throw New Exception("Diskon tidak boleh melebihi jumlah penerimaan !")
+            CommonFunction.MsgBox(Me, "Diskon tidak boleh melebihi jumlah penerimaan !")
+            Me.txtHdDiskonRp.Text = Format(vTtlPenerimaan * CDbl(Me.txtHdDiskonPc.Text) / 100, "#,##0.00")
+            Exit Sub
         End If
-        Me.txtHdDiskonPc.Text = Format((vDiskonrp / vTtlPenerimaan * 100), "#,##0.00")
+        Me.txtHdDiskonPc.Text = Format(If(vTtlPenerimaan = 0, 0.0, vDiskonrp / vTtlPenerimaan * 100), "#,##0.00")
         vDiskonpc = CDbl(Me.txtHdDiskonPc.Text)
         vBeamaterai = CDbl(Me.txtMaterai.Text)
-        vDiskonrp = vTtlPenerimaan * vDiskonpc / 100
         If chkPPn.Checked = False Then
             vTotalAkhir = vTtlPenerimaan - vDiskonrp + vBeamaterai
             txtPPn.Text = "0.00"
@@ -580,15 +577,16 @@ Public Class pengembalianBrgKonsi
                 End If
             Else
                 If recStatus <> DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord Then
+                    uc.Dispose()
                     Exit Sub
                 End If
                 Me.txtTanggal.Text = Format(Now(), "dd-MM-yyyy")
                 Me.txtNoPengembalian.Text = String.Empty
-                Me.txtGudang.Text = DRAVANIX.Common.Methods.GetSettingParameter("gdfm", DRAVANIX.Common.HisConfiguration.AppId)
+                Me.txtGudang.Text = DRAVANIX.Common.Methods.GetSettingParameter("gdksy", DRAVANIX.Common.HisConfiguration.AppId)
                 _OpenGudang()
                 Me.ddlLokasi.Items.Clear()
                 CommonFunction.SetDropDownLisToLokasi(Me.ddlLokasi, Trim(Me.txtGudang.Text), False)
-                CommonFunction.SelectListItem(Me.ddlLokasi, DRAVANIX.Common.Methods.GetSettingParameter("lkfm", DRAVANIX.Common.HisConfiguration.AppId))
+                CommonFunction.SelectListItem(Me.ddlLokasi, DRAVANIX.Common.Methods.GetSettingParameter("lkksy", DRAVANIX.Common.HisConfiguration.AppId))
                 chkPosting.Checked = False
                 chkPPn.Checked = False
                 Me.lblInformasiSupplier.Text = "Informasi supplier : undefined"
@@ -699,7 +697,12 @@ Public Class pengembalianBrgKonsi
             txtReferenceNo.Text = oPesanKonsinyasi.Nopesan.ToString
             txtReferenceNo.Visible = Not String.IsNullOrEmpty(txtReferenceNo.Text)
             lblReferenceNo.Visible = txtReferenceNo.Visible
+        Else
+            txtReferenceNo.Text = String.Empty
+            txtReferenceNo.Visible = False
+            lblReferenceNo.Visible = False
         End If
+        oPesanKonsinyasi.Dispose()
 
     End Sub
 
@@ -1031,6 +1034,8 @@ Public Class pengembalianBrgKonsi
             Me.gridSalinFaktur.DataBind()
             Session("DictatedDVSF") = dt.DefaultView
         End With
+        uc.Dispose()
+        uc = Nothing
 
     End Sub
 
@@ -1058,7 +1063,7 @@ Public Class pengembalianBrgKonsi
                 dr("noterima") = Trim(noterima.Text)
                 dr("counter") = Trim(counterid.Text)
                 dr("kdbarang") = Trim(itemcode.Text)
-                If CDbl(Trim(qtykembali.Text)) = 0 Then Throw New Exception("Qty Kembali harus lebih dari 0 !")
+                If CDbl(Trim(qtykembali.Text)) <= 0 Then Throw New Exception("Qty Kembali harus lebih dari 0 !")
                 dr("qtyback") = CDbl(qtykembali.Text)
                 dr("satuan") = Trim(satuan.Text)
                 dr("faktor") = CDbl(faktor.Text)
