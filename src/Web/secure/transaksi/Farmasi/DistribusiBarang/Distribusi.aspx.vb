@@ -582,6 +582,7 @@ Partial Public Class Distribusi : Inherits PageBase
                 ' A next or previous move past the end leaves the screen as it was. Only a missing
                 ' current record resets to a new document.
                 If recStatus <> DRAVANIXRecStatus.CurrentRecord Then
+                    objdist.Dispose()
                     Return
                 End If
                 txtNodistribusi.Text = String.Empty
@@ -688,7 +689,6 @@ Partial Public Class Distribusi : Inherits PageBase
             isDataExist = (.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0)
 
             If Len(Trim(txtNodistribusi.Text)) = 0 Then
-                Dim myobj As New DistribusiHd
                 ' An empty number means a new document. The number is taken from objdist's default
                 ' member for the current time and kept in AutoNum so the screen can reopen that
                 ' record afterwards.
@@ -739,10 +739,14 @@ Partial Public Class Distribusi : Inherits PageBase
 
     Private Function _DeleteByNoDistribsi() As Boolean
         Dim objDistribusiDt As New distribusiDt
+        Dim isDeleted As Boolean
         With objDistribusiDt
             .nodistribusi = New SqlTypes.SqlString(txtNodistribusi.Text.Trim())
-            Return .DeleteByNoDistribusi()
+            isDeleted = .DeleteByNoDistribusi()
         End With
+        objDistribusiDt.Dispose()
+        objDistribusiDt = Nothing
+        Return isDeleted
     End Function
 
     Private Sub _deleteDistribusiDt(ByVal nodistribusi As String, ByVal counter As String)
@@ -975,6 +979,8 @@ Partial Public Class Distribusi : Inherits PageBase
 
             Session("DictatedDVCL") = dt.DefaultView
         End With
+        objinvItem.Dispose()
+        objinvItem = Nothing
 
     End Sub
 
