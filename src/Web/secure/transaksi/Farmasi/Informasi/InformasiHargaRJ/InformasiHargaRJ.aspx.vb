@@ -110,6 +110,7 @@ Public Partial Class InformasiHargaRJ
                 ' 1,100.00.
                 dblHna = hna * (1 + (SetVar_PPn / 100))
                 dataRows(i - 1)("hna+ppn") = Format(dblHna, "#,##0.00")
+                dblRJ = 0.0
 
                 'Mengisi Rawat Jalan
                 Dim myBusRuleRJ As New inventoryItem
@@ -129,6 +130,8 @@ Public Partial Class InformasiHargaRJ
                         dblRJ = Convert.ToDouble(itemPriceRJ.komptr1)
                     End If
                 End With
+                myBusRuleRJ.Dispose()
+                myBusRuleRJ = Nothing
                 dataRows(i - 1)("Rawat Jalan") = Format(dblRJ, "#,##0.00")
 
                 i = i + 1
@@ -226,9 +229,9 @@ Public Partial Class InformasiHargaRJ
                             rctr += 1
                         End While
                     End If
-                    ' With no receipts tqty is 0, the division gives NaN, SqlMoney cannot hold it,
-                    ' and the exception goes to the Catch, so no later item in the list is
-                    ' updated.
+                    ' With no receipts tqty is 0 and there is no average to compute, so the
+                    ' item's stored price is left as it is and the loop goes on.
+                    If tqty <> 0 Then
                     Dim hpr As New SqlTypes.SqlMoney(subtotal / tqty)
                     Dim cmd2 As New System.Data.SqlClient.SqlCommand
                     With cmd2
@@ -241,6 +244,7 @@ Public Partial Class InformasiHargaRJ
                         .Parameters.Add(New System.Data.SqlClient.SqlParameter("@curhargastock", System.Data.SqlDbType.Money, 8, System.Data.ParameterDirection.Input, False, CType(19, Byte), CType(4, Byte), "", System.Data.DataRowVersion.Proposed, hpr))
                         .ExecuteNonQuery()
                     End With
+                    End If
                     rowctr += 1
                 End While
             End If
