@@ -280,6 +280,8 @@ Namespace Web.secure.transaksi.Farmasi.Informasi.InformasiItem
                     txt.Text = String.Empty
                 End If
             End With
+            o.Dispose()
+            o = Nothing
 
         End Sub
 
@@ -300,6 +302,8 @@ Namespace Web.secure.transaksi.Farmasi.Informasi.InformasiItem
                     txt.Text = String.Empty
                 End If
             End With
+            o.Dispose()
+            o = Nothing
         End Sub
 
     End Class
