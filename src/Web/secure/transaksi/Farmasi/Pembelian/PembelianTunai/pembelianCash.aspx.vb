@@ -150,6 +150,7 @@ Public Class pembelianCash
                 PembBebas_AddNewRow_chkPPN.Checked = isPPN.Checked
                 PembBebas_AddNewRow_txtDiskon.Text = Trim(lblDiskon.Text)
                 CommonFunction.SelectListItem(PembBebas_AddNewRow_ddlSatuan, Trim(lblSatuan.Text))
+                _OpenFaktor(DRAVANIXRecStatus.CurrentRecord)
                 PembBebas_AddNewRow_txtExpired.Text = Trim(lblexpired.Text)
 
         End Select
@@ -469,7 +470,10 @@ Public Class pembelianCash
                     End With
                 End If
             Else
-                If recStatus <> DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord Then Exit Sub
+                If recStatus <> DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord Then
+                    rh.Dispose()
+                    Exit Sub
+                End If
                 txtTanggal.Text = Format(Now, "dd-MM-yyyy")
                 txtNoBukti.Text = String.Empty
                 ddlLokasi.Items.Clear()
@@ -582,7 +586,7 @@ Public Class pembelianCash
                 If fposting = True Then
                     Dim myH As New BussinessRules.History
                     myH.updater = Trim(LoggedOnUserID)
-                    myH.DoPosting(DRAVANIX.BussinessRules.transType.pembelianCash, Trim(txtNoBukti.Text))
+                    myH.DoPosting(DRAVANIX.BussinessRules.transType.pembelianCash, Trim(.Nobukti.Value))
                 End If
             End With
             oRH.Dispose()
@@ -596,6 +600,7 @@ Public Class pembelianCash
 #Region "void form - PembBeliINV"
     Private Sub _void()
         Dim rh As New BussinessRules.cashHd
+        Try
         With rh
             .Nobukti = Trim(txtNoBukti.Text)
             If .SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
@@ -607,6 +612,10 @@ Public Class pembelianCash
             .Posting = False
             .Void()
         End With
+        Finally
+            rh.Dispose()
+            rh = Nothing
+        End Try
     End Sub
 #End Region
 
