@@ -679,6 +679,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PembelianTunai
                     ' so the user stays on the last record. Only a failed lookup of the current
                     ' number clears the form.
                     If Not recStatus = DRAVANIXRecStatus.CurrentRecord Then
+                        objMaster.Dispose()
                         Exit Sub
                     End If
 
@@ -1364,7 +1365,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PembelianTunai
                 Exit Sub
             End If
 
-            If Len(Me.Retur_AddNewRow_ddlSatuan.SelectedItem.Value) = 0 Then
+            If Me.Retur_AddNewRow_ddlSatuan.SelectedItem Is Nothing OrElse Len(Me.Retur_AddNewRow_ddlSatuan.SelectedItem.Value) = 0 Then
                 Exit Sub
             End If
 
@@ -1400,6 +1401,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PembelianTunai
                     Me.AddNewRow_QtyStock.Text = "0.00"
                 End If
             End With
+            ObjStock.Dispose()
             ObjStock = Nothing
         End Sub
 #End Region
@@ -1455,6 +1457,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PembelianTunai
                 If chkKlm.Checked = True Then
                     countItem = countItem + 1
                     Dim objData As New cashDt
+                    Try
 
                     With objData
                         .Nobukti = stbNoBPB.Text.Trim
@@ -1517,6 +1520,11 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PembelianTunai
                             _tbl.Rows.Add(r)
                         End If
                     End With
+                    Finally
+                        objData.Dispose()
+                        If Not objItem Is Nothing Then objItem.Dispose()
+                        objItem = Nothing
+                    End Try
                 End If
             Next
             ' When no row is ticked, this throws before the header is saved, so no empty return
