@@ -408,6 +408,7 @@ Public Class inisialisasi
         Dim _oBussObject As DRAVANIX.BussinessRules.inisialisasi
         _oBussObject = New DRAVANIX.BussinessRules.inisialisasi()
 
+        Try
         With _oBussObject
             .KdGudang = Trim(Me.txtKodeGudang.Text)
             .KdLokasi = Trim(Me.ddlLokasi.SelectedItem.Value)
@@ -421,9 +422,10 @@ Public Class inisialisasi
 
         End With
 
-
+        Finally
         _oBussObject.Dispose()
         _oBussObject = Nothing
+        End Try
     End Sub
 
     Private Sub _delete(ByVal kdgudang As String, ByVal kdlokasi As String, ByVal kdbarang As String)
