@@ -107,6 +107,20 @@ Public Class ReceivingTests
     End Sub
 
     <Fact>
+    Public Sub StampDutyTypedTwiceIsAddedToTheConsignmentReturnOnce()
+        Dim page As WebPage = WebPage.LogIn()
+        page.Open(Konsinyasi)
+        page.Submit("__EVENTTARGET", "txtKodeSupplier", "txtKodeSupplier", "I12S02")
+        page.Submit("__EVENTTARGET", Regex.Match(page.Html, "gridPenerimaan\$ctl\d+\$_lbtnAddNewRow").Value)
+        page.Submit("__EVENTTARGET", "Penerimaan_AddNewRow_txtKodeItem", "Penerimaan_AddNewRow_txtKodeItem", "I12KS02")
+        page.Submit("Penerimaan_AddNewRow_txtKuantitas", "2", "Penerimaan_btnAddNewRow", "Simpan Item")
+        Assert.Equal("300,000.00", page.Field("lblTotalAkhir"))
+        page.Submit("__EVENTTARGET", "txtMaterai", "txtMaterai", "6000")
+        page.Submit("__EVENTTARGET", "txtMaterai", "txtMaterai", "5000")
+        Assert.Equal("305,000.00", page.Field("lblTotalAkhir"))
+    End Sub
+
+    <Fact>
     Public Sub ReceivingMoreThanOrderedIsRefusedWhenPosted()
         Dim supplier As String = NewOrder("I12OB02", "BOX", "100", "2")
         Dim page As WebPage = ReceiveOrder(supplier, "2", "B-OB4", "")
