@@ -207,6 +207,28 @@ Public Class PurchasingTests
     End Sub
 
     <Fact>
+    Public Sub NewCashPurchaseApprovedBeforeItHasANumberIsPosted()
+        Dim page As WebPage = WebPage.LogIn()
+        page.Open(Pembelian & "PembelianTunai/pembelianCash.aspx")
+        Post(page, "txtKodeSupplier", "PBF02", "!txtKodeSupplier")
+        Post(page, "!CSSToolbar$lbtnApprove")
+        Assert.Matches("^PC\d{8}$", page.Field("txtNoBukti"))
+        Assert.True(IsPosted(page))
+    End Sub
+
+    <Fact>
+    Public Sub EditedCashPurchaseLineShowsTheFactorOfItsUnit()
+        Dim page As WebPage = WebPage.LogIn()
+        page.Open(Pembelian & "PembelianTunai/pembelianCash.aspx")
+        Post(page, "txtKodeSupplier", "PBF02", "!txtKodeSupplier")
+        Post(page, "!gridPembBebas$ctl00$__lbtnAddNewRow")
+        Post(page, "PembBebas_AddNewRow_txtKodeItem", "BLI0000001", "!PembBebas_AddNewRow_txtKodeItem")
+        Post(page, "PembBebas_AddNewRow_txtKuantitas", "2", "PembBebas_AddNewRow_txtExpired", "31-12-2027", "PembBebas_btnAddNewRow", "Simpan Item")
+        Post(page, "!gridPembBebas$ctl01$__lbtnEdit")
+        Assert.Equal("100.00", page.Field("PembBebas_AddNewRow_txtFaktor"))
+    End Sub
+
+    <Fact>
     Public Sub CashPurchaseIsReturnedAndPosted()
         Dim page As WebPage = WebPage.LogIn()
         Dim noBukti As String = PostedCashPurchase(page)
