@@ -17,10 +17,11 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
             If Len(txtKodeSupplier.Text.Trim) = 0 Then Exit Sub
             Dim pID = New BussinessRules.pesananHD
             With pID
-                ' SqlGuid parses the text, so an empty or non-GUID counter throws here instead of
-                ' reaching the clearing branch.
-                .Counterdt = New SqlTypes.SqlGuid(Trim(Penerimaan_AddNewRow_txtCounter.Text))
-                If .SelectByCounter(recStatus).Rows.Count > 0 Then
+                ' An empty or non-GUID counter skips the lookup and reaches the clearing branch.
+                Dim gCounter As Guid
+                Dim bCounterOk As Boolean = Guid.TryParse(Trim(Penerimaan_AddNewRow_txtCounter.Text), gCounter)
+                If bCounterOk Then .Counterdt = New SqlTypes.SqlGuid(gCounter)
+                If bCounterOk AndAlso .SelectByCounter(recStatus).Rows.Count > 0 Then
                     Penerimaan_AddNewRow_txtNoPesan.Text = .Nopesan.Value
                     Penerimaan_AddNewRow_txtCounterTerima.Text = String.Empty
                     Penerimaan_AddNewRow_txtCounter.Text = .Counterdt.Value.ToString
@@ -55,7 +56,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
                 Else
                     ' For other record statuses an unmatched counter leaves the row as it is; only
                     ' CurrentRecord clears it.
-                    If recStatus <> BussinessRules.DRAVANIXRecStatus.CurrentRecord Then Exit Sub
+                    If recStatus <> BussinessRules.DRAVANIXRecStatus.CurrentRecord Then pID.Dispose() : Exit Sub
                     Penerimaan_AddNewRow_txtCounterTerima.Text = String.Empty
                     Penerimaan_AddNewRow_txtCounter.Text = String.Empty
                     Penerimaan_AddNewRow_txtKodeItem.Text = String.Empty
@@ -79,6 +80,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
         'Untuk pencocokan qty pesan.
         Private Sub _cekQtySisa()
             Dim objDT As New BussinessRules.penerimaanDT
+            Try
             With objDT
                 .Noterima = Trim(txtNoPenerimaan.Text)
                 If .SelectForValidatePenerimaan.Rows.Count > 0 Then
@@ -94,8 +96,10 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
                     End If
                 End If
             End With
-            objDT.Dispose()
-            objDT = Nothing
+            Finally
+                objDT.Dispose()
+                objDT = Nothing
+            End Try
 
         End Sub
 
@@ -208,7 +212,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
                     ' selected unit and the price below multiplies by the factor it writes. With
                     ' no factor row the factor becomes 1.
                     _OpenFaktor(BussinessRules.DRAVANIXRecStatus.CurrentRecord, 1)
-                    ' The bonus state is read here, before it is set to checked further down.
+                    ' The bonus state is read here and left as it is.
                     ' Bonus lines get zero price and zero discount.
                     If Not Penerimaan_AddNewRow_chkBonus.Checked Then
                         Dim szSatuan As String = Penerimaan_AddNewRow_ddlSatuan.SelectedItem.Value.Trim
@@ -231,14 +235,13 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
                         Penerimaan_AddNewRow_txtDiskonRp.Text = "0.00"
                     End If
 
-                    Penerimaan_AddNewRow_chkBonus.Checked = True
                     Penerimaan_AddNewRow_txtAcc.Checked = False
                     Penerimaan_AddNewRow_txtNoPesan.Text = String.Empty
                     Penerimaan_AddNewRow_txtNoBatch.Text = String.Empty
                 Else
                     ' For other record statuses a missing item leaves the row untouched; only
                     ' CurrentRecord clears it.
-                    If recStatus <> BussinessRules.DRAVANIXRecStatus.CurrentRecord Then Exit Sub
+                    If recStatus <> BussinessRules.DRAVANIXRecStatus.CurrentRecord Then gd.Dispose() : Exit Sub
                     Penerimaan_AddNewRow_lblNamaItem.Text = String.Empty
                     Penerimaan_AddNewRow_ddlSatuan.Items.Clear()
                     Penerimaan_AddNewRow_txtKuantitas.Text = "0.00"
@@ -291,7 +294,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
                     Else
                         ' A missing item or order line clears units and price only for
                         ' CurrentRecord.
-                        If recStatus <> BussinessRules.DRAVANIXRecStatus.CurrentRecord Then Exit Sub
+                        If recStatus <> BussinessRules.DRAVANIXRecStatus.CurrentRecord Then gd.Dispose() : Exit Sub
                         Penerimaan_AddNewRow_ddlSatuan.Items.Clear()
                         Penerimaan_AddNewRow_txtharga.Text = String.Empty
                     End If
@@ -343,7 +346,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
                             _OpenFaktor(BussinessRules.DRAVANIXRecStatus.CurrentRecord, 1)
                         End If
                     Else
-                        If recStatus <> BussinessRules.DRAVANIXRecStatus.CurrentRecord Then Exit Sub
+                        If recStatus <> BussinessRules.DRAVANIXRecStatus.CurrentRecord Then pesID.Dispose() : Exit Sub
                         Penerimaan_AddNewRow_ddlSatuan.Items.Clear()
                         Penerimaan_AddNewRow_txtharga.Text = String.Empty
                     End If
