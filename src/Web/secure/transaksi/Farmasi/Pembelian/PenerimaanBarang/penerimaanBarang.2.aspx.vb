@@ -164,23 +164,24 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
             ongkosangkut = CType(txtOngkos.Text, Decimal)
             DP = CType(txtDP.Text, Decimal)
 
-            ' A discount larger than the receipt total raises an exception instead of showing a
-            ' message box, so no field is updated.
+            ' A discount larger than the receipt total shows a message box and puts back the
+            ' amount of the current percent; no other field is updated.
             If total < totalDiskonPc Then
-                Throw New Exception("Diskon tidak boleh melebihi jumlah penerimaan !")
+                CommonFunction.MsgBox(Me, "Diskon tidak boleh melebihi jumlah penerimaan !")
+                txtHdDiskonRp.Text = Format(total * CType(txtHdDiskonPc.Text, Double) / 100, "#,##0.00")
+                Exit Sub
             Else
-                ' The typed amount is turned into a percent rounded to two decimals, and the
-                ' amount is then recomputed from that percent, so the amount shown can change. For
-                ' example, a total of 1,000,000 with 3,333 typed gives 0.33 percent, and the
-                ' amount shown becomes 3,300.
-                txtHdDiskonPc.Text = Format(totalDiskonPc / total * 100, "#,##0.00")
+                ' The typed amount is turned into a percent rounded to two decimals; the amount
+                ' itself is kept as typed. For example, a total of 1,000,000 with 3,333 typed gives
+                ' 0.33 percent, and the amount stays 3,333.
+                txtHdDiskonPc.Text = Format(If(total = 0, 0, totalDiskonPc / total * 100), "#,##0.00")
             End If
-            ' The percent field is re-read here so that the rest of this handler uses the same
-            ' rounded percent that the other total handlers read.
+            ' The percent field is re-read here, but the rest of this handler uses the typed
+            ' amount.
             totalDiskonPc = CType(txtHdDiskonPc.Text, Double)
             materai = CType(txtMaterai.Text, Double)
 
-            totalDiskonPc = total * totalDiskonPc / 100
+            totalDiskonPc = CType(txtHdDiskonRp.Text, Double)
             If chkPPn.Checked = False Then
                 totalakhir = total - totalDiskonPc + ongkosangkut + materai - DP
                 txtPPn.Text = "0.00"
