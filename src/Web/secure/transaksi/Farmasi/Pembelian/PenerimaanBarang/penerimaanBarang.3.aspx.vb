@@ -642,6 +642,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
                 ' With no record past the first or last receipt, Next and Previous leave the
                 ' screen unchanged. Only a failed CurrentRecord lookup resets the form.
                 If recStatus <> DRAVANIXRecStatus.CurrentRecord Then
+                    PenerimaanHDSet.Dispose()
                     Exit Sub
                 End If
 
