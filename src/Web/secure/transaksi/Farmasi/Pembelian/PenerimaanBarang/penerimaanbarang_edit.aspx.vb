@@ -220,6 +220,8 @@ Partial Public Class penerimaanBarang
 
         ' Open orders are filtered by supplier, selected currency and selected recipient.
         dt = objPesanan.SelectForSalinPesananByCurrPesan(kurs, kdPenerima)
+        objPesanan.Dispose()
+        objPesanan = Nothing
 
         gridSalinPesanan.DataSource = dt.DefaultView
         gridSalinPesanan.DataBind()
@@ -267,9 +269,9 @@ Partial Public Class penerimaanBarang
                 dr("kdbarang") = Trim(_lblKdBarang.Text)
                 dr("kurs") = CType(Trim(_lblKurs.Text), Double)
                 dr("satuan") = Trim(_lblSatuan.Text)
-                ' Only exactly zero is rejected here. Any throw inside the loop happens before
+                ' Zero and negative quantities are rejected here. Any throw inside the loop happens before
                 ' anything is saved, so a bad line leaves the receipt unchanged.
-                If CType(Trim(_txtQtySisa.Text), Double) = 0 Then
+                If CType(Trim(_txtQtySisa.Text), Double) <= 0 Then
                     Throw New Exception("Qty Terima harus lebih dari 0 !")
                 End If
 
