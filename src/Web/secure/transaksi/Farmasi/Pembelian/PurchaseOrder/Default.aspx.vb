@@ -444,7 +444,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
             total = CDbl(Me.lblTotal.Text)
             uangMuka = CType(Me.lblUangMuka.Text, Decimal)
             hdDiscToRp = CType(Me.txtHdDiskonRp.Text, Decimal)
-            hdDiskonPc = CDbl(hdDiscToRp / total * 100)
+            hdDiskonPc = If(total = 0, 0, CDbl(hdDiscToRp / total * 100))
 
             Dim ppn As Boolean = False
             fPPn = 0
@@ -765,7 +765,10 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
 
                     End If
                 Else
-                    If recStatus <> DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord Then Return
+                    If recStatus <> DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord Then
+                        oTRS.Dispose()
+                        Return
+                    End If
                     Me.txtNoBukti.Text = String.Empty
                     Me.txtKodeSupplier.Text = String.Empty
                     Me.lblInformasiSupplier.Text = "Informasi supplier: undefined"
@@ -912,13 +915,16 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
                 .mataUang = Me.ddlMataUang.SelectedItem.Value
                 .kurs = Me.txtKurs.Text.Trim
 
-                If exist Then .Update() Else .Insert()
-
                 If fposting Then
                     Dim oSetVar As New SetVar
                     If Not ddlMataUang.SelectedItem.Value.Trim = oSetVar.GetValue("murp", "LG_") And CType(txtKurs.Text.Trim, Decimal) = 1 Then
                         Throw New Exception("Maaf, Proses Approval tidak bisa dilanjutkan. Cek kembali nilai Kurs Anda.")
                     End If
+                End If
+
+                If exist Then .Update() Else .Insert()
+
+                If fposting Then
 
                     Dim oHst As New History
                     If oHst.DoPosting(transType.purchaseOrder, .Nopesan.Value) = True Then
@@ -961,10 +967,12 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
                             .Qtyoo = _qty
                             .UpdateQtyOnOrder(_posting)
                         End With
+                        oItem.Dispose()
                         oItem = Nothing
                     Next
                 End If
             End With
+            oPemesananDT.Dispose()
         End Sub
 
         Private Sub _UpdateQtyProses(ByVal counter As Guid)
@@ -1247,10 +1255,8 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
                                     Me.Pemesanan_AddNewRow_txtDiskon.Text = "0.00"
                                 End If
                             End With
-                            If hargaFromMatriks Then
-                                oHrgMatriks.Dispose()
-                                oHrgMatriks = Nothing
-                            End If
+                            oHrgMatriks.Dispose()
+                            oHrgMatriks = Nothing
                         End If
 
                         If Not hargaFromMatriks Then
@@ -1265,7 +1271,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
                                 End If
                             Else
                                 If Trim(.Kdsupplier3.Value) = Trim(Me.txtKodeSupplier.Text) Then
-                                    Me.Pemesanan_AddNewRow_txtharga.Text = Format((.hrgTender.Value / _faktorSatuanbs * Me.Pemesanan_AddNewRow_txtFaktor.Text), "#,##0.00")
+                                    Me.Pemesanan_AddNewRow_txtharga.Text = If(_faktorSatuanbs = 0, "0.00", Format((.hrgTender.Value / _faktorSatuanbs * Me.Pemesanan_AddNewRow_txtFaktor.Text), "#,##0.00"))
                                 Else
                                     Dim satuan As String = Me.Pemesanan_AddNewRow_ddlSatuan.SelectedItem.Value.Trim
                                     If satuan = .Satuankc.Value.Trim Then
@@ -1421,7 +1427,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
 
                             Else
                                 If Trim(.Kdsupplier3.Value) = Trim(Me.txtKodeSupplier.Text) Then
-                                    Me.Pemesanan_AddNewRow_txtharga.Text = Format((.hrgTender.Value / _faktorSatuanbs * Me.Pemesanan_AddNewRow_txtFaktor.Text), "#,##0.00")
+                                    Me.Pemesanan_AddNewRow_txtharga.Text = If(_faktorSatuanbs = 0, "0.00", Format((.hrgTender.Value / _faktorSatuanbs * Me.Pemesanan_AddNewRow_txtFaktor.Text), "#,##0.00"))
                                 Else
                                     Dim satuan As String = Me.Pemesanan_AddNewRow_ddlSatuan.SelectedItem.Value.Trim
                                     If satuan = .Satuankc.Value.Trim Then
@@ -1477,6 +1483,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
                 oinventoryItem.KdBarang = Me.Pemesanan_AddNewRow_txtKodeItem.Text.Trim
                 oinventoryItem.SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
                 satuanBesar = oinventoryItem.Satuanbs.Value.Trim
+                oinventoryItem.Dispose()
 
                 .KdBarang = Me.Pemesanan_AddNewRow_txtKodeItem.Text.Trim()
                 .Satuanalt = satuanBesar
@@ -1487,6 +1494,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
                     _OpenFaktorSatuanBs = 0
                 End If
             End With
+            ofaktor.Dispose()
 
             Return _OpenFaktorSatuanBs
         End Function
