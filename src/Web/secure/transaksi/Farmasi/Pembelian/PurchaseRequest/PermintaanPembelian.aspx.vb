@@ -225,6 +225,9 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseRequest
                     ' "S001". Text without "[" has no second part and throws.
                     newRows("pbf") = GetSupplierID(Trim(txtSUP.Text))
                     newRows("kdbarang") = daftar.Kdbarang.Value.Trim
+                    If CDbl(Trim(txtQtyMinta.Text)) <= 0 Then
+                        Throw New Exception("Qty. Pesan harus lebih besar dari 0 !")
+                    End If
                     newRows("qtyproses") = CDbl(Trim(txtQtyMinta.Text))
                     newRows("satuan") = daftar.Satuan.Value.Trim
                     newRows("faktor") = daftar.Faktor.Value
@@ -249,6 +252,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseRequest
             If tmptbl.Rows.Count > 0 Then
                 Dim i As Integer = 0
                 Dim curSupplier As String = ""
+                Dim doneTbl As DataTable = createTmpTable()
                 Dim dv As DataView = tmptbl.DefaultView
                 dv.Sort = "pbf ASC"
                 While (i < dv.Count)
@@ -309,7 +313,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseRequest
                                 sb.Append(Sura.Exception.ToString())
                                 sb.Append("<br /><br />")
                             Else
-                                UpdateQtyProses()
+                                doneTbl.Merge(tbl)
                                 ' The PO number is shown as a link to openpo, which was registered
                                 ' in Page_Load.
                                 sb.AppendFormat("<img src='/qislib/images/info.png' />&nbsp; Proses Pembuatan PO Otomatis selesai. SupplierID: <b>{0}</b> No. Bukti PO baru: <a href=JavaScript:openpo('{1}')><B>{1}</B></a><br />", curSupplier, Sura.NewPONumber)
@@ -329,7 +333,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseRequest
                             sb.Append(Sura.Exception.ToString())
                             sb.Append("<br /><br />")
                         Else
-                            UpdateQtyProses()
+                            doneTbl.Merge(tbl)
                             sb.AppendFormat("<img src='/qislib/images/info.png' />&nbsp; Proses Pembuatan PO Otomatis selesai. SupplierID: <b>{0}</b> No. Bukti PO baru: <a href=JavaScript:openpo('{1}')><B>{1}</B></a><br />", curSupplier, Sura.NewPONumber)
                         End If
                         ' The temporary request data is cleared after each supplier in mode "1",
@@ -339,6 +343,14 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseRequest
 
                     i += 1
                 End While
+
+                If doneTbl.Rows.Count > 0 Then
+                    Dim upd As New permintaanDT
+                    upd.UpdateQtyProses(doneTbl)
+                    upd.Dispose()
+                    upd = Nothing
+                    UpdateViewgridPermintaanPembelian()
+                End If
 
                 ' A final clear after all groups, whichever mode ran.
                 Dim surap As New SuratPermintaan() : surap.DeletePermintaanDTHD()
