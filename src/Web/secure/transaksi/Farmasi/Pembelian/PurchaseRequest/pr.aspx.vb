@@ -474,6 +474,8 @@ Public Class pr
                     .nominta = txtNoBukti.Text.Trim()
                     .UpdateStatusPosting()
                 End With
+                objBR.Dispose()
+                objBR = Nothing
 
                 objBRDt.Dispose()
                 objBRDt = Nothing
@@ -615,8 +617,9 @@ Public Class pr
         newHrgbrgDiskon = (totallama * newdiskonppn) / 100
 
         dblNewDiskPPN = totallama + newHrgbrgDiskon
-        lblTotal.Text = Format(totallama, "#,##0.00")
+        lblTotal.Text = Format(totallama + totaldiskon, "#,##0.00")
         lblDiskon.Text = Format(totaldiskon, "#,##0.00")
+        lblTotalAftDisc.Text = Format(dblNewDiskPPN, "#,##0.00")
         gridPermintaan.DataSource = sqlDt.DefaultView
         gridPermintaan.DataBind()
 
@@ -638,6 +641,7 @@ Public Class pr
             If .SelectOne(recStatus).Rows.Count > 0 Then
                 If .Disctn.Value Then
                     clearAddNewRow()
+                    objBR.Dispose()
                     Exit Sub
                 End If
                 If Not recStatus = DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord Then
@@ -662,6 +666,7 @@ Public Class pr
                         Info_txtROP.Text = String.Empty
                     End If
                 End With
+                objItemROP.Dispose()
 
                 Dim objBRQOHdesc1 As New DRAVANIX.BussinessRules.inventoryItem
                 With objBRQOHdesc1
@@ -669,6 +674,7 @@ Public Class pr
                         Info_txtQOH.Text = CStr(.Saldo.Value)
                     End If
                 End With
+                objBRQOHdesc1.Dispose()
                 Permintaan_AddNewRow_txtJenisitem.Text = CommonFunction.GetNmUserFromSTDFIELDDT("JNITEMFM", .Jenis.ToSqlString)
 
                 CommonFunction.SetDropDownLisToSatuan(Permintaan_AddNewRow_ddlSatuan, Trim(Permintaan_AddNewRow_txtKodeItem.Text), False)
@@ -701,7 +707,11 @@ Public Class pr
                 Else
 
                     Permintaan_AddNewRow_txtKodeSupplier.Enabled = False
-                    Permintaan_AddNewRow_txtharga.Text = Format((CDbl(.hrgTender.Value) / _faktorSatuanbs) * CDbl(Permintaan_AddNewRow_txtFaktor.Text), "#,##0.00")
+                    If _faktorSatuanbs = 0 Then
+                        Permintaan_AddNewRow_txtharga.Text = "0.00"
+                    Else
+                        Permintaan_AddNewRow_txtharga.Text = Format((CDbl(.hrgTender.Value) / _faktorSatuanbs) * CDbl(Permintaan_AddNewRow_txtFaktor.Text), "#,##0.00")
+                    End If
                     Permintaan_AddNewRow_txtDiskon.Text = Format(.discTender.Value, "#,##0.00")
 
                 End If
@@ -759,7 +769,11 @@ Public Class pr
 
 
                 Else
-                    Permintaan_AddNewRow_txtharga.Text = Format((CDbl(.hrgTender.Value) / _faktorSatuanbs) * CDbl(Permintaan_AddNewRow_txtFaktor.Text), "#,##0.00")
+                    If _faktorSatuanbs = 0 Then
+                        Permintaan_AddNewRow_txtharga.Text = "0.00"
+                    Else
+                        Permintaan_AddNewRow_txtharga.Text = Format((CDbl(.hrgTender.Value) / _faktorSatuanbs) * CDbl(Permintaan_AddNewRow_txtFaktor.Text), "#,##0.00")
+                    End If
                 End If
 
 
@@ -803,14 +817,17 @@ Public Class pr
                 .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
                 stsatuanbs = .Satuanbs.Value.Trim
             End With
+            objInventoryItem.Dispose()
             .KdBarang = Permintaan_AddNewRow_txtKodeItem.Text.Trim
             .Satuanalt = stsatuanbs
             If .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
-                Return .Faktor.Value
+                _OpenFaktorSatuanBs = .Faktor.Value
             Else
-                Return 0
+                _OpenFaktorSatuanBs = 0
             End If
         End With
+        objBR.Dispose()
+        objBR = Nothing
     End Function
 
     Private Function _QtyOnOrder() As Double
@@ -946,6 +963,8 @@ Public Class pr
                 End If
             End If
         End With
+        objBR.Dispose()
+        objBR = Nothing
     End Sub
 
 
