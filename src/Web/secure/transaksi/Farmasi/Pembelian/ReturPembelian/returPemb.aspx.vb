@@ -269,9 +269,13 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
             hdDiskonrp = txtHdDiskonRp.Text
             totalDT = lblTotal.Text 'total faktur
 
-            txtHdDiskonPc.Text = Format(hdDiskonrp / totalDT * 100, "#,##0.00")
+            If totalDT <> 0 Then
+                txtHdDiskonPc.Text = Format(hdDiskonrp / totalDT * 100, "#,##0.00")
+            Else
+                txtHdDiskonPc.Text = "0.00"
+            End If
             hdDiskonPc = CDbl(txtHdDiskonPc.Text)
-            diskon = totalDT * hdDiskonPc / 100
+            diskon = hdDiskonrp
             Hd_ppn = ((totalDT) - diskon) + ((totalDT - diskon) * PPn / 100)
             txtHdDiskonRp.Text = Format(diskon, "#,##0.00")
             txtPPn.Text = Format((totalDT - diskon) * PPn / 100, "#,##0.00")
@@ -555,6 +559,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                     End If
                 Else
                     If recStatus <> BussinessRules.DRAVANIXRecStatus.CurrentRecord Then
+                        oRetur.Dispose()
                         Exit Sub
                     End If
 
@@ -681,6 +686,9 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
         Private Sub AddNewRetur(Optional ByVal fpostingdt As Boolean = False, Optional ByVal opnobatch As String = "")
             'cek batch dan saldo
             _save(False, False, False)
+            If Len(Trim(txtNoRetur.Text)) = 0 Then
+                Exit Sub
+            End If
 
             Dim oRetur As returPembDT = New returPembDT
             Dim doUpdate As Boolean = False
@@ -710,11 +718,15 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
 
                 Dim oRetur2 As New returPembDT
                 Dim qtyRetur As Double = oRetur2.SelectQtyRetur(txtNoBPB.Text, Retur_AddNewRow_txtKodeItem.Text, BussinessRules.DRAVANIXRecStatus.CurrentRecord)
+                oRetur2.Dispose()
                 Dim oterima As penerimaanDT = New penerimaanDT()
                 oterima.Noterima = txtNoBPB.Text
                 oterima.Kdbarang = Retur_AddNewRow_txtKodeItem.Text
                 oterima.SelectQtyForReturByKdBarang()
-                If ((CDbl(Trim(Retur_AddNewRow_txtKuantitas.Text)) * CDbl(Trim(Retur_AddNewRow_txtFaktor.Text))) + qtyRetur) > (oterima.Qtyterima.Value * oterima.Faktor.Value) Then
+                Dim qtyTerima As Double = oterima.Qtyterima.Value * oterima.Faktor.Value
+                oterima.Dispose()
+                If ((CDbl(Trim(Retur_AddNewRow_txtKuantitas.Text)) * CDbl(Trim(Retur_AddNewRow_txtFaktor.Text))) + qtyRetur) > qtyTerima Then
+                    oRetur.Dispose()
                     Throw New Exception("Jumlah Qty Retur tidak boleh lebih dari Qty Penerimaan !")
                 End If
 
@@ -939,8 +951,10 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
             Dim oTerimaHD As PenerimaanHD = New PenerimaanHD
             With oTerimaHD
                 .Noterima = Trim(txtNoBPB.Text)
-                .Counterdt = New SqlGuid(Trim(Retur_AddNewRow_txtCounter.Text))
-                If .SelectByCounter(recStatus).Rows.Count > 0 Then
+                Dim gCounter As Guid
+                Dim bCounterOk As Boolean = Guid.TryParse(Trim(Retur_AddNewRow_txtCounter.Text), gCounter)
+                If bCounterOk Then .Counterdt = New SqlGuid(gCounter)
+                If bCounterOk AndAlso .SelectByCounter(recStatus).Rows.Count > 0 Then
                     Retur_AddNewRow_txtCounter.Text = .Counterdt.Value.ToString()
                     Retur_AddNewRow_txtKodeItem.Text = .Kdbarangdt.Value.Trim()
                     Call loadSatuanItem()
@@ -972,6 +986,8 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                         End If
                     End If
 
+                    oterima2.Dispose()
+                    oItem.Dispose()
                     Retur_AddNewRow_txtFaktor.Text = .Faktordt.Value.ToString
                     Retur_AddNewRow_txtDiskonPc.Text = .Diskonpc.Value.ToString
                     Retur_AddNewRow_txtDiskonPc2.Text = .Diskonpc2.Value.ToString
@@ -1011,8 +1027,8 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                     Retur_AddNewRow_txtFaktor.Text = "0.00"
                     Retur_AddNewRow_txtDiskonPc.Text = "0.00"
                     Retur_AddNewRow_txtDiskonPc2.Text = "0.00"
-                    Retur_AddNewRow_txtExpired.Text = "0.00"
-                    Retur_AddnewRow_txtNoBatch.Text = "0.00"
+                    Retur_AddNewRow_txtExpired.Text = String.Empty
+                    Retur_AddnewRow_txtNoBatch.Text = String.Empty
                 End If
             End With
             oTerimaHD.Dispose()
@@ -1191,7 +1207,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
 
         Private Sub _OpenFaktor(ByVal recStatus As DRAVANIX.BussinessRules.DRAVANIXRecStatus, Optional ByVal opfaktor As Double = 1)
             If Len(Retur_AddNewRow_txtKodeItem.Text.Trim()) = 0 Then Exit Sub
-            If Len(Retur_AddNewRow_ddlSatuan.SelectedItem.Value) = 0 Then Exit Sub
+            If Retur_AddNewRow_ddlSatuan.SelectedItem Is Nothing OrElse Len(Retur_AddNewRow_ddlSatuan.SelectedItem.Value) = 0 Then Exit Sub
 
             Dim ofaktor As faktor
             ofaktor = New faktor
@@ -1221,6 +1237,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                 Else
                     AddNewRow_QtyStock.Text = "0.00"
                 End If
+                MyInventoryItem.Dispose()
             End If
         End Sub
 
