@@ -165,6 +165,36 @@ Public Class ReceivingTests
     End Sub
 
     <Fact>
+    Public Sub NegativeReceivedQuantityIsRefused()
+        Dim supplier As String = NewOrder("I12OB02", "BOX", "100", "2")
+        Dim page As WebPage = ReceiveOrder(supplier, "-2", "B-OB7", "")
+        Assert.Contains("Qty Terima harus lebih dari 0 !", page.Html)
+        Assert.Equal("", page.Field("txtNoPenerimaan"))
+    End Sub
+
+    <Fact>
+    Public Sub HeaderDiscountAboveTheTotalIsRefusedWithAMessage()
+        Dim page As WebPage = ReceiveOrder(NewOrder("I12OB02", "BOX", "100", "2"), "2", "B-OB8", "")
+        page.Submit("__EVENTTARGET", "txtHdDiskonRp", "txtHdDiskonRp", "999999999")
+        Assert.Equal(HttpStatusCode.OK, page.Status)
+        Assert.Contains("Diskon tidak boleh melebihi jumlah penerimaan !", page.Html)
+        Assert.Equal("0.00", page.Field("txtHdDiskonRp"))
+    End Sub
+
+    <Fact>
+    Public Sub ItemTypedAfterAnOrderLineIsReceivedAtItsPriceAndNotAsBonus()
+        Dim page As WebPage = WebPage.LogIn()
+        page.Open(Receipt)
+        page.Submit("__EVENTTARGET", "txtKodeSupplier", "txtKodeSupplier", "I12S01")
+        page.Submit("__EVENTTARGET", Regex.Match(page.Html, "gridPenerimaan\$ctl\d+\$_lbtnAddNewRow").Value)
+        page.Submit("__EVENTTARGET", "Penerimaan_AddNewRow_txtCounter", "Penerimaan_AddNewRow_txtCounter", "12000000-0000-0000-0000-000000000001")
+        page.Submit("__EVENTTARGET", "Penerimaan_AddNewRow_txtKodeItem", "Penerimaan_AddNewRow_txtKodeItem", "I12OB02")
+        page.Submit("Penerimaan_AddNewRow_txtKuantitas", "2", "Penerimaan_btnAddNewRow", "Simpan Item")
+        Assert.Contains(">100,000.00<", page.Html)
+        Assert.DoesNotMatch("_chkBonus""[^>]*checked", page.Html)
+    End Sub
+
+    <Fact>
     Public Sub ItemThatNeedsAnExpiryDateIsNotReceivedWithoutOne()
         Dim supplier As String = NewOrder("I12OB01", "VIAL", "1", "4")
         Dim page As WebPage = ReceiveOrder(supplier, "4", "B-OB5", "")
