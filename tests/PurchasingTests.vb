@@ -117,6 +117,8 @@ Public Class PurchasingTests
         Assert.Contains(">Amoksisilin 500 mg kapsul<", page.Html)
         Assert.Contains(">10.00<", page.Html)
         Assert.Contains(">5.00<", page.Html)
+        Dim n As Func(Of String, Double) = Function(f) Double.Parse(page.Field(f), Globalization.CultureInfo.InvariantCulture)
+        Assert.Equal({1000000.0, 1000000.0}, {n("lblTotal"), Math.Round(n("lblDiskon") + n("lblTotalAftDisc"), 2)})
     End Sub
 
     <Fact>
@@ -148,6 +150,36 @@ Public Class PurchasingTests
         Assert.Contains(">" & noMinta & "<", page.Html)
         page.Open(Pembelian & "PurchaseRequest/PermintaanPembelian.aspx")
         Assert.DoesNotContain(">" & noMinta & "<", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub RequestLinesClosedAndOrderedInOneClickAreAllDone()
+        Dim page As WebPage = WebPage.LogIn()
+        Dim noMinta As String = PostedRequest(page)
+        ApproveRequest(page, noMinta)
+        page.Open(Pembelian & "PurchaseRequest/PermintaanPembelian.aspx")
+        Dim rows As MatchCollection = Regex.Matches(page.Html, "name=""(gridPermintaanPembelian\$ctl\d+\$)_chkPO""(?:(?!_chkPO"")[\s\S])*?>" & noMinta & "<")
+        Post(page, rows(0).Groups(1).Value & "_chkTutup", "on", rows(1).Groups(1).Value & "_chkPO", "on", "btnGeneratedPO", "Buat PO")
+        Assert.Contains("No. Bukti PO baru", page.Html)
+        page.Open(Pembelian & "PurchaseRequest/PermintaanPembelian.aspx")
+        Assert.DoesNotContain(">" & noMinta & "<", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub ForeignCurrencyOrderAtRateOneIsNotApproved()
+        Dim page As WebPage = WebPage.LogIn()
+        page.Open(Pembelian & "PurchaseOrder/po.aspx")
+        Post(page, "txtKodeSupplier", "PBF01", "!txtKodeSupplier")
+        Post(page, "ddlMataUang", "USD", "!ddlMataUang")
+        Post(page, "!gridPemesanan$ctl00$__lbtnAddNewRow")
+        Post(page, "Pemesanan_AddNewRow_txtKodeItem", "BLI0000001", "!Pemesanan_AddNewRow_txtKodeItem")
+        Post(page, "Pemesanan_AddNewRow_txtKuantitas", "2", "Pemesanan_btnAddNewRow", "Simpan Item")
+        Post(page, "Pemesanan_btnDone", "Selesai")
+        Dim noPesan As String = page.Field("txtNoBukti")
+        Post(page, "!CSSToolbar$lbtnApprove")
+        Assert.Contains("Cek kembali nilai Kurs Anda.", page.Html)
+        page.Open(Pembelian & "PurchaseOrder/po.aspx?id=" & noPesan)
+        Assert.False(IsPosted(page))
     End Sub
 
     <Fact>
