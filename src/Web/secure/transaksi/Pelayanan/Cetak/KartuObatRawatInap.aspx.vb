@@ -248,6 +248,7 @@ Public Class KartuObatRawatInap
         Dim umurhari As Integer
         Dim jeniskel As String
 
+        Try
         ' With no inpatient data for the registration, nothing is printed and no message is shown.
         If Not myBussObjPasien.GetPatientRIDataByNoreg(Noreg).Rows.Count = 0 Then
             Try
@@ -257,11 +258,11 @@ Public Class KartuObatRawatInap
                 umurbulan = Month(myBussObjectReg.TglReg.Value) - Month(myBussObjPasien.TgLahir.Value)
                 umurhari = Day(myBussObjectReg.TglReg.Value) - Day(myBussObjPasien.TgLahir.Value)
                 If umurhari < 0 Then
-                    ' Borrows days using the length of the month before today, not before the
-                    ' registration date. Example: born 20-01-1990, registered 05-03-2020 gives 30
-                    ' Th, 2 Bl, -15 Hr. If the month before today has 29 days, this becomes 30 Th,
+                    ' Borrows days using the length of the month before the registration date.
+                    ' Example: born 20-01-1990, registered 05-03-2020 gives 30 Th, 2 Bl, -15 Hr.
+                    ' February 2020 has 29 days, so this becomes 30 Th,
                     ' 1 Bl, 14 Hr.
-                    umurhari = umurhari + Day(Date.FromOADate(Now.ToOADate - Day(Date.Now)))
+                    umurhari = umurhari + Day(myBussObjectReg.TglReg.Value.AddDays(-Day(myBussObjectReg.TglReg.Value)))
                     umurbulan = umurbulan - 1
                 End If
                 ' A negative month borrows a year. Example: months -3 becomes 9 and years drop by
@@ -336,7 +337,7 @@ Public Class KartuObatRawatInap
                             halcetak = halcetak + 1
                             sbTemp.Append("obj.PrintString "" """ & Environment.NewLine)
                             sbTemp.Append("obj.PrintString "" """ & Environment.NewLine)
-                            sbTemp.Append("obj.PrintString """ & VbsText(CommonFunction.StringLeftAlignment(Trim(myBusRs.nmrs.Value), 80)) & CommonFunction.StringRightAlignment("Hal : " & myBussObjectReg.HalCetakan.Value.ToString, 10) & """" & Environment.NewLine)
+                            sbTemp.Append("obj.PrintString """ & VbsText(CommonFunction.StringLeftAlignment(Trim(myBusRs.nmrs.Value), 80)) & CommonFunction.StringRightAlignment("Hal : " & halcetak.ToString, 10) & """" & Environment.NewLine)
                             sbTemp.Append("obj.PrintString """ & VbsText(Trim(myBusRs.almrs1.Value)) & """" & Environment.NewLine)
                             sbTemp.Append("obj.PrintString ""Telp. " & VbsText(Trim(myBusRs.noteleponrs1.Value)) & "," & VbsText(Trim(myBusRs.noteleponrs2.Value)) & "," & VbsText(Trim(myBusRs.noteleponrs3.Value)) & """" & Environment.NewLine)
                             sbTemp.Append("obj.PrintString "" """ & Environment.NewLine)
@@ -345,7 +346,7 @@ Public Class KartuObatRawatInap
 
                             sbTemp.Append("obj.PrintString "" """ & Environment.NewLine)
                             sbTemp.Append("obj.PrintString """ & CommonFunction.StringLeftAlignment("No. Registrasi  : ", 18) & VbsText(CommonFunction.StringLeftAlignment(Noreg, 60)) & CommonFunction.StringLeftAlignment("Ruang Rawat   : ", 16) & VbsText(myBussObjPasien.NmRuang.Value.Trim) & """" & Environment.NewLine)
-                            sbTemp.Append("obj.PrintString """ & CommonFunction.StringLeftAlignment("No. Rekam Medis : ", 18) & VbsText(CommonFunction.StringLeftAlignment(myBussObjPasien.NoRM.Value.Trim, 60)) & CommonFunction.StringLeftAlignment("Kelas         : ", 16) & """" & Environment.NewLine)
+                            sbTemp.Append("obj.PrintString """ & CommonFunction.StringLeftAlignment("No. Rekam Medis : ", 18) & VbsText(CommonFunction.StringLeftAlignment(myBussObjPasien.NoRM.Value.Trim, 60)) & CommonFunction.StringLeftAlignment("Kelas         : ", 16) & VbsText(myBussObjPasien.NmKelas.Value.Trim) & """" & Environment.NewLine)
                             sbTemp.Append("obj.PrintString """ & CommonFunction.StringLeftAlignment("Pasien          : ", 18) & VbsText(CommonFunction.StringLeftAlignment(myBussObjPasien.Nama.Value.Trim & " " & myBussObjPasien.Marga.Value.Trim, 60)) & CommonFunction.StringLeftAlignment("Tempat Tidur  : ", 16) & VbsText(myBussObjPasien.NoTT.Value) & """" & Environment.NewLine)
                             ' The payer line shows the payer type name when it matches the RS_
                             ' setting kdjmbayarpbd. Otherwise it shows the company name.
@@ -445,7 +446,12 @@ Public Class KartuObatRawatInap
                 myBussObjPasien.Dispose()
                 myBussObjPasien = Nothing
             End With
+            myBusRs.Dispose()
         End If
+        Finally
+            If Not myBussObjectReg Is Nothing Then myBussObjectReg.Dispose()
+            If Not myBussObjPasien Is Nothing Then myBussObjPasien.Dispose()
+        End Try
     End Sub
 
 End Class
