@@ -471,6 +471,7 @@ Public Class PenjualanC
 
             Else
                 If recStatus <> BussinessRules.DRAVANIXRecStatus.CurrentRecord Then
+                    oPO.Dispose()
                     Exit Sub
                 Else
                     txtNoBukti.Text = String.Empty
@@ -581,6 +582,8 @@ Public Class PenjualanC
             .Batal = True
             .Void()
         End With
+        oPO.Dispose()
+        oPO = Nothing
     End Sub
 
 
@@ -722,7 +725,7 @@ Public Class PenjualanC
         lblTotal.Text = Format(grandtotal, "#,##0.00")
         lblDiskon.Text = Format(Disc, "#,##0.00")
         lblPPn.Text = Format(PPnNilai, "#,##0.00")
-        lblTotalAftPPn.Text = Format(totalAftDiskon, "#,##0.00")
+        lblTotalAftPPn.Text = Format(totalAftDiskon + PPnNilai, "#,##0.00")
 
         gridPenjC.DataSource = dt.DefaultView
         gridPenjC.DataBind()
