@@ -231,7 +231,10 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
                                 success = False
                             End If
                         End With
+                        coverage.Dispose()
+                        coverage = Nothing
                     End If
+                    tempInstansi.Dispose()
                     Return success
                 End If
             End With
@@ -286,7 +289,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
 
             ' An empty or zero count of dispensings is treated as one, so the quantity is never
             ' multiplied down to zero by a blank field.
-            If AddNewRow_txtJumlahR.Text = 0 Then
+            If AddNewRow_txtJumlahR.Text.Trim = "" OrElse AddNewRow_txtJumlahR.Text = 0 Then
                 JumDistribusi = 1 ' yg di beli
             Else
                 JumDistribusi = CDbl(AddNewRow_txtJumlahR.Text)
@@ -440,6 +443,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
                         ' dd-MM-yyyy, and the prefixRFM setting, defaulting to "FM_".
                         tmpVal = .GetNomorFM(CommonFunction.CDate(txtTanggal.Text, "dd-MM-yyyy"), ParamSet.GetValue("prefixRFM", "FM_").Trim()).Value
                     End With
+                    tmpNoRef.Dispose()
+                    tmpNoRef = Nothing
                     txtNoBuktiResep.Text = Trim(tmpVal)
                 End If
             End With
