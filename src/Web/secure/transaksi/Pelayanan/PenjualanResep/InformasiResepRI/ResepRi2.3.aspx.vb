@@ -424,9 +424,11 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
                     hitungTotaldt()
                     ddlR_SelectedIndexChanged(Nothing, Nothing)
                 Else
-                    ' Setting Checked in code does not rerun this handler. The panels, locks and
-                    ' cleared lists set above stay as they are.
+                    ' Setting Checked in code does not rerun this handler, so it is called again
+                    ' to restore the panels, locks and lists of a chkR line.
                     chkR.Checked = True
+                    chkR_CheckedChanged(sender, e)
+                    Exit Sub
                 End If
                 AddNewRow_txtAturanPakai.ReadOnly = True
             End If
