@@ -388,6 +388,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
                     ' Next or Previous past the last record leaves the screen as it is. Only
                     ' CurrentRecord clears it for a new entry.
                     If recStatus <> DRAVANIXRecStatus.CurrentRecord Then
+                        _ResepRiHd.Dispose()
                         Exit Sub
                     End If
                     txtNoResep.Text = String.Empty
