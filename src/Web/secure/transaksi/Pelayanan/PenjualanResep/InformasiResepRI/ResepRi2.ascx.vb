@@ -126,6 +126,9 @@ Partial Class ResepRi2
             End If
         End If
         _save(False, False, True, False)
+        If Not Methods.OtorisasiUserGroupGudangLokasi(LoggedOnUserGroupID.Trim, txtKodeGudang.Text.Trim, ddlLokasi.SelectedItem.Value.Trim, "FM_") Then
+            Exit Sub
+        End If
 
         Dim resepRi As New ResepRiDt()
         With resepRi
