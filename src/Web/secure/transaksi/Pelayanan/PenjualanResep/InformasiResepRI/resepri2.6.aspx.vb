@@ -79,7 +79,11 @@ Partial Public Class ResepRi2
     Private Sub _HitungEmbalaceRAsKes()
         ' A zero quantity first resets the fee to 0.00. The lookups below still run and may
         ' replace it.
-        If Trim(AddNewRow_txtJumlahR.Text) = 0 Then AddNewRow_lblHargaKemasanR.Text = "0.00"
+        If Not IsNumeric(Trim(AddNewRow_txtJumlahR.Text)) Then
+            AddNewRow_lblHargaKemasanR.Text = "0.00"
+            Return
+        End If
+        If CDbl(Trim(AddNewRow_txtJumlahR.Text)) = 0 Then AddNewRow_lblHargaKemasanR.Text = "0.00"
         Dim myClassUangR As New UangR
         With myClassUangR
             .KdKemasan = AddNewRow_ddlKodeKemasanR.SelectedItem.Value.Trim
@@ -88,6 +92,7 @@ Partial Public Class ResepRi2
                 AddNewRow_lblUangR.Text = Format(CDbl(.b.Value), "#,##0.00")
             End If
         End With
+        myClassUangR.Dispose()
         myClassUangR = Nothing
 
         Dim myClassUangRDt As New UangRDt
@@ -112,10 +117,16 @@ Partial Public Class ResepRi2
                 End If
             End If
         End With
+        myClassUangRDt.Dispose()
         myClassUangRDt = Nothing
     End Sub
 
     Private Sub _HitungEmbalaceR()
+        If Trim(AddNewRow_txtJumlahR.Text) = "" Then AddNewRow_txtJumlahR.Text = "0.00"
+        If Not IsNumeric(Trim(AddNewRow_txtJumlahR.Text)) Then
+            AddNewRow_lblHargaKemasanR.Text = "0.00"
+            Return
+        End If
         If Trim(AddNewRow_txtJumlahR.Text) = 0 Then AddNewRow_lblHargaKemasanR.Text = "0.00"
         Dim myClassKemasanHd As New KemasanHd
         With myClassKemasanHd
