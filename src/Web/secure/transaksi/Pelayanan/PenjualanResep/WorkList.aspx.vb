@@ -199,6 +199,8 @@ Partial Public Class WorkList
                 UpdateViewGridWorkList()
             End If
         End With
+        oHD.Dispose()
+        oHD = Nothing
     End Sub
 #End Region
 
@@ -226,7 +228,7 @@ Partial Public Class WorkList
 
             .Validasi = False
 
-            .TglOrder = CDate(txtTglOrder.Text.Trim)
+            .TglOrder = Date.ParseExact(txtTglOrder.Text.Trim, "MM-dd-yyyy", Globalization.CultureInfo.InvariantCulture)
 
             tanggal = calTanggal.selectedDate
             .TglRencanaRealisasi = tanggal
@@ -241,6 +243,8 @@ Partial Public Class WorkList
             .InsertHDApp()
 
         End With
+        oHD.Dispose()
+        oHD = Nothing
 
         CommonFunction.ShowPanel(pnlEditWorkListAppointment, False)
 
@@ -607,7 +611,7 @@ Partial Public Class WorkList
 
     Private Function _OpenUnit(ByVal App As String, ByVal KdUnit As String) As String
         If Len(App.Trim) = 0 Or Len(KdUnit.Trim) = 0 Then
-            Exit Function
+            Return String.Empty
         End If
 
         Dim kperawatan As String = String.Empty
@@ -652,7 +656,7 @@ Partial Public Class WorkList
 
     Private Function _OpenPMedis(ByVal KdPMedis As String) As String
         If Len(KdPMedis.Trim) = 0 Then
-            Exit Function
+            Return String.Empty
         End If
 
         Dim pmedis As String = String.Empty
@@ -842,6 +846,8 @@ Partial Public Class WorkList
 
                 Dim oHD As New DRAVANIX.BussinessRules.WorkList
                 txtNoJO.Text = oHD.NewNoJO
+                oHD.Dispose()
+                oHD = Nothing
                 tanggal = calTanggal.selectedDate
                 txtTglOrder.Text = Format(tanggal, "MM-dd-yyyy")
                 ddlAsalPasienApp.SelectedIndex = 1
@@ -888,7 +894,7 @@ Partial Public Class WorkList
                 Dim oHD As New WorkListHD
                 With oHD
                     .NoJO = NoJO.Text.Trim
-                    .IsServiced = Not .IsServiced
+                    .IsServiced = Not CType(e.Item.FindControl("grdRegHeader_chkDilayani"), CheckBox).Checked
                     .UsrUpdate = LoggedOnUserID.Trim
                     .UpdateisService(OpenUnit.Text.Trim, ddlPnjMedis.SelectedValue.Trim)
                 End With
@@ -1207,8 +1213,9 @@ Partial Public Class WorkList
         End With
 
         gridInformasiPasien.DataBind()
+        Dim dvWorkList As DataView = CType(gridInformasiPasien.DataSource, DataView)
 
-        txtTotalPasien.Text = " " & dt.Rows.Count
+        txtTotalPasien.Text = " " & dvWorkList.Count
 
         oHD.Dispose()
         oHD = Nothing
@@ -1216,7 +1223,7 @@ Partial Public Class WorkList
         TotalWorkList()
 
         'Save Value to Session Object
-        Session("DictatedDV") = dt.DefaultView
+        Session("DictatedDV") = dvWorkList
 
     End Sub
 
