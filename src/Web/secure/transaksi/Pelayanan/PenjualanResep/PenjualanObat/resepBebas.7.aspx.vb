@@ -64,7 +64,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
                 jumlah = CDbl(JumObatString.Substring(0, indextanda)) / CDbl(JumObatString.Substring(indextanda + 1))
             End If
 
-            If AddNewRow_txtJumlahR.Text = 0 Then
+            If AddNewRow_txtJumlahR.Text.Trim = "" OrElse AddNewRow_txtJumlahR.Text = 0 Then
                 jumlahr = 1
             Else
                 jumlahr = CDbl(AddNewRow_txtJumlahR.Text)
@@ -128,6 +128,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
         End Sub
 
         Private Sub _HitungEmbalaceR()
+            If Trim(AddNewRow_txtJumlahR.Text) = "" Then AddNewRow_txtJumlahR.Text = "0.00"
             AddNewRow_lblHargaKemasanR.Text = HargaKemasan(AddNewRow_ddlKodeKemasanR, AddNewRow_txtJumlahR.Text)
         End Sub
 
