@@ -93,6 +93,8 @@ Public Class ReportsTests
         Assert.Contains("Rahmat Hidayat", page.Html)
         page.PostBack("txtNoRegistrasi", "RI15-REG01", "txtNoResep", "RI15-0001", "btnCetak", "Cetak")
         Assert.Contains("KARTU OBAT RAWAT INAP", page.Html)
+        Assert.Contains("Hal : 1""", page.Html)
+        Assert.Contains("Kelas         : Kelas 1""", page.Html)
         Assert.Matches("PrintString ""RI15-0001 +21-11-2026 VITAMIN C 500 TAB15 +3X1 +6 +9,000", page.Html)
         Assert.Matches("PrintString "" +VITAMIN B KOMPLEKS 15 +2X1 +2 +5,200", page.Html)
     End Sub
