@@ -215,4 +215,17 @@ Public Class SalesOtcTests
         Assert.Matches("_lblNamaItem[^>]*>AMOXICILLIN 500 KAP<", page.Html)
         Assert.Matches(PostedBox, page.Html)
     End Sub
+
+    <Fact>
+    Public Sub SaleToACustomerWithPPnAddsThePPnToTheTotal()
+        Dim page As WebPage = WebPage.LogIn()
+        page.Open(Customer)
+        page.Submit("__EVENTTARGET", "txtKodeCustomer", "txtKodeCustomer", "C9CAB1")
+        page.Submit("__EVENTTARGET", "chkPPn", "chkPPn", "on")
+        page.Submit("__EVENTTARGET", Regex.Match(page.Html, "gridPenjC\$ctl\d+\$__lbtnAddNewRow").Value)
+        page.Submit("__EVENTTARGET", "PenjC_AddNewRow_txtKodeItem", "PenjC_AddNewRow_txtKodeItem", "I9OBAT1")
+        page.Submit("PenjC_AddNewRow_txtKuantitas", "3", "PenjC_btnAddNewRow", "Simpan Item")
+        Assert.Equal("264.00", page.Field("lblPPn"))
+        Assert.Equal("2,904.00", page.Field("lblTotalAftPPn"))
+    End Sub
 End Class
