@@ -199,6 +199,19 @@ Public Class SalesRiTests
     End Sub
 
     <Fact>
+    Public Sub SecondEntryTakesAnEmptyRecipeCountAsNoFeeAndOneDispensing()
+        Dim page As WebPage = SecondEntry("RI8-REG01")
+        page.Submit("__EVENTTARGET", Regex.Match(page.Html, "gridResep\$ctl\d+\$__lbtnAddNewRow").Value)
+        page.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", "PCT0000701")
+        page.Submit("__EVENTTARGET", "AddNewRow_txtJumlahR", "AddNewRow_txtJumlahR", "")
+        Assert.Contains("id=""AddNewRow_lblHargaKemasanR"">0.00<", page.Html)
+        page.Submit("__EVENTTARGET", "AddNewRow_txtJumlahObat", "AddNewRow_txtJumlahObat", "10")
+        Assert.Equal("10.00", page.Field("AddNewRow_Hasil"))
+        page.Submit("AddNewRow_txtJumlahR", "", "AddNewRow_txtAturanPakai", "3X1", "btnAddNewRow", "Simpan Item")
+        Assert.Equal("10,000.00", page.Field("lblTotal"))
+    End Sub
+
+    <Fact>
     Public Sub SecondEntryPickerRefusesAnEmptyOrUnknownRegistration()
         Dim page As WebPage = WebPage.LogIn()
         page.Open(RI2 & "ResepRi_SelReg2.aspx")
