@@ -261,6 +261,16 @@ Public Class SalesRiTests
     End Sub
 
     <Fact>
+    Public Sub WorkListServicedFlagIsSetAndClearedAgain()
+        Dim page As WebPage = WebPage.LogIn()
+        page.Open(WL)
+        page.Submit("__EVENTTARGET", "gridInformasiPasien$ctl01$_lbtnUpdateIsService")
+        Assert.Equal("1", page.Field("txtTotalSudahDilayani"))
+        page.Submit("__EVENTTARGET", "gridInformasiPasien$ctl01$_lbtnUpdateIsService")
+        Assert.Equal("0", page.Field("txtTotalSudahDilayani"))
+    End Sub
+
+    <Fact>
     Public Sub WorkListAppointmentWithoutAMedicalRecordIsRefused()
         Dim page As WebPage = WebPage.LogIn()
         page.Open(WL)
