@@ -119,14 +119,14 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
 
 
                         StringBuilder.AppendLine(String.Format("^CF028,28"))
-                        StringBuilder.AppendLine(String.Format("^FO2,151^FD{0}^FS", row("nmdesc1")))
+                        StringBuilder.AppendLine(String.Format("^FO2,111^FD{0}^FS", row("nmdesc1")))
 
                         StringBuilder.AppendLine(String.Format("^CF022,22")) ' FONT
-                        StringBuilder.AppendLine(String.Format("^FO2,191^FD{0}^FS", row("ketaturan")))
-                        StringBuilder.AppendLine(String.Format("^FO2,211^FD{0}^FS", row("aturanLain")))
+                        StringBuilder.AppendLine(String.Format("^FO2,151^FD{0}^FS", row("ketaturan")))
+                        StringBuilder.AppendLine(String.Format("^FO2,171^FD{0}^FS", row("aturanLain")))
 
                         StringBuilder.AppendLine(String.Format("^CF026,26")) ' FONT
-                        StringBuilder.AppendLine(String.Format("^FO400,191^FD{0}^FS", obatdlm))
+                        StringBuilder.AppendLine(String.Format("^FO400,151^FD{0}^FS", obatdlm))
 
                         StringBuilder.AppendLine(String.Format("^XZ"))
                     Next
@@ -151,13 +151,16 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
             Dim print As String = Printetiket(NoResep)
 
             Try
+                If print Is Nothing Then Return False
                 dp.OpenPrinter(EtiketPrinter)
                 dp.StartDocPrinter()
                 dp.Send(print.ToString)
                 dp.EndDocPrinter()
+                Return True
             Catch ex As Exception
                 ' Printer errors are logged, not rethrown; st is disposed in Finally either way.
                 Common.ExceptionManager.Publish(ex)
+                Return False
             Finally
                 st.Dispose()
             End Try
