@@ -105,8 +105,10 @@ Partial Public Class resepBebas
             ' Besides returning the name, this writes the code into AddNewRow_Satuan_code.
             ' GetSatKadarFromSTDFIELDDT writes the same control, so whichever runs last sets it.
             AddNewRow_Satuan_code.Text = .KdUser.Value.Trim
-            Return .NmKdUser.Value.Trim
+            GetSatuanFromSTDFIELDDT = .NmKdUser.Value.Trim
         End With
+        ostd.Dispose()
+        ostd = Nothing
 
     End Function
     Private Function GetSatKadarFromSTDFIELDDT(ByVal kdUser As SqlTypes.SqlString) As String
@@ -116,8 +118,10 @@ Partial Public Class resepBebas
             .KdUser = kdUser
             .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
             AddNewRow_Satuan_code.Text = .KdUser.Value.Trim
-            Return .NmKdUser.Value.Trim
+            GetSatKadarFromSTDFIELDDT = .NmKdUser.Value.Trim
         End With
+        ostd.Dispose()
+        ostd = Nothing
 
     End Function
 
@@ -411,7 +415,11 @@ Partial Public Class resepBebas
                             Jamin = False
                         End If
                     End With
+                    oCoveredObat.Dispose()
+                    oCoveredObat = Nothing
                 End If
+                oInstansi.Dispose()
+                oInstansi = Nothing
             Else
                 oInstansi.Dispose()
                 oInstansi = Nothing
