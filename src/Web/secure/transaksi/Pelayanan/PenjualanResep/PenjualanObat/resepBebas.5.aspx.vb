@@ -170,6 +170,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
                 Else
                     ' Returning here also skips the data binding and the grid refresh below.
                     If recStatus <> BussinessRules.DRAVANIXRecStatus.CurrentRecord Then
+                        resepBebas.Dispose()
                         Exit Sub
                     End If
                     AddNewRow()
@@ -194,6 +195,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
                 With byrBebas
                     .Noresep = Trim(txtNoResep.Text)
                     If .SelectNotVoid().Rows.Count > 0 Then
+                        byrBebas.Dispose()
                         Throw New Exception("Data tidak boleh dihapus karena sudah ada transaksi pembayaran.")
                     Else
                         ' Detail rows are removed before the header.
@@ -321,6 +323,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
                 ' approved and paid is not rewritten.
                 If resepBebas.IsResepBebasBayar(txtNoResep.Text) Then
                     CommonFunction.MsgBox(Me, "Maaf sudah ada sudah diapprove dan pembayaran")
+                    resepBebas.Dispose()
                     Exit Sub
                 End If
 
@@ -342,6 +345,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
 
                     If hist.SelectOneNeedApproval(txtNoResep.Text.Trim, "FM").Rows.Count > 0 Then
                         CommonFunction.MsgBox(Me, "Ada Item Obat yang Butuh Approval terlebih dahulu")
+                        hist.Dispose()
+                        resepBebas.Dispose()
                         Exit Sub
                     Else
                         hist.DoPosting(transType.BillingResepBebas, Trim(.Noresep.Value))
@@ -373,9 +378,11 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
             With byrBebas
                 .Noresep = Trim(txtNoResep.Text)
                 If .SelectByNoResepNotVoid().Rows.Count > 0 Then
+                    byrBebas.Dispose()
                     Throw New Exception("Maaf, Transaksi anda sudah dibayar dan tidak bisa dibatal posting")
                 End If
             End With
+            byrBebas.Dispose()
 
             _unposting()
             _Open(BussinessRules.DRAVANIXRecStatus.CurrentRecord)
