@@ -135,9 +135,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
                 .AturanPakaiLain = AddNewRow_txtAturanPakaiLain.Text.Trim
                 .ObatDalam = chkObatDalam.Checked
 
-                ' A failed Update is published and swallowed, so retVal stays False, the grid is
-                ' not refreshed and the form keeps its values. A failed Insert propagates to the
-                ' caller instead.
+                ' A failed Update is published and reaches the caller as an error, so the
+                ' parent-line link below is not updated.
                 If isUpdate Then
                     .Counter = New SqlGuid(txtCounter.Text)
                     Try
@@ -145,11 +144,13 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
                         CommonFunction.ShowPanel(Me.PanelROPAddNewRow, False)
                     Catch ex As Exception
                         ExceptionManager.Publish(ex)
+                        Throw
                     End Try
+                    If Not retVal Then Throw New Exception("Data obat gagal disimpan.")
                 Else
                     retVal = .Insert
                 End If
-                ' This runs after the save whether or not it succeeded. It re-points Counter at
+                ' This runs after a save that did not throw. It re-points Counter at
                 ' the parent compounding line picked in ddlR and calls UpdateIkutObat on that
                 ' line.
                 If chkR.Checked = False Then
@@ -182,6 +183,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
                 ' Any payment for this prescription that is not voided blocks removal of every one
                 ' of its lines.
                 If .SelectNotVoid.Rows.Count > 0 Then
+                    myValidate.Dispose()
                     Throw New Exception("Data tidak boleh dihapus karena sudah ada transaksi pembayaran.")
                 End If
 
