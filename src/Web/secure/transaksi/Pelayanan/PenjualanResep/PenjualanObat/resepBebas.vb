@@ -266,6 +266,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
 
                         Dim dtCekStock As DataTable = .CheckStockForDetailObatR(Trim(txtKodeGudang.Text), Trim(ddlLokasi.SelectedItem.Value))
                         If dtCekStock.Rows.Count > 0 Then
+                            cdtr.Dispose()
                             Throw New Exception(dtCekStock.Rows(0)("nama").ToString & " pada gudang dan lokasi ini hanya ada " & dtCekStock.Rows(0)("saldo").ToString & ", tidak mencukupi untuk transaksi ini")
                         End If
                     End With
@@ -530,6 +531,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
                 AddNewRow_txtAturanPakai.Text = .Aturan.Value.Trim
                 AddNewRow_txtAturanPakai_TextChanged(Nothing, Nothing)
             End With
+            rbb.Dispose()
+            rbb = Nothing
         End Sub
 
         ''' <summary>
