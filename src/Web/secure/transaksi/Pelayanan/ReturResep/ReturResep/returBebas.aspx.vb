@@ -174,12 +174,14 @@ Partial Class returBebas
         If Not Me.Page.IsValid Then
             Exit Sub
         End If
-        _CekQtyResep(Trim(txtCounter.Text))
+        If Len(Trim(txtCounter.Text)) > 0 Then
+            _CekQtyResep(Trim(txtCounter.Text))
 
-        jjum = CType(AddNewRow_txtJumlahObat.Text, Double)
-        jres = CType(AddNewRow_QtyResep.Text, Double)
-        If jjum > jres Then
-            Throw New Exception("Jumlah Retur melebihi jumlah penjualan (" & jres & ") !")
+            jjum = CType(AddNewRow_txtJumlahObat.Text, Double)
+            jres = CType(AddNewRow_QtyResep.Text, Double)
+            If jjum > jres Then
+                Throw New Exception("Jumlah Retur melebihi jumlah penjualan (" & jres & ") !")
+            End If
         End If
 
         AddNewRetur()
@@ -537,6 +539,8 @@ Partial Class returBebas
                 CommonFunction.SelectListItem(ddlJenisRetur, Trim(.KdJenisRetur.Value))
             Else
                 If Not (recStatus = BussinessRules.DRAVANIXRecStatus.CurrentRecord) Then
+                    MyBusRules.Dispose()
+                    MyBusRules = Nothing
                     Exit Sub
                 Else
                     txtNoResep.Text = String.Empty
@@ -917,6 +921,8 @@ Partial Class returBebas
             End If
 
         End With
+        MyBusRules.Dispose()
+        MyBusRules = Nothing
     End Sub
 
 #End Region
