@@ -217,13 +217,15 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
             ' The limit is the QtyDitagih of the prescription detail whose counter is in
             ' txtCounter. If no such row is found, the limit is 0.00, and any positive return
             ' quantity is then refused.
-            _CekQtyResep(Trim(txtCounter.Text))
-            Dim j1retur As Double = CDbl(AddNewRow_txtJumlahObat.Text)
-            Dim j2resep As Double = CDbl(AddNewRow_QtyResep.Text)
-            ' The quantity is checked only against the billed quantity of one line. Quantities
-            ' already returned on other return records are not subtracted here.
-            If j1retur > j2resep Then
-                Throw New Exception("Jumlah Retur melebihi jumlah penjualan (" & j2resep & ") !")
+            If Len(Trim(txtCounter.Text)) > 0 Then
+                _CekQtyResep(Trim(txtCounter.Text))
+                Dim j1retur As Double = CDbl(AddNewRow_txtJumlahObat.Text)
+                Dim j2resep As Double = CDbl(AddNewRow_QtyResep.Text)
+                ' The quantity is checked only against the billed quantity of one line. Quantities
+                ' already returned on other return records are not subtracted here.
+                If j1retur > j2resep Then
+                    Throw New Exception("Jumlah Retur melebihi jumlah penjualan (" & j2resep & ") !")
+                End If
             End If
             AddNewRetur()
             CommonFunction.ShowPanel(panelReturRspAddNewRow, False)
@@ -365,9 +367,13 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
 
             ' Retrieve dictated dataview from cache and set sort expression
             If grid = "RR" Then
-                ' This needs the view stored in the session by UpdateViewGridReturRsp, and for SR
-                ' by UpdateViewGridSalinRetur, earlier in the session.
+                ' The stored view is gone when the session ends, so it is rebuilt first (for SR by
+                ' UpdateViewGridSalinRetur).
                 dv = CType(Session("DictatedDV"), DataView)
+                If dv Is Nothing Then
+                    UpdateViewGridReturRsp()
+                    dv = CType(Session("DictatedDV"), DataView)
+                End If
                 If sortExpression.Length > 0 Then
                     dv.Sort = sortExpression
                     Session("DictatedDV") = dv
@@ -381,6 +387,10 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
 
                 'retrieve dictated dataview from cache and set sort expression
                 dvsr = CType(Session("DictatedDVSR"), DataView)
+                If dvsr Is Nothing Then
+                    UpdateViewGridSalinRetur()
+                    dvsr = CType(Session("DictatedDVSR"), DataView)
+                End If
                 If sortExpression.Length > 0 Then
                     dvsr.Sort = sortExpression
                     Session("DictatedDVSR") = dvsr
