@@ -166,7 +166,8 @@ Partial Public Class reseprj
 
 #Region " Properties Function "
     Private Function GetSatuanFromSTDFIELDDT(ByVal kdUser As SqlString) As String
-        With New StdfieldDT()
+        Dim ostd As New StdfieldDT()
+        With ostd
             .KdField = New SqlString("SATUAN")
             .KdUser = kdUser
 
@@ -174,19 +175,22 @@ Partial Public Class reseprj
             ' Side effect: the unit code box is overwritten with the looked-up code.
             ' GetSatKadarFromSTDFIELDDT writes the same box, so the last call wins.
             AddNewRow_Satuan_code.Text = .KdUser.Value.Trim
-            Return .NmKdUser.Value.Trim
+            GetSatuanFromSTDFIELDDT = .NmKdUser.Value.Trim
         End With
+        ostd.Dispose()
     End Function
     Private Function GetSatKadarFromSTDFIELDDT(ByVal kdUser As SqlString) As String
-        With New StdfieldDT()
+        Dim ostd As New StdfieldDT()
+        With ostd
             ' Same lookup as GetSatuanFromSTDFIELDDT but in the SATKADAR field group.
             .KdField = New SqlString("SATKADAR")
             .KdUser = kdUser
 
             .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
             AddNewRow_Satuan_code.Text = .KdUser.Value.Trim
-            Return .NmKdUser.Value.Trim
+            GetSatKadarFromSTDFIELDDT = .NmKdUser.Value.Trim
         End With
+        ostd.Dispose()
     End Function
     Private Function ReadQueryString() As Boolean
         ' Each of the five parameters must be present. A missing one comes back as Nothing, and
