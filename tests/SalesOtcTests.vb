@@ -105,6 +105,21 @@ Public Class SalesOtcTests
         Assert.Contains("^FDPARASETAMOL 500 TAB^FS", text.Substring(text.LastIndexOf(noResep)))
     End Sub
 
+    ''' <summary>Each field of a label, a line of the 22-dot detail font from its origin, ends within the
+    ''' label's length of 210 dots (^LL210): the dosage lines are printed, not cut off.</summary>
+    <Fact>
+    Public Sub PrintedLabelKeepsItsFieldsWithinTheLabelLength()
+        Dim page As WebPage = OtcSale("I9OBAT1", "1")
+        page.Submit("btnDone", "Selesai")
+        page.Submit("__EVENTTARGET", "CSSToolbar$lbtnApprove")
+        Dim noResep As String = page.Field("txtNoResep")
+        page.Submit("btnRightPanelPrintEtiket.x", "1", "btnRightPanelPrintEtiket.y", "1")
+        Dim text As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "src", "App_Data", "spool", "LABEL9"))
+        For Each field As Match In Regex.Matches(text.Substring(text.LastIndexOf(noResep)), "\^FO\d+,(\d+)")
+            Assert.InRange(CInt(field.Groups(1).Value) + 22, 0, 210)
+        Next
+    End Sub
+
     <Fact>
     Public Sub LineWithAnUnknownItemIsRefused()
         Dim page As WebPage = OtcSale("I9NOSUCH", "1")
