@@ -65,6 +65,8 @@ Partial Public Class ResepRdSelReg : Inherits PageBase
                 dt = .SelectByTglDatangForSelReg()
                 txtTotPasien.Text = dt.Rows.Count.ToString
             End With
+            reg.Dispose()
+            reg = Nothing
             gridInformasiPasien.DataSource = dt.DefaultView
             gridInformasiPasien.DataBind()
 
@@ -213,6 +215,7 @@ Partial Public Class ResepRdSelReg : Inherits PageBase
             If .SelectForInfoReg(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
                 kddokter = .kddokter.Value.Trim
             Else
+                reg.Dispose()
                 Exit Sub
             End If
         End With
