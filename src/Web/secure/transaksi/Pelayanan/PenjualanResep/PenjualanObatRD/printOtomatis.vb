@@ -142,8 +142,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
 
 
         ''' <summary>
-        ''' The printer name comes from stdfield DirectPrint/FMETIKET. The shown code always returns
-        ''' False, so the result cannot signal success.
+        ''' The printer name comes from stdfield DirectPrint/FMETIKET. Returns True when the labels
+        ''' were sent to the printer, otherwise False.
         ''' </summary>
         Public Function GenerateEtiket(ByVal NoResep As String) As Boolean
 
@@ -157,10 +157,12 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
 
 
             Try
+                If print Is Nothing Then Return False
                 oPrint.OpenPrinter(s)
                 oPrint.StartDocPrinter()
                 oPrint.Send(print.ToString())
                 oPrint.EndDocPrinter()
+                Return True
             Catch ex As Exception
                 ' Errors are published, not rethrown, so a printer failure does not stop the
                 ' caller.
