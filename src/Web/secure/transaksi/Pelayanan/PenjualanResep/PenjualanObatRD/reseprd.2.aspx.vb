@@ -263,6 +263,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
                     End If
                     Dim _dataTable As DataTable = myresepDt.CheckStockForDetailObatR(Trim(txtKodeGudang.Text), Trim(ddlLokasi.SelectedItem.Value))
                     If _dataTable.Rows.Count > 0 Then
+                        myresepDt.Dispose()
                         Throw New Exception(_dataTable.Rows(0).Item("nama").ToString & " pada gudang dan lokasi ini hanya ada " & _dataTable.Rows(0).Item("saldo").ToString & ", tidak mencukupi untuk transaksi ini")
                     End If
                     myresepDTEntity = Nothing
@@ -353,6 +354,14 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
                     ddlR_SelectedIndexChanged(Nothing, Nothing)
                 Else
                     chkR.Checked = True
+                    CommonFunction.ShowPanel(PanelPilihResep, False)
+                    CommonFunction.ShowPanel(pnlUangR, True)
+                    CommonFunction.SelectListItem(AddNewRow_ddlKodeKemasanO, Methods.GetSettingParameter("embalace", HisConfiguration.AppId))
+                    CommonFunction.SetDropDownLisToStdData(AddNewRow_ddlUangR, Methods.GetSettingParameter("flduangr", HisConfiguration.AppId), False)
+                    AddNewRow_ddlKodeKemasanR.Enabled = True
+                    AddNewRow_txtJumlahO.ReadOnly = False
+                    AddNewRow_ddlKodeKemasanO.Enabled = True
+                    Exit Sub
                 End If
                 AddNewRow_txtAturanPakai.ReadOnly = True
             End If
@@ -468,6 +477,9 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
             AddNewRow_txtAturanPakai_TextChanged(Nothing, Nothing)
 
             myRDtEntity = Nothing
+
+            myRDt.Dispose()
+            myRDt = Nothing
         End Sub
 
         ''' <summary>
