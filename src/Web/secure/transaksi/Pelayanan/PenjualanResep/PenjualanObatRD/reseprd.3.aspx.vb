@@ -491,6 +491,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
                     ' Going past the first or last record just stops here, so the current record
                     ' stays shown. Only a CurrentRecord miss resets the form.
                     If recStatus <> DRAVANIXRecStatus.CurrentRecord Then
+                        cls.Dispose()
                         Exit Sub
                     End If
 
@@ -580,9 +581,11 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
                         ShowPanel(pnlPMedis, True)
                         SelectListItem(ddlPMedis, .KdPMedis.Value.Trim)
                     Else
+                        cls.Dispose()
                         Return False
                     End If
                 End If
+                cls.Dispose()
                 Return True
             End With
         End Function
