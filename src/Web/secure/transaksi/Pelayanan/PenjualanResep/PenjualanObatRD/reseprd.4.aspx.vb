@@ -98,11 +98,18 @@ Partial Public Class reseprd
                 ' then stops, and the worklist update below is skipped too.
                 If hist.SelectOneNeedApproval(txtNoResep.Text.Trim(), "RD").Rows.Count > 0 Then
                     CommonFunction.MsgBox(Me, "Ada Item Obat yang Butuh Approval terlebih dahulu")
+                    hist.Dispose()
+                    ohresepFM.Dispose()
                     Exit Sub
                 End If
-                ' The page is closed for editing only when posting reports success.
+                ' The page is closed for editing only when posting reports success. A failed
+                ' posting skips the worklist update below.
                 If hist.DoPosting(DRAVANIX.BussinessRules.transType.postingResepRd, Trim(.Noresep.Value)) Then
                     TutupSementara()
+                Else
+                    hist.Dispose()
+                    ohresepFM.Dispose()
+                    Exit Sub
                 End If
             End If
 
@@ -157,6 +164,7 @@ Partial Public Class reseprd
         Dim bIsPosted As Boolean = ohresepFM.getIsPosting(txtNoResep.Text.Trim)
         If bIsPosted Then
             CommonFunction.MsgBox(Me, "Maaf anda belum melakukan posting")
+            ohresepFM.Dispose()
             Exit Sub
         Else
             ohresepFM.Dispose()
@@ -166,6 +174,7 @@ Partial Public Class reseprd
             Dim bIsSudahBayar As Boolean = ORegRD.IsBayarPosting(txtNoResep.Text.Trim, txtNoReg.Text.Trim)
             If bIsSudahBayar Then
                 CommonFunction.MsgBox(Me, "Maaf anda sudah melakukan pembayaran")
+                ORegRD.Dispose()
                 Exit Sub
             Else
                 ORegRD.Dispose()
