@@ -25,6 +25,9 @@ Partial Class reseprd
             End If
         End If
         _save(False, False, True, False)
+        If Not DRAVANIX.Common.Methods.OtorisasiUserGroupGudangLokasi(LoggedOnUserGroupID.Trim, txtKodeGudang.Text.Trim, ddlLokasi.SelectedItem.Value.Trim, "FM_") Then
+            Exit Sub
+        End If
         Dim resepDTDAL As New DRAVANIX.BussinessRules.RawatDarurat.resepDt
         Dim i_RowsAffected As Boolean = False
         Dim is_update As Boolean = False
@@ -100,7 +103,7 @@ Partial Class reseprd
                     .KdUangR = Trim(AddNewRow_ddlUangR.SelectedItem.Value)
                 End If
             End If
-            .UangR = CommonFunction.GetUangRWithVarX(AddNewRow_ddlUangR, Trim(AddNewRow_txtKodeBarang.Text), Trim(AddNewRow_Hasil.Text))
+            .UangR = CommonFunction.GetUangRWithVarX(AddNewRow_ddlUangR, CStr(IIf(PanelSubsObat.Visible, Trim(AddNewRow_txtSubsBarang.Text), Trim(AddNewRow_txtKodeBarang.Text))), Trim(AddNewRow_Hasil.Text))
             .Updater = LoggedOnUserID
             .Lupdate = Date.Now
             .Hpr = Trim(AddNewRow_txtHpr.Text)
@@ -337,7 +340,10 @@ Partial Class reseprd
                     AddNewRow_txtDiskon.ReadOnly = True
                 End If
             Else
-                If (recStatus <> DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord) Then Exit Sub
+                If (recStatus <> DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord) Then
+                    inventoryItemDAL.Dispose()
+                    Exit Sub
+                End If
                 AddNewRow_lblNamaBarang.Text = String.Empty
                 chkNonStock.Checked = False
                 lblKadar.Text = "0"
