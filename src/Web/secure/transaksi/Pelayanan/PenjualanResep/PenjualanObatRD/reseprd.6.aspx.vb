@@ -110,7 +110,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
             Dim jumlahr As Double
             ' A count of 0 is treated as 1, so a zero count still yields a quantity for a single
             ' dose.
-            If AddNewRow_txtJumlahR.Text = 0 Then
+            If AddNewRow_txtJumlahR.Text.Trim = "" OrElse AddNewRow_txtJumlahR.Text = 0 Then
                 jumlahr = 1
             Else
                 jumlahr = CDbl(AddNewRow_txtJumlahR.Text)
@@ -306,6 +306,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
 
         Private Sub _HitungEmbalaceR()
 
+            If Trim(AddNewRow_txtJumlahR.Text) = "" Then AddNewRow_txtJumlahR.Text = "0.00"
             If Trim(AddNewRow_txtJumlahR.Text) = 0 Then
                 AddNewRow_lblHargaKemasanR.Text = "0.00"
             End If
@@ -567,6 +568,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
                             RawPrinterHelper.SendStringToPrinter(PrinterName.Trim, sb.ToString)
                         Next
                     End If
+                    stdfield.Dispose()
                     stdfield = Nothing
                     .Dispose()
                 End With
