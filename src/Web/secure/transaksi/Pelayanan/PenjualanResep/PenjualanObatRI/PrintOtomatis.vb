@@ -37,7 +37,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
         ''' gives an empty string.
         ''' </summary>
         Private Function Printetiket(ByVal NoResep As String) As String
-            Dim myReturn As String
+            Dim myReturn As String = String.Empty
             Dim ResepRiHd As New DRAVANIX.BussinessRules.ResepRiHd
             With ResepRiHd
                 .Noresep = NoResep
@@ -182,6 +182,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                 objPrint.StartDocPrinter()
                 objPrint.Send(printing.ToString)
                 objPrint.EndDocPrinter()
+                Return True
             Catch ex As Exception
                 ExceptionManager.Publish(ex)
             Finally
