@@ -261,6 +261,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                         If _dsCek.Rows.Count > 0 Then
                             ' Overstock is raised as an exception, not as a message, so nothing
                             ' after this point runs and the line is not saved.
+                            resepRIDt.Dispose()
                             Throw New Exception(_dsCek.Rows(0).Item("nama").ToString & " pada gudang dan lokasi ini hanya ada " & _dsCek.Rows(0).Item("saldo").ToString & ", tidak mencukupi untuk transaksi ini")
                         End If
 
@@ -359,6 +360,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                     ' With no compounded line on this prescription to follow, the box is put back
                     ' to checked.
                     chkR.Checked = True
+                    chkR_CheckedChanged(sender, e)
+                    Exit Sub
                 End If
 
                 ' Usage instructions come from the selected compounded line, so they are read-only
@@ -482,6 +485,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                 AddNewRow_txtAturanPakai.Text = .Aturan.Value.Trim
                 AddNewRow_txtAturanPakai_TextChanged(Nothing, Nothing)
             End With
+            resepRIDt.Dispose()
+            resepRIDt = Nothing
         End Sub
 
         Private Sub AddNewRow_txtAturanPakai_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddNewRow_txtAturanPakai.TextChanged
