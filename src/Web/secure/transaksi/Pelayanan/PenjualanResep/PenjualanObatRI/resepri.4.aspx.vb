@@ -92,6 +92,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
 
         Private Function OpenByNobukti() As Boolean
             Dim oHeader As New ResepRiHd
+            Try
             With oHeader
                 ' Only "RI" selects the inpatient lookup. Any other _App value is treated as a
                 ' support-service number.
@@ -126,6 +127,10 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                     End If
                 End If
             End With
+            Finally
+                oHeader.Dispose()
+                oHeader = Nothing
+            End Try
             ' True is returned only when the chosen lookup found a header row.
             Return True
         End Function
@@ -219,6 +224,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
 
         Private Function GetSatuanFromSTDFIELDDT(ByVal kdUser As SqlTypes.SqlString) As String
             Dim oStdFieldDt As New DRAVANIX.BussinessRules.StdfieldDT
+            Try
 
             'KdSatuan e.g: TABLET
             With oStdFieldDt
@@ -230,11 +236,16 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                 AddNewRow_Satuan_code.Text = .KdUser.Value.Trim
                 Return .NmKdUser.Value.Trim
             End With
+            Finally
+                oStdFieldDt.Dispose()
+                oStdFieldDt = Nothing
+            End Try
 
         End Function
 
         Private Function GetSatKadarFromSTDFIELDDT(ByVal kdUser As SqlTypes.SqlString) As String
             Dim oStdFieldDt As New DRAVANIX.BussinessRules.StdfieldDT
+            Try
 
             'KdSatuan e.g: mg, mg/ml, Kapsul
             With oStdFieldDt
@@ -246,6 +257,10 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                 AddNewRow_Satuan_code.Text = .KdUser.Value.Trim
                 Return .NmKdUser.Value.Trim
             End With
+            Finally
+                oStdFieldDt.Dispose()
+                oStdFieldDt = Nothing
+            End Try
         End Function
 
 #End Region
