@@ -118,6 +118,7 @@ Partial Public Class resepri
             Else
                 ' For other navigation states, a miss leaves the current screen untouched.
                 If Not recStatus = DRAVANIXRecStatus.CurrentRecord Then
+                    entityResepRi.Dispose()
                     Exit Sub
                 End If
                 txtNoResep.Text = String.Empty
@@ -305,6 +306,7 @@ Partial Public Class resepri
                 CommonFunction.MsgBox(Me, "Transaksi ini sudah melakukan Final Bill, Anda tidak bisa Approved")
                 dtFinal.Dispose()
                 com = Nothing
+                entityResepRi.Dispose()
             Else
                 If blnIsUpdate Then
                     .Update()
@@ -345,6 +347,7 @@ Partial Public Class resepri
                     ''Start cek approval obat dengan memandang flaghasil dan TipeResep
                     If h.SelectOneNeedApproval(txtNoResep.Text.Trim, "RI").Rows.Count > 0 Then
                         CommonFunction.MsgBox(Me, "Ada Item Obat yang Butuh Approval terlebih dahulu")
+                        entityResepRi.Dispose()
                         Exit Sub
                     End If
                     ''End cek approval obat dengan memandang flaghasil dan TipeResep
