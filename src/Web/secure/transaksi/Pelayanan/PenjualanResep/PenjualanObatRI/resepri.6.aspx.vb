@@ -61,6 +61,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                     msg.MsgBox(Me, "Transaksi ini sudah melakukan Final Bill, Anda tidak bisa Approved")
                     dtb.Dispose()
                     msg = Nothing
+                    lsobj.Dispose()
                     Exit Sub
                 Else
                 End If
@@ -441,6 +442,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
 
                 Else
                     If recStatus <> DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord Then
+                        inv.Dispose()
                         Exit Sub
                     End If
                     AddNewRow_lblNamaBarang.Text = String.Empty
