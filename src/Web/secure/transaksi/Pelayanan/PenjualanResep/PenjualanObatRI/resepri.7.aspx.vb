@@ -102,7 +102,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
 
             ' Zero compounded packs counts as one, so the per-pack quantity is not multiplied away
             ' to zero.
-            If CDbl(AddNewRow_txtJumlahR.Text) = 0 Then
+            If AddNewRow_txtJumlahR.Text.Trim = "" OrElse CDbl(AddNewRow_txtJumlahR.Text) = 0 Then
                 num2 = 1
             Else
                 num2 = CDbl(AddNewRow_txtJumlahR.Text)
@@ -252,6 +252,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                     With objk
                         nomorfm = .GetNomorFm(CDate(txtTanggal.Text), SetVar.GetValue("prefixRFM", "FM_").Trim()).Value
                     End With
+                    objk.Dispose() : objk = Nothing
                     txtNoBuktiResep.Text = Trim(nomorfm)
                 End If
             End With
@@ -373,6 +374,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                     Else
                         Me.lblJenisKelamin.Text = String.Empty
                     End If
+                    Me.lbtnAlamat.Text = Trim(.jalan.Value)
+                    Me.lblTelp.Text = Trim(.notelepon.Value)
                     Me.lbtnTglLahir.Text = Format(.TglLahir.Value.Date, "dd-MM-yyyy")
                 Else
                     Me.lblNoRm.Text = String.Empty
@@ -408,11 +411,11 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                 ' empty.
                 .marga = String.Empty
 
-                ' Only the uppercase labels written by _OpenNocm map back to a sex code. Any other
+                ' The labels written by _OpenNocm and _OpenRegistrasiRI map back to a sex code. Any other
                 ' label text saves an empty code.
-                If lblJenisKelamin.Text = "LAKI-LAKI" Then
+                If lblJenisKelamin.Text = "LAKI-LAKI" Or lblJenisKelamin.Text = "Laki - laki" Then
                     .kdseks = "L"
-                ElseIf lblJenisKelamin.Text = "PEREMPUAN" Then
+                ElseIf lblJenisKelamin.Text = "PEREMPUAN" Or lblJenisKelamin.Text = "Perempuan" Then
                     .kdseks = "P"
                 Else
                     .kdseks = ""
@@ -451,6 +454,10 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
         Private Sub _HitungEmbalaceRAsKes()
             ' A zero count resets the packaging price but does not stop the method, so a matching
             ' detail row can still overwrite it.
+            If Not IsNumeric(Trim(AddNewRow_txtJumlahR.Text)) Then
+                AddNewRow_lblHargaKemasanR.Text = "0.00"
+                Return
+            End If
             If Trim(AddNewRow_txtJumlahR.Text) = 0 Then
                 AddNewRow_lblHargaKemasanR.Text = "0.00"
             End If
@@ -486,6 +493,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                     End If
                 End If
             End With
+            UangR.Dispose() : UangR = Nothing
+            UangRDt.Dispose() : UangRDt = Nothing
         End Sub
 
 #End Region
