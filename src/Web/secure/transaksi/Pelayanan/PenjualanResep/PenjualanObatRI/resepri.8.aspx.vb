@@ -14,9 +14,13 @@ Partial Public Class resepri
 #Region "Embalace"
 
         Private Sub _HitungEmbalaceR()
+            If Trim(Me.AddNewRow_txtJumlahR.Text) = "" Then Me.AddNewRow_txtJumlahR.Text = "0.00"
 
-            ' CDbl throws on empty or non-numeric text, so the quantity box must hold a number
-            ' before this runs.
+            ' Empty or non-numeric text gives a fee of 0.00 instead of a conversion error.
+            If Not IsNumeric(Trim(Me.AddNewRow_txtJumlahR.Text)) Then
+                Me.AddNewRow_lblHargaKemasanR.Text = "0.00"
+                Return
+            End If
             If CDbl(Trim(Me.AddNewRow_txtJumlahR.Text)) = 0 Then
                 Me.AddNewRow_lblHargaKemasanR.Text = "0.00"
             End If
@@ -329,6 +333,7 @@ Partial Public Class resepri
                 RawPrinterHelper.SendStringToPrinter(xObatDalam.Trim, StrText.ToString)
             Next
         End If
+        objStd.Dispose()
         objStd = Nothing
         objResepHd.Dispose()
         objResepHd = Nothing
