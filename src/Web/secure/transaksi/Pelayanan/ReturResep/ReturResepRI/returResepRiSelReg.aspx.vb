@@ -163,6 +163,11 @@ Partial Public Class returResepRiSelReg
         ' In this case the data is held in a DataView - could equally 
         ' sort a DataTable or DataReader
         Dim myDataView As DataView = CType(Session("DictatedDV"), DataView)
+        If myDataView Is Nothing Then
+            ' The stored view is gone when the session ends, so it is rebuilt for the current ward filter.
+            UpdateViewGrid()
+            myDataView = CType(Session("DictatedDV"), DataView)
+        End If
         ' An empty expression leaves the current order as it is.
         If sortExpression.Length > 0 Then
             myDataView.Sort = sortExpression
