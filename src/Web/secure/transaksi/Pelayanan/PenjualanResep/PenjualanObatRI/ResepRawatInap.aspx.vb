@@ -401,6 +401,11 @@ Partial Class ResepRiSelReg
         ' This relies on UpdateViewGrid having stored "DictatedDV" earlier in the session; if it
         ' is missing, dv is Nothing.
         Dim dv As DataView = CType(Session("DictatedDV"), DataView)
+        If dv Is Nothing Then
+            ' The stored view is gone when the session ends, so it is rebuilt for the current filter.
+            UpdateViewGrid()
+            dv = CType(Session("DictatedDV"), DataView)
+        End If
 
         ' An empty expression rebinds the stored view in its current order.
         If sortExpression.Length > 0 Then
