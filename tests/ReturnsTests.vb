@@ -85,6 +85,16 @@ Public Class ReturnsTests
         page.PostBack(line.ToArray())
     End Sub
 
+    <Fact>
+    Public Sub InpatientPickerSortsItsListAfterANewLogIn()
+        Dim page As WebPage = OpenFromMenu(Picker)
+        Dim again As WebPage = WebPage.LogIn()
+        again.Url = page.Url : again.Html = page.Html
+        again.Submit("__EVENTTARGET", "gridPasienRI$ctl00$ctl00")
+        Assert.Equal(Net.HttpStatusCode.OK, again.Status)
+        Assert.Contains("openreturResepRI(&#39;RI10-REG01&#39;)", again.Html)
+    End Sub
+
     Private Shared Function OpenInpatientReturnFromThePicker() As WebPage
         Dim page As WebPage = OpenFromMenu(Picker)
         Dim url As String = Regex.Match(page.Html, "var url = '([^']*)'").Groups(1).Value
