@@ -141,6 +141,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
                 oDirectPrinting.StartDocPrinter()
                 oDirectPrinting.Send(stringEtiket.ToString)
                 oDirectPrinting.EndDocPrinter()
+                Return True
             Catch ex As Exception
                 ' Printer errors are logged here and not rethrown.
                 DRAVANIX.Common.ExceptionManager.Publish(ex)
