@@ -130,7 +130,10 @@ Partial Public Class reseprj
             Else
                 ' When nothing is found, only a CurrentRecord lookup resets the form to a blank
                 ' new prescription. Other record statuses leave the screen as it was.
-                If recStatus <> DRAVANIXRecStatus.CurrentRecord Then Exit Sub
+                If recStatus <> DRAVANIXRecStatus.CurrentRecord Then
+                    fView.Dispose()
+                    Exit Sub
+                End If
                 txtNoResep.Text = String.Empty
                 txtTanggal.Text = Format(Now(), "dd-MM-yyyy")
                 txtJam.Text = Format(Now(), "HH:mm")
@@ -223,11 +226,13 @@ Partial Public Class reseprj
                     Call ShowPanel(Me.pnlPMedis, True)
                     SelectListItem(ddlPMedis, .KdPMedis.Value.Trim)
                 Else
+                    fView.Dispose()
                     Return False
                 End If
 
             End If
         End With
+        fView.Dispose()
         Return True
     End Function
 
@@ -351,6 +356,8 @@ Partial Public Class reseprj
                 fhistory.MasukPembayaran = GetSettingParameter("mskbyrrj", HisConfiguration.AppId) = "1"
                 If fhistory.SelectOneNeedApproval(Me.txtNoResep.Text.Trim, "RJ").Rows.Count > 0 Then
                     MsgBox(Me, "Ada Item Obat yang Butuh Approval terlebih dahulu")
+                    fhistory.Dispose()
+                    fView.Dispose()
                     Exit Sub
                 End If
 
@@ -358,6 +365,10 @@ Partial Public Class reseprj
                 If fhistory.DoPosting(transType.REJ_RJ, Trim(.Noresep.Value)) Then
                     '-- tutup kunjugnan
                     Call TutupSementara()
+                Else
+                    fhistory.Dispose()
+                    fView.Dispose()
+                    Exit Sub
                 End If
             End If
 
