@@ -23,6 +23,9 @@ Partial Public Class reseprj
             End If
         End If
         _save(False, False, True, False)
+        If Not Methods.OtorisasiUserGroupGudangLokasi(LoggedOnUserGroupID.Trim, txtKodeGudang.Text.Trim, ddlLokasi.SelectedItem.Value.Trim, "FM_") Then
+            Exit Sub
+        End If
 
         Dim oRecord As New BussinessRules.resepDt
         Dim result As Boolean = False
@@ -390,7 +393,11 @@ Partial Public Class reseprj
             Else
                 ' For other record states a miss leaves the form as it was. Only a CurrentRecord
                 ' miss clears the entry row.
-                If recStatus <> BussinessRules.DRAVANIXRecStatus.CurrentRecord Then Exit Sub
+                If recStatus <> BussinessRules.DRAVANIXRecStatus.CurrentRecord Then
+                    oRecord.Dispose()
+                    oRecord = Nothing
+                    Exit Sub
+                End If
 
                 AddNewRow_lblNamaBarang.Text = String.Empty
                 chkNonStock.Checked = False
