@@ -49,6 +49,9 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
                         ' code. Otherwise only unit entry is allowed.
                         If .Kadar.Value = 0 Or .Kdsatuan.Value.Trim = "" Then
                             AddNewRow_rbtnKadar.Enabled = False
+                            AddNewRow_rbtnKadar.Checked = False
+                            AddNewRow_rbtnSatuan.Checked = True
+                            AddNewRow_Satuan.Text = GetSatuanFromSTDFIELDDT(.Satuankc)
                         Else
                             AddNewRow_rbtnKadar.Enabled = True
                         End If
@@ -83,7 +86,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
 
             ' A prescription count of zero is treated as one, so the total equals the single
             ' amount.
-            If AddNewRow_txtJumlahR.Text = 0 Then
+            If AddNewRow_txtJumlahR.Text.Trim = "" OrElse AddNewRow_txtJumlahR.Text = 0 Then
                 jumlahr = 1
             Else
                 jumlahr = CDbl(AddNewRow_txtJumlahR.Text)
@@ -294,6 +297,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
         Private Sub _SaveNocm()
             Dim hp As New pasienrj
             Dim obj As Boolean = False
+            Try
             With hp
                 .nocm = Trim(lblNoRm.Text)
                 ' Patient data is keyed by record number plus the year of the registration date,
@@ -326,7 +330,9 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
                     .Insert()
                 End If
             End With
-            hp.Dispose()
+            Finally
+                hp.Dispose()
+            End Try
         End Sub
 
         Private Sub _OpenKemasan(ByVal obj As DropDownList, ByVal objlbl As Label)
@@ -345,6 +351,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
         End Sub
 
         Private Sub _HitungEmbalaceR()
+            If Trim(AddNewRow_txtJumlahR.Text) = "" Then AddNewRow_txtJumlahR.Text = "0.00"
             If Trim(AddNewRow_txtJumlahR.Text) = 0 Then
                 AddNewRow_lblHargaKemasanR.Text = "0.00"
             End If
