@@ -243,10 +243,12 @@ Partial Public Class reseprj
                 Dim oReport As New DRAVANIX.Common.BussinessRules.MyReport
                 With oReport
                     .ReportCode = "89030"
-                    ' This option passes the JO number and "RJ_" instead of the prescription
-                    ' number.
+                    ' This option passes the same parameters, in the same order, as the
+                    ' doctor's prescription print.
+                    .AddParameters(txtNoResep.Text.Trim)
                     .AddParameters(txtNoJO.Text.Trim)
-                    .AddParameters("RJ_")
+                    .AddParameters("RAWAT JALAN")
+                    .AddParameters(LoggedOnUserGroupID)
                     Response.Write(.UrlPrintPreview(Context.Request.Url.Host, "medicalrecord"))
                 End With
                 oReport.Dispose()
