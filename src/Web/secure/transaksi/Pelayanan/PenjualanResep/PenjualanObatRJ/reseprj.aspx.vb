@@ -266,6 +266,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
 
                         dtHR = .CheckStockForDetailObatR(Trim(txtKodeGudang.Text), Trim(ddlLokasi.SelectedItem.Value))
                         If dtHR.Rows.Count > 0 Then
+                            ObjResepDt.Dispose()
                             Throw New Exception(dtHR.Rows(0)("nama").ToString + " pada gudang dan lokasi ini hanya ada " + dtHR.Rows(0)("saldo").ToString + ", tidak mencukupi untuk transaksi ini")
                         End If
                     End With
@@ -450,12 +451,14 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
                 ' payment. Either result stops the handler with a message.
                 If IsPosting Then
                     CommonFunction.MsgBox(Me, "Anda belum melakukan posting")
+                    _resepHd.Dispose()
                     Exit Sub
                 Else
                     'cek di pembayaran
                     IsPosting = _resepHd.IsBayar(txtNoResep.Text.Trim)
                     If IsPosting Then
                         CommonFunction.MsgBox(Me, "Anda sudah melakukan pembayaran tidak bisa UnPosting")
+                        _resepHd.Dispose()
                         Exit Sub
                     End If
                 End If
@@ -514,6 +517,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
                 Call AddNewRow_txtAturanPakai_TextChanged(Nothing, Nothing)
 
             End With
+            objResepDt.Dispose()
+            objResepDt = Nothing
 
 
         End Sub
