@@ -198,14 +198,16 @@ Public Class returResep
         ' Fills AddNewRow_QtyResep with the billed quantity of the prescription line that has this
         ' counter. When no line matches, the limit becomes 0 and any positive return quantity is
         ' refused.
-        _CekQtyResep(Trim(txtCounter.Text))
+        If Len(Trim(txtCounter.Text)) > 0 Then
+            _CekQtyResep(Trim(txtCounter.Text))
 
-        Dim JumlahRetur As Double = CType(AddNewRow_txtJumlahObat.Text, Double)
-        Dim QtyResep As Double = CType(AddNewRow_QtyResep.Text, Double)
+            Dim JumlahRetur As Double = CType(AddNewRow_txtJumlahObat.Text, Double)
+            Dim QtyResep As Double = CType(AddNewRow_QtyResep.Text, Double)
 
-        ' A return equal to the billed quantity is allowed; only a larger one is refused.
-        If JumlahRetur > QtyResep Then
-            Throw New Exception("Jumlah Retur melebihi jumlah penjualan (" & QtyResep & ") !")
+            ' A return equal to the billed quantity is allowed; only a larger one is refused.
+            If JumlahRetur > QtyResep Then
+                Throw New Exception("Jumlah Retur melebihi jumlah penjualan (" & QtyResep & ") !")
+            End If
         End If
 
         AddNewRetur()
@@ -637,6 +639,7 @@ Public Class returResep
                 lblKetPPn.Text = GetSettingParameter("ppnjual", HisConfiguration.AppId)
 
                 initField()
+                CommonFunction.SelectListItem(ddlLokasi, GetSettingParameter("lkreturrj", HisConfiguration.AppId))
                 clearAddNewRow()
                 UpdateViewGridReturRsp()
 
@@ -1107,6 +1110,9 @@ Public Class returResep
                 AddNewRow_QtyResep.Text = "0.00"
             End If
         End With
+
+        oResep.Dispose()
+        oResep = Nothing
     End Sub
     '   EndOpenReference Functions
     '------------------------------------------------------------------------------------------
