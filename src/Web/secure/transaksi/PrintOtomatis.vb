@@ -78,6 +78,7 @@ Public Class PrintOtomatis
                 End Select
 
                 direct.EndDocPrinter()
+                GenerateEtiket = True
             Catch ex As Exception
                 ExceptionManager.Publish(ex)
             Finally
@@ -85,6 +86,8 @@ Public Class PrintOtomatis
                 ' when no address is found, because then the Try is never entered.
                 stdfield.Dispose()
             End Try
+        Else
+            stdfield.Dispose()
         End If
     End Function
 
@@ -234,11 +237,12 @@ Public Class PrintOtomatis
 
                             TextPrint.AppendLine(String.Format("^CF022,22"))
                             TextPrint.AppendLine(String.Format("^FO2,191^FD{0}^FS", row("ketaturan")))
-                            TextPrint.AppendLine(String.Format("^FO2,231^FD{0}^FS", row("aturanLain")))
+                            TextPrint.AppendLine(String.Format("^FO2,211^FD{0}^FS", row("aturanLain")))
                             If isShowDoc Then
                                 TextPrint.AppendLine(String.Format("^FO2,231^FD{0}^FS", NmDokter))
                             End If
                             TextPrint.AppendLine(String.Format("^CF026,26"))
+                            TextPrint.AppendLine(String.Format("^FO400,191^FD{0}^FS", strObatluar))
                             TextPrint.AppendLine(String.Format("^XZ"))
                         End If
                     Next
