@@ -159,6 +159,8 @@ Public Class SalesRjRdTests
         Assert.Contains("/prohms/rj_print/FM/CetakNotaResepRJ.aspx?noresep=" & noResep, page.Html)
         page.Submit("rdbCetakan", "ctkSalinanResep", "btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
         Assert.Contains("PrintPreview.aspx?rpt=89032&par=%27" & noResep & "%27", page.Html)
+        page.Submit("rdbCetakan", "ctkResep", "btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
+        Assert.Contains("/medicalrecord/PrintPreview.aspx?rpt=89030&par=%27" & noResep & "%27", page.Html)
         page.Submit("btnCetakResepDokter", "Resep Dokter")
         Assert.Contains("/pharmacy/PrintPreview.aspx?rpt=89030&par=%27" & noResep & "%27", page.Html)
     End Sub
