@@ -138,6 +138,10 @@ Public Class SalesRiTests
         page.Submit("rdbEtiket", "LABEL8", "btnRightPanelPrintEtiket.x", "1", "btnRightPanelPrintEtiket.y", "1")
         Dim spool As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "src", "App_Data", "spool", "LABEL8")
         Assert.Contains("^FO430,21^FD" & noResep & "^FS", File.ReadAllText(spool))
+        ' The extra instruction has its own line above the doctor's, and the external-use marker is printed.
+        Dim label As String = File.ReadAllText(spool).Substring(File.ReadAllText(spool).LastIndexOf(noResep))
+        Assert.Contains("^FO2,211^FD", label)
+        Assert.Contains("^FO400,191^FD", label)
         Dim luar As String = Path.Combine(Path.GetDirectoryName(spool), "ETIKET-LUAR-RI")
         Dim printed As Long = If(File.Exists(luar), New FileInfo(luar).Length, 0)
         page.Submit("btnObatDalamLuar", "Etiket Obat Dalam/Luar")
