@@ -228,6 +228,8 @@ Partial Public Class RekalkulasiRI
                 txtNamaPenjaminBayar.Text = String.Empty
             End If
         End With
+        myObj.Dispose()
+        myObj = Nothing
     End Sub
 
     ''' <summary>
@@ -485,6 +487,7 @@ Partial Public Class RekalkulasiRI
                 End With
                 returDtResep.Dispose()
                 returDtResep = Nothing
+                If _drRDt.Rows.Count = 0 Then Continue For
 
                 Dim drD As DataRow = dtResRDt.NewRow
                 drD.Item("nobukti") = _noBukti.Trim
