@@ -170,6 +170,7 @@ Public Class RekalkulasiRJ
                 txtNamaPenjaminBayar.Text = String.Empty
             End If
         End With
+        _objStandard.Dispose() : _objStandard = Nothing
     End Sub
 
     Private Sub _updateUmur(ByVal dtTglLahir As Date)
