@@ -141,9 +141,9 @@ Namespace Web.secure.utilities.VerifikasiResepRI
                 Me.gridResep.DataSource = dt.DefaultView
                 Me.gridResep.DataBind()
 
-                ' InfoRetur uses the same session key, so the view that gets sorted is the one
-                ' from whichever page loaded last.
-                Session("DictatedDV") = dt.DefaultView
+                ' This page keeps its own session key, so a view stored by InfoRetur is not the
+                ' one sorted here.
+                Session("InfoResepDV") = dt.DefaultView
             End With
         End Sub
 
@@ -172,10 +172,10 @@ Namespace Web.secure.utilities.VerifikasiResepRI
 
         Private Sub BindDataGrid(ByVal sortExpression As String)
             ' This needs the view stored by _updateViewGrid in the same session.
-            Dim dv As DataView = CType(Session("DictatedDV"), DataView)
+            Dim dv As DataView = CType(Session("InfoResepDV"), DataView)
             If sortExpression.Length > 0 Then
                 dv.Sort = sortExpression
-                Session("DictatedDV") = dv
+                Session("InfoResepDV") = dv
             End If
             gridResep.DataSource = dv
             gridResep.DataBind()
