@@ -127,9 +127,9 @@ Partial Class InfoResep
         lblTotal.Text = Format((totalu + totals), "#,##0.00")
         gridResep.DataSource = dtResep.DefaultView
         gridResep.DataBind()
-        ' Sort postbacks rebind from this view without querying again. The other recalculation
-        ' pages use the same key, so the last page loaded in the session owns it.
-        Session("DictatedDV") = dtResep.DefaultView
+        ' Sort postbacks rebind from this view without querying again. The key belongs to this
+        ' page only, so other recalculation pages in the session do not replace it.
+        Session("InfoResepRI.DV") = dtResep.DefaultView
     End Sub
 
     Private Sub gridResep_SortCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles gridResep.SortCommand
@@ -157,12 +157,16 @@ Partial Class InfoResep
     End Sub
 
     Private Sub BindDataGrid(ByVal sortExpression As String)
-        Dim MyDV As Data.DataView = Session("DictatedDV")
+        Dim MyDV As Data.DataView = Session("InfoResepRI.DV")
+        If MyDV Is Nothing Then
+            _updateViewGrid()
+            MyDV = Session("InfoResepRI.DV")
+        End If
         ' From the sort handler the string always holds at least a space, so this branch always
         ' runs.
         If sortExpression.Length > 0 Then
             MyDV.Sort = sortExpression
-            Session("DictatedDV") = MyDV
+            Session("InfoResepRI.DV") = MyDV
         End If
 
         gridResep.DataSource = MyDV
