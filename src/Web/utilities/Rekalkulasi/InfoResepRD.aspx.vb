@@ -126,9 +126,9 @@ Partial Class InfoResepRD
         lblTotal.Text = Format((totalu + totals), "#,##0.00")
         gridResep.DataSource = dtResep.DefaultView
         gridResep.DataBind()
-        ' The sort handler rebinds from this stored view. The key is shared with the other
-        ' recalculation pages, so whichever loaded last in the session is shown.
-        Session("DictatedDV") = dtResep.DefaultView
+        ' The sort handler rebinds from this stored view. The key belongs to this page, so the
+        ' other recalculation pages do not replace it.
+        Session("InfoResepRD.DV") = dtResep.DefaultView
     End Sub
 
     Private Sub gridResep_SortCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles gridResep.SortCommand
@@ -157,11 +157,15 @@ Partial Class InfoResepRD
     End Sub
 
     Private Sub BindDataGrid(ByVal sortExpression As String)
-        Dim MyDV As Data.DataView = Session("DictatedDV")
+        Dim MyDV As Data.DataView = Session("InfoResepRD.DV")
+        If MyDV Is Nothing Then
+            _updateViewGrid()
+            MyDV = Session("InfoResepRD.DV")
+        End If
         ' Always true from the sort handler, since the string holds at least a space.
         If sortExpression.Length > 0 Then
             MyDV.Sort = sortExpression
-            Session("DictatedDV") = MyDV
+            Session("InfoResepRD.DV") = MyDV
         End If
 
         gridResep.DataSource = MyDV
