@@ -127,9 +127,9 @@ Partial Class InfoResepRJ
         lblTotal.Text = Format((totalu + totals), "#,##0.00")
         gridResep.DataSource = dtResep.DefaultView
         gridResep.DataBind()
-        ' Sorting rebinds from this view without a new query. The other recalculation pages write
-        ' the same key, so the last one opened in the session wins.
-        Session("DictatedDV") = dtResep.DefaultView
+        ' Sorting rebinds from this view without a new query. The key belongs to this page, so
+        ' other recalculation pages do not replace it.
+        Session("InfoResepRJ.DV") = dtResep.DefaultView
     End Sub
 
     Private Sub gridResep_SortCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles gridResep.SortCommand
@@ -158,11 +158,15 @@ Partial Class InfoResepRJ
     End Sub
 
     Private Sub BindDataGrid(ByVal sortExpression As String)
-        Dim MyDV As Data.DataView = Session("DictatedDV")
+        Dim MyDV As Data.DataView = Session("InfoResepRJ.DV")
+        If MyDV Is Nothing Then
+            _updateViewGrid()
+            MyDV = Session("InfoResepRJ.DV")
+        End If
         ' The sort handler always passes at least a space, so the sort is always applied.
         If sortExpression.Length > 0 Then
             MyDV.Sort = sortExpression
-            Session("DictatedDV") = MyDV
+            Session("InfoResepRJ.DV") = MyDV
         End If
 
         gridResep.DataSource = MyDV
