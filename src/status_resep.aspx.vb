@@ -55,7 +55,7 @@ Public Class StatusResep
         Dim listResep As DataTable
         Dim hdObj As New resepHd()
         hdObj.Tglresep = calTglResep.selectedDate
-        hdObj.StatusCode = "0001"
+        hdObj.StatusCode = "0002"
         hdObj.Resepfilter = ddlAsalPasien.SelectedValue
         listResep = hdObj.SelectListResepByKodeStatus()
 
@@ -182,7 +182,7 @@ Public Class StatusResep
     Private Sub gridOnProgressedResep_PageIndexChanged(source As Object, e As DataGridPageChangedEventArgs) Handles gridOnProgressedResep.PageIndexChanged
         gridOnProgressedResep.CurrentPageIndex = e.NewPageIndex
         gridOnProgressedResep.DataBind()
-        OnProgressGridDataBinding()
+        CompletedGridDataBinding()
     End Sub
 
     ''' <summary>
