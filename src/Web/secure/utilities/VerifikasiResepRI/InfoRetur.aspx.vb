@@ -116,9 +116,9 @@ Namespace Web.secure.utilities.VerifikasiResepRI
                 Me.gridReturResep.DataSource = dt.DefaultView
                 Me.gridReturResep.DataBind()
 
-                ' InfoResep uses the same session key. The last page loaded supplies the view that
-                ' gets sorted.
-                Session("DictatedDV") = dt.DefaultView
+                ' This page keeps its own session key, so a view stored by InfoResep or
+                ' Verifikasi is not the one sorted here.
+                Session("InfoReturDV") = dt.DefaultView
             End With
         End Sub
 
@@ -146,10 +146,10 @@ Namespace Web.secure.utilities.VerifikasiResepRI
         End Sub
 
         Private Sub BindDataGrid(ByVal sortExpression As String)
-            Dim dv As DataView = CType(Session("DictatedDV"), DataView)
+            Dim dv As DataView = CType(Session("InfoReturDV"), DataView)
             If sortExpression.Length > 0 Then
                 dv.Sort = sortExpression
-                Session("DictatedDV") = dv
+                Session("InfoReturDV") = dv
             End If
             gridReturResep.DataSource = dv
             gridReturResep.DataBind()
