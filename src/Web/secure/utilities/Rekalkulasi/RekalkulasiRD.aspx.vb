@@ -177,6 +177,7 @@ Namespace Web.secure.utilities.Rekalkulasi
 					txtNamaPenjaminBayar.Text = String.Empty
 				End If
 			End With
+			[myClass].Dispose()
 			[myClass] = Nothing
 		End Sub
 
