@@ -261,6 +261,13 @@ Public Class UtilitiesTests
     End Sub
 
     <Fact>
+    Public Sub AReturnLineWithoutItsPrescriptionLineKeepsItsAmount()
+        Dim page As WebPage = Recalculate("RekalkulasiRI.aspx", "RI14-0001", "RI14R00002")
+        page.Open(Utl & "VerifikasiResepRI/InfoRetur.aspx?nr=RI14B00002")
+        Assert.Matches("value=""1,600.00""[^>]*name=""lblTotal""", page.Html)
+    End Sub
+
+    <Fact>
     Public Sub UnknownRegistrationClearsThePatient()
         Dim page As WebPage = Open(Utl & "Rekalkulasi/RekalkulasiRJ.aspx")
         page.Submit("__EVENTTARGET", "txtNoRegistrasi", "txtNoRegistrasi", "RJ14-0001")
