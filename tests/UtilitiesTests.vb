@@ -268,6 +268,17 @@ Public Class UtilitiesTests
     End Sub
 
     <Fact>
+    Public Sub SortingAPrescriptionKeepsItsLinesWhileAnotherWindowShowsAReturn()
+        Dim page As WebPage = Open(Utl & "VerifikasiResepRI/InfoResep.aspx?nr=RI14R00002")
+        Dim firstWindow As String = page.Html, firstUrl As String = page.Url
+        page.Open(Utl & "VerifikasiResepRI/InfoRetur.aspx?nr=RI14B00001")
+        page.Html = firstWindow : page.Url = firstUrl
+        page.Submit("__EVENTTARGET", "gridResep$ctl00$ctl00")
+        Assert.Contains(">PAR0000001<", page.Html)
+        Assert.DoesNotContain(">AMO0000001<", page.Html)
+    End Sub
+
+    <Fact>
     Public Sub UnknownRegistrationClearsThePatient()
         Dim page As WebPage = Open(Utl & "Rekalkulasi/RekalkulasiRJ.aspx")
         page.Submit("__EVENTTARGET", "txtNoRegistrasi", "txtNoRegistrasi", "RJ14-0001")
