@@ -123,6 +123,7 @@ Namespace Web.secure.utilities.KonfirmKenaikanDiskon
             ' a. Bind Datagrid 
             Dim dSP As New DRAVANIX.BussinessRules.diskonSupplier
             tbl = dSP.SelectForKonfirmasiDiskon
+            dSP.Dispose()
 
             ' Bind Data Grid
             gridMaintSP.DataSource = tbl.DefaultView
