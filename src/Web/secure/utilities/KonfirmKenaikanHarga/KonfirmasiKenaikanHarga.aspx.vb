@@ -121,6 +121,8 @@ Namespace Web.secure.utilities.KonfirmKenaikanHarga
             ' a. Bind Datagrid 
             Dim dSP As New DRAVANIX.BussinessRules.inventoryItem
             tbl = dSP.SelectForKonfirmasiKenaikanHarga
+            dSP.Dispose()
+            dSP = Nothing
 
             ' Bind Data Grid
             gridMaintSP.DataSource = tbl.DefaultView
