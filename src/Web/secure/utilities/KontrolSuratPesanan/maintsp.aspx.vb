@@ -2,6 +2,7 @@
 Imports System
 Imports System.Data
 Imports System.Data.SqlClient
+Imports System.Collections.Generic
 Imports System.Math
 Imports System.Text
 Imports System.Web.UI.WebControls
@@ -152,6 +153,8 @@ Public Class maintsp
         Dim sb As New StringBuilder
 
         Dim tblPO As DataTable = createTmpTablePO()
+        Dim failedPbf As New List(Of String)
+        Dim anyPO As Boolean = False
         Dim cBoxPesan, cBoxStsPaket As CheckBox
         Dim lblCounter, lblQtyOO, lblKdBarang, lblQtySisaBs, lblSatuan, lblFaktor As Label
         Dim lblHargaSat As Label
@@ -246,13 +249,15 @@ Public Class maintsp
                     tblSummary = SumByKodeBrg(tblDetail)
 
                     Dim pur As New SuratPermintaan()
-                    ' A failed insert is only added to the message. The loop goes on with the next
-                    ' supplier.
+                    ' A failed insert is added to the message and its supplier is kept so its lines
+                    ' stay open. The loop goes on with the next supplier.
                     If Not pur.Insert(tblSummary, CommonFunction.CDate(lblTgl.Text, "dd-MM-yyyy"), LoggedOnUserID) Then
+                        failedPbf.Add(tskKode)
                         sb.AppendFormat("Update statement failed<br />")
                         sb.Append("<br />")
                         sb.Append("Exception reported by the function: <br />" & pur.Exception.ToString & "<br /><br />")
                     Else
+                        anyPO = True
                         sb.AppendFormat("<img src='/qislib/images/info.png' />&nbsp; Proses Pembuatan PO Otomatis selesai. SupplierID: <b>{0}</b> No. Bukti PO baru: <a href=JavaScript:openpo('{1}')><B>{1}</B></a><br />", tskKode, pur.NewPONumber)
                     End If
                 End If
@@ -265,9 +270,18 @@ Public Class maintsp
             End While
 
             ' This must run before anything rebinds the grid, because UpdateSP reads the ticked
-            ' checkboxes from the grid items. It closes every ticked line, including lines of a
-            ' supplier whose insert failed.
-            UpdateSP()
+            ' checkboxes from the grid items. Lines of a supplier whose insert failed are unticked
+            ' first, so only lines with a new PO are closed.
+            For Each dgItem In gridMaintSP.Items
+                cBoxPesan = DirectCast(dgItem.FindControl("_chkPesan"), CheckBox)
+                txtSuplier = DirectCast(dgItem.FindControl("TxtSupplier"), TextBox)
+                If cBoxPesan.Checked AndAlso failedPbf.Contains(GetSupplierID(Trim(txtSuplier.Text))) Then
+                    cBoxPesan.Checked = False
+                End If
+            Next
+            If anyPO Then
+                UpdateSP()
+            End If
             lblMessage.Text = sb.ToString()
             CommonFunction.ShowPanel(Me.pnlGrid, False)
             CommonFunction.ShowPanel(Me.pnlMessage, True)
@@ -450,6 +464,7 @@ Public Class maintsp
         Dim dgItem As DataGridItem
         Dim cBoxPesan, cBoxStsPaket As CheckBox
         Dim lblCounter, lblNopesan, lblQtyOO, lblKdBarang, lblQtySisa, lblNorecon, lblSatuan As Label
+        Dim qtyList As New List(Of KeyValuePair(Of String, Double))
         Dim i As Integer = 0
         Dim sb As New StringBuilder
 
@@ -468,9 +483,9 @@ Public Class maintsp
                 rowSP("nopesan") = Trim(lblNopesan.Text)
                 rowSP("counter") = Trim(lblCounter.Text)
                 rowSP("kdbarang") = Trim(lblKdBarang.Text)
-                ' On-order quantity is changed for each ticked row before UpdateStatusPesanan
-                ' runs. It is not undone if that update returns False.
-                Call _UpdateQtyOrder(lblKdBarang.Text.Trim, CDbl(lblQtySisa.Text.Trim))
+                ' On-order quantity for each ticked row is kept here and changed only after
+                ' UpdateStatusPesanan returns True.
+                qtyList.Add(New KeyValuePair(Of String, Double)(lblKdBarang.Text.Trim, CDbl(lblQtySisa.Text.Trim)))
                 tblSP.Rows.Add(rowSP)
 
             End If
@@ -486,6 +501,12 @@ Public Class maintsp
         If _daERList.UpdateStatusPesanan(tblSP) Then
 
             noPesan = _daERList.Nopesan.Value
+            For Each kv As KeyValuePair(Of String, Double) In qtyList
+                Call _UpdateQtyOrder(kv.Key, kv.Value)
+            Next
+        Else
+            _daERList.Dispose()
+            Throw New Exception("Status pesanan gagal diperbarui !")
         End If
         _daERList.Dispose()
         _daERList = Nothing
