@@ -379,7 +379,7 @@ Namespace Web.secure.utilities.ReOrderPO
                         itm.KdBarang = _kodeBrg.Text.Trim
                         ' The discount is chosen in this order: the tender discount for tender
                         ' items, then this supplier's discount for the item, then the item's
-                        ' default discount. If the item is not found, diskon is not set.
+                        ' default discount. If the item is not found, diskon is 0.
                         If (itm.SelectOne(BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0) Then
                             If (Trim(itm.tender.Value) = Methods.GetSettingParameter("fldtender", HisConfiguration.AppId)) Then
                                 row("diskon") = CDbl(itm.discTender.Value)
@@ -393,6 +393,8 @@ Namespace Web.secure.utilities.ReOrderPO
                                     row("diskon") = CDbl(itm.Discount.Value)
                                 End If
                             End If
+                        Else
+                            row("diskon") = 0
                         End If
                         tbl_collect.Rows.Add(row)
                     End If
@@ -453,6 +455,8 @@ Namespace Web.secure.utilities.ReOrderPO
                         row("pbf") = CStr(_view.Item(_idx)("pbf"))
                         row("diskon") = CDbl(_view.Item(_idx)("diskon"))
                         cln1.Rows.Add(row)
+                        _kdg = CStr(row("kdgudang"))
+                        _klk = CStr(row("kdlokasi"))
 
                         _idx = _idx + 1
                     End While
@@ -594,6 +598,7 @@ Namespace Web.secure.utilities.ReOrderPO
             btnGeneratedPO.Enabled = False
             btnCetak.Enabled = False
             SetDropDownLisToGudang(ddlGudang, False)
+            SetDropDownLisToLokasi(ddlLokasi, ddlGudang.SelectedItem.Value.Trim, True)
             lblTgl.Text = System.DateTime.Now.ToString("dd-MM-yyyy")
 
             ShowPanel(pnlGrid, True)
