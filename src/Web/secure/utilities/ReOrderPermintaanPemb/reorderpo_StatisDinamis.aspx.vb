@@ -293,7 +293,7 @@ Public Class reorderpo_StatisDinamis
                     _InvItem.KdBarang = _lblKdBarang.Text.Trim
                     ' The discount is picked in this order: the tender discount for tender items,
                     ' then the supplier-specific discount, then the item's default discount. When
-                    ' the item record is not found, diskon is left as DBNull.
+                    ' the item record is not found, diskon is 0.
                     If _InvItem.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
                         If Trim(_InvItem.tender.Value) = Methods.GetSettingParameter("fldtender", HisConfiguration.AppId) Then
                             drh("diskon") = _InvItem.discTender.Value
@@ -309,11 +309,13 @@ Public Class reorderpo_StatisDinamis
                                 drh("diskon") = _InvItem.Discount.Value
                             End If
                         End If
+                    Else
+                        drh("diskon") = 0
                     End If
                     tblHeader.Rows.Add(drh)
                 End If
             Next
-            dgItem.Cells.Clear()
+            dgItem = Nothing
             headerCounter = headerCounter + 1
         End While
         ' With no ticked rows nothing is inserted, and the grid panel stays visible.
@@ -379,6 +381,8 @@ Public Class reorderpo_StatisDinamis
                         ' Page_Load.
                         sbInfo.AppendFormat("<img src='/qislib/images/BD21298_.gif' />&nbsp; Proses Reorder Permintaan Selesai. Kode Gudang - Kode Lokasi : <b>{0}</b> No. Permintaan Baru : <a href=JavaScript:openpo('{1}')><B>{1}</B></a><br />", hdrKodeGudang & " - " & hdrKodeLokasi, pr.NewPONumber)
                     End If
+                    pr.Dispose()
+                    pr = Nothing
                 End If
                 headerIdx += 1
             End While
@@ -497,11 +501,12 @@ Public Class reorderpo_StatisDinamis
     ''' <summary>
     ''' Returns the text between the first "[" and the next "]". Example: "Supplier [S01]" splits
     ''' into "Supplier ", "S01" and "", so "S01" is returned. Text without a "[" has no second
-    ''' piece, and the indexing throws.
+    ''' piece, and an empty string is returned.
     ''' </summary>
     Private Function GetSupplierID(ByVal [string] As String) As String
         Dim s As String = Trim([string])
         Dim str() As String = s.Split(New Char() {CType("[", Char), CType("]", Char)})
+        If str.Length < 2 Then Return String.Empty
         Return str(1)
     End Function
 
@@ -515,6 +520,7 @@ Public Class reorderpo_StatisDinamis
         btnGeneratedPO.Enabled = False
         btnCetak.Enabled = False
         CommonFunction.SetDropDownLisToGudang(ddlGudang, False)
+        CommonFunction.SetDropDownLisToLokasi(ddlLokasi, ddlGudang.SelectedItem.Value.Trim, True)
         lblTgl.Text = Date.Now.ToString("dd-MM-yyyy")
         CommonFunction.ShowPanel(pnlGrid, True)
         CommonFunction.ShowPanel(pnlMesage, False)
