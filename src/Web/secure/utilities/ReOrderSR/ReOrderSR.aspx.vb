@@ -110,6 +110,11 @@ Public Class ReOrderSR : Inherits PageBase
             Exit Sub
         End If
 
+        If Me.ddlLokasi.SelectedItem Is Nothing Then
+            CommonFunction.MsgBox(Me, "Lokasi belum dipilih.")
+            Exit Sub
+        End If
+
         Me._buildList()
 
         ' Enabled only after a list exists, so generating always has grid rows to read.
@@ -139,7 +144,11 @@ Public Class ReOrderSR : Inherits PageBase
                 ' DataKeys holds one key per bound row, in the same order as Items, so ItemIndex
                 ' selects this row's item code.
                 row("kodeBrg") = CType(Me.grdROP.DataKeys(dgItem.ItemIndex), String)
-                ' CDbl throws on an empty or non-numeric quantity.
+                ' An empty or non-numeric quantity stops generating before any request is made.
+                If Not IsNumeric(qty.Text) Then
+                    CommonFunction.MsgBox(Me, "Jumlah permintaan tidak valid.")
+                    Exit Sub
+                End If
                 row("qtyPesan") = CDbl(qty.Text)
                 row("satuanKc") = satuan.Text
                 ' Quantities are already in the small unit, so the factor is always 1.
