@@ -245,7 +245,6 @@ Namespace Web.secure.utilities.ReOrderPermintaanPemb
                             dr.Item("qtyPesan") = CDbl(txtQtyPesan.Text)
                             dr.Item("satuanBsr") = lblSatuanBsr.Text
                             dr.Item("faktor") = CDbl(lblFaktor.Text)
-                            ' The supplier text must contain "[", otherwise GetSupplierID throws.
                             dr.Item("pbf") = GetSupplierID(txtPBF.Text)
                             dtb.Rows.Add(dr)
                         End If
@@ -433,12 +432,12 @@ Namespace Web.secure.utilities.ReOrderPermintaanPemb
 
         ''' <summary>
         ''' Returns the text between the first "[" and the next "]", e.g. "Name [S01]" gives "S01".
-        ''' Text without "[" has no element at index 1 and throws.
+        ''' Text without "[" has no element at index 1 and gives an empty string.
         ''' </summary>
         Private Function GetSupplierID(ByVal [string] As String) As String
             Dim s As String = Trim([string])
             Dim words As String() = s.Split(New Char() {"["c, "]"c})
-
+            If words.Length < 2 Then Return String.Empty
             Return words(1)
         End Function
 
