@@ -145,7 +145,7 @@ Public Class UtilitiesTests
     <Fact>
     Public Sub PurchaseReorderBecomesAPO()
         Dim page As WebPage = Reorder("ReOrderPO/ReOrderPO.aspx", "btnGeneratedPO=Buat PO")
-        Assert.Matches("Proses Reorder PO Selesai.*No. PO baru : <a[^>]*><B>PS\d+</B>", page.Html)
+        Assert.Matches("Proses Reorder PO Selesai. Kode Gudang - Kode Lokasi : <b>G01 - L01</b> No. PO baru : <a[^>]*><B>PS\d+</B>", page.Html)
     End Sub
 
     <Fact>
@@ -165,6 +165,14 @@ Public Class UtilitiesTests
     Public Sub PurchaseRequestReorderBecomesARequest()
         Dim page As WebPage = Reorder("ReOrderPermintaanPemb/reorderpo_StatisDinamis.aspx", "btnGeneratedPO=Buat Permintaan Pembelian")
         Assert.Matches("Proses Reorder Permintaan Selesai.*No. Permintaan Baru : <a[^>]*><B>\w+</B>", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub PurchaseRequestReorderWithNothingTickedKeepsEveryRow()
+        Dim page As WebPage = Open(Utl & "ReOrderPermintaanPemb/reorderpo_StatisDinamis.aspx")
+        page.Submit("btnHitungReorder", "Hitung Reorder")
+        page.Submit("btnGeneratedPO", "Buat Permintaan Pembelian")
+        Assert.Contains(">PAR0000001<", page.Html)
     End Sub
 
     <Fact>
@@ -197,6 +205,14 @@ Public Class UtilitiesTests
     Public Sub StoreReorderBecomesAStockRequest()
         Dim page As WebPage = Reorder("ReOrderSR/ReOrderSR.aspx", "btnGenSR=Buat Permintaan", "ddlPemakai", "APT", "ddlDeskripsi", "RUT")
         Assert.Matches("Proses ReOrder Permintaan Barang berhasil. No. Permintaan baru : <a[^>]*><B>\w+</B>", page.Html)
+    End Sub
+
+    <Fact>
+    Public Sub StoreReorderWithAnEmptyQuantityIsRefused()
+        Dim page As WebPage = Open(Utl & "ReOrderSR/ReOrderSR.aspx")
+        page.Submit("ddlPemakai", "APT", "ddlDeskripsi", "RUT", "btnHitungReorder", "Hitung Reorder")
+        PostTicked(page, {"AMO0000001"}, "grdROP$ctl01$_txtQtyMinta", "", "btnGenSR", "Buat Permintaan")
+        Assert.Contains("alert('Jumlah permintaan tidak valid.')", page.Html)
     End Sub
 
     <Fact>
