@@ -193,6 +193,19 @@ Public Class ReturnsTests
     End Sub
 
     <Fact>
+    Public Sub OutpatientReturnTakesANewLineFromTheLinePanel()
+        Dim page As WebPage = OpenFromMenu(RJ)
+        page.PostBack("__EVENTTARGET", "txtNoResep", "txtNoResep", "RJ10-0001")
+        page.PostBack(Header(page).Concat({"__EVENTTARGET", Regex.Match(page.Html, "gridReturResep\$ctl\d+\$_lbtnAddNewRow").Value}).ToArray())
+        page.PostBack(Header(page).Concat({"AddNewRow_txtKodeBarang", "OBT10A", "AddNewRow_txtJumlahObat", "2", "AddNewRow_txtHarga", "1000", "AddNewRow_txtSelisih", "0",
+                                           "AddNewRow_txtEmbalaceR", "0", "AddNewRow_txtEmbalaceO", "0", "AddNewRow_txtDiskon", "0", "btnAddNewRow", "Simpan Baris"}).ToArray())
+        Dim again As WebPage = OpenFromMenu(RJ)
+        again.PostBack("__EVENTTARGET", "txtNoBukti", "txtNoBukti", page.Field("txtNoBukti"))
+        Assert.Contains(">OBT10A<", again.Html)
+        Assert.Equal("2,000.00", again.Field("lblTotal"))
+    End Sub
+
+    <Fact>
     Public Sub OverTheCounterReturnOfMoreThanWasSoldIsRefused()
         Dim page As WebPage = OpenFromMenu(Bebas)
         CopyAndSave(page, "BB10-0001", "1", "1")

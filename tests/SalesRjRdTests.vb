@@ -182,6 +182,17 @@ Public Class SalesRjRdTests
     End Sub
 
     <Fact>
+    Public Sub RjBlankPrescriptionCountCountsAsOne()
+        Dim page As WebPage = OpenSale(RJ & "reseprj.aspx", "RJ7-B0001", "RJ7-0001")
+        page.Submit("__EVENTTARGET", "gridResep$ctl00$_lbtnAddNewRow")
+        page.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", "PCT0000701")
+        page.Submit("__EVENTTARGET", "AddNewRow_txtJumlahObat", "AddNewRow_txtJumlahObat", "10", "AddNewRow_txtJumlahR", "")
+        Assert.Equal("10.00", Value(page, "AddNewRow_Hasil"))
+        page.Submit("AddNewRow_txtJumlahR", "", "AddNewRow_txtAturanPakai", "3X1", "btnAddNewRow", "Simpan Item")
+        Assert.Equal({"PCT0000701"}, ItemCodes(page))
+    End Sub
+
+    <Fact>
     Public Sub RdPickerFromTheMenuOpensTheSaleOfTheRegistration()
         Dim page As WebPage = WebPage.LogIn()
         Assert.Contains("href=""" & RD & "ResepRdSelReg.aspx""", page.Html)
