@@ -226,6 +226,18 @@ Public Class SalesRjRdTests
     End Sub
 
     <Fact>
+    Public Sub RdLineAtALocationWithoutRightsIsNotSaved()
+        Dim page As WebPage = OpenSale(RD & "reseprd.aspx", "RD7-B0001", "RD7-0001")
+        page.Submit("__EVENTTARGET", "gridResep$ctl00$_lbtnAddNewRow")
+        page.Submit("__EVENTTARGET", "txtKodeGudang", "txtKodeGudang", "G15")
+        page.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", "VIT0000152")
+        page.Submit("__EVENTTARGET", "ddlLokasi", "ddlLokasi", "L15B")
+        page.Submit("AddNewRow_txtJumlahObat", "2", "AddNewRow_txtAturanPakai", "3X1", "btnAddNewRow", "Simpan Item")
+        Assert.Contains("Anda Tidak Memiliki Otorisasi Untuk Melakukan Transaksi Di Gudang Gudang Laporan 15 dan Lokasi Rak Obat 15B", page.Html)
+        Assert.Empty(ItemCodes(page))
+    End Sub
+
+    <Fact>
     Public Sub RdUnknownItemCodeIsRefused()
         UnknownItemIsRefused(RD & "reseprd.aspx", "RD7-B0001", "RD7-0001")
     End Sub
