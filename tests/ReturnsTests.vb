@@ -178,28 +178,24 @@ Public Class ReturnsTests
         PostAndUnpost(page, CopyAndSave(page, "BB10-0001", "1", "1"))
     End Sub
 
-    ''' <summary>A line entered in the emptied line panel (Tambah), which has no counter, is added.</summary>
     <Fact>
     Public Sub OverTheCounterReturnTakesANewLineFromTheLinePanel()
-        Dim page As WebPage = OpenFromMenu(Bebas)
-        page.PostBack("__EVENTTARGET", "txtNoResep", "txtNoResep", "BB10-0001")
-        page.PostBack(Header(page).Concat({"__EVENTTARGET", Regex.Match(page.Html, "gridReturResep\$ctl\d+\$_lbtnAddNewRow").Value}).ToArray())
-        page.PostBack(Header(page).Concat({"AddNewRow_txtKodeBarang", "OBT10A", "AddNewRow_txtJumlahObat", "2", "AddNewRow_txtHarga", "1000", "AddNewRow_txtSelisih", "0",
-                                           "AddNewRow_txtEmbalaceR", "0", "AddNewRow_txtEmbalaceO", "0", "AddNewRow_txtDiskon", "0", "btnAddNewRow", "Simpan Baris"}).ToArray())
-        Dim again As WebPage = OpenFromMenu(Bebas)
-        again.PostBack("__EVENTTARGET", "txtNoBukti", "txtNoBukti", page.Field("txtNoBukti"))
-        Assert.Contains(">OBT10A<", again.Html)
-        Assert.Equal("2,000.00", again.Field("lblTotal"))
+        ReturnTakesANewLineFromTheLinePanel(Bebas, "BB10-0001")
     End Sub
 
     <Fact>
     Public Sub OutpatientReturnTakesANewLineFromTheLinePanel()
-        Dim page As WebPage = OpenFromMenu(RJ)
-        page.PostBack("__EVENTTARGET", "txtNoResep", "txtNoResep", "RJ10-0001")
+        ReturnTakesANewLineFromTheLinePanel(RJ, "RJ10-0001")
+    End Sub
+
+    ''' <summary>A line entered in the emptied line panel (Tambah), which has no counter, is added.</summary>
+    Private Shared Sub ReturnTakesANewLineFromTheLinePanel(ByVal path As String, ByVal noResep As String)
+        Dim page As WebPage = OpenFromMenu(path)
+        page.PostBack("__EVENTTARGET", "txtNoResep", "txtNoResep", noResep)
         page.PostBack(Header(page).Concat({"__EVENTTARGET", Regex.Match(page.Html, "gridReturResep\$ctl\d+\$_lbtnAddNewRow").Value}).ToArray())
         page.PostBack(Header(page).Concat({"AddNewRow_txtKodeBarang", "OBT10A", "AddNewRow_txtJumlahObat", "2", "AddNewRow_txtHarga", "1000", "AddNewRow_txtSelisih", "0",
                                            "AddNewRow_txtEmbalaceR", "0", "AddNewRow_txtEmbalaceO", "0", "AddNewRow_txtDiskon", "0", "btnAddNewRow", "Simpan Baris"}).ToArray())
-        Dim again As WebPage = OpenFromMenu(RJ)
+        Dim again As WebPage = OpenFromMenu(path)
         again.PostBack("__EVENTTARGET", "txtNoBukti", "txtNoBukti", page.Field("txtNoBukti"))
         Assert.Contains(">OBT10A<", again.Html)
         Assert.Equal("2,000.00", again.Field("lblTotal"))

@@ -183,7 +183,12 @@ Public Class SalesRjRdTests
 
     <Fact>
     Public Sub RjBlankPrescriptionCountCountsAsOne()
-        Dim page As WebPage = OpenSale(RJ & "reseprj.aspx", "RJ7-B0001", "RJ7-0001")
+        BlankPrescriptionCountCountsAsOne(RJ & "reseprj.aspx", "RJ7-B0001", "RJ7-0001")
+    End Sub
+
+    ''' <summary>A blank R count works out the result as a count of one, and the line is saved.</summary>
+    Private Shared Sub BlankPrescriptionCountCountsAsOne(ByVal path As String, ByVal noBukti As String, ByVal noReg As String)
+        Dim page As WebPage = OpenSale(path, noBukti, noReg)
         page.Submit("__EVENTTARGET", "gridResep$ctl00$_lbtnAddNewRow")
         page.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", "PCT0000701")
         page.Submit("__EVENTTARGET", "AddNewRow_txtJumlahObat", "AddNewRow_txtJumlahObat", "10", "AddNewRow_txtJumlahR", "")
@@ -216,13 +221,7 @@ Public Class SalesRjRdTests
 
     <Fact>
     Public Sub RdBlankPrescriptionCountCountsAsOne()
-        Dim page As WebPage = OpenSale(RD & "reseprd.aspx", "RD7-B0001", "RD7-0001")
-        page.Submit("__EVENTTARGET", "gridResep$ctl00$_lbtnAddNewRow")
-        page.Submit("__EVENTTARGET", "AddNewRow_txtKodeBarang", "AddNewRow_txtKodeBarang", "PCT0000701")
-        page.Submit("__EVENTTARGET", "AddNewRow_txtJumlahObat", "AddNewRow_txtJumlahObat", "10", "AddNewRow_txtJumlahR", "")
-        Assert.Equal("10.00", Value(page, "AddNewRow_Hasil"))
-        page.Submit("AddNewRow_txtJumlahR", "", "AddNewRow_txtAturanPakai", "3X1", "btnAddNewRow", "Simpan Item")
-        Assert.Equal({"PCT0000701"}, ItemCodes(page))
+        BlankPrescriptionCountCountsAsOne(RD & "reseprd.aspx", "RD7-B0001", "RD7-0001")
     End Sub
 
     <Fact>
