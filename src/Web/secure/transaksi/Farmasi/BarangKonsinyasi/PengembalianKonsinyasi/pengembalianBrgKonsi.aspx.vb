@@ -110,7 +110,6 @@ Public Class pengembalianBrgKonsi
     End Sub
 
     Private Sub txtHdDiskonRp_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtHdDiskonRp.TextChanged
-        Dim vDiskonpc = 0.0 ' Diskon Header %
         Dim vTotalDiskDt = 0.0 ' Total Diskon Detail %
         Dim vDiskonrp = 0.0 'Diskon Header Rp
         Dim vTtlPenerimaan = 0.0 ' Total Penerimaan
@@ -130,7 +129,6 @@ Public Class pengembalianBrgKonsi
             Exit Sub
         End If
         Me.txtHdDiskonPc.Text = Format(If(vTtlPenerimaan = 0, 0.0, vDiskonrp / vTtlPenerimaan * 100), "#,##0.00")
-        vDiskonpc = CDbl(Me.txtHdDiskonPc.Text)
         vBeamaterai = CDbl(Me.txtMaterai.Text)
         If chkPPn.Checked = False Then
             vTotalAkhir = vTtlPenerimaan - vDiskonrp + vBeamaterai

@@ -176,12 +176,8 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
                 ' 0.33 percent, and the amount stays 3,333.
                 txtHdDiskonPc.Text = Format(If(total = 0, 0, totalDiskonPc / total * 100), "#,##0.00")
             End If
-            ' The percent field is re-read here, but the rest of this handler uses the typed
-            ' amount.
-            totalDiskonPc = CType(txtHdDiskonPc.Text, Double)
             materai = CType(txtMaterai.Text, Double)
 
-            totalDiskonPc = CType(txtHdDiskonRp.Text, Double)
             If chkPPn.Checked = False Then
                 totalakhir = total - totalDiskonPc + ongkosangkut + materai - DP
                 txtPPn.Text = "0.00"

@@ -261,7 +261,6 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
             End If
 
             Dim totAkhir As Double = 0
-            Dim hdDiskonPc As Double = 0
             Dim hdDiskonrp As Double = 0
             Dim Hd_ppn As Double = 0
 
@@ -274,7 +273,6 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
             Else
                 txtHdDiskonPc.Text = "0.00"
             End If
-            hdDiskonPc = CDbl(txtHdDiskonPc.Text)
             diskon = hdDiskonrp
             Hd_ppn = ((totalDT) - diskon) + ((totalDT - diskon) * PPn / 100)
             txtHdDiskonRp.Text = Format(diskon, "#,##0.00")
