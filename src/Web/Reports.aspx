@@ -15,7 +15,7 @@
 <asp:TreeView ID="trvReport" runat="server" />
 </td><td style="vertical-align:top">
 <h4><asp:Label ID="lblReportDesc" runat="server" /></h4>
-<%-- The filter panels: Reports.4 shows the ones the address names (pd1=True ...). --%>
+<%-- The filter panels: Reports.ReadQueryString.aspx.vb shows the ones the address names (pd1=True ...). --%>
 <asp:Panel ID="panel1" runat="server">
 <asp:Panel ID="pd1" runat="server" Visible="false"><table>
 <tr><td>Periode</td><td><uc:calendarModule2 ID="calStart" runat="server" /></td></tr>
