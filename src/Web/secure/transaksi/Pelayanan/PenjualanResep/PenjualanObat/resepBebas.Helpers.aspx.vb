@@ -8,8 +8,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObat
     ''' <summary>
     ''' The helpers of the OTC sale that its other pieces call: unit, quantity and packaging of the
     ''' line being entered, the look-ups of warehouse, doctor, company, employee and discount type,
-    ''' grid sorting and the prints. They follow the outpatient and emergency twins (reseprj.5,
-    ''' reseprj.6, reseprd.6).
+    ''' grid sorting and the prints. They follow the outpatient and emergency twins (reseprj.Helpers,
+    ''' reseprj.Cetak, reseprd.Helpers).
     ''' </summary>
     Partial Public Class resepBebas
         Inherits PageBase
