@@ -4,7 +4,7 @@ Imports DRAVANIX.Common
 Imports Xunit
 
 ''' <summary>
-''' Rules of the business-rule members added in issue 4, through the SQL Server stand-in: the
+''' Rules of the business-rule members, through the SQL Server stand-in: the
 ''' posting dispatch of History, the billing voucher numbers and the item price lookup.
 ''' </summary>
 Public Class BusinessRulesTests

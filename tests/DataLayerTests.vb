@@ -3,7 +3,7 @@ Imports DRAVANIX.BussinessRules
 Imports Xunit
 
 ''' <summary>
-''' The program's own business-rule classes against the SQL Server stand-in (issue 3): a warehouse
+''' The program's own business-rule classes against the SQL Server stand-in: a warehouse
 ''' (BussinessRules/gudang.vb) goes through insert, list, select one, update and delete.
 ''' </summary>
 Public Class DataLayerTests

@@ -3,7 +3,7 @@ Imports DRAVANIX.BussinessRules
 Imports Xunit
 
 ''' <summary>
-''' Code look-ups (issue 6): a page's look-up variable names a /search dialog, the dialog opens
+''' Code look-ups: a page's look-up variable names a /search dialog, the dialog opens
 ''' Web/searchresults2.aspx for its browse type, which lists the rows of that type's search procedure,
 ''' filters them by a field and a typed value, and hands the code of a row back (CloseWindow).
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' The master-data pages (issue 5), driven over HTTP as a user would: add a record, find it in the
+''' The master-data pages, driven over HTTP as a user would: add a record, find it in the
 ''' page's list, open it, change it, delete it, and the code's message for a required field left empty.
 ''' </summary>
 Public Class MasterDataTests
@@ -247,7 +247,7 @@ Public Class MasterDataTests
         Assert.Contains("BUDI SANTOSO", page.Html)
     End Sub
 
-    ' --- issue 5 (rest): rop, tarifObat, MatriksSupplierItem, AnggotaInstansi ---
+    ' --- rop, tarifObat, MatriksSupplierItem, AnggotaInstansi ---
     Private Const Rop As String = "/Web/secure/master/ROP/rop.aspx?g=G01&l=L01"
     Private Const Tarif As String = "/Web/secure/master/TarifObat/tarifObat.aspx?p=TND0001"
     Private Const Matriks As String = "/Web/secure/master/MatriksSupplierItem.aspx"

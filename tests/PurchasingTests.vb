@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
-''' Purchasing (issue 11): purchase requests, their approval and orders made from them, purchase
+''' Purchasing: purchase requests, their approval and orders made from them, purchase
 ''' orders with their approval, cash purchases and their returns, returns to suppliers, orders from
 ''' reorder points, and an item's purchase prices, each driven over HTTP on the running site.
 ''' </summary>

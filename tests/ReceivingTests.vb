@@ -4,10 +4,10 @@ Imports DRAVANIX.BussinessRules
 Imports Xunit
 
 ''' <summary>
-''' Receiving (issue 12): goods received against an order (penerimaanBarang), the supplier's invoice
+''' Receiving: goods received against an order (penerimaanBarang), the supplier's invoice
 ''' number of a receipt corrected (Web/UpdateNoFaktur.aspx) and consignment goods returned
 ''' (pengembalianBrgKonsi), driven over HTTP on the running program with the items and suppliers of the
-''' stand-in's data (section "issue 12"). Each order is one of the test's own, of a supplier of its own.
+''' stand-in's data (section "receiving"). Each order is one of the test's own, of a supplier of its own.
 ''' </summary>
 Public Class ReceivingTests
     Private Const Receipt As String = "/Web/secure/transaksi/Farmasi/Pembelian/PenerimaanBarang/penerimaanBarang.aspx"

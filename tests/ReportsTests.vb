@@ -2,7 +2,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
-''' Reports and information pages (issue 15), on the stand-in's data of that issue: two reports of the
+''' Reports and information pages, on the stand-in's data of their section: two reports of the
 ''' report explorer are opened with chosen filters, the medicine card prints the two lines of RI15-0001,
 ''' the price and stock pages show the items VIT0000151/152 and recompute their stock cost, the queue board
 ''' shows waiting and done prescriptions and the status board moves one to done; an unknown prescription

@@ -2,7 +2,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
-''' Prescription returns (issue 10): an outpatient, inpatient and over-the-counter return copies two
+''' Prescription returns: an outpatient, inpatient and over-the-counter return copies two
 ''' lines of a sold prescription of the stand-in's data (RJ10-0001, RI10-0001, BB10-0001), is saved
 ''' and read back; a return of more than was sold and an unknown prescription are refused.
 ''' </summary>

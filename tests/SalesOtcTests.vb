@@ -4,9 +4,9 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
-''' Over-the-counter sales, the cashier and sales to customers (issue 9): resepBebas, byrBebas2 and
+''' Over-the-counter sales, the cashier and sales to customers: resepBebas, byrBebas2 and
 ''' PenjualanC driven over HTTP on the running program, with the items, customer and seeded sales of
-''' the stand-in's data (section "issue 9").
+''' the stand-in's data (section "OTC sale, cashier, sales to customers").
 ''' </summary>
 Public Class SalesOtcTests
     Private Const Otc As String = "/Web/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObat/resepBebas.aspx"

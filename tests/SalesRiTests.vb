@@ -4,11 +4,11 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
-''' Inpatient prescription sales and the work list (issue 8): the registration picker opens resepri;
+''' Inpatient prescription sales and the work list: the registration picker opens resepri;
 ''' on resepri and on the second entry ResepRi2 (through its picker) lines are added, one is voided,
 ''' the prescription is saved, posted, read back, voided and unposted, recalculated and printed, and
 ''' an unknown item is refused; the work list opens the prescription screen of a job order, registers
-''' an appointment and edits an order. Data: the stand-in's section "issue 8".
+''' an appointment and edits an order. Data: the stand-in's section "inpatient prescription sales (RI)".
 ''' </summary>
 Public Class SalesRiTests
     Private Const RI As String = "/Web/secure/transaksi/Pelayanan/PenjualanResep/PenjualanObatRI/"

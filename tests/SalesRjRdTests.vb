@@ -4,7 +4,7 @@ Imports DRAVANIX.Common
 Imports Xunit
 
 ''' <summary>
-''' Outpatient (RJ) and emergency (RD) prescription sales (issue 7): the pickers open the sale pages
+''' Outpatient (RJ) and emergency (RD) prescription sales: the pickers open the sale pages
 ''' with a registration; on reseprj and reseprd lines are added, one is voided, the prescription is
 ''' saved, posted, read back and unposted, an unknown item is refused, and the labels reach the spool file.
 ''' </summary>

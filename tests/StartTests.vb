@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' The start of the program (issue 2): the login page keeps a known user, Main.aspx shows the menu of
+''' The start of the program: the login page keeps a known user, Main.aspx shows the menu of
 ''' the user's group, and the page access check refuses a page outside the group's rights.
 ''' </summary>
 Public Class StartTests

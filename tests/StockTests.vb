@@ -3,10 +3,10 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
-''' Internal requests, distribution and stock (issue 13): the request, its approval and control, the
+''' Internal requests, distribution and stock: the request, its approval and control, the
 ''' request note, the distribution, the outpatient usage, the initial stock and the adjustment, driven
 ''' over HTTP on the running program with the warehouses and items of the stand-in's data (section
-''' "issue 13"). A posting is read
+''' "internal requests, distribution and stock"). A posting is read
 ''' back from the page.
 ''' </summary>
 Public Class StockTests

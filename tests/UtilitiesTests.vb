@@ -3,10 +3,10 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
-''' The utilities pages (issue 14) driven over HTTP on the running program: closing transactions,
+''' The utilities pages driven over HTTP on the running program: closing transactions,
 ''' system settings, confirmations of discount and price rises, PO control, the reorder proposals
 ''' turned into their documents, recalculation and verification of prescriptions, with the rows of
-''' the stand-in's data (section "issue 14").
+''' the stand-in's data (section "utilities").
 ''' </summary>
 Public Class UtilitiesTests
     Private Const Utl As String = "/Web/secure/utilities/"
