@@ -210,8 +210,8 @@ Namespace SqlServerStandIn
                     Dim n As Integer = If(t.Scale <= 2, 3, If(t.Scale <= 4, 4, 5))
                     Dim units As Long = d.TimeOfDay.Ticks \ CLng(Math.Pow(10, 7 - t.Scale))
                     U8(n + 3)
-                    Dim tb As Byte() = BitConverter.GetBytes(units)
-                    Buffer.Write(tb, 0, n)
+                    Dim timeBytes As Byte() = BitConverter.GetBytes(units)
+                    Buffer.Write(timeBytes, 0, n)
                     Raw(DateBytes(d))
                 Case SqlKind.Decimal
                     Dim d As SqlDecimal = SqlDecimal.ConvertToPrecScale(New SqlDecimal(CDec(v)), t.Precision, t.Scale)
@@ -541,8 +541,8 @@ Namespace SqlServerStandIn
                     Throw New SqlFault(8016, "The stand-in does not take parameter " & p.Name & " of TDS type 0x" & tds.ToString("X2") & ".")
             End Select
             p.Type = t
-            Dim n2 As Integer = r.U8()
-            p.Value = If(n2 = 0, Nothing, Decode(t, r.Bytes(n2)))
+            Dim valueLength As Integer = r.U8()
+            p.Value = If(valueLength = 0, Nothing, Decode(t, r.Bytes(valueLength)))
             Return p
         End Function
 
