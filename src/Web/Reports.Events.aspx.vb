@@ -173,7 +173,7 @@ Namespace Web
 
                 End If
 
-                ' #19 Penambahan Laporan Package List
+                ' Penambahan Laporan Package List
 
                 If pd89.Visible Then
 
@@ -276,7 +276,7 @@ Namespace Web
                     End If
                 End If
 
-                '' #28 Pembuatan Laporan Item Resep Per Waktu
+                '' Pembuatan Laporan Item Resep Per Waktu
                 If pd36.Visible Then
 
                     .Append("shift=" + Me.ddlResepShift.SelectedItem.Value.Trim)
@@ -288,7 +288,7 @@ Namespace Web
 
                 End If
 
-                '' #29 Pembuatan Laporan Transaksi Pembelian
+                '' Pembuatan Laporan Transaksi Pembelian
                 If pd37.Visible Then
 
                     ' This sends the index of the chosen option, not its value. Reordering the
@@ -298,7 +298,7 @@ Namespace Web
 
                 End If
 
-                '' #33 Penambahan WH Management Antar Departemen
+                '' Penambahan WH Management Antar Departemen
                 If pd50.Visible Then
 
                     .Append("ji=" + Me.ddlktrItem.SelectedItem.Value.Trim)
