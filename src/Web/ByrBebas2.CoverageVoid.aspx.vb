@@ -155,8 +155,8 @@ Partial Public Class byrBebas2
             Dim objType As DataTable = myBusRule.SelectByNoResepNotVoid
             ' Voiding runs when at least one non-voided payment exists. Every one of them is
             ' voided, not just the payment shown.
-            If CInt(objType.Rows.Count) > 0 Then
-                If CInt(objType.Rows.Count) > 0 Then
+            If objType.Rows.Count > 0 Then
+                If objType.Rows.Count > 0 Then
                     For Each myByrNontunaiDetailRows In objType.Rows
                         ' NoBayar is repointed per row so SelectOne loads that payment. After the
                         ' loop it holds the last row's number.
@@ -164,9 +164,9 @@ Partial Public Class byrBebas2
                         ' Reload the current record so Update writes the void flag over stored
                         ' values.
                         .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
-                        .Lupdate = CDate(Now)
+                        .Lupdate = Now
                         .Updater = LoggedOnUserID
-                        .Batal = CBool(True)
+                        .Batal = True
                         .Update()
 
                     Next

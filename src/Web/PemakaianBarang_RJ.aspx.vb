@@ -203,7 +203,7 @@ Public Class PemakaianBarang_RJ
                     .KDBarang = New SqlString(Trim(lblKodeBarang.Text))
                 End With
                 If brg.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
-                    AddNewRow_txtQty.Text = CStr(brg.Qty.ToString)
+                    AddNewRow_txtQty.Text = brg.Qty.ToString
                 Else
                     AddNewRow_txtQty.Text = "0"
                 End If

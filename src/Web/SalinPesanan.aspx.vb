@@ -56,7 +56,7 @@ Namespace Web
 
 #Region "Grid Event Procedure"
         Public Sub gridSalinPesanan_OnEditCommand(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs)
-            Me.gridSalinPesanan.EditItemIndex = CType(e.Item.ItemIndex, Integer)
+            Me.gridSalinPesanan.EditItemIndex = e.Item.ItemIndex
             Me._Open()
         End Sub
 

@@ -59,7 +59,7 @@ Namespace Web.secure.utilities
 			Dim objSetVar As New SetVar
 			SetVar.app = HisConfiguration.AppId
 			SetVar.kode = (txtKode.Text.Trim())
-			SetVar.nilai = CType(txtNilai.Text.Trim(), String)
+			SetVar.nilai = txtNilai.Text.Trim()
 			SetVar.Update()
 
 			' Edit mode is cleared before rebinding, so every row comes back in its read-only

@@ -384,10 +384,10 @@ Public Class gudang
             .LeadTimeMax = CType(Lokasi_AddNewRow_txtLeadtimeMax.Text, Double)
             ' The date must be in dd-MM-yyyy, the same format the panel fills in by default.
             .TglMulai = CommonFunction.CDate(Trim(Lokasi_AddNewRow_txtTglMulai.Text), "dd-MM-yyyy")
-            .kdStatus = CType(Lokasi_AddNewRow_ddlStatusLokasi.SelectedItem.Value, String)
-            .Konsinyasi = CType(Lokasi_AddNewRow_chkKonsinyasi.Checked, Boolean)
-            .Temporari = CType(Lokasi_AddNewRow_chkTemporari.Checked, Boolean)
-            .discontinue = CType(Lokasi_AddNewRow_chkDiscontinue.Checked, Boolean)
+            .kdStatus = Lokasi_AddNewRow_ddlStatusLokasi.SelectedItem.Value
+            .Konsinyasi = Lokasi_AddNewRow_chkKonsinyasi.Checked
+            .Temporari = Lokasi_AddNewRow_chkTemporari.Checked
+            .discontinue = Lokasi_AddNewRow_chkDiscontinue.Checked
 
 
             ' The panel closes only after an update. After an insert it stays open for the next

@@ -257,7 +257,7 @@ Partial Class konvsat
         Dim bSuccess As Boolean = False
         Dim DblFaktor As Double
         If IsNumeric(AddNewRow_txtFaktor.Text) Then
-            DblFaktor = CDec(CDec(AddNewRow_txtFaktor.Text))
+            DblFaktor = CDec(AddNewRow_txtFaktor.Text)
         Else
             DblFaktor = 0
         End If
@@ -390,7 +390,7 @@ Partial Class konvsat
             flagInsert = .SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count = 0
 
             If IsNumeric(AddNewRow_txtFaktor.Text) Then
-                Dblfaktor = CDec(CDec(AddNewRow_txtFaktor.Text))
+                Dblfaktor = CDec(AddNewRow_txtFaktor.Text)
             Else
                 Dblfaktor = 0
             End If
