@@ -49,7 +49,7 @@ Partial Class konvsat
 #Region " Handles "
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim isAujtupForUpdate As Boolean = ReadQueryString()
+        Dim hasItemCode As Boolean = ReadQueryString()
         If IsPostBack Then Return
 
         CSSToolbar.UserGroupID = Me.LoggedOnUserGroupID
@@ -57,7 +57,7 @@ Partial Class konvsat
 
         CommonFunction.ShowPanel(Me.panelKonvSatAddNewRow, False)
 
-        If isAujtupForUpdate Then
+        If hasItemCode Then
             _Open()
         Else
             prepareScreen()
