@@ -36,9 +36,9 @@ Public Class ProsesROP_List
                 Dim _ddlSatuan As DropDownList = CType(e.Item.FindControl("_ddlSatuan"), DropDownList)
                 _ddlSatuan.Attributes.Add("OnChange", "javascript:alert(document.getElementById(this.id.replace('" & _ddlSatuan.ID & "', '" & txtQtyPesan.ID & "')).value);")
 
-                Dim oArgleft As New DRAVANIX.BussinessRules.faktor
-                oArgleft.KdBarang = CType(Trim(kdbarang), SqlTypes.SqlString)
-                Dim dtBarang As DataTable = oArgleft.SelectBykdBarang
+                Dim oFaktor As New DRAVANIX.BussinessRules.faktor
+                oFaktor.KdBarang = CType(Trim(kdbarang), SqlTypes.SqlString)
+                Dim dtBarang As DataTable = oFaktor.SelectBykdBarang
 
                 With _ddlSatuan
                     Dim drr As DataRow() = dtBarang.Select
