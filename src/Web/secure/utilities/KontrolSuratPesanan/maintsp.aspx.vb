@@ -426,8 +426,8 @@ Public Class maintsp
 
     Private Sub UpdateViewgridMaintSP(Optional ByVal UmurPO As Integer = 0)
         '//Implements using dataset
-        Dim party As New pesananDT
-        Dim tblIncoming As DataTable = party.SelectForMaintenanceSP
+        Dim oPesananDT As New pesananDT
+        Dim tblIncoming As DataTable = oPesananDT.SelectForMaintenanceSP
         Dim dv As New DataView
         Dim state As New DRAVANIX.Common.SetVar
         Dim filter As String = ""
