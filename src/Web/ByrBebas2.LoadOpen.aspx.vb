@@ -105,8 +105,8 @@ Namespace Web
                 setToolbarVisibleButton()
 
                 'enable textbox coverageLimit
-                Dim byEO As New DRAVANIX.BussinessRules.byrBebas
-                With byEO
+                Dim oByrBebas As New DRAVANIX.BussinessRules.byrBebas
+                With oByrBebas
                     .Noresep = New SqlString(txtNoResep.Text)
                     ' No matching prescription resets the coverage and company fields to their
                     ' non-insurer state.
@@ -220,8 +220,8 @@ Namespace Web
 
         Private Sub _OpenResep()
 
-            Dim byEO As New DRAVANIX.BussinessRules.byrBebas
-            With byEO
+            Dim oByrBebas As New DRAVANIX.BussinessRules.byrBebas
+            With oByrBebas
                 .Noresep = New SqlString(txtNoResep.Text)
                 If .SelectOne_ForBayarBebas.Rows.Count > 0 Then
                     txtNama.Text = .nama.Value.Trim
@@ -312,11 +312,11 @@ Namespace Web
             '--------------------------------
             prepareScreen(True)
 
-            Dim byEO As New DRAVANIX.BussinessRules.byrBebas
+            Dim oByrBebas As New DRAVANIX.BussinessRules.byrBebas
             ' The lookup uses the payment number exactly as typed, without trimming.
-            byEO.NoBayar = New SqlString(txtNobayar.Text)
+            oByrBebas.NoBayar = New SqlString(txtNobayar.Text)
 
-            With byEO
+            With oByrBebas
                 '--------------------------------
                 ' cek apakah ada record
                 '--------------------------------
@@ -485,7 +485,7 @@ Namespace Web
                     prepareScreen(False)
                 End If
             End With
-            byEO = Nothing
+            oByrBebas = Nothing
         End Sub
 
     End Class
