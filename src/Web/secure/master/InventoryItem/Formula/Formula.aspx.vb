@@ -245,7 +245,7 @@ Partial Public Class Formula
         If Len(txtKodeBarang.Text.Trim) = 0 Then Exit Sub
 
         Dim formula As New DRAVANIX.BussinessRules.formulaHd
-        Dim inventor As New DRAVANIX.BussinessRules.inventoryItem
+        Dim inventory As New DRAVANIX.BussinessRules.inventoryItem
 
         formula.KdFormula = txtKodeBarang.text
         ' SelectOne fills formula's properties from the found row. For Next and Previous, the
@@ -262,7 +262,7 @@ Partial Public Class Formula
             ' not refreshed.
             If Not recStatus = DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord Then
                 formula.Dispose()
-                inventor.Dispose()
+                inventory.Dispose()
                 Exit Sub
             End If
 
@@ -275,18 +275,18 @@ Partial Public Class Formula
         formula = Nothing
 
         ' The name and units come from the inventory item that has the same code as the formula.
-        inventor.KdBarang = txtKodeBarang.text
-        If inventor.SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
-            txtNmItem.Text = inventor.Nmdesc1.Value.Trim
-            txtSatuanKecil.Text = Trim(inventor.Satuankc.Value)
-            txtSatuanBesar.Text = Trim(inventor.Satuanbs.Value)
+        inventory.KdBarang = txtKodeBarang.text
+        If inventory.SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
+            txtNmItem.Text = inventory.Nmdesc1.Value.Trim
+            txtSatuanKecil.Text = Trim(inventory.Satuankc.Value)
+            txtSatuanBesar.Text = Trim(inventory.Satuanbs.Value)
         Else
             txtNmItem.Text = String.Empty
             txtSatuanKecil.Text = String.Empty
             txtSatuanBesar.Text = String.Empty
         End If
-        inventor.Dispose()
-        inventor = Nothing
+        inventory.Dispose()
+        inventory = Nothing
 
         UpdateViewGridBahanBaku()
 
@@ -393,8 +393,8 @@ Partial Public Class Formula
 
         If Len(txtFldKdBarang.Text.Trim) = 0 Then Exit Sub
 
-        Dim inventor As New DRAVANIX.BussinessRules.inventoryItem
-        With inventor
+        Dim inventory As New DRAVANIX.BussinessRules.inventoryItem
+        With inventory
             .KdBarang = Trim(txtFldKdBarang.text)
             If .SelectOne(recStatus).Rows.Count > 0 Then
 
@@ -410,8 +410,8 @@ Partial Public Class Formula
             End If
 
         End With
-        inventor.Dispose()
-        inventor = Nothing
+        inventory.Dispose()
+        inventory = Nothing
 
     End Sub
 
@@ -476,8 +476,8 @@ Partial Public Class Formula
 
     Private Sub _openItem(ByVal  recStatus As DRAVANIX.BussinessRules.DRAVANIXRecStatus)
 
-        Dim inventor As New DRAVANIX.BussinessRules.inventoryItem
-        With inventor
+        Dim inventory As New DRAVANIX.BussinessRules.inventoryItem
+        With inventory
             .KdBarang = txtKodeBarang.Text
             If .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
                 txtNmItem.Text = .Nmdesc1.Value.Trim
@@ -489,8 +489,8 @@ Partial Public Class Formula
                 txtSatuanBesar.text = String.Empty
             End If
         End With
-        inventor.Dispose()
-        inventor = Nothing
+        inventory.Dispose()
+        inventory = Nothing
 
     End Sub
 
