@@ -316,7 +316,7 @@ Partial Public Class RekalkulasiRI
         Dim _counter As Guid
         Dim _hasil, _hargaJual, _hargaNetto As Decimal
         Dim _markup, _embalace, _embalaceO, _uangR, _jumlah, _pdsikon, _diskon As Decimal
-        Dim _resitur As String
+        Dim _kdBarang As String
 
         Dim _selisih As Decimal
         Dim _harga, _harga2 As Decimal
@@ -325,7 +325,7 @@ Partial Public Class RekalkulasiRI
         With myResepRiDT
             For Each _i In _d.Rows
                 _counter = _i.Item("counter")
-                _resitur = ProcessNull.GetString(_i.Item("kdbarang")).Trim
+                _kdBarang = ProcessNull.GetString(_i.Item("kdbarang")).Trim
                 _hasil = ProcessNull.GetDecimal(_i.Item("hasil"))
                 _embalace = ProcessNull.GetDecimal(_i.Item("embalace"))
                 _embalaceO = ProcessNull.GetDecimal(_i.Item("embalaceO"))
@@ -333,7 +333,7 @@ Partial Public Class RekalkulasiRI
 
                 ' Prices are looked up now, per item, with the registration's current charge code,
                 ' not the code in force when the prescription was written.
-                Dim _pr As Price = GetPriceObatRInap(txtNoRegistrasi.Text.Trim, _resitur.Trim, _KdCharge.Trim)
+                Dim _pr As Price = GetPriceObatRInap(txtNoRegistrasi.Text.Trim, _kdBarang.Trim, _KdCharge.Trim)
 
                 _markup = _pr.markup
                 _harga2 = _pr.komptr1
@@ -429,7 +429,7 @@ Partial Public Class RekalkulasiRI
         Dim _counter As Guid
         Dim _hasil, _hargaJual, _hargaNetto As Decimal
         Dim _discItem, _discAll, _embalace, _embalaceO, _uangR, _jumlah, _pdsikon, _diskon As Decimal
-        Dim _resitur As String
+        Dim _kdBarang As String
 
         Dim _buktiRsp As String
 
@@ -455,7 +455,7 @@ Partial Public Class RekalkulasiRI
             For Each dr In _drRDt.Rows
                 _counter = dr.Item("counter")
                 _buktiRsp = ProcessNull.GetString(dr.Item("buktirsp")).Trim
-                _resitur = ProcessNull.GetString(dr.Item("kdbarang")).Trim
+                _kdBarang = ProcessNull.GetString(dr.Item("kdbarang")).Trim
                 _qty = ProcessNull.GetDecimal(dr.Item("QtySatuan"))
                 _embalace = ProcessNull.GetDecimal(dr.Item("embalaceR"))
                 _embalaceO = ProcessNull.GetDecimal(dr.Item("embalaceO"))
@@ -463,7 +463,7 @@ Partial Public Class RekalkulasiRI
                 Dim returDtResep As New ResepRiDt
                 With returDtResep
                     .Noresep = _buktiRsp.Trim
-                    .Kdbarang = _resitur.Trim
+                    .Kdbarang = _kdBarang.Trim
                     ' The detail table is looked up by the prescription's number (buktirsp) and
                     ' item code. Only the first matching row is used.
                     _drRDt = .SelectByNoResepKdBarang
