@@ -41,8 +41,8 @@ Partial Class byrBebas2
         ' This is true when the receipt number in the box already has a record, meaning the save
         ' edits that payment. A second payment is blocked only for a prescription that is not
         ' being edited this way.
-        Dim bytr As Boolean = (cekPosting.SelectOne(BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0)
-        If CekBayar(txtNoResep.Text.Trim) And Not bytr Then
+        Dim isByrExist As Boolean = (cekPosting.SelectOne(BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0)
+        If CekBayar(txtNoResep.Text.Trim) And Not isByrExist Then
             CommonFunction.MsgBox(Me, "No. Resep " & txtNoResep.Text.Trim & " Sudah Ada Pembayaran, Silakan Lakukan Refresh")
             Exit Sub
         End If
