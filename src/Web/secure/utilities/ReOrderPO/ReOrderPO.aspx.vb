@@ -382,15 +382,15 @@ Namespace Web.secure.utilities.ReOrderPO
                         ' default discount. If the item is not found, diskon is 0.
                         If (itm.SelectOne(BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0) Then
                             If (Trim(itm.tender.Value) = Methods.GetSettingParameter("fldtender", HisConfiguration.AppId)) Then
-                                row("diskon") = CDbl(itm.discTender.Value)
+                                row("diskon") = itm.discTender.Value
                             Else
                                 Dim diskonsupplier As New BussinessRules.diskonSupplier
                                 diskonsupplier.KdSupplier = GetSupplierID(_txtpbf.Text.Trim)
                                 diskonsupplier.KdBarang = _kodeBrg.Text.Trim
                                 If (diskonsupplier.SelectOne(BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0) Then
-                                    row("diskon") = CDbl(diskonsupplier.Diskon.Value)
+                                    row("diskon") = diskonsupplier.Diskon.Value
                                 Else
-                                    row("diskon") = CDbl(itm.Discount.Value)
+                                    row("diskon") = itm.Discount.Value
                                 End If
                             End If
                         Else

@@ -270,7 +270,7 @@ Partial Class konvsat
 
             Dim rowCount As Integer = .SelectBykdBarangFaktor.Rows.Count
             .Satuanalt = Trim(AddNewRow_txtKodeSatuan.Text)
-            If rowCount > 0 AndAlso .SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 AndAlso CDbl(.Faktor.Value) = DblFaktor Then
+            If rowCount > 0 AndAlso .SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 AndAlso .Faktor.Value = DblFaktor Then
                 rowCount -= 1
             End If
 
