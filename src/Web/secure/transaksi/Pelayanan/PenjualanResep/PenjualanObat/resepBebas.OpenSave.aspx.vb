@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports System.Data.SqlTypes
 Imports System.Web
-Imports Teldelix.Web.UI
+Imports Telerik.Web.UI
 Imports System.Web.UI.WebControls
 Imports DRAVANIXEx.Web.UI
 Imports DRAVANIX.Common
