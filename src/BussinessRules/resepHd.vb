@@ -850,7 +850,7 @@ Public Class resepHd
         End Try
     End Function
 
-    Public Function getIsPosting(ByVal noresep As String) As Boolean
+    Public Function getIsNotPosted(ByVal noresep As String) As Boolean
         Dim cmd As New SqlCommand
         Dim tbl As New DataTable("Resep")
         cmd.CommandType = CommandType.Text
@@ -868,12 +868,12 @@ Public Class resepHd
                 ' The column goes through CDec, so a NULL posting value throws here. The catch
                 ' publishes it and the function returns False.
                 If CDec(tbl.Rows(0).Item(0)) = 0 Then
-                    getIsPosting = True
+                    getIsNotPosted = True
                 Else
-                    getIsPosting = False
+                    getIsNotPosted = False
                 End If
             Else
-                getIsPosting = False
+                getIsNotPosted = False
             End If
         Catch ex As Exception
             DRAVANIX.Common.ExceptionManager.Publish(ex)

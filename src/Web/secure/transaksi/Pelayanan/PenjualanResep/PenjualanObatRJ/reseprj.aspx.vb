@@ -446,8 +446,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
             Dim _resepHd As BussinessRules.resepHd
             _resepHd = New BussinessRules.resepHd
             With _resepHd
-                IsPosting = .getIsPosting(txtNoResep.Text.Trim)
-                ' Unposting goes on only when getIsPosting returns False and IsBayar reports no
+                IsPosting = .getIsNotPosted(txtNoResep.Text.Trim)
+                ' Unposting goes on only when getIsNotPosted returns False and IsBayar reports no
                 ' payment. Either result stops the handler with a message.
                 If IsPosting Then
                     CommonFunction.MsgBox(Me, "Anda belum melakukan posting")
