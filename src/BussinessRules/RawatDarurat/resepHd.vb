@@ -746,7 +746,7 @@ Public Class resepHd
     ''' posting value or any database error gives False, so False alone does not tell the caller
     ''' which case occurred.
     ''' </summary>
-    Public Function getIsPosting(ByVal noresep As String) As Boolean
+    Public Function getIsNotPosted(ByVal noresep As String) As Boolean
         Dim sqlCmd As New SqlClient.SqlCommand
 
         Dim tbl As New DataTable("Resep")

@@ -161,7 +161,7 @@ Partial Public Class reseprd
         If Not Page.IsValid Then Exit Sub
 
         Dim ohresepFM As New DRAVANIX.BussinessRules.RawatDarurat.resepHd
-        Dim bIsPosted As Boolean = ohresepFM.getIsPosting(txtNoResep.Text.Trim)
+        Dim bIsPosted As Boolean = ohresepFM.getIsNotPosted(txtNoResep.Text.Trim)
         If bIsPosted Then
             CommonFunction.MsgBox(Me, "Maaf anda belum melakukan posting")
             ohresepFM.Dispose()
