@@ -161,8 +161,8 @@ Partial Public Class reseprd
         If Not Page.IsValid Then Exit Sub
 
         Dim ohresepFM As New DRAVANIX.BussinessRules.RawatDarurat.resepHd
-        Dim bIsPosted As Boolean = ohresepFM.getIsNotPosted(txtNoResep.Text.Trim)
-        If bIsPosted Then
+        Dim bIsNotPosted As Boolean = ohresepFM.getIsNotPosted(txtNoResep.Text.Trim)
+        If bIsNotPosted Then
             CommonFunction.MsgBox(Me, "Maaf anda belum melakukan posting")
             ohresepFM.Dispose()
             Exit Sub
