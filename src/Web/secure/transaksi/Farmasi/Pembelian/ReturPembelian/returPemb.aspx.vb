@@ -794,7 +794,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
             Dim row() As DataRow = ods.Select()
             If (row.Length > 0) Then
                 Dim loopBar As Integer = 1
-                Dim thjql As Double = 0
+                Dim qty As Double = 0
                 Dim trpql As Double = 0
                 Dim ad As Double = 0
                 Dim qtyvl As Double = 0
@@ -804,14 +804,14 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                 lblTotal.Text = String.Empty
                 While loopBar <= row.Length
                     'detailgrid
-                    thjql = row(loopBar - 1).Item("qty")
+                    qty = row(loopBar - 1).Item("qty")
                     trpql = row(loopBar - 1).Item("harga")
                     ad = row(loopBar - 1).Item("diskonpc")
                     qtyvl = row(loopBar - 1).Item("diskonpc2")
-                    rowFP = trpql * thjql * ad / 100
-                    rowTot = (trpql * thjql - rowFP) * qtyvl / 100
-                    subtotal = (trpql * thjql) - rowFP - rowTot
-                    totalDT = totalDT + (trpql * thjql) - rowFP - rowTot
+                    rowFP = trpql * qty * ad / 100
+                    rowTot = (trpql * qty - rowFP) * qtyvl / 100
+                    subtotal = (trpql * qty) - rowFP - rowTot
+                    totalDT = totalDT + (trpql * qty) - rowFP - rowTot
                     total_diskonDT = total_diskonDT + rowFP + rowTot
                     row(loopBar - 1).Item("subTotal") = subtotal
                     loopBar = loopBar + 1
