@@ -795,7 +795,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
             If (row.Length > 0) Then
                 Dim loopBar As Integer = 1
                 Dim qty As Double = 0
-                Dim trpql As Double = 0
+                Dim harga As Double = 0
                 Dim ad As Double = 0
                 Dim qtyvl As Double = 0
                 Dim rowFP As Double = 0
@@ -805,13 +805,13 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                 While loopBar <= row.Length
                     'detailgrid
                     qty = row(loopBar - 1).Item("qty")
-                    trpql = row(loopBar - 1).Item("harga")
+                    harga = row(loopBar - 1).Item("harga")
                     ad = row(loopBar - 1).Item("diskonpc")
                     qtyvl = row(loopBar - 1).Item("diskonpc2")
-                    rowFP = trpql * qty * ad / 100
-                    rowTot = (trpql * qty - rowFP) * qtyvl / 100
-                    subtotal = (trpql * qty) - rowFP - rowTot
-                    totalDT = totalDT + (trpql * qty) - rowFP - rowTot
+                    rowFP = harga * qty * ad / 100
+                    rowTot = (harga * qty - rowFP) * qtyvl / 100
+                    subtotal = (harga * qty) - rowFP - rowTot
+                    totalDT = totalDT + (harga * qty) - rowFP - rowTot
                     total_diskonDT = total_diskonDT + rowFP + rowTot
                     row(loopBar - 1).Item("subTotal") = subtotal
                     loopBar = loopBar + 1
