@@ -796,7 +796,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                 Dim loopBar As Integer = 1
                 Dim qty As Double = 0
                 Dim harga As Double = 0
-                Dim ad As Double = 0
+                Dim diskonPc As Double = 0
                 Dim qtyvl As Double = 0
                 Dim rowFP As Double = 0
                 Dim rowTot As Double = 0
@@ -806,9 +806,9 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                     'detailgrid
                     qty = row(loopBar - 1).Item("qty")
                     harga = row(loopBar - 1).Item("harga")
-                    ad = row(loopBar - 1).Item("diskonpc")
+                    diskonPc = row(loopBar - 1).Item("diskonpc")
                     qtyvl = row(loopBar - 1).Item("diskonpc2")
-                    rowFP = harga * qty * ad / 100
+                    rowFP = harga * qty * diskonPc / 100
                     rowTot = (harga * qty - rowFP) * qtyvl / 100
                     subtotal = (harga * qty) - rowFP - rowTot
                     totalDT = totalDT + (harga * qty) - rowFP - rowTot
