@@ -797,7 +797,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                 Dim qty As Double = 0
                 Dim harga As Double = 0
                 Dim diskonPc As Double = 0
-                Dim qtyvl As Double = 0
+                Dim diskonPc2 As Double = 0
                 Dim rowFP As Double = 0
                 Dim rowTot As Double = 0
 
@@ -807,9 +807,9 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                     qty = row(loopBar - 1).Item("qty")
                     harga = row(loopBar - 1).Item("harga")
                     diskonPc = row(loopBar - 1).Item("diskonpc")
-                    qtyvl = row(loopBar - 1).Item("diskonpc2")
+                    diskonPc2 = row(loopBar - 1).Item("diskonpc2")
                     rowFP = harga * qty * diskonPc / 100
-                    rowTot = (harga * qty - rowFP) * qtyvl / 100
+                    rowTot = (harga * qty - rowFP) * diskonPc2 / 100
                     subtotal = (harga * qty) - rowFP - rowTot
                     totalDT = totalDT + (harga * qty) - rowFP - rowTot
                     total_diskonDT = total_diskonDT + rowFP + rowTot
