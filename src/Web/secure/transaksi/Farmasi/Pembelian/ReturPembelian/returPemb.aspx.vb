@@ -798,7 +798,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                 Dim harga As Double = 0
                 Dim diskonPc As Double = 0
                 Dim diskonPc2 As Double = 0
-                Dim rowFP As Double = 0
+                Dim diskonRp As Double = 0
                 Dim rowTot As Double = 0
 
                 lblTotal.Text = String.Empty
@@ -808,11 +808,11 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                     harga = row(loopBar - 1).Item("harga")
                     diskonPc = row(loopBar - 1).Item("diskonpc")
                     diskonPc2 = row(loopBar - 1).Item("diskonpc2")
-                    rowFP = harga * qty * diskonPc / 100
-                    rowTot = (harga * qty - rowFP) * diskonPc2 / 100
-                    subtotal = (harga * qty) - rowFP - rowTot
-                    totalDT = totalDT + (harga * qty) - rowFP - rowTot
-                    total_diskonDT = total_diskonDT + rowFP + rowTot
+                    diskonRp = harga * qty * diskonPc / 100
+                    rowTot = (harga * qty - diskonRp) * diskonPc2 / 100
+                    subtotal = (harga * qty) - diskonRp - rowTot
+                    totalDT = totalDT + (harga * qty) - diskonRp - rowTot
+                    total_diskonDT = total_diskonDT + diskonRp + rowTot
                     row(loopBar - 1).Item("subTotal") = subtotal
                     loopBar = loopBar + 1
                 End While
