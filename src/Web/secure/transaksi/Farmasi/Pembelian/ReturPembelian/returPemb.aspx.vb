@@ -799,7 +799,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                 Dim diskonPc As Double = 0
                 Dim diskonPc2 As Double = 0
                 Dim diskonRp As Double = 0
-                Dim rowTot As Double = 0
+                Dim diskonRp2 As Double = 0
 
                 lblTotal.Text = String.Empty
                 While loopBar <= row.Length
@@ -809,10 +809,10 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                     diskonPc = row(loopBar - 1).Item("diskonpc")
                     diskonPc2 = row(loopBar - 1).Item("diskonpc2")
                     diskonRp = harga * qty * diskonPc / 100
-                    rowTot = (harga * qty - diskonRp) * diskonPc2 / 100
-                    subtotal = (harga * qty) - diskonRp - rowTot
-                    totalDT = totalDT + (harga * qty) - diskonRp - rowTot
-                    total_diskonDT = total_diskonDT + diskonRp + rowTot
+                    diskonRp2 = (harga * qty - diskonRp) * diskonPc2 / 100
+                    subtotal = (harga * qty) - diskonRp - diskonRp2
+                    totalDT = totalDT + (harga * qty) - diskonRp - diskonRp2
+                    total_diskonDT = total_diskonDT + diskonRp + diskonRp2
                     row(loopBar - 1).Item("subTotal") = subtotal
                     loopBar = loopBar + 1
                 End While
