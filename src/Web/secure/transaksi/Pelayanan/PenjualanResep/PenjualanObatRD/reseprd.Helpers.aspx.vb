@@ -145,7 +145,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
                             pjh = CType(Satuan, Decimal)
                             Dim brKonversi As New BussinessRules.KonversiPotongStock
                             With brKonversi
-                                .Param = CDec(pjh)
+                                .Param = pjh
                                 If .SelectOne_Value.Rows.Count > 0 Then
                                     ' When a conversion row exists for that fraction, its Potong
                                     ' replaces the fraction, so the quantity becomes the whole
@@ -170,7 +170,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
                             pjh = CType(KadarSisa, Decimal)
                             Dim brKonversi As New BussinessRules.KonversiPotongStock
                             With brKonversi
-                                .Param = CDec(pjh)
+                                .Param = pjh
                                 If .SelectOne_Value.Rows.Count > 0 Then
                                     totharga = y + .Potong
                                 Else
