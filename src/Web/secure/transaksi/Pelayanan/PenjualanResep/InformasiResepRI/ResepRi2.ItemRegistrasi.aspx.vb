@@ -320,7 +320,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
 
                             Dim konv As New KonversiPotongStock
                             With konv
-                                .Param = CType(setelahpot, Decimal)
+                                .Param = setelahpot
 
                                 If .SelectOne_Value.Rows.Count > 0 Then
                                     hasil = CDec(kiri + .Potong)
@@ -345,7 +345,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
 
                             Dim konv As New KonversiPotongStock
                             With konv
-                                .Param = CType(setelahpot, Decimal)
+                                .Param = setelahpot
 
                                 If .SelectOne_Value.Rows.Count > 0 Then
                                     hasil = CDec(kiri + .Potong)
