@@ -184,7 +184,7 @@ Partial Class ResepRi2
             .Jamin = CType(chkJamin.Checked, Boolean)
             .Tambahan = False
             .QtyDitagih = Trim(AddNewRow_txtQtyDitagih.Text)
-            .Posting = CType(bposting, Boolean)
+            .Posting = bposting
             If IsNothing(AddNewRow_ddlUangR.SelectedItem) Then
                 .KdUangR = String.Empty
             Else
