@@ -314,8 +314,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                     _embalace = _drresep(a - 1)("embalace")
                     _embalaceO = _drresep(a - 1)("embalaceO")
                     _uang = _drresep(a - 1)("uangr")
-                    _e1 = CommonFunction.pbulat(CDbl(HPO) * CDbl(_hargajual) * (1 - (_diskonpc / 100)), 50) + _embalace + _embalaceO + _uang
-                    _e2 = CommonFunction.pbulat(CDbl(HPO) * CDbl(_selisih) * (1 - (_diskonpc / 100)), 50)
+                    _e1 = CommonFunction.pbulat(HPO * CDbl(_hargajual) * (1 - (_diskonpc / 100)), 50) + _embalace + _embalaceO + _uang
+                    _e2 = CommonFunction.pbulat(HPO * CDbl(_selisih) * (1 - (_diskonpc / 100)), 50)
                     tdh = tdh + _e1
                     tds = tds + _e2
                     _drresep(a - 1)("subtotal") = _e1 + _e2
