@@ -349,7 +349,7 @@ Partial Public Class reseprj
                 PriceDsr = .Hargadsr.Value
                 hargabeli = .Hargastock.Value
                 ppn = Convert.ToDouble(DRAVANIX.Common.Methods.GetSettingParameter("ppnjual", HisConfiguration.AppId))
-                hargabeliPPN = CDbl(hargabeli) * ((1 + (ppn / 100)))
+                hargabeliPPN = hargabeli * ((1 + (ppn / 100)))
                 Selisih = (PriceDsr * (1 + (ppn / 100)))
                 MarkUp = .Markup.Value
                 kdMarkUp = .Kdmarkup.Value
