@@ -1507,7 +1507,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PembelianTunai
                             Dim stbDiskonDT2 As Double = 0
                             ' Line discount in money, for example price 10,000 × qty 3 × 5 % =
                             ' 1,500. Only the percentage is stored in the row.
-                            stbDiskonDT2 = CDbl(stbHarga2) * Qty * CDbl(stbDiskonPc2) / 100
+                            stbDiskonDT2 = stbHarga2 * Qty * stbDiskonPc2 / 100
 
                             r("qty") = Qty
                             r("harga") = stbHarga2
