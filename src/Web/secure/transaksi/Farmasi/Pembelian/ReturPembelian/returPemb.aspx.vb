@@ -740,10 +740,10 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                 voldrp2 = (voldHarga * voldKuantitas - voldrp1) * voldpc2 / 100
 
                 .Harga = CType(voldHarga, Decimal)
-                .Qty = CDbl(voldKuantitas)
-                .Diskonpc = CDbl(voldpc1)
+                .Qty = voldKuantitas
+                .Diskonpc = voldpc1
                 .Diskonrp = CType(voldrp1, Decimal)
-                .Diskonpc2 = CDbl(voldpc2)
+                .Diskonpc2 = voldpc2
                 .Diskonrp2 = CType(voldrp2, Decimal)
                 .NoBatch = Trim(Retur_AddnewRow_txtNoBatch.Text)
                 If Len(Trim(Retur_AddNewRow_txtExpired.Text)) > 0 Then
