@@ -355,7 +355,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                     If recStatus <> DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord Then
                         Me.AddNewRow_txtKodeBarang.Text = .KdBarang.Value
                     End If
-                    Me.AddNewRow_lblNamaBarang.Text = CType(.Nmdesc1.Value, String).Trim()
+                    Me.AddNewRow_lblNamaBarang.Text = .Nmdesc1.Value.Trim()
                     chkJamin.Enabled = Len(lblPerusahaan.Text.Trim()) > 0
                     chkJamin.Checked = cekJamin
                     Me.chkNonStock.Checked = .NonStock.Value
@@ -412,7 +412,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                     HB = _EtaHPP
                     HPO1 = _EtaHargaDsrPpn
                     _markUp = CDbl(.Markup.Value)
-                    _pCode = CType(.Kdmarkup.Value, String)
+                    _pCode = .Kdmarkup.Value
 
                     Dim myLokPemb As String = ddlLokPemb.SelectedItem.Value
 
