@@ -45,8 +45,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
                         ' The coverage checkbox can only be ticked when the patient's insurer
                         ' covers this drug; see Jamin.
                         chkJamin.Enabled = Jamin(Trim(lblKodePerusahaan.Text), Trim(AddNewRow_txtKodeBarang.Text))
-                        chkNonStock.Checked = CBool(.NonStock.Value)
-                        lblKadar.Text = (CDbl(.Kadar.Value)).ToString
+                        chkNonStock.Checked = .NonStock.Value
+                        lblKadar.Text = (.Kadar.Value).ToString
                         lblKdSatuan.Text = (.Kdsatuan.Value).ToString
                         lblSatuanKc.Text = .Satuankc.Value.ToString()
                         lblPotong.Text = (CDbl(.Potong.Value)).ToString()
@@ -162,7 +162,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
                 .KdBarang = Trim(kdbarang)
                 If .SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
 
-                    lblKadar.Text = (CDbl(.Kadar.Value)).ToString
+                    lblKadar.Text = (.Kadar.Value).ToString
                     lblKdSatuan.Text = (.Kdsatuan.Value).ToString
                     lblSatuanKc.Text = .Satuankc.Value.ToString
                     lblPotong.Text = (CDbl(.Potong.Value)).ToString()
