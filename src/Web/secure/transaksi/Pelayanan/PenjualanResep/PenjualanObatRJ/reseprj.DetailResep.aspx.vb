@@ -135,7 +135,7 @@ Partial Public Class reseprj
             ' The discount is taken on the sale price plus the difference, times the billed
             ' result. For example, Hasil 10, Hargajual 1,000, Selisih 200 and DiskonPc 5 give 10 ×
             ' 1,200 × 5 / 100 = 600.
-            .Diskon = New SqlDouble((CDbl(.Hasil.Value) * (CDbl(.Hargajual.Value) + CDbl(.Selisih.Value))) * .DiskonPc.Value / 100)
+            .Diskon = New SqlDouble((.Hasil.Value * (.Hargajual.Value + .Selisih.Value)) * .DiskonPc.Value / 100)
             .AturanPakaiLain = New SqlString(AddNewRow_txtAturanPakaiLain.Text.Trim())
             .ObatDalam = New SqlBoolean(chkObatDalam.Checked)
             ' Only the update path hides the add panel. After an insert it stays open for the next
