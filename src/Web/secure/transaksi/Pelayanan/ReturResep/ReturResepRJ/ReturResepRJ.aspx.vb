@@ -756,9 +756,9 @@ Public Class returResep
 
                 Dim oHistory As New History
                 With oHistory
-                    .nomorRegistrasi = CType(oResepHD.Noreg.Value, String).Trim
+                    .nomorRegistrasi = oResepHD.Noreg.Value.Trim
                     .updater = LoggedOnUserID
-                    .KdDokter = CType(oResepHD.Dokter.Value, String).Trim
+                    .KdDokter = oResepHD.Dokter.Value.Trim
                     .tglTransaksi = CommonFunction.CDate(txtTanggal.Text, "dd-MM-yyyy")
                     ' The prescription object is released here. Its registration number and doctor
                     ' are already copied into oHistory.
