@@ -396,7 +396,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                     Dim _markUp As Double = 0
                     Dim _ppn As Double
 
-                    _hargajual = CDbl(.Hrgjual.Value)
+                    _hargajual = .Hrgjual.Value
                     _stockdsr = CDbl(.Hargadsr.Value)
                     _stock1 = CDbl(.Hargastock.Value)
 
