@@ -57,7 +57,7 @@ Partial Public Class reseprj
 
                 txtNoResep.Text = .Noresep.Value
                 txtShift.Text = .Shift.Value.Trim()
-                txtTanggal.Text = Format(CDate(.Tglresep.Value), "dd-MM-yyyy")
+                txtTanggal.Text = Format(.Tglresep.Value, "dd-MM-yyyy")
                 ' Jamresep is stored as four characters in HHmm form, so "0930" is shown as
                 ' "09:30".
                 txtJam.Text = Left(.Jamresep.Value, 2) & ":" & Right(.Jamresep.Value, 2)
