@@ -1494,7 +1494,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PembelianTunai
                                 Throw New Exception("Qty Retur tidak boleh lebih dari Qty Sisa !")
                             End If
 
-                            r("faktor") = CDbl(.Faktor.Value)
+                            r("faktor") = .Faktor.Value
                             Dim Qty As Double = CDbl(Trim(txtQty.Text))
 
                             If Qty <= 0 Then
