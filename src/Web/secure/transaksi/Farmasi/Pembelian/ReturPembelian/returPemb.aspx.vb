@@ -509,7 +509,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                 If .SelectOne(recStatus).Rows.Count > 0 Then
                     txtNoRetur.Text = .NoRetur.Value
 
-                    txtTglRetur.Text = Format(CType(.TgRetur.Value, Date), "dd-MM-yyyy")
+                    txtTglRetur.Text = Format(.TgRetur.Value, "dd-MM-yyyy")
                     txtNoBPB.Text = .NoBPB.Value
                     txtGudang.Text = .KdGudang.Value.Trim
                     txtGudang_TextChanged(Nothing, Nothing)
