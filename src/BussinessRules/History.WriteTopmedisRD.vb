@@ -121,7 +121,7 @@ Partial Public Class History
         Dim bantuanD As Double
         Dim EmBuangRD As Double
         Dim TakeHomeRD As Double
-        Dim TaheHomePS As Double
+        Dim TakeHomePS As Double
 
 
         ' commandText is reused for the detail select. commandTextDt already holds the insert
@@ -148,7 +148,7 @@ Partial Public Class History
         diskonD = 0
         tDiskonD = 0
         EmBuangRD = 0
-        TaheHomePS = 0
+        TakeHomePS = 0
         bantuanD = 0
 
         ' A prescription with no detail lines throws here, before any charge row is inserted. The
@@ -169,12 +169,12 @@ Partial Public Class History
                 If hargaD > 0 Then
                     ' Example: qty 3, harga 10000, diskonpc 10 gives 3 * 10000 * 0.9 = 27000,
                     ' which is passed to pbulat with 50 before embuangr is added.
-                    TaheHomePS += CommonFunction.pbulat(qtyD * hargaD * (1 - tDiskonD / 100), 50) + EmBuangRD
+                    TakeHomePS += CommonFunction.pbulat(qtyD * hargaD * (1 - tDiskonD / 100), 50) + EmBuangRD
                     ' The subsidy total uses the same formula with selisih in place of harga. For
                     ' example, qty 3, selisih 2000, diskonpc 10 gives 5400 before pbulat.
                     bantuanD += CommonFunction.pbulat(qtyD * selisihD * (1 - tDiskonD / 100), 50)
                 Else
-                    TaheHomePS += CommonFunction.pbulat(qtyD * hargaD * (1 - tDiskonD / 100), 50)
+                    TakeHomePS += CommonFunction.pbulat(qtyD * hargaD * (1 - tDiskonD / 100), 50)
                     bantuanD += CommonFunction.pbulat(qtyD * selisihD * (1 - tDiskonD / 100), 50) + EmBuangRD
                 End If
 
@@ -189,7 +189,7 @@ Partial Public Class History
 
         ' TakehomePasien stays 0 through this method, so every subtraction and proportional share
         ' below works out to 0. It is still posted as @komptr1bb.
-        TakeHomeRD = TaheHomePS
+        TakeHomeRD = TakeHomePS
         Dim TakehomePasien As Double = 0
         Dim takehomepbd As Double = bantuanD
         Dim tTakeHomePBD, tBantuanPBD As Decimal
