@@ -166,7 +166,7 @@ Namespace BussinessRules
                         Dim dr1 As DataRow
                         Dim dt0 As DataTable
                         Dim qty1 As Double
-                        Dim dcq As Double
+                        Dim saldo As Double
                         dr1 = dr(i - 1)
                         With SelectCmd1
                             .CommandText = A1.ToString
@@ -180,12 +180,12 @@ Namespace BussinessRules
                         ADPT1 = New SqlDataAdapter(SelectCmd1)
                         dt0 = New DataTable
                         ADPT1.Fill(dt0)
-                        dcq = 0
+                        saldo = 0
                         qty1 = 0
                         ' When the stock query returns no row, the balance stays 0 and any
                         ' positive quantity fails the check below.
                         If dt0.Rows.Count > 0 Then
-                            dcq = ProcessNull.GetDouble(dt0.Rows(0).Item("saldo"))
+                            saldo = ProcessNull.GetDouble(dt0.Rows(0).Item("saldo"))
                         End If
                         ' hasil is the quantity to take from stock for this item in its warehouse
                         ' and location.
@@ -194,8 +194,8 @@ Namespace BussinessRules
                         obat = ProcessNull.GetString(dr1.Item("nmdesc1"))
                         ' An equal balance passes; for example a balance of 5 with hasil 8 throws,
                         ' and the catch rolls back the header and detail updates already made.
-                        If dcq < qty1 Then
-                            Throw New Exception(obat & " pada gudang dan lokasi ini hanya ada " & dcq & ", tidak mencukupi untuk transaksi ini")
+                        If saldo < qty1 Then
+                            Throw New Exception(obat & " pada gudang dan lokasi ini hanya ada " & saldo & ", tidak mencukupi untuk transaksi ini")
                         End If
                         SelectCmd1 = Nothing
                         With CmdRF1
