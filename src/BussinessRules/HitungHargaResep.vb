@@ -1865,7 +1865,7 @@ Namespace BussinessRules
             Dim smcencounter As SqlTransaction = connection.BeginTransaction
             Dim counter As Guid
             Dim totalrow As Integer
-            Dim bro As Boolean
+            Dim byrfm As Boolean
             Dim nomer, kdbarang, tipejual, tipe, kdinstansi, kdmarkup As String
             Dim jumlah, diskon, embc, embo, r, jj, hargads, hpp, res, resppn, markup, hrgstock As Double
             Dim dr As DataRow
@@ -1882,7 +1882,7 @@ Namespace BussinessRules
                         tipejual = dr("jnjual")
                         kdinstansi = dr("kdinstansi")
                         kdbarang = dr("kdbarang")
-                        bro = dr("byrfm")
+                        byrfm = dr("byrfm")
                         counter = dr("counter")
                         jumlah = dr("hasil")
                         diskon = dr("diskonpc")
@@ -1904,7 +1904,7 @@ Namespace BussinessRules
                         ' Example: hargadsr 10000 with a setting of 10 gives a base of 11000.
                         Dim ppn As Double = Convert.ToDouble(Methods.GetSettingParameter("ppnjual", HisConfiguration.AppId))
                         res = hargads * (1 + (ppn / 100))
-                        GetHargaPlusMarkUpBbs(Trim(kdbarang), res, jj, markup, kdmarkup, Trim(tipejual), Trim(tipe), bro, Trim(kdinstansi))
+                        GetHargaPlusMarkUpBbs(Trim(kdbarang), res, jj, markup, kdmarkup, Trim(tipejual), Trim(tipe), byrfm, Trim(kdinstansi))
                         resppn = Me._SellPriceValue
                         markup = Me._MarkUpValue
                         Dim jd As Double
@@ -1992,7 +1992,7 @@ Namespace BussinessRules
             Dim smcencounter As SqlTransaction = connection.BeginTransaction
             Dim counter As Guid
             Dim totalrow As Integer
-            Dim bro As Boolean
+            Dim byrfm As Boolean
             Dim nomer, kdbarang, tipejual, tipe, kdinstansi, kdmarkup, kdruang As String
             Dim jumlah, diskon, embc, embo, r, jj, hargads, hpp, res, resppn, markup, hrgstock As Double
             Dim dr As DataRow
@@ -2007,7 +2007,7 @@ Namespace BussinessRules
                         tipejual = dr("jnjual")
                         kdinstansi = dr("kdinstansi")
                         kdbarang = dr("kdbarang")
-                        bro = dr("byrfm")
+                        byrfm = dr("byrfm")
                         counter = dr("counter")
                         jumlah = dr("hasil")
                         diskon = dr("diskonpc")
@@ -2022,7 +2022,7 @@ Namespace BussinessRules
                         hpp = dr("hprppn")
                         Dim ppn As Double = Convert.ToDouble(Methods.GetSettingParameter("ppnjual", HisConfiguration.AppId))
                         res = hargads * (1 + (ppn / 100))
-                        GetHargaPlusMarkUpRIRSMH(Trim(kdbarang), res, jj, markup, kdmarkup, kdruang, Trim(tipe), Trim(tipejual), bro, Trim(kdinstansi))
+                        GetHargaPlusMarkUpRIRSMH(Trim(kdbarang), res, jj, markup, kdmarkup, kdruang, Trim(tipe), Trim(tipejual), byrfm, Trim(kdinstansi))
                         resppn = Me._SellPriceValue
                         markup = Me._MarkUpValue
                         Dim jd As Double
