@@ -236,7 +236,7 @@ Namespace BussinessRules
                                 ' non-numeric tail makes CInt throw, which ends in the catch.
                                 newNumber = "TK" & Format(tglTrans, "yy") & Format(CInt(Right(tempNumber.Trim, 6)) + 1, "0#####")
                             Else
-                                newNumber = "TK" & Format(tglTrans, "yy") & Format(CInt(1), "0#####")
+                                newNumber = "TK" & Format(tglTrans, "yy") & Format(1, "0#####")
                             End If
 
                             Return New SqlTypes.SqlString(newNumber)

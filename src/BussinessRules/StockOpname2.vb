@@ -813,7 +813,7 @@ Namespace BussinessRules
                             kode = Trim(awalan) & Format(tglTrans, "yy") & Format((CInt(Right(hasil, 6)) + 1), "0#####")
                         Else
                             ' An empty or blank maximum starts the sequence at "000001".
-                            kode = Trim(awalan) & Format(tglTrans, "yy") & Format(CInt(1), "0#####")
+                            kode = Trim(awalan) & Format(tglTrans, "yy") & Format(1, "0#####")
                         End If
                         Return New SqlString(kode)
                     End If

@@ -335,7 +335,7 @@ Namespace BussinessRules
 
         Public Property TglOpname() As SqlTypes.SqlDateTime
             Get
-                Return CType(_tglOpname, SqlTypes.SqlDateTime)
+                Return _tglOpname
             End Get
             Set(ByVal Value As SqlTypes.SqlDateTime)
                 If Value.IsNull Then
@@ -348,7 +348,7 @@ Namespace BussinessRules
 
         Public Property KdGudang() As SqlTypes.SqlString
             Get
-                Return CType(_kdgudang, SqlTypes.SqlString)
+                Return _kdgudang
             End Get
             Set(ByVal Value As SqlTypes.SqlString)
                 If Value.IsNull Then
@@ -373,7 +373,7 @@ Namespace BussinessRules
 
         Public Property KdLokasi() As SqlTypes.SqlString
             Get
-                Return CType(_kdlokasi, SqlTypes.SqlString)
+                Return _kdlokasi
             End Get
             Set(ByVal Value As SqlTypes.SqlString)
                 If Value.IsNull Then
@@ -386,7 +386,7 @@ Namespace BussinessRules
 
         Public Property KdBarang() As SqlTypes.SqlString
             Get
-                Return CType(_kdbarang, SqlTypes.SqlString)
+                Return _kdbarang
             End Get
             Set(ByVal Value As SqlTypes.SqlString)
                 If Value.IsNull Then
@@ -402,7 +402,7 @@ Namespace BussinessRules
         ''' </summary>
         Public Property Qty() As SqlTypes.SqlDouble
             Get
-                Return CType(_Qty, SqlTypes.SqlDouble)
+                Return _Qty
             End Get
             Set(ByVal Value As SqlTypes.SqlDouble)
                 If Value.IsNull Then
@@ -415,7 +415,7 @@ Namespace BussinessRules
 
         Public Property SatAdjust() As SqlTypes.SqlString
             Get
-                Return CType(_satadjust, SqlTypes.SqlString)
+                Return _satadjust
             End Get
             Set(ByVal Value As SqlTypes.SqlString)
                 If Value.IsNull Then
@@ -428,7 +428,7 @@ Namespace BussinessRules
 
         Public Property Expired() As SqlTypes.SqlDateTime
             Get
-                Return CType(_expired, SqlTypes.SqlDateTime)
+                Return _expired
             End Get
             Set(ByVal Value As SqlTypes.SqlDateTime)
                 _expired = Value
@@ -438,7 +438,7 @@ Namespace BussinessRules
 
         Public Property KetAdjust() As SqlTypes.SqlString
             Get
-                Return CType(_ketadjust, SqlTypes.SqlString)
+                Return _ketadjust
             End Get
             Set(ByVal Value As SqlTypes.SqlString)
                 If Value.IsNull Then
@@ -477,7 +477,7 @@ Namespace BussinessRules
 
         Public Property Lupdate1() As SqlTypes.SqlDateTime
             Get
-                Return CType(_lupdate1, SqlTypes.SqlDateTime)
+                Return _lupdate1
             End Get
             Set(ByVal Value As SqlTypes.SqlDateTime)
                 If Value.IsNull Then
@@ -499,7 +499,7 @@ Namespace BussinessRules
 
         Public Property QtyNow() As SqlTypes.SqlDouble
             Get
-                Return CType(_qtynow, SqlTypes.SqlDouble)
+                Return _qtynow
             End Get
             Set(ByVal Value As SqlTypes.SqlDouble)
                 If Value.IsNull Then
@@ -512,7 +512,7 @@ Namespace BussinessRules
 
         Public Property SatNow() As SqlTypes.SqlString
             Get
-                Return CType(_satnow, SqlTypes.SqlString)
+                Return _satnow
             End Get
             Set(ByVal Value As SqlTypes.SqlString)
                 If Value.IsNull Then
@@ -525,7 +525,7 @@ Namespace BussinessRules
 
         Public Property HargaNow() As SqlTypes.SqlDouble
             Get
-                Return CType(_harganow, SqlTypes.SqlDouble)
+                Return _harganow
             End Get
             Set(ByVal Value As SqlTypes.SqlDouble)
                 If Value.IsNull Then

@@ -662,7 +662,7 @@ Namespace BussinessRules
             Dim cmdSqlDt As DataTable = New DataTable("fm_byrbebas")
 
 
-            Dim sqlDa As SqlDataAdapter = New SqlDataAdapter(CType(cmdToExecute, SqlCommand))
+            Dim sqlDa As SqlDataAdapter = New SqlDataAdapter(cmdToExecute)
 
             cmdToExecute.Connection = _mainConnection
 
@@ -746,7 +746,7 @@ Namespace BussinessRules
             cmdToExecute.CommandText = "spfm_BayarBebas_SelectByNoresep"
             cmdToExecute.CommandType = CommandType.StoredProcedure
             Dim cmdSqlDt As DataTable = New DataTable("fm_byrbebas")
-            Dim sqlDa As SqlDataAdapter = New SqlDataAdapter(CType(cmdToExecute, SqlCommand))
+            Dim sqlDa As SqlDataAdapter = New SqlDataAdapter(cmdToExecute)
             cmdToExecute.Connection = _mainConnection
 
             Try
@@ -773,7 +773,7 @@ Namespace BussinessRules
             cmdToExecute.CommandText = "spfm_BayarBebas_SelectByNoresepNotVoid"
             cmdToExecute.CommandType = CommandType.StoredProcedure
             Dim cmdSqlDt As DataTable = New DataTable("fm_byrbebas")
-            Dim sqlDa As SqlDataAdapter = New SqlDataAdapter(CType(cmdToExecute, SqlCommand))
+            Dim sqlDa As SqlDataAdapter = New SqlDataAdapter(cmdToExecute)
             cmdToExecute.Connection = _mainConnection
 
             Try
@@ -963,7 +963,7 @@ Namespace BussinessRules
             cmdToExecute.CommandText = "sprs_ProsesTreasuryDT_SelectAllByNoTransaksi"
             cmdToExecute.CommandType = CommandType.StoredProcedure
             Dim cmdSqlDt As DataTable = New DataTable("rs_ProsesTreasuryDT")
-            Dim sqlDa As SqlDataAdapter = New SqlDataAdapter(CType(cmdToExecute, SqlCommand))
+            Dim sqlDa As SqlDataAdapter = New SqlDataAdapter(cmdToExecute)
             cmdToExecute.Connection = _mainConnection
 
             Try

@@ -303,7 +303,7 @@ Namespace BussinessRules
                             ' number grows to 11 characters.
                             s = "PK" + Format(tglTrans, "yy") + Format(CInt(Right(no_trans.Trim, 6)) + 1, "0#####")
                         Else
-                            s = "PK" + Format(tglTrans, "yy") + Format(CInt(1), "0#####")
+                            s = "PK" + Format(tglTrans, "yy") + Format(1, "0#####")
                         End If
 
                         Return New SqlString(s)

@@ -457,7 +457,7 @@ Namespace BussinessRules.RawatDarurat
                             ' its year. This assumes a stored number of at least five characters
                             ' whose year follows a three-character prefix. A shorter value makes
                             ' Substring throw, which is caught below and yields Nothing.
-                            If Format(Date.Now, "yy") = CType(strResult.Substring(3, 2), String) Then
+                            If Format(Date.Now, "yy") = strResult.Substring(3, 2) Then
                                 ' Same year, so the last six digits are incremented. A stored
                                 ' value ending in "000041" gives yy & "000042". Past 999999 the
                                 ' format widens to seven digits, for example yy & "1000000". A
