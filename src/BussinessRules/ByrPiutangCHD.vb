@@ -184,7 +184,6 @@ Public Class ByrPiutangCHD
             Dim cmdToExecute As SqlCommand = New SqlCommand
             Dim strError As String
             Dim tBuktiTerakhir As String
-            Dim sBuktiBaru As SqlString
             Dim noTrans As New StringBuilder()
 
             cmdToExecute.CommandText = "spfm_ByrPenjCHd_GetMaxNoBukti"
@@ -219,8 +218,7 @@ Public Class ByrPiutangCHD
                         noTrans.Append(Format(tglTrans, "yy"))
                         noTrans.Append(Format(1, "0#####"))
                     End If
-                    sBuktiBaru = New SqlString(noTrans.ToString)
-                    Return sBuktiBaru
+                    Return New SqlString(noTrans.ToString)
                 End If
             Catch ex As Exception
                 'Manage Exception with ExceptionManager

@@ -222,7 +222,6 @@ Public Class DistribusiHd
             Dim dtbData As New DataTable("fm_distribusihd")
             Dim sqlDataAdapter As New SqlDataAdapter(sqlCommand)
             sqlCommand.Connection = _mainConnection
-            Dim strTransNo As String
             Dim noMax, strTmp As String
             Dim tmpTrans As New StringBuilder()
 
@@ -252,8 +251,7 @@ Public Class DistribusiHd
 
                         strTmp = "MT" + Format(tglTrans, "yy") & Format(1, "0#####")
                     End If
-                    strTransNo = strTmp
-                    Return strTransNo
+                    Return strTmp
 
 
                 End If

@@ -398,7 +398,6 @@ Namespace BussinessRules
         Public ReadOnly Property NewTransactionNumber(ByVal tglTrans As Date) As SqlTypes.SqlString
             Get
                 Dim oCommand As SqlCommand = New SqlCommand
-                Dim oSqlString As SqlTypes.SqlString
                 Dim oValue As String
                 Dim oNewNo As String
 
@@ -442,8 +441,7 @@ Namespace BussinessRules
                             oNewNo = "PK" + Format(tglTrans, "yy") + Format(1, "0#####")
                         End If
 
-                        oSqlString = New SqlTypes.SqlString(oNewNo)
-                        Return oSqlString
+                        Return New SqlTypes.SqlString(oNewNo)
                     End If
                 Catch ex As Exception
                     ExceptionManager.Publish(ex)

@@ -192,8 +192,7 @@ Namespace BussinessRules
                 If myTable.Rows.Count > 0 Then
                     ' Only the first column of the first row counts. A DBNull there throws in
                     ' CType, is caught, and also ends as False.
-                    Dim _return As Boolean = CType(myTable.Rows(0)(0), Boolean)
-                    Return _return
+                    Return CType(myTable.Rows(0)(0), Boolean)
                 Else
                     Return False
                 End If

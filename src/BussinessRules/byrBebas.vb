@@ -1041,9 +1041,7 @@ Namespace BussinessRules
                 Catch ex As Exception
                     ExceptionManager.Publish(ex)
                 End Try
-                Dim value As SqlString
-                value = New SqlString(szText)
-                Return value
+                Return New SqlString(szText)
             End Get
         End Property
 
@@ -1059,9 +1057,7 @@ Namespace BussinessRules
                 Catch ex As Exception
                     ExceptionManager.Publish(ex)
                 End Try
-                Dim value As SqlString
-                value = New SqlString(szText)
-                Return value
+                Return New SqlString(szText)
             End Get
         End Property
 
@@ -1077,9 +1073,7 @@ Namespace BussinessRules
                 Catch ex As Exception
                     ExceptionManager.Publish(ex)
                 End Try
-                Dim value As SqlString
-                value = New SqlString(szText)
-                Return value
+                Return New SqlString(szText)
             End Get
         End Property
 
