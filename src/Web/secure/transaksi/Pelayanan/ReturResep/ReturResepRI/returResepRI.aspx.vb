@@ -897,7 +897,7 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
                         ' CBool on the string "0" or "1" gives False or True, matching byrfm on
                         ' the header.
                         .MasukPembayaran = CBool(Trim(ddlLokPemb.SelectedItem.Value))
-                        If .DoPosting(CType(1027, transType), Trim(objReturHD.Nobukti.Value)) Then
+                        If .DoPosting(transType.returresepri, Trim(objReturHD.Nobukti.Value)) Then
 
                             ' Update work list
                             Dim myvar As New SetVar
