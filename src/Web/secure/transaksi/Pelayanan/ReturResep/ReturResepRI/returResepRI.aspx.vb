@@ -646,9 +646,9 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
         ''' A return with no saved header counts as not posted.
         ''' </summary>
         Private Function IsPosting() As Boolean
-            Dim objretrIH As New returResepRiHD
+            Dim objReturHD As New returResepRiHD
             Dim result As Boolean
-            With objretrIH
+            With objReturHD
                 .Nobukti = txtNoBukti.Text.Trim
                 If .SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
                     result = .Posting.Value
@@ -656,8 +656,8 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
                     result = False
                 End If
             End With
-            objretrIH.Dispose()
-            objretrIH = Nothing
+            objReturHD.Dispose()
+            objReturHD = Nothing
             Return result
         End Function
         Private Sub _setToolbarVisibleButtonAfterPosting()
@@ -676,8 +676,8 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
 
         Private Sub _Open(ByVal recStatus As DRAVANIXRecStatus, Optional ByVal Max As String = "")
             CommonFunction.ShowPanel(panelReturRspAddNewRow, False)
-            Dim IHretr As New returResepRiHD
-            With IHretr
+            Dim objReturHD As New returResepRiHD
+            With objReturHD
                 ' A non-empty Max overrides the number in txtNoBukti. _save uses it to open a
                 ' record whose number is not yet on screen.
                 If Len(Trim(Max)) = 0 Then
@@ -777,8 +777,8 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
                 End If
 
             End With
-            IHretr.Dispose()
-            IHretr = Nothing
+            objReturHD.Dispose()
+            objReturHD = Nothing
             ' The grid is rebound after Page.DataBind so it shows the detail rows of the record
             ' just loaded.
             Page.DataBind()
@@ -797,8 +797,8 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
 
             ' Detail rows are deleted before the header.
             _deleteAllRetur()
-            Dim IHretr As New returResepRiHD
-            With IHretr
+            Dim objReturHD As New returResepRiHD
+            With objReturHD
                 .Nobukti = Trim(txtNoBukti.Text)
                 If .Delete() Then
 
@@ -821,8 +821,8 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
                     prepareScreen()
                 End If
             End With
-            IHretr.Dispose()
-            IHretr = Nothing
+            objReturHD.Dispose()
+            objReturHD = Nothing
         End Sub
         Private Sub _save(Optional ByVal fposting As Boolean = False)
             Page.Validate()
