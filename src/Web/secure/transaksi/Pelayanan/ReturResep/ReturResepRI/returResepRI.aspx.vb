@@ -59,7 +59,7 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
                 Page.RegisterClientScriptBlock("OpenRegistrasi", sb.ToString)
             End If
 
-            Dim isidiurlq As Boolean
+            Dim hasQueryString As Boolean
 
             If Not IsPostBack Then
                 ' Access is checked only on first load. Postbacks are not checked again here.
@@ -69,7 +69,7 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
                 CommonFunction.ShowPanel(panelHeader, True)
                 CommonFunction.ShowPanel(panelReturRspAddNewRow, False)
                 CommonFunction.ShowPanel(panelSalinRetur, False)
-                isidiurlq = ReadQueryString()
+                hasQueryString = ReadQueryString()
 
                 setToolbarVisibleButton()
 
@@ -82,7 +82,7 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
                 CommonFunction.SetDropDownLisToStdData(ddlAlsRetur, "FM_ALSRETUR", True)
                 CommonFunction.SetDropDownLisToStdData(ddlJenisRetur, "FM_JENISRETUR", True)
 
-                If isidiurlq Then   'jika ada query string, maka retur dari e-hospital
+                If hasQueryString Then   'jika ada query string, maka retur dari e-hospital
                     prepareScreen()
                     txtNoBuktiRI.Text = _nobuktiRI.Trim
                     txtNoJO.Text = _noJO.Trim.Trim
