@@ -1862,7 +1862,7 @@ Namespace BussinessRules
             ' The transaction starts after the select, so the select runs outside it. All updates
             ' below share this transaction, so a prescription is recalculated completely or not at
             ' all.
-            Dim smcencounter As SqlTransaction = connection.BeginTransaction
+            Dim trans As SqlTransaction = connection.BeginTransaction
             Dim counter As Guid
             Dim totalrow As Integer
             Dim byrfm As Boolean
@@ -1942,7 +1942,7 @@ Namespace BussinessRules
                             ' A command on a connection with a pending local transaction must be
                             ' enlisted in it, otherwise ExecuteNonQuery throws and every earlier
                             ' update is rolled back.
-                            .Transaction = smcencounter
+                            .Transaction = trans
                             .ExecuteNonQuery()
                         End With
 
@@ -1952,14 +1952,14 @@ Namespace BussinessRules
                 End If
 
                 ' Commit is reached only when every update has succeeded.
-                smcencounter.Commit()
+                trans.Commit()
                 response = True
             Catch ex As Exception
-                smcencounter.Rollback()
+                trans.Rollback()
                 ExceptionManager.Publish(ex)
             Finally
-                smcencounter.Dispose()
-                smcencounter = Nothing
+                trans.Dispose()
+                trans = Nothing
                 connection.Dispose()
             End Try
 
@@ -1989,7 +1989,7 @@ Namespace BussinessRules
             adapter = New SqlClient.SqlDataAdapter(command)
             connection.Open()
             adapter.Fill(dt)
-            Dim smcencounter As SqlTransaction = connection.BeginTransaction
+            Dim trans As SqlTransaction = connection.BeginTransaction
             Dim counter As Guid
             Dim totalrow As Integer
             Dim byrfm As Boolean
@@ -2048,7 +2048,7 @@ Namespace BussinessRules
                             .Parameters.Add(New SqlParameter("@fdiskon", SqlDbType.Float, 8, ParameterDirection.Input, False, CType(38, Byte), CType(0, Byte), "", DataRowVersion.Proposed, diskon))
                             .Parameters.Add(New SqlParameter("@supdater", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _Updater))
                             .Connection = connection
-                            .Transaction = smcencounter
+                            .Transaction = trans
                             .ExecuteNonQuery()
                         End With
 
@@ -2057,14 +2057,14 @@ Namespace BussinessRules
 
                 End If
 
-                smcencounter.Commit()
+                trans.Commit()
                 response = True
             Catch ex As Exception
-                smcencounter.Rollback()
+                trans.Rollback()
                 ExceptionManager.Publish(ex)
             Finally
-                smcencounter.Dispose()
-                smcencounter = Nothing
+                trans.Dispose()
+                trans = Nothing
                 connection.Dispose()
             End Try
 
@@ -2092,7 +2092,7 @@ Namespace BussinessRules
             adapter = New SqlClient.SqlDataAdapter(command)
             connection.Open()
             adapter.Fill(dt)
-            Dim smcencounter As SqlTransaction = connection.BeginTransaction
+            Dim trans As SqlTransaction = connection.BeginTransaction
             Dim counter As Guid
             Dim totalrow As Integer
             Dim nomer, kdbarang, tipejual, tipe, kdinstansi, kdmarkup As String
@@ -2148,7 +2148,7 @@ Namespace BussinessRules
                             .Parameters.Add(New SqlParameter("@fdiskon", SqlDbType.Float, 8, ParameterDirection.Input, False, CType(38, Byte), CType(0, Byte), "", DataRowVersion.Proposed, diskon))
                             .Parameters.Add(New SqlParameter("@supdater", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _Updater))
                             .Connection = connection
-                            .Transaction = smcencounter
+                            .Transaction = trans
                             .ExecuteNonQuery()
                         End With
 
@@ -2157,14 +2157,14 @@ Namespace BussinessRules
 
                 End If
 
-                smcencounter.Commit()
+                trans.Commit()
                 response = True
             Catch ex As Exception
-                smcencounter.Rollback()
+                trans.Rollback()
                 ExceptionManager.Publish(ex)
             Finally
-                smcencounter.Dispose()
-                smcencounter = Nothing
+                trans.Dispose()
+                trans = Nothing
                 connection.Dispose()
             End Try
 
