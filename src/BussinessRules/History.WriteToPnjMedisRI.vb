@@ -82,7 +82,7 @@ Namespace BussinessRules
                 Dim dblDiskon As Double = 0
                 Dim dblSelisihDiskon As Double
                 Dim dblDiskonPC As Double = 0
-                Dim dlbR As Double = 0
+                Dim embuangr As Double = 0
                 Dim dblTOTAL As Decimal
                 Dim dblNetto As Double
 
@@ -94,24 +94,24 @@ Namespace BussinessRules
                         dblHarga = ProcessNull.GetDecimal(dtdetail.Rows(i - 1)("harga"))
                         dblSelisih = ProcessNull.GetDecimal(dtdetail.Rows(i - 1)("selisih"))
                         dblDiskonPC = ProcessNull.GetDouble(dtdetail.Rows(i - 1)("diskonpc"))
-                        dlbR = ProcessNull.GetDecimal(dtdetail.Rows(i - 1)("embuangr"))
+                        embuangr = ProcessNull.GetDecimal(dtdetail.Rows(i - 1)("embuangr"))
                         If dblHarga > 0 Then
                             ' Each line adds its quantity times price, less the percent discount,
                             ' passed through pbulat with 50. For example, qty 2, harga 10000 and
                             ' diskonpc 10 give 18000 before pbulat. The embuangr amount is added
                             ' once per line: to the gross side when the line has a price, and to
                             ' the difference side when it does not.
-                            dblHARGA_Grid = dblHARGA_Grid + CommonFunction.pbulat(CDbl((dblQty * dblHarga) * (1 - (dblDiskonPC / 100))), 50) + dlbR
+                            dblHARGA_Grid = dblHARGA_Grid + CommonFunction.pbulat(CDbl((dblQty * dblHarga) * (1 - (dblDiskonPC / 100))), 50) + embuangr
                             ' The difference (selisih) is summed the same way but kept apart. It
                             ' is sent as @komptr1sl and, for most payers, becomes the patient
                             ' amount.
                             dblNetto_Grid = dblNetto_Grid + CommonFunction.pbulat(CDbl((dblQty * dblSelisih) * (1 - (dblDiskonPC / 100))), 50)
                         Else
                             dblHARGA_Grid = dblHARGA_Grid + CommonFunction.pbulat(CDbl((dblQty * dblHarga) * (1 - (dblDiskonPC / 100))), 50)
-                            dblNetto_Grid = dblNetto_Grid + CommonFunction.pbulat(CDbl((dblQty * dblSelisih) * (1 - (dblDiskonPC / 100))), 50) + dlbR
+                            dblNetto_Grid = dblNetto_Grid + CommonFunction.pbulat(CDbl((dblQty * dblSelisih) * (1 - (dblDiskonPC / 100))), 50) + embuangr
                         End If
                         dblDiskon = dblDiskon + ProcessNull.GetDecimal(dtdetail.Rows(i - 1)("diskon"))
-                        dlbR = dlbR + ProcessNull.GetDecimal(dtdetail.Rows(i - 1)("embuangr"))
+                        embuangr = embuangr + ProcessNull.GetDecimal(dtdetail.Rows(i - 1)("embuangr"))
                     Next
                 Else
                     ' An empty detail result is treated as an error. The header insert has already
@@ -367,7 +367,7 @@ Namespace BussinessRules
                 Dim dblDiskon As Double = 0
                 Dim dblSelisihDiskon As Double
                 Dim dblDiskonPC As Double = 0
-                Dim dlbR As Double = 0
+                Dim embuangr As Double = 0
                 Dim dblTOTAL As Decimal
                 Dim dblNetto As Double
 
@@ -379,19 +379,19 @@ Namespace BussinessRules
                         dblHarga = ProcessNull.GetDecimal(dtdetail.Rows(i - 1)("harga"))
                         dblSelisih = ProcessNull.GetDecimal(dtdetail.Rows(i - 1)("selisih"))
                         dblDiskonPC = ProcessNull.GetDouble(dtdetail.Rows(i - 1)("diskonpc"))
-                        dlbR = ProcessNull.GetDecimal(dtdetail.Rows(i - 1)("embuangr"))
+                        embuangr = ProcessNull.GetDecimal(dtdetail.Rows(i - 1)("embuangr"))
                         If dblHarga > 0 Then
                             ' This is the same per-line sum as in the other path. embuangr goes to
                             ' the gross side for priced lines and to the difference side
                             ' otherwise.
-                            dblHARGA_Grid = dblHARGA_Grid + CommonFunction.pbulat(CDbl((dblQty * dblHarga) * (1 - (dblDiskonPC / 100))), 50) + dlbR
+                            dblHARGA_Grid = dblHARGA_Grid + CommonFunction.pbulat(CDbl((dblQty * dblHarga) * (1 - (dblDiskonPC / 100))), 50) + embuangr
                             dblNetto_Grid = dblNetto_Grid + CommonFunction.pbulat(CDbl((dblQty * dblSelisih) * (1 - (dblDiskonPC / 100))), 50)
                         Else
                             dblHARGA_Grid = dblHARGA_Grid + CommonFunction.pbulat(CDbl((dblQty * dblHarga) * (1 - (dblDiskonPC / 100))), 50)
-                            dblNetto_Grid = dblNetto_Grid + CommonFunction.pbulat(CDbl((dblQty * dblSelisih) * (1 - (dblDiskonPC / 100))), 50) + dlbR
+                            dblNetto_Grid = dblNetto_Grid + CommonFunction.pbulat(CDbl((dblQty * dblSelisih) * (1 - (dblDiskonPC / 100))), 50) + embuangr
                         End If
                         dblDiskon = dblDiskon + ProcessNull.GetDecimal(dtdetail.Rows(i - 1)("diskon"))
-                        dlbR = dlbR + ProcessNull.GetDecimal(dtdetail.Rows(i - 1)("embuangr"))
+                        embuangr = embuangr + ProcessNull.GetDecimal(dtdetail.Rows(i - 1)("embuangr"))
                     Next
                 Else
                     ' Thrown after the header with the newly generated number has already been
