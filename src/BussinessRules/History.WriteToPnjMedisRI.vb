@@ -133,7 +133,7 @@ Namespace BussinessRules
 
                 Dim varSetV As New SetVar
                 Dim mapPasien As New ResepRI
-                Dim mapKelas As New Instansi
+                Dim mapInstansi As New Instansi
 
                 If mapPasien.GetPatientRIDataByNoregAll(_noReg.Value.Trim).Rows.Count > 0 Then
                     ' A payer matching the kdjmbayarpbd setting puts the whole gross on the
@@ -183,8 +183,8 @@ Namespace BussinessRules
                 mapPasien.Dispose()
                 mapPasien = Nothing
 
-                mapKelas.Dispose()
-                mapKelas = Nothing
+                mapInstansi.Dispose()
+                mapInstansi = Nothing
 
                 varSetV = Nothing
 
@@ -410,7 +410,7 @@ Namespace BussinessRules
 
                 Dim varSetV As New SetVar
                 Dim mapPasien As New ResepRI
-                Dim mapKelas As New Instansi
+                Dim mapInstansi As New Instansi
 
                 If mapPasien.GetPatientRIDataByNoregAll(_noReg.Value.Trim).Rows.Count > 0 Then
                     ' A payer matching the kdjmbayarpbd setting puts the whole gross on the
@@ -421,14 +421,14 @@ Namespace BussinessRules
                     Else
                         ' For other payers the split depends on the patient's company, so its
                         ' record is loaded by KdPerusahaan to read the contract type.
-                        mapKelas.Kdinstansi = mapPasien.KdPerusahaan.Value.Trim
+                        mapInstansi.Kdinstansi = mapPasien.KdPerusahaan.Value.Trim
                         ' When no company record is found, the patient is charged the whole gross
                         ' and the insurer 0, the same as for a plafon company.
-                        If mapKelas.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
+                        If mapInstansi.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
                             ' A company whose Tipetr matches the plafon setting leaves the whole
                             ' gross to the patient and 0 to the insurer. Any other type puts the
                             ' gross on the insurer and the difference on the patient.
-                            If mapKelas.Tipetr.Value.Trim = varSetV.GetValue("plafon", "RS_").Trim Then
+                            If mapInstansi.Tipetr.Value.Trim = varSetV.GetValue("plafon", "RS_").Trim Then
                                 dblTOTAL = CDec(dblBruto - dblDiskons)
                                 dblTotBayar = 0
                             Else
@@ -457,8 +457,8 @@ Namespace BussinessRules
                 mapPasien.Dispose()
                 mapPasien = Nothing
 
-                mapKelas.Dispose()
-                mapKelas = Nothing
+                mapInstansi.Dispose()
+                mapInstansi = Nothing
 
                 varSetV = Nothing
 
