@@ -807,7 +807,7 @@ Partial Public Class History
 
                 Dim i As Integer
                 Dim namasupplier, kodebarang As String
-                Dim DiskonSupplier As DateTime
+                Dim dDate As DateTime
                 For i = 1 To rowTerima3.Length
                     detailrow = rowTerima3(i - 1)
                     Dim DiskonSp As Double = 0.0
@@ -816,7 +816,7 @@ Partial Public Class History
                     namasupplier = ProcessNull.GetString(detailrow("kdsupplier"))
                     DiskonSp = ProcessNull.GetDouble(detailrow("diskon"))
                     ' Each discount row gets its own timestamp, taken when that row is processed.
-                    DiskonSupplier = Date.Now
+                    dDate = Date.Now
 
                     Dim SelectDiskonSupplierCmd As New SqlClient.SqlCommand
                     With SelectDiskonSupplierCmd
@@ -851,7 +851,7 @@ Partial Public Class History
                                 .Parameters.Add(New SqlClient.SqlParameter("@fdiskon", SqlDbType.Float, 8, ParameterDirection.Input, False, _
                                     38, 0, "", DataRowVersion.Proposed, DiskonSp))
                                 .Parameters.Add(New SqlClient.SqlParameter("@dalupdate1", SqlDbType.DateTime, 8, ParameterDirection.Input, False, _
-                                    23, 3, "", DataRowVersion.Proposed, DiskonSupplier))
+                                    23, 3, "", DataRowVersion.Proposed, dDate))
                                 .Parameters.Add(New SqlClient.SqlParameter("@updater", SqlDbType.VarChar, 15, ParameterDirection.Input, False, _
                                   0, 0, "", DataRowVersion.Proposed, _updater))
                                 .ExecuteNonQuery()
@@ -871,7 +871,7 @@ Partial Public Class History
                             .Parameters.Add(New SqlClient.SqlParameter("@fdiskon", SqlDbType.Float, 8, ParameterDirection.Input, False, _
                                 38, 0, "", DataRowVersion.Proposed, DiskonSp))
                             .Parameters.Add(New SqlClient.SqlParameter("@dalupdate1", SqlDbType.DateTime, 8, ParameterDirection.Input, False, _
-                                23, 3, "", DataRowVersion.Proposed, DiskonSupplier))
+                                23, 3, "", DataRowVersion.Proposed, dDate))
                             .Parameters.Add(New SqlClient.SqlParameter("@updater", SqlDbType.VarChar, 15, ParameterDirection.Input, False, _
                               0, 0, "", DataRowVersion.Proposed, _updater))
                             .ExecuteNonQuery()
