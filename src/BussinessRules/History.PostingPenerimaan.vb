@@ -806,14 +806,14 @@ Partial Public Class History
             If rowTerima3.Length > 0 Then
 
                 Dim i As Integer
-                Dim namasupplier, kodebarang As String
+                Dim kodesupplier, kodebarang As String
                 Dim dDate As DateTime
                 For i = 1 To rowTerima3.Length
                     detailrow = rowTerima3(i - 1)
                     Dim DiskonSp As Double = 0.0
                     Dim TermTerhitung As Boolean = False
                     kodebarang = ProcessNull.GetString(detailrow("kdbarang"))
-                    namasupplier = ProcessNull.GetString(detailrow("kdsupplier"))
+                    kodesupplier = ProcessNull.GetString(detailrow("kdsupplier"))
                     DiskonSp = ProcessNull.GetDouble(detailrow("diskon"))
                     ' Each discount row gets its own timestamp, taken when that row is processed.
                     dDate = Date.Now
@@ -823,7 +823,7 @@ Partial Public Class History
                         .CommandText = "spfm_DiskonSupplier_SelectOne"
                         .CommandType = CommandType.StoredProcedure
                         .Parameters.Add(New SqlClient.SqlParameter("@KdSupplier", SqlDbType.Char, 10, ParameterDirection.Input, False, _
-                     0, 0, "", DataRowVersion.Proposed, namasupplier))
+                     0, 0, "", DataRowVersion.Proposed, kodesupplier))
                         .Parameters.Add(New SqlClient.SqlParameter("@kdbarang", SqlDbType.Char, 10, ParameterDirection.Input, False, _
                      0, 0, "", DataRowVersion.Proposed, kodebarang))
                         .Connection = myConnection
@@ -845,7 +845,7 @@ Partial Public Class History
                                 .Connection = myConnection
                                 .Transaction = Transaction
                                 .Parameters.Add(New SqlClient.SqlParameter("@skdsupplier", SqlDbType.Char, 10, ParameterDirection.Input, False, _
-                                    0, 0, "", DataRowVersion.Proposed, namasupplier))
+                                    0, 0, "", DataRowVersion.Proposed, kodesupplier))
                                 .Parameters.Add(New SqlClient.SqlParameter("@skdbarang", SqlDbType.Char, 10, ParameterDirection.Input, False, _
                                     0, 0, "", DataRowVersion.Proposed, kodebarang))
                                 .Parameters.Add(New SqlClient.SqlParameter("@fdiskon", SqlDbType.Float, 8, ParameterDirection.Input, False, _
@@ -865,7 +865,7 @@ Partial Public Class History
                             .Connection = myConnection
                             .Transaction = Transaction
                             .Parameters.Add(New SqlClient.SqlParameter("@skdsupplier", SqlDbType.Char, 10, ParameterDirection.Input, False, _
-                                0, 0, "", DataRowVersion.Proposed, namasupplier))
+                                0, 0, "", DataRowVersion.Proposed, kodesupplier))
                             .Parameters.Add(New SqlClient.SqlParameter("@skdbarang", SqlDbType.Char, 10, ParameterDirection.Input, False, _
                                 0, 0, "", DataRowVersion.Proposed, kodebarang))
                             .Parameters.Add(New SqlClient.SqlParameter("@fdiskon", SqlDbType.Float, 8, ParameterDirection.Input, False, _
