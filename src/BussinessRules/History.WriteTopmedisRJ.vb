@@ -27,7 +27,7 @@ Namespace BussinessRules
             Dim noBuktiHD As String = Me("RJ_").Value.Trim
             'dibuat konstan selama bisa menggunakan cara seperti ini. berbeda 
             'dengan di pasient yang berbeda untuk ruangan lain seperti VK
-            Dim noRuang As SqlString = HisConfiguration.SetVar_kdpmedisFarmasi
+            Dim kdPmedisfarmasi As SqlString = HisConfiguration.SetVar_kdpmedisFarmasi
             Dim noReg As SqlString = strPoliReg(_noReg.Value)
 
             '---------------------------------- Write md_hdtransaksirj DT --------------------------------
@@ -44,7 +44,7 @@ Namespace BussinessRules
                 ' In this constructor the source column and row version matter only to a
                 ' DataAdapter update. The last argument is the value actually sent.
                 .Parameters.Add(New SqlParameter("@md_noreg", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noReg))
-                .Parameters.Add(New SqlParameter("@md_kdpmedis", SqlDbType.Char, 10, ParameterDirection.Input, True, 0, 0, "", DataRowVersion.Proposed, noRuang))
+                .Parameters.Add(New SqlParameter("@md_kdpmedis", SqlDbType.Char, 10, ParameterDirection.Input, True, 0, 0, "", DataRowVersion.Proposed, kdPmedisfarmasi))
             End With
 
             Dim adapterSelectRjHD As New SqlClient.SqlDataAdapter(cmdSelectRjHD)
@@ -69,7 +69,7 @@ Namespace BussinessRules
                     .Parameters.Add(New SqlParameter("@md_noreg", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noReg))
                     .Parameters.Add(New SqlParameter("@md_nobukti", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, noBuktiHD))
                     .Parameters.Add(New SqlParameter("@md_noresep", SqlDbType.Char, 15, ParameterDirection.Input, True, 0, 0, "", DataRowVersion.Proposed, _noTransaksi))
-                    .Parameters.Add(New SqlParameter("@md_kdpmedis", SqlDbType.Char, 10, ParameterDirection.Input, True, 0, 0, "", DataRowVersion.Proposed, noRuang))
+                    .Parameters.Add(New SqlParameter("@md_kdpmedis", SqlDbType.Char, 10, ParameterDirection.Input, True, 0, 0, "", DataRowVersion.Proposed, kdPmedisfarmasi))
                     ' The command must carry the transaction because the connection has one open,
                     ' and ADO.NET rejects a command on such a connection without it.
                     .Transaction = trans
@@ -87,7 +87,7 @@ Namespace BussinessRules
                     .CommandType = CommandType.StoredProcedure
                     .Connection = cn
                     .Parameters.Add(New SqlParameter("@md_nobukti", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, noBuktiHD))
-                    .Parameters.Add(New SqlParameter("@md_kdpmedis", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, noRuang))
+                    .Parameters.Add(New SqlParameter("@md_kdpmedis", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, kdPmedisfarmasi))
                     .Parameters.Add(New SqlParameter("@md_noreg", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _noReg))
                     .Parameters.Add(New SqlParameter("@md_tgltrans", SqlDbType.Date, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _tglTransaksi.Value))
                     ' The current clock time as "HH:mm" is five characters, matching the Char(5)
@@ -249,7 +249,7 @@ Namespace BussinessRules
                 ' _tglTransaksi, so the two dates can differ.
                 .Parameters.Add(New SqlParameter("@tgltrans", SqlDbType.DateTime, 8, ParameterDirection.Input, False, 23, 3, "", DataRowVersion.Proposed, DateTime.Now))
                 .Parameters.Add(New SqlParameter("@jamtrans", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, Format(Now, "HH:mm")))
-                .Parameters.Add(New SqlParameter("@kdruanglayan", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, noRuang))
+                .Parameters.Add(New SqlParameter("@kdruanglayan", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, kdPmedisfarmasi))
                 ' @kdpoli receives the strPoliReg result, not the registration number itself.
                 .Parameters.Add(New SqlParameter("@kdpoli", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, noReg))
                 .Parameters.Add(New SqlParameter("@kddokter", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kddokter))
