@@ -181,7 +181,7 @@ Namespace BussinessRules
             ' The service code for the line comes from the lynrsprj setting in the FM_ group.
             Dim lynRsp As String = sV.GetValue("lynrsprj", "FM_")
 
-            Dim itemCito As Decimal
+            Dim tInstansi As Decimal
             Dim svRs As New SetVar
             Dim costShare As Decimal
 
@@ -196,17 +196,17 @@ Namespace BussinessRules
                         ' For this payment type the patient is charged the whole drug total and
                         ' the payer nothing. The price-difference total goes into neither share.
                         costShare = komptr1 - komptr1Sl
-                        itemCito = 0
+                        tInstansi = 0
                     Else
                         ' For any other payment type, the patient pays the price-difference total
                         ' and the payer pays the drug total. If both totals are zero or below, no
                         ' branch matches and both shares keep their default of 0.
                         If (komptr1 > 0 And KomptrSl = 0) Then
                             costShare = KomptrSl
-                            itemCito = komptr1 - komptr1Sl
+                            tInstansi = komptr1 - komptr1Sl
                         ElseIf komptr1 = 0 And KomptrSl > 0 Then
                             costShare = KomptrSl - komptr1Sl
-                            itemCito = komptr1
+                            tInstansi = komptr1
                         ElseIf komptr1 > 0 And KomptrSl > 0 Then
                             Dim hasil As Decimal = 0
                             Dim ods As Decimal = 0
@@ -219,7 +219,7 @@ Namespace BussinessRules
                             ods = (komptr1 / hasil) * komptr1Sl
                             mds = (KomptrSl / hasil) * komptr1Sl
                             costShare = KomptrSl - mds
-                            itemCito = komptr1 - ods
+                            tInstansi = komptr1 - ods
                         End If
                     End If
 
@@ -227,7 +227,7 @@ Namespace BussinessRules
                     ' With no registration row the line is still written with its totals, but both
                     ' shares are 0.
                     costShare = 0
-                    itemCito = 0
+                    tInstansi = 0
                 End If
                 .Dispose()
                 reg = Nothing
@@ -295,9 +295,9 @@ Namespace BussinessRules
                 .Parameters.Add(New SqlParameter("@usrinsert", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _updater))
                 .Parameters.Add(New SqlParameter("@piutinst", SqlDbType.Bit, 1, ParameterDirection.Input, False, 1, 0, "", DataRowVersion.Proposed, False))
                 .Parameters.Add(New SqlParameter("@kdcharge", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, ""))
-                ' costShare is sent as the patient share and itemCito as the payer share.
+                ' costShare is sent as the patient share and tInstansi as the payer share.
                 .Parameters.Add(New SqlParameter("@tpasien", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, costShare))
-                .Parameters.Add(New SqlParameter("@tinstansi", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, itemCito))
+                .Parameters.Add(New SqlParameter("@tinstansi", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, tInstansi))
                 .Parameters.Add(New SqlParameter("@hasil", SqlDbType.Text, 16, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, ""))
                 .Parameters.Add(New SqlParameter("@nofoto", SqlDbType.NVarChar, 50, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, ""))
                 .ExecuteNonQuery()
