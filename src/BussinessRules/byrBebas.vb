@@ -336,7 +336,7 @@ Namespace BussinessRules
             Dim Trans As SqlTransaction
             Dim issucces As Boolean = False
             ' True is sent as @bbayar, so the history row is flagged as paid.
-            Dim kembalian As Boolean = True
+            Dim bBayar As Boolean = True
 
             Dim cmdInsert As SqlCommand
             Dim cmdUpdate As SqlCommand = New SqlCommand
@@ -346,7 +346,7 @@ Namespace BussinessRules
                 .CommandType = CommandType.StoredProcedure
                 .Parameters.Add(New SqlParameter("@skdresep", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _kdresep))
                 .Parameters.Add(New SqlParameter("@snoresep", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _noresep))
-                .Parameters.Add(New SqlParameter("@bbayar", SqlDbType.Bit, 1, ParameterDirection.Input, False, CType(1, Byte), CType(0, Byte), "", DataRowVersion.Proposed, New SqlBoolean(kembalian)))
+                .Parameters.Add(New SqlParameter("@bbayar", SqlDbType.Bit, 1, ParameterDirection.Input, False, CType(1, Byte), CType(0, Byte), "", DataRowVersion.Proposed, New SqlBoolean(bBayar)))
 
                 .Parameters.Add(New SqlParameter("@dalupdate1", SqlDbType.DateTime, 8, ParameterDirection.Input, False, CType(23, Byte), CType(3, Byte), "", DataRowVersion.Proposed, _lupdate))
                 .Parameters.Add(New SqlParameter("@supdater", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _updater))
@@ -481,9 +481,9 @@ Namespace BussinessRules
             Dim mcn As New SqlConnection(ConnectionString)
             Dim Trans As SqlTransaction
             Dim issucces As Boolean = False
-            ' kembalian stays False here, so @bbayar clears the paid flag on the prescription
+            ' bBayar stays False here, so @bbayar clears the paid flag on the prescription
             ' history as part of the void.
-            Dim kembalian As Boolean = False
+            Dim bBayar As Boolean = False
             Dim cetak As Boolean = False
 
             Dim cmdInsert As SqlCommand
@@ -519,7 +519,7 @@ Namespace BussinessRules
                 .CommandType = CommandType.StoredProcedure
                 .Parameters.Add(New SqlParameter("@skdresep", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _kdresep))
                 .Parameters.Add(New SqlParameter("@snoresep", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _noresep))
-                .Parameters.Add(New SqlParameter("@bbayar", SqlDbType.Bit, 1, ParameterDirection.Input, False, CType(1, Byte), CType(0, Byte), "", DataRowVersion.Proposed, New SqlBoolean(kembalian)))
+                .Parameters.Add(New SqlParameter("@bbayar", SqlDbType.Bit, 1, ParameterDirection.Input, False, CType(1, Byte), CType(0, Byte), "", DataRowVersion.Proposed, New SqlBoolean(bBayar)))
 
                 .Parameters.Add(New SqlParameter("@dalupdate1", SqlDbType.DateTime, 8, ParameterDirection.Input, False, CType(23, Byte), CType(3, Byte), "", DataRowVersion.Proposed, _lupdate))
                 .Parameters.Add(New SqlParameter("@supdater", SqlDbType.Char, 10, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, _updater))
