@@ -484,7 +484,7 @@ Namespace BussinessRules
             ' bBayar stays False here, so @bbayar clears the paid flag on the prescription
             ' history as part of the void.
             Dim bBayar As Boolean = False
-            Dim cetak As Boolean = False
+            Dim returExists As Boolean = False
 
             Dim cmdInsert As SqlCommand
             Dim cmdUpdate As SqlCommand = New SqlCommand
@@ -495,20 +495,20 @@ Namespace BussinessRules
             Select Case _kdresep.Value
                 ' The sale-type codes come from application settings, so each Case is compared
                 ' with the configured value at run time. Cases are tried in order and the first
-                ' match wins. A KdResep that matches none of them leaves cetak False, so the
+                ' match wins. A KdResep that matches none of them leaves returExists False, so the
                 ' return check is skipped and the void goes ahead.
                 Case DRAVANIX.Common.Methods.GetSettingParameter("jnjualrj", HisConfiguration.AppId)
-                    cetak = fReturnResepExists()
+                    returExists = fReturnResepExists()
                 Case DRAVANIX.Common.Methods.GetSettingParameter("jnjualri", HisConfiguration.AppId)
-                    cetak = fReturnResepRIExists()
+                    returExists = fReturnResepRIExists()
                 Case DRAVANIX.Common.Methods.GetSettingParameter("jnjualbbs", HisConfiguration.AppId), DRAVANIX.Common.Methods.GetSettingParameter("jnjualobb", HisConfiguration.AppId)
-                    cetak = fReturnResepBBSExists()
+                    returExists = fReturnResepBBSExists()
             End Select
 
             ' A posted return for this prescription blocks the void with an exception rather than
             ' a False result. Nothing has been written yet, so there is nothing to roll back.
             ' Callers must catch this separately from the False that a failed transaction returns.
-            If cetak Then
+            If returExists Then
                 Throw New Exception("Maaf, Kwitansi ini tidak bisa dibatalkan karena sudah ada Retur")
             End If
 
