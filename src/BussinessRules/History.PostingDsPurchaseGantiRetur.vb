@@ -304,13 +304,13 @@ Namespace BussinessRules
         End Sub
 
         Private Function IsRegRIOpen(ByVal regNo As String) As Boolean
-            Dim myBC As New resepri
-            With myBC
+            Dim objRegistrasiRI As New resepri
+            With objRegistrasiRI
                 .NoReg = New SqlTypes.SqlString(regNo)
             End With
             ' The registration counts as open when the lookup returns at least one row for regNo.
             ' No row means closed.
-            Return myBC.GetPatientRIDataByNoreg(regNo).Rows.Count > 0
+            Return objRegistrasiRI.GetPatientRIDataByNoreg(regNo).Rows.Count > 0
         End Function
 
     End Class
