@@ -798,7 +798,7 @@ Namespace BussinessRules
         ''' </summary>
         Public Function IsFMBebasPosting(ByVal noresep As String) As Boolean
             Dim SQLquery As SqlCommand = New SqlCommand
-            Dim ecDt As New DataTable("IsPosting")
+            Dim cmdSqlDt As New DataTable("IsPosting")
 
             SQLquery.CommandType = CommandType.Text
 
@@ -810,9 +810,9 @@ Namespace BussinessRules
             Try
                 _mainConnection.Open()
                 Dim da As New SqlDataAdapter(SQLquery)
-                da.Fill(ecDt)
+                da.Fill(cmdSqlDt)
 
-                If ecDt.Rows.Count > 0 Then
+                If cmdSqlDt.Rows.Count > 0 Then
                     Return True
                 Else
                     Return False
@@ -822,7 +822,7 @@ Namespace BussinessRules
                 DRAVANIX.Common.ExceptionManager.Publish(ex)
             Finally
                 SQLquery.Dispose()
-                ecDt.Dispose()
+                cmdSqlDt.Dispose()
                 _mainConnection.Close()
             End Try
         End Function
@@ -832,7 +832,7 @@ Namespace BussinessRules
         ''' </summary>
         Public Function IsFMRIPosting(ByVal noresep As String) As Boolean
             Dim SQLquery As SqlCommand = New SqlCommand
-            Dim ecDt As New DataTable("IsPosting")
+            Dim cmdSqlDt As New DataTable("IsPosting")
 
             SQLquery.CommandType = CommandType.Text
 
@@ -844,9 +844,9 @@ Namespace BussinessRules
             Try
                 _mainConnection.Open()
                 Dim da As New SqlDataAdapter(SQLquery)
-                da.Fill(ecDt)
+                da.Fill(cmdSqlDt)
 
-                If ecDt.Rows.Count > 0 Then
+                If cmdSqlDt.Rows.Count > 0 Then
                     Return True
                 Else
                     Return False
@@ -856,7 +856,7 @@ Namespace BussinessRules
                 DRAVANIX.Common.ExceptionManager.Publish(ex)
             Finally
                 SQLquery.Dispose()
-                ecDt.Dispose()
+                cmdSqlDt.Dispose()
                 _mainConnection.Close()
             End Try
         End Function
