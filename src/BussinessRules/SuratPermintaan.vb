@@ -181,11 +181,11 @@ NoMatriks:
                     If Trim(obarang.tender.Value) = Methods.GetSettingParameter("fldtender", HisConfiguration.AppId) Then
                         fdiskonpc = obarang.discTender.Value
                     Else
-                        Dim odskd As New diskonSupplier
-                        odskd.KdSupplier = skdsupplier
-                        odskd.KdBarang = kdbarang
-                        If odskd.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
-                            fdiskonpc = odskd.Diskon.Value
+                        Dim discSupp As New diskonSupplier
+                        discSupp.KdSupplier = skdsupplier
+                        discSupp.KdBarang = kdbarang
+                        If discSupp.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
+                            fdiskonpc = discSupp.Diskon.Value
                         Else
                             fdiskonpc = obarang.Discount.Value
                         End If
@@ -340,11 +340,11 @@ NoMatriks:
                     If Trim(obarang.tender.Value) = Methods.GetSettingParameter("fldtender", HisConfiguration.AppId) Then
                         fdiskonpc = obarang.discTender.Value
                     Else
-                        Dim odskd As New diskonSupplier
-                        odskd.KdSupplier = skdsupplier
-                        odskd.KdBarang = kdbarang
-                        If odskd.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
-                            fdiskonpc = odskd.Diskon.Value
+                        Dim discSupp As New diskonSupplier
+                        discSupp.KdSupplier = skdsupplier
+                        discSupp.KdBarang = kdbarang
+                        If discSupp.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
+                            fdiskonpc = discSupp.Diskon.Value
                         Else
                             fdiskonpc = obarang.Discount.Value
                         End If
