@@ -80,7 +80,7 @@ Namespace BussinessRules
             Dim dtSaldoByGudangLokasi As DataTable
             Dim totalDistribusi As Double
             Dim namaBarang As String
-            Dim dsHBrta As DataTable
+            Dim dtDtPurchase As DataTable
             Dim saldoAfter, qty, saldoBefore As Double
 
             With cmdUpdate
@@ -118,10 +118,10 @@ Namespace BussinessRules
             End With
             cnPosting.Open()
 
-            dsHBrta = New DataTable("fm_dspurchasedt")
+            dtDtPurchase = New DataTable("fm_dspurchasedt")
             da = New SqlClient.SqlDataAdapter(cmdDtPurchase)
-            da.Fill(dsHBrta)
-            Dim ListDtPurchase As DataRow() = dsHBrta.Select()
+            da.Fill(dtDtPurchase)
+            Dim ListDtPurchase As DataRow() = dtDtPurchase.Select()
             Dim i As Integer
             i = 1
             If ListDtPurchase.Length > 0 Then
