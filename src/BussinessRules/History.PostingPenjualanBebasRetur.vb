@@ -235,8 +235,8 @@ Partial Public Class History
             End If
 
             'insert kas bantu bebas
-            Dim sqlcomInsPxs As New SqlCommand
-            With sqlcomInsPxs
+            Dim sqlcomInsKBBS As New SqlCommand
+            With sqlcomInsKBBS
                 .CommandText = strInsertKBBS.ToString
                 .CommandType = CommandType.StoredProcedure
                 .Connection = conn
