@@ -198,9 +198,9 @@ Public Class reorderDistribusi
             _mainConnection.Open()
             MyDA.Fill(MyTable)
             Return MyTable
-        Catch obe As Exception
+        Catch ex As Exception
             'Bila ada error, lempar pesan error
-            ExceptionManager.Publish(obe)
+            ExceptionManager.Publish(ex)
         Finally
             _mainConnection.Close()
             MyComm.Dispose()
@@ -228,9 +228,9 @@ Public Class reorderDistribusi
             _mainConnection.Open()
             MyDA.Fill(MyTable)
             Return MyTable
-        Catch obe As Exception
+        Catch ex As Exception
             'Bila ada error, lempar pesan error
-            ExceptionManager.Publish(obe)
+            ExceptionManager.Publish(ex)
         Finally
             _mainConnection.Close()
             MyComm.Dispose()
@@ -259,9 +259,9 @@ Public Class reorderDistribusi
             _mainConnection.Open()
             MyDA.Fill(MyTable)
             Return MyTable
-        Catch obe As Exception
+        Catch ex As Exception
             'Bila ada error, lempar pesan error
-            ExceptionManager.Publish(obe)
+            ExceptionManager.Publish(ex)
         Finally
             _mainConnection.Close()
             MyComm.Dispose()
@@ -288,9 +288,9 @@ Public Class reorderDistribusi
             _mainConnection.Open()
             MyDA.Fill(MyTable)
             Return MyTable
-        Catch obe As Exception
+        Catch ex As Exception
             'Bila ada error, lempar pesan error
-            ExceptionManager.Publish(obe)
+            ExceptionManager.Publish(ex)
         Finally
             _mainConnection.Close()
             MyComm.Dispose()
