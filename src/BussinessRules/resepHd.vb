@@ -594,22 +594,22 @@ Public Class resepHd
     End Function
 
     Public Function Isterimapostingresep(Noresep As String) As Boolean
-        Dim CmdRM As New SqlCommand
+        Dim CmdHdResep As New SqlCommand
         Dim nTable As New DataTable("fm_hdresep")
         Dim nAdapter As SqlDataAdapter
         ' This local shadows the class field _posting, so the value read here never changes the
         ' Posting property. It stays False when the procedure returns no row.
         Dim _posting As Boolean
-        CmdRM.CommandText = "ispostingreseprj"
-        CmdRM.CommandType = CommandType.StoredProcedure
+        CmdHdResep.CommandText = "ispostingreseprj"
+        CmdHdResep.CommandType = CommandType.StoredProcedure
 
-        nAdapter = New SqlDataAdapter(CmdRM)
-        CmdRM.Connection = _mainConnection
+        nAdapter = New SqlDataAdapter(CmdHdResep)
+        CmdHdResep.Connection = _mainConnection
 
         Try
             ' This uses the argument, not the Noresep property, so the object's own fields play no
             ' part.
-            CmdRM.Parameters.Add(New SqlParameter("@noresep", SqlDbType.Char, 15, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, Noresep))
+            CmdHdResep.Parameters.Add(New SqlParameter("@noresep", SqlDbType.Char, 15, ParameterDirection.Input, False, CType(0, Byte), CType(0, Byte), "", DataRowVersion.Proposed, Noresep))
             _mainConnection.Open()
             nAdapter.Fill(nTable)
             If nTable.Rows.Count > 0 Then
@@ -622,7 +622,7 @@ Public Class resepHd
             ExceptionManager.Publish(ex)
         Finally
             _mainConnection.Close()
-            CmdRM.Dispose()
+            CmdHdResep.Dispose()
             nAdapter.Dispose()
         End Try
     End Function
