@@ -246,8 +246,8 @@ Namespace BussinessRules
                             ' The leading 0 in "0#####" pads to six digits, so 1 becomes "000001".
                             newNoTrans = "PR" & Format(tglTrans, "yy") & Format(1, "0#####")
                         End If
-                        Dim fid As New SqlString(newNoTrans)
-                        Return fid
+                        Dim oRet As New SqlString(newNoTrans)
+                        Return oRet
                     End If
                 Catch ex As Exception
                     ExceptionManager.Publish(ex)
