@@ -21,7 +21,7 @@ Namespace BussinessRules.RawatDarurat
             If bayarRow.Rows.Count = 0 Then Return False
 
             Dim returnValue As Boolean
-            Dim fsTran As SqlTransaction
+            Dim trans As SqlTransaction
             Dim ocon As SqlConnection = New SqlConnection(ConnectionString)
 
             'Get New Number
@@ -49,7 +49,7 @@ Namespace BussinessRules.RawatDarurat
             Try
 
 
-                fsTran = ocon.BeginTransaction()
+                trans = ocon.BeginTransaction()
 
                 Dim i As Integer = 0
                 Dim cmd As SqlCommand
@@ -65,7 +65,7 @@ Namespace BussinessRules.RawatDarurat
                             .CommandText = strParam.ToString
                             .CommandType = CommandType.StoredProcedure
                             .Connection = ocon
-                            .Transaction = fsTran
+                            .Transaction = trans
                         End With
 
                         ' Each column is cast straight from the row. A DBNull or a missing column
@@ -186,7 +186,7 @@ Namespace BussinessRules.RawatDarurat
                             .CommandText = strParamUp.ToString
                             .CommandType = CommandType.StoredProcedure
                             .Connection = ocon
-                            .Transaction = fsTran
+                            .Transaction = trans
                         End With
 
                         Dim counter As Decimal = .Rows(i).Item("counter")
@@ -208,14 +208,14 @@ Namespace BussinessRules.RawatDarurat
 
                 ' The commit comes only after both loops finish, so payments and paid flags are
                 ' saved together or not at all.
-                fsTran.Commit()
+                trans.Commit()
 
                 returnValue = True
 
             Catch ex As Exception
                 ' The error is published but not rethrown, so a failure shows up to the caller
                 ' only as False.
-                fsTran.Rollback()
+                trans.Rollback()
                 ExceptionManager.Publish(ex)
             Finally
                 ' These run whether the method succeeds or fails. Setting the parameters to
