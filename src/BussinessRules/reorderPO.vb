@@ -64,7 +64,7 @@ Public Class reorderPO
         Dim _sup As SqlString
         ' Kode pesanan baru
         Dim objHD As SqlString
-        Dim _ppn As supplier
+        Dim oSupplier As supplier
         Dim objSV As SetVar
         Dim _mataUang, _deletePO As String
 
@@ -108,13 +108,13 @@ Public Class reorderPO
             _tglExpired = New SqlDateTime(tglTrans)
 
             'cek apakah ppn
-            _ppn = New supplier
-            _ppn.KdSupplier = _kdSupp
+            oSupplier = New supplier
+            oSupplier.KdSupplier = _kdSupp
             ' SelectOne fills the supplier object's properties; the PPN flag is read from them
             ' afterwards.
-            Dim ds1 As DataTable = _ppn.SelectOne()
+            Dim ds1 As DataTable = oSupplier.SelectOne()
             ' The supplier's PPN flag is sent with the header and repeated on every detail line.
-            _bppn = _ppn.Ppn
+            _bppn = oSupplier.Ppn
 
             If _bppn.Value = True Then
                 _fppn = New SqlDouble(HisConfiguration.SetVar_PPn)
@@ -122,8 +122,8 @@ Public Class reorderPO
                 _fppn = New SqlDouble(0)
             End If
 
-            _ppn.Dispose()
-            _ppn = Nothing
+            oSupplier.Dispose()
+            oSupplier = Nothing
 
             _bposting = New SqlBoolean(False)
             _dal = New SqlDateTime(Date.Now)
