@@ -112,16 +112,16 @@ Namespace BussinessRules.RawatDarurat
             Dim _pembulatan As Decimal
 
             'Tambahan Deposit
-            Dim CmdPBI As SqlCommand
+            Dim cmdDepositInsert As SqlCommand
 
             ' ****************  RAWATDARURAT   ****************
             SQLStatement = New StringBuilder
             SQLStatement.Append("sprd_bayar_Insert")
 
             'TDeposit
-            Dim SQLChargesStatusI As StringBuilder = New StringBuilder
+            Dim strSQL_DepositInsert As StringBuilder = New StringBuilder
             ' Used only when the payment row carries a deposit movement.
-            SQLChargesStatusI.Append("sprd_Deposit_Insert")
+            strSQL_DepositInsert.Append("sprd_Deposit_Insert")
 
             'RD    ---- Rawat Darurat ----
 
@@ -313,9 +313,9 @@ Namespace BussinessRules.RawatDarurat
                             ' deposit. When both amounts are zero or negative, the step is
                             ' skipped. The row is linked to the payment through the same payment
                             ' number and date.
-                            CmdPBI = New SqlCommand
-                            With CmdPBI
-                                .CommandText = SQLChargesStatusI.ToString
+                            cmdDepositInsert = New SqlCommand
+                            With cmdDepositInsert
+                                .CommandText = strSQL_DepositInsert.ToString
                                 .CommandType = CommandType.StoredProcedure
                                 .Connection = objConnection
                                 .Transaction = objTrans
