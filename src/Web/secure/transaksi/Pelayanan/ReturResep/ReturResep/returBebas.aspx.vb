@@ -168,8 +168,8 @@ Partial Class returBebas
 #End Region
 
     Private Sub btnAddNewRow_Click(sender As Object, e As EventArgs) Handles btnAddNewRow.Click
-        Dim jjum As Double
-        Dim jres As Double
+        Dim JumlahRetur As Double
+        Dim QtyResep As Double
         Me.Page.Validate()
         If Not Me.Page.IsValid Then
             Exit Sub
@@ -177,10 +177,10 @@ Partial Class returBebas
         If Len(Trim(txtCounter.Text)) > 0 Then
             _CekQtyResep(Trim(txtCounter.Text))
 
-            jjum = CType(AddNewRow_txtJumlahObat.Text, Double)
-            jres = CType(AddNewRow_QtyResep.Text, Double)
-            If jjum > jres Then
-                Throw New Exception("Jumlah Retur melebihi jumlah penjualan (" & jres & ") !")
+            JumlahRetur = CType(AddNewRow_txtJumlahObat.Text, Double)
+            QtyResep = CType(AddNewRow_QtyResep.Text, Double)
+            If JumlahRetur > QtyResep Then
+                Throw New Exception("Jumlah Retur melebihi jumlah penjualan (" & QtyResep & ") !")
             End If
         End If
 
