@@ -44,8 +44,8 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                 CommonFunction.ShowPanel(Me.panelReturAddNewRow, False)
                 CommonFunction.ShowPanel(Me.panelSalinRetur, False)
 
-                Dim intshare As Boolean = ReadQueryString()
-                If intshare = True Then
+                Dim hasQueryString As Boolean = ReadQueryString()
+                If hasQueryString = True Then
                     Exit Sub
                 Else
                     Call prepareScreen()
