@@ -508,17 +508,17 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
             End With
         End Sub
         Private Sub mdlToolbar_commandBarClick(ByVal sender As Object, ByVal e As CSSToolbarItem) Handles CSSToolbar.CSSToolbarItemClick
-            Dim oTRSdudahposting As supplier
+            Dim oSupplier As supplier
             Select Case e
 
                 Case CSSToolbarItem.tidApprove
-                    oTRSdudahposting = New supplier
-                    With oTRSdudahposting
+                    oSupplier = New supplier
+                    With oSupplier
                         .KdSupplier = Me.txtKodeSupplier.Text.Trim
                         If (.SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0) Then Me._minimumPemesanan = .minimumPemesanan.Value
                     End With
-                    oTRSdudahposting.Dispose()
-                    oTRSdudahposting = Nothing
+                    oSupplier.Dispose()
+                    oSupplier = Nothing
 
                     If CType(Me.lblTotalAftPPn.Text.Trim, Decimal) < _minimumPemesanan Then
                         CommonFunction.MsgBox(Me, "Saldo Nilai Pemesanan: " + (lblTotalAftPPn.Text.Trim) + " tidak boleh kurang dari Nilai Minimum Pemesanan: " + Format(_minimumPemesanan, "#,##0.00"))
