@@ -133,16 +133,16 @@ Partial Class ResepRi2
         Dim resepRi As New ResepRiDt()
         With resepRi
             Dim id As Boolean = False
-            Dim zcekTentuKoneksi As Boolean = False
+            Dim bExist As Boolean = False
             Dim iCode As String = ""
             .Noresep = Trim(txtNoResep.Text)
 
             If Len(Trim(txtCounter.Text)) = 0 Then
-                zcekTentuKoneksi = False
+                bExist = False
             Else
                 .Noresep = Trim(txtNoResep.Text)
                 .Counter = New SqlTypes.SqlGuid(Trim(txtCounter.Text))
-                zcekTentuKoneksi = (.SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0)
+                bExist = (.SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0)
             End If
 
             .Noresep = Trim(txtNoResep.Text)
@@ -201,7 +201,7 @@ Partial Class ResepRi2
             .Jumlah = Trim(AddNewRow_txtTotal.Text)
             .Cito = CType(AddNewRow_chkCito.Checked, Boolean)
             .Diskon = (.Hasil.Value * (.Hargajual.Value + .Selisih.Value)) * .DiskonPc.Value / 100
-            If zcekTentuKoneksi = True Then
+            If bExist = True Then
                 .Counter = New SqlTypes.SqlGuid(txtCounter.Text)
                 id = .Update()
                 CommonFunction.ShowPanel(PanelROPAddNewRow, False)
