@@ -392,18 +392,18 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
 
         Private Sub _SaveNocm()
 
-            Dim nocm As Boolean
+            Dim isDataPatientRIExist As Boolean
             Dim objPsnri As New BussinessRules.pasienri
-            nocm = False
+            isDataPatientRIExist = False
             With objPsnri
                 .nocm = Trim(lblNoRm.Text)
 
                 ' This is an upsert keyed by the medical record number: an existing record is
                 ' updated, otherwise one is inserted.
                 If .SelectOne(BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
-                    nocm = True
+                    isDataPatientRIExist = True
                 Else
-                    nocm = False
+                    isDataPatientRIExist = False
                 End If
 
                 .nama = Trim(lbtnNamaPasien.Text)
@@ -426,7 +426,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                 ' to display it.
                 .tgllahir = CommonFunction.CDate(lbtnTglLahir.Text, "dd-MM-yyyy")
 
-                If nocm = True Then
+                If isDataPatientRIExist = True Then
                     .Update()
                 Else
                     .Insert()
