@@ -296,7 +296,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
         End Sub
         Private Sub _SaveNocm()
             Dim hp As New pasienrj
-            Dim obj As Boolean = False
+            Dim isDataPatientExist As Boolean = False
             Try
             With hp
                 .nocm = Trim(lblNoRm.Text)
@@ -305,7 +305,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
                 .tahun = Trim(Year(CommonFunction.CDate(txtTglReg.Text, "dd-MM-yyyy")))
                 ' The existence check runs before the fields are assigned. SelectOne loads the row
                 ' into these properties, so the page values written afterwards are the ones saved.
-                obj = .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0
+                isDataPatientExist = .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0
                 .nama = Trim(lbtnNamaPasien.Text)
                 ' The name label already holds nama and marga joined by _OpenNocm. Storing marga
                 ' empty keeps it from being appended a second time on the next load.
@@ -324,7 +324,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
                 .notelp = lblTelp.Text
                 .tgllahir = CommonFunction.CDate(lbtnTglLahir.Text, "dd-MM-yyyy")
                 ' Update when a row for this number and year exists, otherwise Insert.
-                If obj Then
+                If isDataPatientExist Then
                     .Update()
                 Else
                     .Insert()
