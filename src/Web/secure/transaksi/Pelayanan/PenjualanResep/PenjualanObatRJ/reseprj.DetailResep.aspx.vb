@@ -219,7 +219,7 @@ Partial Public Class reseprj
         Dim fTotalHargaOriginal As Double = 0.0
         Dim fTotalHargaSelisih As Double = 0.0
         Dim fTotalHargaJual As Double = 0
-        Dim fTotalHargaJualielisih As Double = 0
+        Dim fTotalHargaJualSelisih As Double = 0
         Dim fhasil As Double = 0
         Dim fHrgjual As Decimal = 0
         Dim fUpselisih As Decimal = 0
@@ -263,7 +263,7 @@ Partial Public Class reseprj
                 fTotalHargaSelisih = CommonFunction.pbulat((fhasil * CDbl(fUpselisih) * (1 - (fDiskonPrc / 100))), 50)
 
                 fTotalHargaJual += fTotalHargaOriginal
-                fTotalHargaJualielisih += fTotalHargaSelisih
+                fTotalHargaJualSelisih += fTotalHargaSelisih
 
                 ' Subtotal includes the difference part, but lblTotal sums only the original part.
                 ' The differences are totalled separately in lblTotalSelisih.
@@ -271,7 +271,7 @@ Partial Public Class reseprj
             Next i
         End If
         lblTotal.Text = Format(fTotalHargaJual, "#,##0.00")
-        lblTotalSelisih.Text = Format(fTotalHargaJualielisih, "#,##0.00")
+        lblTotalSelisih.Text = Format(fTotalHargaJualSelisih, "#,##0.00")
         gridResep.DataSource = oDTViews.DefaultView()
         gridResep.DataBind()
         ' The view kept in session carries the computed subtotal column.
