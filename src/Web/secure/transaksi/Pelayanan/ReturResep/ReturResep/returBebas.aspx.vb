@@ -94,10 +94,10 @@ Partial Class returBebas
                     _Open(BussinessRules.DRAVANIXRecStatus.CurrentRecord)
                     Exit Sub
                 End If
-                Dim cds1 As Label = CType(e.Item.FindControl("_lblKodeItem"), Label)
+                Dim lblKodeItem As Label = CType(e.Item.FindControl("_lblKodeItem"), Label)
                 txtCounter.Text = CType(gridReturResep.DataKeys(e.Item.ItemIndex), Guid).ToString()
-                If Not cds1 Is Nothing Then
-                    _deleteRetur(cds1.Text)
+                If Not lblKodeItem Is Nothing Then
+                    _deleteRetur(lblKodeItem.Text)
                 End If
 
             Case "Edit"
