@@ -124,11 +124,11 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
         End Sub
 
         Private Sub _openSupplier(ByVal recStatus As BussinessRules.DRAVANIXRecStatus)
-            Dim spId = New BussinessRules.supplier
+            Dim oSupplier = New BussinessRules.supplier
 
-            With spId
+            With oSupplier
                 .KdSupplier = txtKodeSupplier.Text
-                If spId.SelectOne(BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
+                If oSupplier.SelectOne(BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
                     ' chkPPn follows the supplier's Ppn flag. An unknown supplier unchecks it and
                     ' the info label reads undefined.
                     chkPPn.Checked = .Ppn.Value
@@ -152,8 +152,8 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
                     lblContact.Text = String.Empty
                 End If
             End With
-            spId.Dispose()
-            spId = Nothing
+            oSupplier.Dispose()
+            oSupplier = Nothing
         End Sub
 
         Private Sub loadSatuanItem(ByVal recStatus As BussinessRules.DRAVANIXRecStatus)
