@@ -673,16 +673,16 @@ Public Class returResep
         ' Detail rows are removed before their header.
         _deleteAllRetur()
 
-        Dim oRB As New returResepHD
-        With oRB
+        Dim oHd As New returResepHD
+        With oHd
             .Nobukti = New SqlString(Trim(txtNoBukti.Text))
             ' The screen is cleared only when the header delete reports success.
             If .Delete Then
                 prepareScreen()
             End If
         End With
-        oRB.Dispose()
-        oRB = Nothing
+        oHd.Dispose()
+        oHd = Nothing
 
     End Sub
     '   EndDelete Data Functions
