@@ -101,8 +101,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
 
 #Region "SetStandarDatafield"
         Private Function GetSatuanFromSTDFIELDDT(ByVal kdUser As SqlString) As String
-            Dim stdada As New DRAVANIX.BussinessRules.StdfieldDT()
-            With stdada
+            Dim ostd As New DRAVANIX.BussinessRules.StdfieldDT()
+            With ostd
                 .KdField = New SqlString("SATUAN")
                 .KdUser = kdUser
                 .SelectOne(DRAVANIXRecStatus.CurrentRecord)
@@ -114,8 +114,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
         End Function
 
         Private Function GetSatKadarFromSTDFIELDDT(ByVal kdUser As SqlString) As String
-            Dim stdada As New DRAVANIX.BussinessRules.StdfieldDT()
-            With stdada
+            Dim ostd As New DRAVANIX.BussinessRules.StdfieldDT()
+            With ostd
                 .KdField = New SqlString("SATKADAR")
                 .KdUser = kdUser
                 .SelectOne(DRAVANIXRecStatus.CurrentRecord)
