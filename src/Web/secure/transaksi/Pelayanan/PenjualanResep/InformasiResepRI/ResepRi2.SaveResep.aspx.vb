@@ -25,17 +25,17 @@ Partial Class ResepRi2
             Exit Sub
         End If
 
-        Dim zcekResepRI As Boolean = False
+        Dim blnIsUpdate As Boolean = False
         Dim strNoResep As String = ""
         Dim NoBuktiResep As String = ""
         Dim Couner As Integer = 1
         Dim var As New SetVar
         Dim resepRi As New ResepRiHd()
         With resepRi
-            zcekResepRI = False
+            blnIsUpdate = False
             .Noresep = Trim(txtNoResep.Text)
             If .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
-                zcekResepRI = True
+                blnIsUpdate = True
             End If
             If Len(Trim(txtNoResep.Text)) = 0 Then
                 Dim resepRi2 As New ResepRiHd()
@@ -80,7 +80,7 @@ Partial Class ResepRi2
             .nocm = lblNoRm.Text
 
 
-            If zcekResepRI Then
+            If blnIsUpdate Then
                 .Update()
             Else
                 .Insert()
