@@ -80,7 +80,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
 
             Dim totharga As Double
             Dim tot As Double
-            Dim tes As String
+            Dim totformat As String
             Dim y As Decimal
             Dim potong As Double
             Dim kadar As Double
@@ -136,12 +136,12 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
                         tot = 0
                         If AddNewRow_rbtnSatuan.Checked Then
                             tot = Pecahan * jumlahr
-                            tes = Format(tot, "#,##0.00")
-                            Satuan = "0" & Right(tes.Trim, 3)
-                            ' Splits the two-decimal total into whole and fraction: for 2.5, tes
+                            totformat = Format(tot, "#,##0.00")
+                            Satuan = "0" & Right(totformat.Trim, 3)
+                            ' Splits the two-decimal total into whole and fraction: for 2.5, totformat
                             ' is "2.50", the last three characters give Satuan "0.50", y is 2 and
                             ' the lookup key pjh is 0.50.
-                            y = CType(tes, Decimal) - CType(Satuan, Decimal)
+                            y = CType(totformat, Decimal) - CType(Satuan, Decimal)
                             pjh = CType(Satuan, Decimal)
                             Dim brKonversi As New BussinessRules.KonversiPotongStock
                             With brKonversi
@@ -163,10 +163,10 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
                             ' the item strength; CekSatuan disables this option when Kadar is 0 or
                             ' the strength unit is blank.
                             tot = Pecahan * jumlahr / kadar
-                            tes = Format(tot, "#,##0.00")
+                            totformat = Format(tot, "#,##0.00")
                             ' Same split as unit mode, applied to the dose converted to units.
-                            KadarSisa = "0" & Right(tes.Trim, 3)
-                            y = CType(tes, Decimal) - CType(KadarSisa, Decimal)
+                            KadarSisa = "0" & Right(totformat.Trim, 3)
+                            y = CType(totformat, Decimal) - CType(KadarSisa, Decimal)
                             pjh = CType(KadarSisa, Decimal)
                             Dim brKonversi As New BussinessRules.KonversiPotongStock
                             With brKonversi
