@@ -81,7 +81,7 @@ Public Class InformasiHarga
             ' into 11,000.
             Dim ppnjual As Double = Convert.ToDouble(DRAVANIX.Common.Methods.GetSettingParameter("ppnjual", DRAVANIX.Common.HisConfiguration.AppId))
             Dim hppv_Ppn As Double = 0
-            Dim headerMount As Double = 0
+            Dim hargaJual As Double = 0
 
             Do While i <= dtrItem.Length
                 kode = CStr(dtrItem(i - 1).Item("kode"))
@@ -91,7 +91,7 @@ Public Class InformasiHarga
                 ' use hppv_Ppn, not this cell.
                 dtrItem(i - 1).Item("hna+ppn") = Format(hppv_Ppn, "#,##0.00")
 
-                headerMount = 0
+                hargaJual = 0
                 Dim oItemBaru As New BussinessRules.inventoryItem
                 With oItemBaru
                     .KdBarang = Trim(kode)
@@ -105,12 +105,12 @@ Public Class InformasiHarga
                             If .Markup.Value = 0 Then
 
                                 If Len(Trim(.Kdmarkup.Value)) = 0 Then
-                                    headerMount = hppv_Ppn * (1 + GetPctMarkUpFromMasterMarkUpBatasanHarga(Methods.GetSettingParameter("kdmktunai", HisConfiguration.AppId), hppv_Ppn) / 100)
+                                    hargaJual = hppv_Ppn * (1 + GetPctMarkUpFromMasterMarkUpBatasanHarga(Methods.GetSettingParameter("kdmktunai", HisConfiguration.AppId), hppv_Ppn) / 100)
 
                                 Else
                                     kodemarkupbaru = .Kdmarkup.Value.Trim
                                     ' A price outside every band of the code gets no markup.
-                                    headerMount = hppv_Ppn
+                                    hargaJual = hppv_Ppn
 
                                     Dim oMarkup As New BussinessRules.markupDt
                                     Dim dtb As DataTable
@@ -130,7 +130,7 @@ Public Class InformasiHarga
                                                 ' price.
                                                 If hppv_Ppn > CDbl(dtr(idx - 1).Item("min_")) And hppv_Ppn < CDbl(dtr(idx - 1).Item("max_")) Then
                                                     markupNilai = hppv_Ppn * CDbl(dtr(idx - 1).Item("markup")) / 100
-                                                    headerMount = hppv_Ppn + markupNilai
+                                                    hargaJual = hppv_Ppn + markupNilai
                                                 End If
 
                                                 idx = idx + 1
@@ -143,20 +143,20 @@ Public Class InformasiHarga
                             Else
                                 markupNilai = .Markup.Value
                                 ' For example, a markup of 20 on 11,000 gives 13,200.
-                                headerMount = hppv_Ppn * (1 + markupNilai / 100)
+                                hargaJual = hppv_Ppn * (1 + markupNilai / 100)
                             End If
                         Else
-                            headerMount = .Hrgjual.Value
+                            hargaJual = .Hrgjual.Value
                         End If
                     End If
                 End With
                 oItemBaru.Dispose()
                 oItemBaru = Nothing
-                dtrItem(i - 1).Item("Tunai") = Format(headerMount, "#,##0.00")
+                dtrItem(i - 1).Item("Tunai") = Format(hargaJual, "#,##0.00")
 
                 ' This repeats the cash rules for the credit price. The only difference is the
                 ' default band code, which comes from the kdmkhutang setting.
-                headerMount = 0
+                hargaJual = 0
                 Dim oItemBaruHutang As New BussinessRules.inventoryItem
                 With oItemBaruHutang
                     .KdBarang = Trim(kode)
@@ -167,12 +167,12 @@ Public Class InformasiHarga
                             If .Markup.Value = 0 Then
 
                                 If Len(Trim(.Kdmarkup.Value)) = 0 Then
-                                    headerMount = hppv_Ppn * (1 + GetPctMarkUpFromMasterMarkUpBatasanHarga(Methods.GetSettingParameter("kdmkhutang", HisConfiguration.AppId), hppv_Ppn) / 100)
+                                    hargaJual = hppv_Ppn * (1 + GetPctMarkUpFromMasterMarkUpBatasanHarga(Methods.GetSettingParameter("kdmkhutang", HisConfiguration.AppId), hppv_Ppn) / 100)
 
                                 Else
                                     kodemarkupbaru = .Kdmarkup.Value.Trim
                                     ' A price outside every band of the code gets no markup.
-                                    headerMount = hppv_Ppn
+                                    hargaJual = hppv_Ppn
 
                                     Dim oMarkup As New BussinessRules.markupDt
                                     Dim dtb As DataTable
@@ -189,7 +189,7 @@ Public Class InformasiHarga
                                             Do While idx <= dtr.Length
                                                 If hppv_Ppn > CDbl(dtr(idx - 1).Item("min_")) And hppv_Ppn < CDbl(dtr(idx - 1).Item("max_")) Then
                                                     markupNilai = hppv_Ppn * CDbl(dtr(idx - 1).Item("markup")) / 100
-                                                    headerMount = hppv_Ppn + markupNilai
+                                                    hargaJual = hppv_Ppn + markupNilai
                                                 End If
 
                                                 idx = idx + 1
@@ -201,16 +201,16 @@ Public Class InformasiHarga
                                 End If
                             Else
                                 markupNilai = .Markup.Value
-                                headerMount = hppv_Ppn * (1 + markupNilai / 100)
+                                hargaJual = hppv_Ppn * (1 + markupNilai / 100)
                             End If
                         Else
-                            headerMount = .Hrgjual.Value
+                            hargaJual = .Hrgjual.Value
                         End If
                     End If
                 End With
                 oItemBaruHutang.Dispose()
                 oItemBaruHutang = Nothing
-                dtrItem(i - 1).Item("Hutang") = Format(headerMount, "#,##0.00")
+                dtrItem(i - 1).Item("Hutang") = Format(hargaJual, "#,##0.00")
                 i = i + 1
             Loop
         End If
