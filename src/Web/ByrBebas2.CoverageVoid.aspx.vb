@@ -152,12 +152,12 @@ Partial Public Class byrBebas2
         With myBusRule
             .NoBayar = Trim(txtNobayar.Text)
             .Noresep = Trim(txtNoResep.Text)
-            Dim objType As DataTable = myBusRule.SelectByNoResepNotVoid
+            Dim dtByr As DataTable = myBusRule.SelectByNoResepNotVoid
             ' Voiding runs when at least one non-voided payment exists. Every one of them is
             ' voided, not just the payment shown.
-            If objType.Rows.Count > 0 Then
-                If objType.Rows.Count > 0 Then
-                    For Each myByrNontunaiDetailRows In objType.Rows
+            If dtByr.Rows.Count > 0 Then
+                If dtByr.Rows.Count > 0 Then
+                    For Each myByrNontunaiDetailRows In dtByr.Rows
                         ' NoBayar is repointed per row so SelectOne loads that payment. After the
                         ' loop it holds the last row's number.
                         .NoBayar = CType(myByrNontunaiDetailRows("nobayar"), String)
