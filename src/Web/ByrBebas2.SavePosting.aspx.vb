@@ -279,13 +279,13 @@ Partial Class byrBebas2
             .NoBayar = Trim(txtNobayar.Text)
             .Noresep = Trim(txtNoResep.Text)
             ' Only payments for this prescription that are not voided are considered.
-            Dim original As DataTable = .SelectByNoResepNotVoid
-            If original.Rows.Count > 0 Then
+            Dim dtByr As DataTable = .SelectByNoResepNotVoid
+            If dtByr.Rows.Count > 0 Then
                 ' With several payments, each number is placed in a void box by its prefix.
                 ' Prefixes other than KW, PP and PI are ignored, and the user confirms the void.
-                If original.Rows.Count > 1 Then
+                If dtByr.Rows.Count > 1 Then
                     Dim dr As DataRow
-                    For Each dr In original.Rows
+                    For Each dr In dtByr.Rows
                         If CStr(dr("nobayar")).StartsWith("KW") Then
                             txtVoid_nobayar.Text = CStr(dr("nobayar"))
                         ElseIf CStr(dr("nobayar")).StartsWith("PP") Then
@@ -297,7 +297,7 @@ Partial Class byrBebas2
                     _ShowKonfirmasiVoid(True)
                 Else
                     ' A single payment is marked void directly, then unposted and reloaded.
-                    .NoBayar = CStr(original.Rows(0)("nobayar"))
+                    .NoBayar = CStr(dtByr.Rows(0)("nobayar"))
                     .SelectOne(BussinessRules.DRAVANIXRecStatus.CurrentRecord)
                     .Lupdate = Date.Now
                     .Updater = LoggedOnUserID
