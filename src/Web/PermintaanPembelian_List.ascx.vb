@@ -25,9 +25,9 @@ Partial Public Class PermintaanPembelian_List
 
                 _ddlSatuan.Attributes.Add("OnChange", "javascript:alert(document.getElementById(this.id.replace('" & _ddlSatuan.ID & "', '" & _qtyMinta.ID & "')).value);")
 
-                Dim _int As New faktor()
-                _int.KdBarang = Trim(kdBarang)
-                Dim dtb0 As DataTable = _int.SelectBykdBarang()
+                Dim _faktor As New faktor()
+                _faktor.KdBarang = Trim(kdBarang)
+                Dim dtb0 As DataTable = _faktor.SelectBykdBarang()
                 With _ddlSatuan
                     Dim drb0() As DataRow = dtb0.Select()
                     Try
