@@ -104,20 +104,20 @@ Namespace Web
 #Region " Get List Data "
         Private Function GetSearchData(ByVal commandText As String, Optional ByVal commandParameters As SqlParameter() = Nothing) As DataTable
             Dim result As DataTable
-            Dim s3 As New SqlConnection(HisConfiguration.ConnectionString)
+            Dim sqlconn As New SqlConnection(HisConfiguration.ConnectionString)
             Dim cmd2 As SqlCommand = Nothing
             Dim dt As DataTable = Nothing
             Dim adapter As SqlDataAdapter
 
             Try
-                s3.Open()
+                sqlconn.Open()
                 cmd2 = New SqlCommand
                 dt = New DataTable
 
                 adapter = New SqlDataAdapter()
 
                 With cmd2
-                    .Connection = s3
+                    .Connection = sqlconn
                     .CommandText = commandText
                     .CommandType = CommandType.StoredProcedure
                     ' In seconds, so a search may run up to five minutes.
@@ -150,9 +150,9 @@ Namespace Web
                 ' value.
                 ExceptionManager.Publish(ex)
             Finally
-                If s3 IsNot Nothing Then
-                    s3.Dispose()
-                    s3 = Nothing
+                If sqlconn IsNot Nothing Then
+                    sqlconn.Dispose()
+                    sqlconn = Nothing
                 End If
 
                 If cmd2 IsNot Nothing Then
