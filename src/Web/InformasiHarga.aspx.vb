@@ -319,12 +319,12 @@ Public Class InformasiHarga
 
                     dtr = dtb.Select
                     Dim j As Integer = 1
-                    ' hargarerata accumulates the total received quantity, not a price. hargaqty
+                    ' totalqtykc accumulates the total received quantity. hargaqty
                     ' accumulates quantity times price.
-                    Dim qtykc, hargakc, hargaqty, hargarerata As Double
+                    Dim qtykc, hargakc, hargaqty, totalqtykc As Double
                     qtykc = 0
                     hargakc = 0
-                    hargarerata = 0
+                    totalqtykc = 0
                     hargaqty = 0
 
                     If dtr.Length > 0 Then
@@ -333,7 +333,7 @@ Public Class InformasiHarga
 
                             qtykc = GetDouble(dtr1("qtykc"))
                             hargakc = GetDouble(dtr1("hargakc"))
-                            hargarerata += qtykc
+                            totalqtykc += qtykc
                             hargaqty = hargaqty + (hargakc * qtykc)
 
                             j = j + 1
@@ -341,8 +341,8 @@ Public Class InformasiHarga
                     End If
                     ' For example, receipts of 10 at 5,000 and 30 at 6,000 give (50,000 + 180,000)
                     ' / 40 = 5,750.
-                    If hargarerata <> 0 Then
-                    Dim hargabeli As New SqlTypes.SqlMoney(hargaqty / hargarerata)
+                    If totalqtykc <> 0 Then
+                    Dim hargabeli As New SqlTypes.SqlMoney(hargaqty / totalqtykc)
 
 
                     Dim cmdItem As New SqlClient.SqlCommand
