@@ -21,16 +21,16 @@ Partial Class InformasiResep
             initCompanyInfo()
             ' HH is the 24-hour hour, so 14:05 shows as 14:05.
             lblDateTime.Text = Format(DateTime.Now, "dd-MMM-yyyy HH:mm")
-            CompletedGridDataBinding()
             OnProgressGridDataBinding()
+            CompletedGridDataBinding()
         End If
     End Sub
 
     ''' <summary>
-    ''' Binds gridOnProgressedResep, not gridCompletedResep, with today's prescriptions of status
+    ''' Binds gridOnProgressedResep with today's prescriptions of status
     ''' code 0001.
     ''' </summary>
-    Private Sub CompletedGridDataBinding()
+    Private Sub OnProgressGridDataBinding()
         Dim pageAdapter As New DRAVANIX.BussinessRules.resepHd
 
         pageAdapter.Tglresep = DateTime.Now
@@ -43,7 +43,7 @@ Partial Class InformasiResep
     ''' <summary>
     ''' Binds gridCompletedResep with today's prescriptions of status code 0003.
     ''' </summary>
-    Private Sub OnProgressGridDataBinding()
+    Private Sub CompletedGridDataBinding()
         Dim pageAdapter As New DRAVANIX.BussinessRules.resepHd
 
         pageAdapter.Tglresep = DateTime.Now
@@ -61,7 +61,7 @@ Partial Class InformasiResep
     Private Sub gridCompletedResep_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles gridCompletedResep.PageIndexChanged
         gridCompletedResep.CurrentPageIndex = e.NewPageIndex
         gridCompletedResep.DataBind()
-        OnProgressGridDataBinding()
+        CompletedGridDataBinding()
     End Sub
 
     ''' <summary>
@@ -71,7 +71,7 @@ Partial Class InformasiResep
     Private Sub gridOnProgressedResep_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles gridOnProgressedResep.PageIndexChanged
         gridOnProgressedResep.CurrentPageIndex = e.NewPageIndex
         gridOnProgressedResep.DataBind()
-        CompletedGridDataBinding()
+        OnProgressGridDataBinding()
     End Sub
 
     Private Sub initCompanyInfo()

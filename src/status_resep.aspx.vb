@@ -27,8 +27,8 @@ Public Class StatusResep
             calTglResep.selectedDate = DateTime.Now.Date
 
             ApprovedGridDataBinding()
-			CompletedGridDataBinding()
 			OnProgressGridDataBinding()
+			CompletedGridDataBinding()
 		End If
 	End Sub
 
@@ -51,7 +51,7 @@ Public Class StatusResep
     ''' <summary>
     ''' This binds gridOnProgressedResep, the list whose rows carry the _Done command.
     ''' </summary>
-    Private Sub CompletedGridDataBinding()
+    Private Sub OnProgressGridDataBinding()
         Dim listResep As DataTable
         Dim hdObj As New resepHd()
         hdObj.Tglresep = calTglResep.selectedDate
@@ -67,7 +67,7 @@ Public Class StatusResep
     ''' This binds gridCompletedResep, the list whose rows carry the _Taken command, with rows of
     ''' status code 0003.
     ''' </summary>
-    Private Sub OnProgressGridDataBinding()
+    Private Sub CompletedGridDataBinding()
         Dim listResep As DataTable
         Dim hdObj As New resepHd()
         hdObj.Tglresep = calTglResep.selectedDate
@@ -81,8 +81,8 @@ Public Class StatusResep
 
     Private Sub lbtnRefreshResep_Click(sender As Object, e As EventArgs) Handles lbtnRefreshResep.Click
         ApprovedGridDataBinding()
-        CompletedGridDataBinding()
         OnProgressGridDataBinding()
+        CompletedGridDataBinding()
     End Sub
 
     Private Sub gridApprovedResep_ItemCommand(source As Object, e As DataGridCommandEventArgs) Handles gridApprovedResep.ItemCommand
@@ -182,7 +182,7 @@ Public Class StatusResep
     Private Sub gridOnProgressedResep_PageIndexChanged(source As Object, e As DataGridPageChangedEventArgs) Handles gridOnProgressedResep.PageIndexChanged
         gridOnProgressedResep.CurrentPageIndex = e.NewPageIndex
         gridOnProgressedResep.DataBind()
-        CompletedGridDataBinding()
+        OnProgressGridDataBinding()
     End Sub
 
     ''' <summary>
@@ -190,7 +190,7 @@ Public Class StatusResep
     ''' </summary>
     Private Sub ddlAsalPasien_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ddlAsalPasien.SelectedIndexChanged
         ApprovedGridDataBinding()
-        CompletedGridDataBinding()
         OnProgressGridDataBinding()
+        CompletedGridDataBinding()
     End Sub
 End Class
