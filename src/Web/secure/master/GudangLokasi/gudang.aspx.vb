@@ -54,8 +54,8 @@ Public Class gudang
         CommonFunction.ShowPanel(panelLokasiAddNewRow, False)
 
         ' prepareScreen runs only when ReadQueryString returns False.
-        Dim intKodeGudangID As Boolean = ReadQueryString()
-        If intKodeGudangID Then
+        Dim hasQueryString As Boolean = ReadQueryString()
+        If hasQueryString Then
         Else
             prepareScreen()
         End If
