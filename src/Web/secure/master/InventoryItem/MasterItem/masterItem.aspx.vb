@@ -876,8 +876,8 @@ Public Class masterItem
 
             ' These labels hold text formatted by _Open with group separators. The implicit
             ' conversion parses it with the current culture and throws on non-numeric text.
-            Dim hargaSatuanBesar As Decimal = Me.lblHargaSatuanKecil.Text.Trim
-            Dim hargaSatuanKecil As Decimal = Me.lblHargaSatuanBesar.Text.Trim
+            Dim hargaSatuanKecil As Decimal = Me.lblHargaSatuanKecil.Text.Trim
+            Dim hargaSatuanBesar As Decimal = Me.lblHargaSatuanBesar.Text.Trim
             Dim hargaRataRata As Decimal = Me.lblHargaRata2.Text.Trim
 
             Dim fOldKdBrg As String = Nothing
@@ -1005,10 +1005,10 @@ Public Class masterItem
                         Dim _l1 As New DRAVANIX.BussinessRules.itemHistory
                         With _l1
                             .KdBarang = New SqlTypes.SqlString(fOldKdBrg.Trim)
-                            .HargaDsrKc = New SqlTypes.SqlMoney(hargaSatuanBesar)
-                            .HargaDsrKcBaru = New SqlTypes.SqlMoney(hargaSatuanBesar)
-                            .HargaDsrBs = New SqlTypes.SqlMoney(hargaSatuanKecil)
-                            .HargaDsrBsBaru = New SqlTypes.SqlMoney(hargaSatuanKecil)
+                            .HargaDsrKc = New SqlTypes.SqlMoney(hargaSatuanKecil)
+                            .HargaDsrKcBaru = New SqlTypes.SqlMoney(hargaSatuanKecil)
+                            .HargaDsrBs = New SqlTypes.SqlMoney(hargaSatuanBesar)
+                            .HargaDsrBsBaru = New SqlTypes.SqlMoney(hargaSatuanBesar)
                             .HargaJual = New SqlTypes.SqlMoney(fOldPrice)
                             .HargaJualBaru = New SqlTypes.SqlMoney(fNewPrice)
                             .HargaStock = New SqlTypes.SqlMoney(hargaRataRata)
