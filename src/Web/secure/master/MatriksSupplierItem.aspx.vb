@@ -98,9 +98,9 @@ Public Class MatriksSupplierItem
                 ' An entry is identified by supplier, item code and alternate unit together, so
                 ' the same item can appear once per unit.
                 Dim tmpKodeItem As Label = e.Item.FindControl("_lblKodeBarang")
-                Dim tmpNoItem As Label = e.Item.FindControl("_lblSatuanAlt")
+                Dim tmpSatuan As Label = e.Item.FindControl("_lblSatuanAlt")
                 If Not tmpKodeItem Is Nothing Then
-                    DeleteObat(txtSupplier.Text.Trim, tmpKodeItem.Text.Trim, tmpNoItem.Text.Trim)
+                    DeleteObat(txtSupplier.Text.Trim, tmpKodeItem.Text.Trim, tmpSatuan.Text.Trim)
                     ' Rebinds from the database so the removed row disappears.
                     UpdateViewGridObat()
                 End If
