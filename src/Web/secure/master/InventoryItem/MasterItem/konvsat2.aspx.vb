@@ -84,9 +84,9 @@ Partial Public Class konvsat2
                 End If
                 CommonFunction.Focus(Me, AddNewRow_txtKodeSatuan.ClientID)
             Case "__delete"
-                Dim deleteBtn As Label = CType(e.Item.FindControl("_lblSatuanAlt"), Label)
-                If Not deleteBtn Is Nothing Then
-                    Me._delete(deleteBtn.Text)
+                Dim lblKodeSatuan As Label = CType(e.Item.FindControl("_lblSatuanAlt"), Label)
+                If Not lblKodeSatuan Is Nothing Then
+                    Me._delete(lblKodeSatuan.Text)
                 End If
         End Select
     End Sub
