@@ -157,13 +157,13 @@ Namespace Web.secure.master.InventoryItem.MasterItem
             Select Case e.Item.ItemType
                 Case ListItemType.Item, ListItemType.AlternatingItem
                     ' Lookup the Delete ImageButton
-                    Dim cntrID As ImageButton = e.Item.FindControl("__ibtnDelete")
+                    Dim ibtnDelete As ImageButton = e.Item.FindControl("__ibtnDelete")
 
                     ' Make sure the Delete ImageButton was found...
-                    If Not cntrID Is Nothing Then
+                    If Not ibtnDelete Is Nothing Then
                         ' Asks the user on the client to confirm the delete; returning false
                         ' cancels the postback.
-                        cntrID.Attributes.Add("OnClick", "javascript:return dlgDeleteRecordInGrid();")
+                        ibtnDelete.Attributes.Add("OnClick", "javascript:return dlgDeleteRecordInGrid();")
                     End If
             End Select
         End Sub
