@@ -119,10 +119,10 @@ Namespace Web.secure.utilities.KonfirmKenaikanHarga
         Private Sub UpdateViewgridMaintSP()
             Dim tbl As DataTable
             ' a. Bind Datagrid 
-            Dim dSP As New DRAVANIX.BussinessRules.inventoryItem
-            tbl = dSP.SelectForKonfirmasiKenaikanHarga
-            dSP.Dispose()
-            dSP = Nothing
+            Dim oItem As New DRAVANIX.BussinessRules.inventoryItem
+            tbl = oItem.SelectForKonfirmasiKenaikanHarga
+            oItem.Dispose()
+            oItem = Nothing
 
             ' Bind Data Grid
             gridMaintSP.DataSource = tbl.DefaultView
