@@ -167,16 +167,16 @@ Namespace Web.secure.utilities.KonfirmKenaikanHarga
                 Throw New Exception("Maaf, Anda belum memilih Barang yang akan dikonfirmasikan kenaikan harganya !")
             End If
 
-            Dim diSP As New DRAVANIX.BussinessRules.inventoryItem
+            Dim oItem As New DRAVANIX.BussinessRules.inventoryItem
             ' update price increase confirmation
-            With diSP
+            With oItem
                 ' The updater must be set before the update call so that the confirmation is
                 ' recorded under this user.
                 .updater = Trim(LoggedOnUserID)
                 .UpdateKonfirmasiKenaikanHarga(tbl)
                 .Dispose()
             End With
-            diSP = Nothing
+            oItem = Nothing
 
             ' refresh gridMaintSP
             UpdateViewgridMaintSP()
