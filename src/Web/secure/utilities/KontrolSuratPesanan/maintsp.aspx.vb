@@ -459,7 +459,7 @@ Public Class maintsp
 
     Private Sub UpdateSP()
         Dim tblSP As DataTable = Nothing
-        Dim _daERList As penerimaanDT
+        Dim objPenerimaan As penerimaanDT
         Dim noPesan As String
         Dim dgItem As DataGridItem
         Dim cBoxPesan, cBoxStsPaket As CheckBox
@@ -497,19 +497,19 @@ Public Class maintsp
             Throw New Exception("Anda belum memilih PO yang akan dibatalkan !")
         End If
 
-        _daERList = New penerimaanDT
-        If _daERList.UpdateStatusPesanan(tblSP) Then
+        objPenerimaan = New penerimaanDT
+        If objPenerimaan.UpdateStatusPesanan(tblSP) Then
 
-            noPesan = _daERList.Nopesan.Value
+            noPesan = objPenerimaan.Nopesan.Value
             For Each kv As KeyValuePair(Of String, Double) In qtyList
                 Call _UpdateQtyOrder(kv.Key, kv.Value)
             Next
         Else
-            _daERList.Dispose()
+            objPenerimaan.Dispose()
             Throw New Exception("Status pesanan gagal diperbarui !")
         End If
-        _daERList.Dispose()
-        _daERList = Nothing
+        objPenerimaan.Dispose()
+        objPenerimaan = Nothing
 
         UpdateViewgridMaintSP()
     End Sub
