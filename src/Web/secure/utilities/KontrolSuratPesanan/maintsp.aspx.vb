@@ -372,8 +372,8 @@ Public Class maintsp
 
 
             '//Change Color Item Datagrid
-            Dim etc As New DRAVANIX.Common.SetVar
-            If etc.GetValue("FM_TglExpiredPO", "FM_") = True Then
+            Dim state As New DRAVANIX.Common.SetVar
+            If state.GetValue("FM_TglExpiredPO", "FM_") = True Then
                 ' DataItem is Nothing when rows are rebuilt from view state, so the highlight is
                 ' applied only while data is being bound.
                 Dim rowView As DataRowView = DirectCast(e.Item.DataItem, DataRowView)
