@@ -167,18 +167,18 @@ Namespace Web.secure.utilities.ReOrderDist
 
 					If anotherTbl.Rows.Count > 0 Then
 						Dim joinedTbl As DataTable = SumByKodeBrg(anotherTbl)
-						Dim cmdSaveUsage As DRAVANIX.BussinessRules.reorderDistribusi = New DRAVANIX.BussinessRules.reorderDistribusi
+						Dim cmdSaveDistribusi As DRAVANIX.BussinessRules.reorderDistribusi = New DRAVANIX.BussinessRules.reorderDistribusi
 						' All checked rows, summed per item code, go into one Insert with the
 						' source and target warehouse and location.
-						If Not cmdSaveUsage.Insert(joinedTbl, CommonFunction.CDate(lblTgl.Text, "dd-MM-yyyy"), Me.LoggedOnUserID, ddlDariGudang.SelectedItem.Value, ddlDariLokasi.SelectedItem.Value, ddlKeGudang.SelectedItem.Value, ddlKeLokasi.SelectedItem.Value) Then
+						If Not cmdSaveDistribusi.Insert(joinedTbl, CommonFunction.CDate(lblTgl.Text, "dd-MM-yyyy"), Me.LoggedOnUserID, ddlDariGudang.SelectedItem.Value, ddlDariLokasi.SelectedItem.Value, ddlKeGudang.SelectedItem.Value, ddlKeLokasi.SelectedItem.Value) Then
 							msgBuilder.AppendFormat("Update statement failed<br />")
 							msgBuilder.Append("<br />")
-							msgBuilder.Append("Exception reported by the function: <br />" & cmdSaveUsage.Exception.ToString & "<br /><br />")
+							msgBuilder.Append("Exception reported by the function: <br />" & cmdSaveDistribusi.Exception.ToString & "<br /><br />")
 						Else
 							' The format argument {0} is empty and unused; {1}, the new
 							' distribution number, is shown twice, as the link target and as its
 							' text.
-							msgBuilder.AppendFormat("<img src='/qislib/images/info.png' />&nbsp; Proses ReOrder Distribusi berhasil. No. Distribusi baru : <a href=JavaScript:opendist('{1}')><B>{1}</B></a><br />", "", cmdSaveUsage.NewDistribusiNumber)
+							msgBuilder.AppendFormat("<img src='/qislib/images/info.png' />&nbsp; Proses ReOrder Distribusi berhasil. No. Distribusi baru : <a href=JavaScript:opendist('{1}')><B>{1}</B></a><br />", "", cmdSaveDistribusi.NewDistribusiNumber)
 						End If   'End of If 
 
 					End If 'anotherTbl.Rows.Count > 0
