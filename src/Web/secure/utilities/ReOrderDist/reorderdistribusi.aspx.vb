@@ -95,11 +95,11 @@ Namespace Web.secure.utilities.ReOrderDist
 
 #Region "grdRODistribusi_ItemCreated"
 		Private Sub grdRODistribusi_ItemCreated(sender As Object, e As DataGridItemEventArgs) Handles grdRODistribusi.ItemCreated
-			Dim lnkItem As CheckBox
+			Dim chk As CheckBox
 			' Only data rows carry the checkbox; header and footer rows have none.
 			If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Then
-				lnkItem = e.Item.FindControl("_chkPesan")
-				lnkItem.Attributes.Add("OnClick", "javascript:colorRow(this);")
+				chk = e.Item.FindControl("_chkPesan")
+				chk.Attributes.Add("OnClick", "javascript:colorRow(this);")
 			End If
 		End Sub
 #End Region
