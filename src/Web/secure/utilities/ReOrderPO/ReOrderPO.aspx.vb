@@ -153,7 +153,7 @@ Namespace Web.secure.utilities.ReOrderPO
 
             List.Controls.Clear()
 
-            Dim el As Integer
+            Dim srop As Integer
             Dim row As DataRow
 
             If (rowCount > 0) Then
@@ -162,7 +162,7 @@ Namespace Web.secure.utilities.ReOrderPO
                     ' "Semua" builds both the static and the dynamic section for each location.
                     ' Static rows have srop=0 and dynamic rows have srop=1.
                     If (ddlprosesROP.SelectedValue.Trim = "Statis" Or ddlprosesROP.SelectedValue.Trim = "Semua") Then
-                        el = 0
+                        srop = 0
                         '''''''''' ============== s T A T I S =============
                         Dim ctlObj1 As ReOrderPO_Statis = New ReOrderPO_Statis
                         ctlObj1 = CType(Me.LoadControl("~/Web/ReOrderPO_Statis.ascx"), ReOrderPO_Statis)
@@ -171,7 +171,7 @@ Namespace Web.secure.utilities.ReOrderPO
                         row = tbl.Rows.Item(i)
                         ' Each section shows only this location's rows for its rule type, ordered
                         ' by item name.
-                        Dim dv1 As New DataView(_tbl, "KDLokasi='" & CStr(row("KDLokasi")) & "' And srop=" & el & "", "nmbarang", DataViewRowState.CurrentRows)
+                        Dim dv1 As New DataView(_tbl, "KDLokasi='" & CStr(row("KDLokasi")) & "' And srop=" & srop & "", "nmbarang", DataViewRowState.CurrentRows)
 
                         ' The ID comes from the location index, so a rebuilt section gets the same
                         ' ID on each postback and its posted values map back to it.
@@ -197,14 +197,14 @@ Namespace Web.secure.utilities.ReOrderPO
                     End If
 
                     If (ddlprosesROP.SelectedValue.Trim = "Dinamis" Or ddlprosesROP.SelectedValue.Trim = "Semua") Then
-                        el = 1
+                        srop = 1
                         '''''''''' ============== d i n a m i s =============
                         Dim ctlObj2 As ReOrderPO_Dinamis = New ReOrderPO_Dinamis
                         ctlObj2 = CType(Me.LoadControl("~/Web/ReOrderPO_Dinamis.ascx"), ReOrderPO_Dinamis)
                         List.Controls.Add(ctlObj2)
 
                         row = tbl.Rows.Item(i)
-                        Dim dv2 As New DataView(_tbl, "KDLokasi='" & CStr(row("KDLokasi")) & "' And srop=" & el & "", "nmbarang", DataViewRowState.CurrentRows)
+                        Dim dv2 As New DataView(_tbl, "KDLokasi='" & CStr(row("KDLokasi")) & "' And srop=" & srop & "", "nmbarang", DataViewRowState.CurrentRows)
 
                         ctlObj2.ID = "sectionDinamis" & CStr(i)
 
