@@ -722,15 +722,15 @@ Namespace Web.secure.utilities.ReOrderPO
                 i = i + 1
             End While
 
-            Dim uo As BussinessRules.reorderPO
-            uo = New BussinessRules.reorderPO
+            Dim pr As BussinessRules.reorderPO
+            pr = New BussinessRules.reorderPO
 
             ' The checked rows are written to a temporary table, and the report page opened below
             ' reads from it.
-            uo.Update_tblTempROP(tbl_collect)
+            pr.Update_tblTempROP(tbl_collect)
 
-            uo.Dispose()
-            uo = Nothing
+            pr.Dispose()
+            pr = Nothing
             Response.Write("<script language=javascript>window.open('http://" & Context.Request.Url.Host & HisConfiguration.ReportsFolder & "fm_/asp/tblTempROP.asp?',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
 
         End Sub
