@@ -225,8 +225,8 @@ Namespace Web.secure.utilities.ReOrderPermintaanPemb
             ' "ropdinamis" setting.
             While idx < List.Controls.Count
                 If GetSettingParameter("ropdinamis", DRAVANIX.Common.HisConfiguration.AppId) = "1" Then
-                    Dim stockOpnameList As ProsesROP_List = CType(List.Controls.Item(idx), ProsesROP_List)
-                    Dim grid As DataGrid = CType(stockOpnameList.FindControl("gridReorderPO"), DataGrid)
+                    Dim stockItemsList As ProsesROP_List = CType(List.Controls.Item(idx), ProsesROP_List)
+                    Dim grid As DataGrid = CType(stockItemsList.FindControl("gridReorderPO"), DataGrid)
                     Dim i As DataGridItem
                     For Each i In grid.Items
                         Dim checkBox As CheckBox = CType(i.FindControl("_chkPesan"), CheckBox)
@@ -250,8 +250,8 @@ Namespace Web.secure.utilities.ReOrderPermintaanPemb
                         End If
                     Next
                 Else
-                    Dim stockOpnameList As reorderpo2_List = CType(List.Controls.Item(idx), reorderpo2_List)
-                    Dim grid As DataGrid = CType(stockOpnameList.FindControl("gridReorderPO"), DataGrid)
+                    Dim stockItemsList As reorderpo2_List = CType(List.Controls.Item(idx), reorderpo2_List)
+                    Dim grid As DataGrid = CType(stockItemsList.FindControl("gridReorderPO"), DataGrid)
                     Dim i As DataGridItem
                     For Each i In grid.Items
                         Dim checkBox As CheckBox = CType(i.FindControl("_chkPesan"), CheckBox)
