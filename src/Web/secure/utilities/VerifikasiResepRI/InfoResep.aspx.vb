@@ -92,9 +92,9 @@ Namespace Web.secure.utilities.VerifikasiResepRI
                 Dim dblDRCost As Double = 0
                 Dim dblTotCrCost As Double = 0
                 Dim dblTotDRCost As Double = 0
-                Dim totJmlTagihan As Double = 0
-                Dim jumlahpasien As Decimal = 0
-                Dim jjumlahpasien As Decimal = 0
+                Dim hasil As Double = 0
+                Dim hargaJual As Decimal = 0
+                Dim selisih As Decimal = 0
                 Dim dblDiskon As Double = 0
                 Dim dblEmb As Double = 0
                 Dim dblEmbO As Double = 0
@@ -115,9 +115,9 @@ Namespace Web.secure.utilities.VerifikasiResepRI
                 If r.Length > 0 Then
                     For i = 1 To r.Length
                         ' A DBNull in any of these columns makes the conversion throw.
-                        totJmlTagihan = r(i - 1).Item("hasil")
-                        jumlahpasien = r(i - 1).Item("hargajual")
-                        jjumlahpasien = r(i - 1).Item("selisih")
+                        hasil = r(i - 1).Item("hasil")
+                        hargaJual = r(i - 1).Item("hargajual")
+                        selisih = r(i - 1).Item("selisih")
                         dblDiskon = r(i - 1).Item("diskonpc")
                         dblEmb = r(i - 1).Item("embalace")
                         dblEmbO = r(i - 1).Item("embalaceO")
@@ -125,10 +125,10 @@ Namespace Web.secure.utilities.VerifikasiResepRI
                         ' Example: hasil 3, hargajual 1,000 and diskonpc 10 give 3 × 1,000 × 0.9 =
                         ' 2,700. That is rounded to 50, and then embalace, embalaceO and uangr are
                         ' added unrounded.
-                        dblCrCost = CommonFunction.pbulat((totJmlTagihan * jumlahpasien * (1 - (dblDiskon / 100))), 50) + dblEmb + dblEmbO + UangR
+                        dblCrCost = CommonFunction.pbulat((hasil * hargaJual * (1 - (dblDiskon / 100))), 50) + dblEmb + dblEmbO + UangR
                         ' The same discount and rounding apply to selisih, with no fees added. The
                         ' row subtotal is the sum of both parts.
-                        dblDRCost = CommonFunction.pbulat((totJmlTagihan * jjumlahpasien * (1 - (dblDiskon / 100))), 50)
+                        dblDRCost = CommonFunction.pbulat((hasil * selisih * (1 - (dblDiskon / 100))), 50)
                         dblTotCrCost += dblCrCost
                         dblTotDRCost += dblDRCost
 
