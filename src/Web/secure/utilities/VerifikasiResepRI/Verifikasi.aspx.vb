@@ -149,9 +149,9 @@ Partial Public Class Verifikasi
     Private Sub gridResep_ItemCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs) Handles gridResep.ItemCommand
         Select Case e.CommandName
             Case "__ResepDt"
-                Dim noReg As Label = CType(e.Item.FindControl("_lblNoResep"), Label)
+                Dim noResep As Label = CType(e.Item.FindControl("_lblNoResep"), Label)
 
-                Response.Write("<script language=javascript>window.open('" & UrlBase & "/secure/utilities/VerifikasiResepRI/InfoResep.aspx?nr=" & noReg.Text.Trim & "',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
+                Response.Write("<script language=javascript>window.open('" & UrlBase & "/secure/utilities/VerifikasiResepRI/InfoResep.aspx?nr=" & noResep.Text.Trim & "',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
 
         End Select
     End Sub
