@@ -159,9 +159,9 @@ Partial Public Class Verifikasi
     Private Sub gridRetur_ItemCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs) Handles gridRetur.ItemCommand
         Select Case e.CommandName
             Case "__ReturDt"
-                Dim noReg As LinkButton = CType(e.Item.FindControl("__lbtnNoRetur"), LinkButton)
+                Dim noRetur As LinkButton = CType(e.Item.FindControl("__lbtnNoRetur"), LinkButton)
 
-                Response.Write("<script language=javascript>window.open('" & UrlBase & "/secure/utilities/VerifikasiResepRI/InfoRetur.aspx?nr=" & noReg.Text.Trim & "',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
+                Response.Write("<script language=javascript>window.open('" & UrlBase & "/secure/utilities/VerifikasiResepRI/InfoRetur.aspx?nr=" & noRetur.Text.Trim & "',null,'status=no,resizable=yes,toolbar=no,menubar=no,location=no;')</script>")
 
         End Select
     End Sub
