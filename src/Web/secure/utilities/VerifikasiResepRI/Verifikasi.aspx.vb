@@ -72,10 +72,10 @@ Partial Public Class Verifikasi
             Dim Pilih As CheckBox = CType(_dtg.FindControl("_chkPesan"), CheckBox)
             ' The return number is read from a LinkButton rather than a Label. It still goes into
             ' the same noresep column, so both kinds travel in one table.
-            Dim noResep As LinkButton = CType(_dtg.FindControl("__lbtnNoRetur"), LinkButton)
+            Dim noRetur As LinkButton = CType(_dtg.FindControl("__lbtnNoRetur"), LinkButton)
             If Pilih.Checked = True Then
                 Dim dr As DataRow = _dt.NewRow
-                dr("noresep") = noResep.Text.Trim
+                dr("noresep") = noRetur.Text.Trim
 
                 _dt.Rows.Add(dr)
             End If
