@@ -489,13 +489,13 @@ Partial Class tarifObat
     Private Sub _GetSearchList()
 
         Dim _dataTable As DataTable
-        Dim _tarif_Obat As New BussinessRules.InventoryItem
+        Dim _inventoryItem As New BussinessRules.InventoryItem
 
-        With _tarif_Obat
+        With _inventoryItem
             _dataTable = .SelectForSearchList()
         End With
-        _tarif_Obat.Dispose()
-        _tarif_Obat = Nothing
+        _inventoryItem.Dispose()
+        _inventoryItem = Nothing
         Me.listSearch.DataSource = _dataTable
         Me.listSearch.DataBind()
 
