@@ -362,14 +362,14 @@ Partial Public Class Formula
     End Sub
 
     ''' <summary>
-    ''' locationID holds the item code of the grid row to remove.
+    ''' kdBarang holds the item code of the grid row to remove.
     ''' </summary>
-    Private Sub _deleteFormulaDt(ByVal locationID As String)
+    Private Sub _deleteFormulaDt(ByVal kdBarang As String)
 
         Dim formulaDt As New DRAVANIX.BussinessRules.formulaDt
         With formulaDt
             .KdFormula = Trim(txtKodeBarang.Text)
-            .KdBarang = Trim(locationID)
+            .KdBarang = Trim(kdBarang)
             .Delete()
         End With
         formulaDt.Dispose()
