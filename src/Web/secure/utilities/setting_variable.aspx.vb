@@ -37,9 +37,9 @@ Namespace Web.secure.utilities
 		End Sub
 
 		Private Sub updateViewGrid()
-			Dim objAdd As New SetVar
+			Dim objSetVar As New SetVar
 			SetVar.app = HisConfiguration.AppId
-			Dim dtbSetVar As DataTable = objAdd.SelectAll_byAPP()
+			Dim dtbSetVar As DataTable = objSetVar.SelectAll_byAPP()
 			gridSetVar.DataSource = dtbSetVar.DefaultView
 			gridSetVar.DataBind()
 		End Sub
