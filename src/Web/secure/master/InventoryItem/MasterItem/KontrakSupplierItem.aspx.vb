@@ -86,8 +86,8 @@ Partial Public Class KontrakSupplierItem
             Exit Sub
         End If
 
-        Dim myCust As New supplier
-        With myCust
+        Dim mySupplier As New supplier
+        With mySupplier
             .KdSupplier = txtKodeSupplier.Text
             If .SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
                 txtKodeSupplier.Text = .KdSupplier
