@@ -201,7 +201,7 @@ Public Class rop
     End Sub
 
     Private Sub _Open()
-        Dim _Err As Boolean
+        Dim _found As Boolean
 
         If Len(Trim(_kodeGudang)) = 0 Or Len(Trim(_kodeLokasi)) = 0 Then
             Exit Sub
@@ -215,9 +215,9 @@ Public Class rop
 
         With theGudang
             .KdGudang = KdGudang
-            ' _Err is True when the warehouse row was found, not on error.
-            _Err = .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0
-            If _Err Then
+            ' _found is True when the warehouse row was found.
+            _found = .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0
+            If _found Then
                 ' UCase covers the whole string, so a name "Main" with code "a1" shows as "MAIN
                 ' <B>(A1)</B>"; the tags stay valid because they are already uppercase.
                 lblGudang.Text = UCase(.NmGudang.Value.Trim & "  <B>(" & _kodeGudang & ")</B>")
@@ -231,8 +231,8 @@ Public Class rop
         With theLokasi
             .KdGudang = KdGudang
             .KdLokasi = KdLokasi
-            _Err = .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0
-            If _Err Then
+            _found = .SelectOne(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0
+            If _found Then
                 lblLokasi.Text = UCase(.NmLokasi.Value.Trim & "  <B>(" & _kodeLokasi & ")</B>")
             Else
                 lblLokasi.Text = String.Empty
