@@ -397,8 +397,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
 #Region "Item"
 
         Private Sub _OpenGudang()
-            Dim intruksi As New gudang
-            With intruksi
+            Dim brGudang As New gudang
+            With brGudang
                 .KdGudang = Trim(txtKodeGudang.Text)
                 If .SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
                     lblNamaGudang.Text = Trim((.NmGudang.Value))
@@ -406,8 +406,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
                     lblNamaGudang.Text = String.Empty
                 End If
             End With
-            intruksi.Dispose()
-            intruksi = Nothing
+            brGudang.Dispose()
+            brGudang = Nothing
         End Sub
 
         Private Sub _OpenDokter()
