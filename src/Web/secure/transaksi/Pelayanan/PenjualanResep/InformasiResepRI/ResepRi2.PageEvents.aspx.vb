@@ -505,8 +505,8 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
         End Sub
 
         Private Sub btnUnposting_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUnposting.Click
-            Dim chky As New History
-            With chky
+            Dim hist As New History
+            With hist
                 ' SelectedItem is Nothing when the sales type list is empty, and this line would
                 ' throw.
                 .KdPenjualan = Trim(ddlJenisPenjualan.SelectedItem.Value)
