@@ -624,10 +624,10 @@ Partial Class returBebas
 
         Dim pNoBukti As String = ""
         Dim pos As Integer = 1
-        Dim lbObat As New returBebasHd
+        Dim MyBusRules As New returBebasHd
         Dim updVal As Boolean = False
 
-        With lbObat
+        With MyBusRules
             .Nobukti = Trim(txtNoBukti.Text)
             updVal = (.SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0)
 
@@ -671,8 +671,8 @@ Partial Class returBebas
             End If
 
         End With
-        lbObat.Dispose()
-        lbObat = Nothing
+        MyBusRules.Dispose()
+        MyBusRules = Nothing
 
         _Open(BussinessRules.DRAVANIXRecStatus.CurrentRecord, pNoBukti)
 
