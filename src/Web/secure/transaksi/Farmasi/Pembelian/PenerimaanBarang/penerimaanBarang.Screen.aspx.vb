@@ -423,7 +423,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
             Dim sumdiskon As Double = 0
             Dim tblTemp As DataTable
             Dim jumlah, totalDiskonPc, totalDiskonRp, diskontotal, discountRpHead As Double
-            Dim pembayaranSet As New penerimaanDT
+            Dim PenerimaanDTSet As New penerimaanDT
 
             total = 0
             sumdiskon = 0
@@ -433,8 +433,8 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
             diskontotal = 0
             jumlah = 0
 
-            pembayaranSet.Noterima = Trim(txtNoPenerimaan.Text)
-            tblTemp = pembayaranSet.SelectByNoTerima(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
+            PenerimaanDTSet.Noterima = Trim(txtNoPenerimaan.Text)
+            tblTemp = PenerimaanDTSet.SelectByNoTerima(DRAVANIX.BussinessRules.DRAVANIXRecStatus.CurrentRecord)
             Dim dr As DataRow() = tblTemp.Select()
 
             If dr.Length > 0 Then
@@ -455,8 +455,8 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
                 Next
             End If
 
-            pembayaranSet.Dispose()
-            pembayaranSet = Nothing
+            PenerimaanDTSet.Dispose()
+            PenerimaanDTSet = Nothing
 
         End Sub
 
@@ -531,7 +531,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
 
 
             Dim PenerimaanHDSet As New PenerimaanHD
-            Dim pembayaranSet As penerimaanDT
+            Dim PenerimaanDTSet As penerimaanDT
 
 
             If Len(Trim(Max)) = 0 Then
