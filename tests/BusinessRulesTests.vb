@@ -36,7 +36,7 @@ Public Class BusinessRulesTests
         Execute("spfm_ReturResepHd_Insert", New SqlParameter("@nobukti", noBukti), New SqlParameter("@kdgudang", "G01"), New SqlParameter("@kdlokasi", "L01"), New SqlParameter("@buktirsp", "RJ10-0001"))
         Execute("spfm_ReturResepDt_Insert", New SqlParameter("@nobukti", noBukti), New SqlParameter("@kdbarang", noBukti), New SqlParameter("@qtysatuan", 3.0))
         Using history As New History
-            Assert.True(history.DoPosting(transType.PostingReturRadjualRsp, noBukti))
+            Assert.True(history.DoPosting(transType.returresep, noBukti))
         End Using
         Dim stock As DataTable = Rows("spfm_SaldoInventoryByGdLokasi", New SqlParameter("@skdBarang", noBukti), New SqlParameter("@skdgudang", "G01"), New SqlParameter("@skdlokasi", "L01"))
         Assert.Equal(3.0, CDbl(stock.Rows(0)("saldo")))
@@ -48,7 +48,7 @@ Public Class BusinessRulesTests
         Execute("spfm_ReturResepHd_Insert", New SqlParameter("@nobukti", noBukti), New SqlParameter("@kdgudang", "G01"), New SqlParameter("@kdlokasi", "L01"), New SqlParameter("@buktirsp", "XX10-9999"))
         Execute("spfm_ReturResepDt_Insert", New SqlParameter("@nobukti", noBukti), New SqlParameter("@kdbarang", noBukti), New SqlParameter("@qtysatuan", 3.0))
         Using history As New History
-            Assert.False(history.DoPosting(transType.PostingReturRadjualRsp, noBukti))
+            Assert.False(history.DoPosting(transType.returresep, noBukti))
         End Using
         Assert.Equal(0, Rows("spfm_SaldoInventoryByGdLokasi", New SqlParameter("@skdBarang", noBukti), New SqlParameter("@skdgudang", "G01"), New SqlParameter("@skdlokasi", "L01")).Rows.Count)
     End Sub

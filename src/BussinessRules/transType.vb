@@ -63,13 +63,10 @@ Public Enum transType
     txDistribusi = distribusi
     farReturPembelian = returPembCash
     returPemb = returpembelian
-    MPL = adjustment
     ResepRuangPasien = penjualanResepRI
     PostingResepRI = penjualanResepRI
     BillingResepBebas = penjualanbebas
     postingResepRd = penjualanResepRd
-    REJ_RJ = penjualanResepRJ
-    PostingReturRadjualRsp = returresep
 
 End Enum
 End Namespace

@@ -504,7 +504,7 @@ Public Class Penyesuaian
             If fposting = True Then
                 Dim objHistory As New BussinessRules.History
                 objHistory.updater = Trim(Me.LoggedOnUserID)
-                objHistory.DoPosting(BussinessRules.transType.MPL, .NoAdjust.Value)
+                objHistory.DoPosting(BussinessRules.transType.adjustment, .NoAdjust.Value)
 
             End If
 

@@ -362,7 +362,7 @@ Partial Public Class reseprj
                 End If
 
                 ' The visit is closed only when posting succeeds.
-                If fhistory.DoPosting(transType.REJ_RJ, Trim(.Noresep.Value)) Then
+                If fhistory.DoPosting(transType.penjualanResepRJ, Trim(.Noresep.Value)) Then
                     '-- tutup kunjugnan
                     Call TutupSementara()
                 Else

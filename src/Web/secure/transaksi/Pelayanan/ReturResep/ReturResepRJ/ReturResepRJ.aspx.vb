@@ -765,7 +765,7 @@ Public Class returResep
                     oResepHD.Dispose()
                     oResepHD = Nothing
 
-                    .DoPosting(TransType.PostingReturRadjualRsp, Trim(oHd.Nobukti.Value))
+                    .DoPosting(TransType.returresep, Trim(oHd.Nobukti.Value))
                 End With
             End If
 
