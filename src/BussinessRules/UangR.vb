@@ -82,15 +82,6 @@ Namespace BussinessRules
 
 #End Region
 
-        ''' <summary>
-        ''' The fee (UangR) under the short name the prescription pages read.
-        ''' </summary>
-        Public ReadOnly Property b() As SqlTypes.SqlMoney
-            Get
-                Return _UangR
-            End Get
-        End Property
-
 #Region " Interaction Methods and Overrides "
 
 

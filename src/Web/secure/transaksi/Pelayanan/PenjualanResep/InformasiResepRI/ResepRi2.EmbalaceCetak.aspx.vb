@@ -89,7 +89,7 @@ Partial Public Class ResepRi2
             .KdKemasan = AddNewRow_ddlKodeKemasanR.SelectedItem.Value.Trim
             .KdInstansi = lblKodePerusahaan.Text.Trim
             If .SelectOne(DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
-                AddNewRow_lblUangR.Text = Format(CDbl(.b.Value), "#,##0.00")
+                AddNewRow_lblUangR.Text = Format(CDbl(.UangR.Value), "#,##0.00")
             End If
         End With
         myClassUangR.Dispose()

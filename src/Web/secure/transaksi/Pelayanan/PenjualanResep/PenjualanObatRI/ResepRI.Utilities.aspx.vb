@@ -470,7 +470,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                 ' The base fee depends on both the packaging and the patient's insurer. When no
                 ' row matches, the label keeps whatever value it held before.
                 If .SelectOne(BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0 Then
-                    AddNewRow_lblUangR.Text = Format(System.Convert.ToDouble(.b.Value), "#,##0.00")
+                    AddNewRow_lblUangR.Text = Format(System.Convert.ToDouble(.UangR.Value), "#,##0.00")
                 End If
             End With
 
