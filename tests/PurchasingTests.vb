@@ -382,6 +382,25 @@ Public Class PurchasingTests
     End Sub
 
     <Fact>
+    Public Sub ReturnLineOpenedForChangeIsKeptWhenThePanelIsClosed()
+        Dim page As WebPage = WebPage.LogIn()
+        page.Open(Pembelian & "ReturPembelian/returPemb.aspx")
+        Post(page, "txtNoBPB", "BP25000040", "!txtNoBPB")
+        Post(page, "!gridRetur$ctl00$__lbtnAddNewRow")
+        Post(page, "Retur_AddNewRow_txtKodeItem", "BLI0000001", "!Retur_AddNewRow_txtKodeItem")
+        Post(page, "Retur_AddNewRow_txtKuantitas", "20", "Retur_btnAddNewRow", "Simpan Item")
+        Post(page, "!gridRetur$ctl01$__lbtnEdit")
+        Post(page, "Retur_btnDone", "Selesai")
+        Dim noRetur As String = page.Field("txtNoRetur")
+        page.Open(Pembelian & "ReturPembelian/returPemb.aspx")
+        Post(page, "txtNoRetur", noRetur, "!txtNoRetur")
+        Assert.Equal("10,000.00", page.Field("lblTotal"))
+        Post(page, "!gridRetur$ctl01$__lbtnEdit")
+        Post(page, "Retur_AddNewRow_txtKuantitas", "25", "Retur_btnAddNewRow", "Simpan Item")
+        Assert.Equal("12,500.00", page.Field("lblTotal"))
+    End Sub
+
+    <Fact>
     Public Sub ReceiptLinesAreLookedUpForAReturn()
         Dim page As WebPage = WebPage.LogIn()
         page.Open("/Web/searchresults2.aspx?bt=fcnttrm&fn=kdbarang&sv=&bpb=BP25000040")

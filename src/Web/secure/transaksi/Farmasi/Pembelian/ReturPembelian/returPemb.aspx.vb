@@ -206,9 +206,6 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                     lblFaktor = e.Item.FindControl("_lblFaktor")
 
                     Retur_AddNewRow_txtCounter.Text = CType(gridRetur.DataKeys(e.Item.ItemIndex), Guid).ToString()
-                    If Not lblKodeItem Is Nothing Then
-                        _deleteRetur(lblKodeItem.Text, lblNoBatch.Text)
-                    End If
 
                     Retur_AddNewRow_txtKodeItem.Text = Trim(lblKodeItem.Text)
                     loadSatuanItem()
@@ -690,6 +687,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
 
             Dim oRetur As returPembDT = New returPembDT
             Dim doUpdate As Boolean = False
+            Dim qtyLama As Double = 0
             With oRetur
                 .NoRetur = Trim(txtNoRetur.Text)
                 If Len(Trim(Retur_AddNewRow_txtCounter.Text)) = 0 Then
@@ -700,6 +698,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                     .KdBarang = Trim(Retur_AddNewRow_txtKodeItem.Text)
                     .NoBatch = Trim(Retur_AddnewRow_txtNoBatch.Text)
                     doUpdate = .SelectOne(BussinessRules.DRAVANIXRecStatus.CurrentRecord).Rows.Count > 0
+                    If doUpdate Then qtyLama = .Qty.Value * .Faktor.Value
                 End If
 
                 .NoRetur = Trim(txtNoRetur.Text)
@@ -715,7 +714,8 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
                 'Validasi jumlah qty retur tidak boleh lebih dari qty penerimaan 
 
                 Dim oRetur2 As New returPembDT
-                Dim qtyRetur As Double = oRetur2.SelectQtyRetur(txtNoBPB.Text, Retur_AddNewRow_txtKodeItem.Text, BussinessRules.DRAVANIXRecStatus.CurrentRecord)
+                ' The line being changed is still stored, so its old quantity is left out of the returned quantity
+                Dim qtyRetur As Double = oRetur2.SelectQtyRetur(txtNoBPB.Text, Retur_AddNewRow_txtKodeItem.Text, BussinessRules.DRAVANIXRecStatus.CurrentRecord) - qtyLama
                 oRetur2.Dispose()
                 Dim oterima As penerimaanDT = New penerimaanDT()
                 oterima.Noterima = txtNoBPB.Text
