@@ -142,6 +142,10 @@ Public Class SalesRiTests
         Dim label As String = File.ReadAllText(spool).Substring(File.ReadAllText(spool).LastIndexOf(noResep))
         Assert.Contains("^FO2,211^FD", label)
         Assert.Contains("^FO400,191^FD", label)
+        ' Every field, a line of the 22-dot font from its origin, ends within the label's length (^LL).
+        For Each field As Match In Regex.Matches(label, "\^FO\d+,(\d+)")
+            Assert.InRange(CInt(field.Groups(1).Value) + 22, 0, CInt(Regex.Match(File.ReadAllText(spool), "\^LL(\d+)", RegexOptions.RightToLeft).Groups(1).Value))
+        Next
         Dim luar As String = Path.Combine(Path.GetDirectoryName(spool), "ETIKET-LUAR-RI")
         Dim printed As Long = If(File.Exists(luar), New FileInfo(luar).Length, 0)
         page.Submit("btnObatDalamLuar", "Etiket Obat Dalam/Luar")

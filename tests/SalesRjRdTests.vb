@@ -81,6 +81,9 @@ Public Class SalesRjRdTests
         Dim text As String = IO.File.ReadAllText(spool)
         Assert.Contains("^FD" & noResep & "^FS", text)
         Assert.Contains("^FDPro: " & patient, text.Substring(text.LastIndexOf(noResep)))
+        For Each field As Match In Regex.Matches(text.Substring(text.LastIndexOf(noResep)), "\^FO\d+,(\d+)")
+            Assert.InRange(CInt(field.Groups(1).Value) + 22, 0, CInt(Regex.Match(text, "\^LL(\d+)", RegexOptions.RightToLeft).Groups(1).Value))
+        Next
         ' The "Etiket Obat" labels begin with the hospital's name.
         Dim luar As String = IO.Path.Combine(IO.Path.GetDirectoryName(spool), "ETIKET-LUAR")
         Dim printed As Long = If(IO.File.Exists(luar), New IO.FileInfo(luar).Length, 0)

@@ -191,9 +191,9 @@ Public Class PrintOtomatis
                             ' Each qualifying detail row becomes its own ^XA…^XZ block, so one
                             ' prescription line gives one label. All the blocks go to the printer
                             ' as one job. ^XA is appended without a line break, so it shares a
-                            ' line with ^LL210.
+                            ' line with ^LL260.
                             TextPrint.Append(String.Format("^XA"))
-                            TextPrint.AppendLine(String.Format("^LL210"))
+                            TextPrint.AppendLine(String.Format("^LL260"))
                             ' The print width is 600 dots. The right-hand column starts at x=340,
                             ' with its colon at 420 and its value at 430.
                             TextPrint.AppendLine(String.Format("^PW600"))
@@ -326,7 +326,7 @@ Public Class PrintOtomatis
                             ObatName = String.Format("{0} ({1})", ObatName, row("hasiletiket").ToString)
 
                             TextPrint.Append(String.Format("^XA"))
-                            TextPrint.AppendLine(String.Format("^LL210"))
+                            TextPrint.AppendLine(String.Format("^LL260"))
                             TextPrint.AppendLine(String.Format("^PW600"))
                             TextPrint.AppendLine(String.Format("^LH2,1^MD10"))
                             TextPrint.AppendLine(String.Format("^CF018,20"))
@@ -448,7 +448,7 @@ Public Class PrintOtomatis
                             ObatName = String.Format("{0} ({1})", ObatName, row("hasiletiket").ToString)
 
                             TextPrint.Append(String.Format("^XA"))
-                            TextPrint.AppendLine(String.Format("^LL210"))
+                            TextPrint.AppendLine(String.Format("^LL260"))
                             TextPrint.AppendLine(String.Format("^PW600"))
                             TextPrint.AppendLine(String.Format("^LH2,1^MD10"))
                             TextPrint.AppendLine(String.Format("^CF018,20"))
@@ -564,7 +564,7 @@ Public Class PrintOtomatis
                         ObatName = String.Format("{0} ({1})", ObatName, row("hasiletiket").ToString)
 
                         TextPrint.Append(String.Format("^XA"))
-                        TextPrint.AppendLine(String.Format("^LL210"))
+                        TextPrint.AppendLine(String.Format("^LL260"))
                         TextPrint.AppendLine(String.Format("^PW600"))
                         TextPrint.AppendLine(String.Format("^LH2,1^MD10"))
                         TextPrint.AppendLine(String.Format("^CF018,20"))

@@ -78,10 +78,10 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
                             Else
                                 dokterPTR = ""
                             End If
-                            ' Each label is one ^XA ... ^XZ block. ^LL210 and ^PW600 set label
+                            ' Each label is one ^XA ... ^XZ block. ^LL240 and ^PW600 set label
                             ' length and print width in dots, and ^CF sets the default font size.
                             mySB.Append(String.Format("^XA"))
-                            mySB.AppendLine(String.Format("^LL210"))
+                            mySB.AppendLine(String.Format("^LL240"))
                             mySB.AppendLine(String.Format("^PW600"))
                             mySB.AppendLine(String.Format("^LH2,1^MD10"))
                             mySB.AppendLine(String.Format("^CF018,20"))

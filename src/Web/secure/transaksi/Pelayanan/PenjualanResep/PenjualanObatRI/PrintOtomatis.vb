@@ -82,10 +82,10 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRI
                                             ObatLuar = ""
                                         End If
 
-                                        ' Each label is 210 dots long and 600 dots wide, with its
+                                        ' Each label is 240 dots long and 600 dots wide, with its
                                         ' origin shifted to 2,1 and darkness set to 10.
                                         str.Append(String.Format("^XA"))
-                                        str.AppendLine(String.Format("^LL210"))
+                                        str.AppendLine(String.Format("^LL240"))
                                         str.AppendLine(String.Format("^PW600"))
                                         str.AppendLine(String.Format("^LH2,1^MD10"))
 

@@ -68,7 +68,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRJ
                             ' Each detail row gets its own ^XA…^XZ block, so the printer produces
                             ' one label per drug in table order.
                             sbCetak.Append(String.Format("^XA"))
-                            sbCetak.AppendLine(String.Format("^LL210"))
+                            sbCetak.AppendLine(String.Format("^LL240"))
                             ' The layout assumes a 600-dot print width; the right column starts at
                             ' x=340.
                             sbCetak.AppendLine(String.Format("^PW600"))
