@@ -257,4 +257,10 @@ Public Class SalesRjRdTests
         Assert.Contains("reseprd.aspx", page.Url)
         Assert.Contains("07-00-02", page.Html)
     End Sub
+
+    <Fact>
+    Public Sub RdSaleShowsThePayerOfTheRegistration()
+        Dim page As WebPage = OpenSale(RD & "reseprd.aspx", "RD7-B0001", "RD7-0001")
+        Assert.Contains("id=""lblKdJaminBayar"">01<", page.Html)
+    End Sub
 End Class

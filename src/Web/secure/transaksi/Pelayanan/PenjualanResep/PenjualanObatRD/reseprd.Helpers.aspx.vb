@@ -254,6 +254,7 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.PenjualanObatRD
                     ' Reuses the doctor lookup handler so the name label and clearing rules match
                     ' manual entry.
                     txtKodeDokter_TextChanged(Nothing, Nothing)
+                    lblKdJaminBayar.Text = Trim(.kdjmbayar.Value)
                     lblKodePerusahaan.Text = Trim(.kdperusahaan.Value)
                     _OpenInstansi(lblKodePerusahaan, lblPerusahaan)
 
