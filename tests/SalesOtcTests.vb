@@ -205,6 +205,8 @@ Public Class SalesOtcTests
         page.Submit("__EVENTTARGET", "txtNobayar", "txtNobayar", "KW9SEED2")
         page.Submit("rdbCetakan", "CetakKuitansi", "btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
         Assert.Contains("PrintPreview.aspx?rpt=89038&par=%27KW9SEED2%27", page.Html)
+        page.Submit("rdbCetakan", "CetakKuitansi-En", "btnRightPanelPrint.x", "1", "btnRightPanelPrint.y", "1")
+        Assert.Contains("PrintPreview.aspx?rpt=89038&par=%27KW9SEED2%27%2c%27Eng%27", page.Html)
     End Sub
 
     <Fact>

@@ -190,8 +190,8 @@ Partial Public Class byrBebas2
     Private Sub btnRightPanelPrint_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnRightPanelPrint.Click
         Dim myRpt As MyReport
 
-        ' Both receipt choices send the same report code and receipt number. Any other selection
-        ' prints nothing.
+        ' Both receipt choices send the same report code and receipt number; the English one adds
+        ' the language Eng, as the English reprint does. Any other selection prints nothing.
         Select Case rdbCetakan.SelectedValue.Trim
             Case "CetakKuitansi"
                 myRpt = New MyReport
@@ -207,6 +207,7 @@ Partial Public Class byrBebas2
                 With myRpt
                     .ReportCode = "89038"
                     .AddParameters(Me.txtNobayar.Text.Trim, False)
+                    .AddParameters("Eng", False)
                     Response.Write(.UrlPrintPreview(Context.Request.Url.Host, "medicalrecord"))
                     .Dispose()
                 End With
