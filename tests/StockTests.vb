@@ -192,6 +192,18 @@ Public Class StockTests
     End Sub
 
     <Fact>
+    Public Sub DistributionFromAWarehouseOtherThanTheUsersIsRefused()
+        Dim page As WebPage = WebPage.LogIn()
+        page.Open(Distribution)
+        page.Submit("__EVENTTARGET", "txtGudang1", "txtGudang1", "G13")
+        page.Submit("__EVENTTARGET", "txtGudang2", "txtGudang2", "G01")
+        page.Submit("__EVENTTARGET", "gridDistribusiDt$ctl00$lbtnAddNewRow", "ddlLokasi1", "L01", "ddlLokasi2", "L01")
+        page.Submit("__EVENTTARGET", "txtFldKdBarang", "txtFldKdBarang", "I13HIST")
+        page.Submit("txtFldQtyDist", "1", "DistribusiDt_btnAddNewRow", "Simpan Item")
+        Assert.Contains("Maaf, Anda tidak berhak untuk melakukan transaksi pada gudang dan lokasi ini.", page.Html)
+    End Sub
+
+    <Fact>
     Public Sub OutpatientUsageOfTwoItemsIsRecordedAndPosted()
         Dim page As WebPage = WebPage.LogIn()
         page.Open("/Web/PemakaianBarang_RJ.aspx?n=RJ13-0001&t=RJT13-0001&UID=admin")

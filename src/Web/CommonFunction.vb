@@ -758,6 +758,9 @@ Public NotInheritable Class CommonFunction
             .KdGudang = kdgudang.Trim()
             .KdLokasi = kdlokasi.Trim()
             .App = "FM_"
+            If .SelectOne().Rows.Count > 0 Then
+                KdGudangUser = .KdGudang
+            End If
         End With
 
         oUser.Dispose()
