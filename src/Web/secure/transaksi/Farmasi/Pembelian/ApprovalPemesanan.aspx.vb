@@ -41,17 +41,17 @@ Partial Public Class ApprovalPemesanan : Inherits PageBase
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
-        ' Setup and the permission check run only on first load. Postbacks rely on state carried
-        ' from that load.
+        ' The permission check runs on every request, postbacks included. Setup runs only on
+        ' first load; postbacks rely on state carried from that load.
+        If Not Me(MODULE_ID) Then
+            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        End If
+
         If IsPostBack Then Return
 
         Me.CSSToolbar.UserGroupID = Me.LoggedOnUserGroupID
         Me.CSSToolbar.MenuID = Me.MODULE_ID.Trim
         setToolbarVisibleButton()
-
-        If Not Me(MODULE_ID) Then
-            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-        End If
 
         ' The default is all suppliers with the code box locked, which matches the ticked branch
         ' of chkALL_CheckedChanged. No picker dialog is attached yet.
