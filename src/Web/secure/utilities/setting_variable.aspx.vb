@@ -6,19 +6,20 @@ Namespace Web.secure.utilities
 		Inherits PageBase
 		Private MODULE_ID As String = "B128"
 		Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+			' Only users with write access to this module may open the page or post it back; anyone
+			' else gets an exception and no grid.
+			If Not AllowEdit(MODULE_ID) Then
+				Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+			End If
+
 			' Validation runs on every request, including the first load. When it fails, nothing
-			' below runs, so the access check and grid binding are skipped.
+			' below runs, so the grid binding is skipped.
 			Me.Page.Validate()
 			If Not Me.Page.IsValid Then
 				Return
 			End If
 
 			If Not IsPostBack Then
-				' Only users with write access to this module may open the page; anyone else gets
-				' an exception and no grid. The check runs on first load only, not on postbacks.
-				If Not AllowEdit(MODULE_ID) Then
-					Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-				End If
 				If ReadQueryString() Then
 					Call updateViewGrid()
 				Else
