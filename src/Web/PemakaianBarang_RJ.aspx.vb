@@ -105,7 +105,7 @@ Public Class PemakaianBarang_RJ
             .Noreg = New SqlString(NoRegistrasi)
             .Nobukti = New SqlString(NoTransaksi)
             .TglUpdate = New SqlDateTime(DateSerial(Year(Now), Month(Now), Day(Now)))
-            .Updater = New SqlString(Request.QueryString("UID"))
+            .Updater = New SqlString(LoggedOnUserID)
         End With
         BRGTransHD.CreatePemakaianBarang()
         BRGTransHD.Dispose()
