@@ -112,6 +112,11 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PembelianTunai
         ''' attributes from view state.
         ''' </summary>
         Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+            ' A denied user gets an exception instead of the page, on postbacks too.
+            If Not Me(MODULE_ID) Then
+                Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+            End If
+
             If IsPostBack = True Then Exit Sub
 
             CSSToolbar.UserGroupID = LoggedOnUserGroupID
@@ -119,11 +124,6 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PembelianTunai
 
             setToolbarVisibleButton()
 
-            ' The toolbar is configured before the access check. A denied user gets an exception
-            ' instead of the page.
-            If Not Me(MODULE_ID) Then
-                Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-            End If
             CommonFunction.ShowPanel(panelReturAddNewRow, False)
             CommonFunction.ShowPanel(panelSalinRetur, False)
 

@@ -158,6 +158,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
         Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
             Dim mySetv As New SetVar
             Me.pnlTglExpired.Visible = CBool(mySetv.GetValue("FM_TglExpiredPO", "FM_"))
+            If Not Me(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
             If IsPostBack Then
                 Return
             End If
@@ -165,7 +166,6 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseOrder
             CSSToolbar.UserGroupID = Me.LoggedOnUserGroupID
             Me.CSSToolbar.MenuID = MODULE_ID.Trim()
             setToolbarVisibleButton()
-            If Not Me(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
             _InitOtorisasiUser()
             CommonFunction.ShowPanel(Me.panelHeader, True)
             CommonFunction.ShowPanel(Me.panelPemesananAddNewRow, False)

@@ -36,20 +36,8 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseRequest
 
         Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-            ' Controls keep their state from view state on postback. Rebinding here would undo the
-            ' user's ticks and edits before the click handlers read them.
-            If IsPostBack Then
-                Return
-            End If
-
-            CSSToolbar.UserGroupID = LoggedOnUserGroupID
-            ' MenuID has to be set before the access check and toolbar setup, which rely on this
-            ' module.
-            CSSToolbar.MenuID = MODULE_ID.Trim
-            setToolbarVisibleButton()
-
             ' When the user lacks rights to this module, the page stops with an exception instead
-            ' of rendering.
+            ' of rendering, on postbacks too.
             If Not Me(MODULE_ID) Then
                 Throw New Exception( _
                     "ACCESS DENIED<br/>" & _
@@ -57,6 +45,17 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseRequest
                     "If you believe you should be able to view this directory or page, " & _
                     "please contact your System Administrator.")
             End If
+
+            ' Controls keep their state from view state on postback. Rebinding here would undo the
+            ' user's ticks and edits before the click handlers read them.
+            If IsPostBack Then
+                Return
+            End If
+
+            CSSToolbar.UserGroupID = LoggedOnUserGroupID
+            ' MenuID has to be set before the toolbar setup, which relies on this module.
+            CSSToolbar.MenuID = MODULE_ID.Trim
+            setToolbarVisibleButton()
 
 
             SetDropDownLisToGudang(ddlGudang, True)

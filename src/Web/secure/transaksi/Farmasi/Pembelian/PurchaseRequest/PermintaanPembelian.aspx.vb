@@ -53,6 +53,11 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseRequest
                 Page.RegisterClientScriptBlock("openpo", lScript.ToString())
             End If
 
+            ' Without view rights every request, postbacks included, ends in an exception.
+            If Not Me(MODULE_ID) Then
+                Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
+            End If
+
             ' Everything below runs only on the first load; postbacks rebuild the grid from
             ' ViewState.
             If IsPostBack Then Return
@@ -60,12 +65,6 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PurchaseRequest
             CSSToolbar.UserGroupID = LoggedOnUserGroupID
             CSSToolbar.MenuID = MODULE_ID.Trim
             setToolbarVisibleButton()
-
-            ' The check comes after the toolbar is set up; without view rights the first load ends
-            ' in an exception.
-            If Not Me(MODULE_ID) Then
-                Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
-            End If
 
             '
             ' Hide all panels

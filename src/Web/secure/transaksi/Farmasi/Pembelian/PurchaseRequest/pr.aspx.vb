@@ -39,6 +39,10 @@ Public Class pr
     End Sub
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If Not Me(MODULE_ID) Then
+            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        End If
+
         If Me.IsPostBack Then Exit Sub
 
 
@@ -47,9 +51,6 @@ Public Class pr
 
         setToolbarVisibleButton()
 
-        If Not Me(MODULE_ID) Then
-            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-        End If
 
         CommonFunction.ShowPanel(panelHeader, True)
         CommonFunction.ShowPanel(panelPermintaanAddNewRow, False)

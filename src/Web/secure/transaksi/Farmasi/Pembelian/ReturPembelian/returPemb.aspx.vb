@@ -32,6 +32,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
         Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
             ' Put user code to initialize the page here
             ' Limitasi akses
+            If Not Me(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
             If Not Page.IsPostBack Then
 
                 'Toolbar
@@ -40,7 +41,6 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.ReturPembelian
 
                 setToolbarVisibleButton()
 
-                If Not Me(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
                 CommonFunction.ShowPanel(Me.panelReturAddNewRow, False)
                 CommonFunction.ShowPanel(Me.panelSalinRetur, False)
 
