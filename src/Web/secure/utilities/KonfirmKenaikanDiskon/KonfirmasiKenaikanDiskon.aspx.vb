@@ -30,6 +30,10 @@ Namespace Web.secure.utilities.KonfirmKenaikanDiskon
 #End Region
 
         Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+            ' Checking Permission
+            If Not Me(MODULE_ID) Then _
+                Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+
             ' Setup and the first bind run only on the initial request. Postbacks rebuild the grid
             ' from view state, so the ticks survive until UpdateSP reads them.
             If (IsPostBack) Then
@@ -39,10 +43,6 @@ Namespace Web.secure.utilities.KonfirmKenaikanDiskon
                 Me.CSSToolbar.MenuID = MODULE_ID.Trim
 
                 setToolbarVisibleButton()
-
-                ' Checking Permission
-                If Not Me(MODULE_ID) Then _
-                    Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
 
                 ' Set Toolbar
                 setToolbarVisibleButton()

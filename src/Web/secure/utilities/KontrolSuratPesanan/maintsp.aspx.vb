@@ -64,6 +64,10 @@ Public Class maintsp
         ' every request.
         Me.pnlFilterUmurPO.Visible = state.GetValue("FM_TglExpiredPO", "FM_")
 
+        If Not Me(MODULE_ID) Then
+            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        End If
+
         If IsPostBack Then Exit Sub
 
 
@@ -71,10 +75,6 @@ Public Class maintsp
         CSSToolbar.MenuID = MODULE_ID.Trim
 
         setToolbarVisibleButton()
-
-        If Not Me(MODULE_ID) Then
-            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-        End If
 
         setToolbarVisibleButton()
 

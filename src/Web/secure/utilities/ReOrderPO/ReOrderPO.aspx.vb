@@ -73,11 +73,9 @@ Namespace Web.secure.utilities.ReOrderPO
                 Page.RegisterClientScriptBlock("openpo", jscriptx.ToString())
             End If
 
-            If Not IsPostBack Then
-                ' Access is checked only on the first request. Postbacks are not checked again
-                ' here.
-                If (Not Me(MODULE_ID)) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+            If (Not Me(MODULE_ID)) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
 
+            If Not IsPostBack Then
                 ' PO generation and printing stay disabled until a calculation has built the
                 ' grids.
                 btnGeneratedPO.Enabled = False

@@ -12,10 +12,9 @@ Public Class RekalkulasiRJ
     Private MODULE_ID As String = "86002"
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
-        ' On postback the fields keep their values, so setup and the access check run only on the
-        ' first request.
-        If IsPostBack = True Then Exit Sub
         If Not Me(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        ' On postback the fields keep their values, so setup runs only on the first request.
+        If IsPostBack = True Then Exit Sub
 
         prepareScreen()
 
