@@ -54,6 +54,17 @@ Public Class BusinessRulesTests
     End Sub
 
     <Fact>
+    Public Sub ReplacementWhoseRemainingBalanceIsMissingIsNotPosted()
+        ' The stand-in's validation of a replacement answers no row, so no balance is left to replace.
+        Dim noBukti As String = "GR" & DateTime.Now.ToString("HHmmssfff")
+        Execute("spfm_PenggantianRetur_Insert", New SqlParameter("@nobukti", noBukti), New SqlParameter("@posting", False))
+        Using history As New History
+            Assert.False(history.DoPosting(transType.penggantianBarangRetur, noBukti))
+        End Using
+        Assert.False(CBool(Rows("spfm_PenggantianRetur_Select", New SqlParameter("@nobukti", noBukti)).Rows(0)("posting")))
+    End Sub
+
+    <Fact>
     Public Sub PurchaseReturnOfOneItemOnTwoLinesIsCheckedAgainstTheStockOnce()
         ' Stock 3; two lines of 2 each pass alone but take 4 together.
         Dim noRetur As String = "RP" & DateTime.Now.ToString("HHmmssff")

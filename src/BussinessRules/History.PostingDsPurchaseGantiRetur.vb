@@ -272,10 +272,10 @@ Namespace BussinessRules
                         saldo = ProcessNull.GetDouble(dtCheck.Rows(0).Item("SaldoAkhir"))
                     End If
 
-                    ' A remaining balance of exactly zero passes. Only a negative balance skips
-                    ' the replacement update.
+                    ' A remaining balance of exactly zero passes. A negative balance throws, and the
+                    ' whole posting is rolled back.
                     If saldo < 0 Then
-                        ExceptionManager.Publish(New Exception("Maaf, barang yang akan diganti melebihi sisa barang yang belum diganti"))
+                        Throw New Exception("Maaf, barang yang akan diganti melebihi sisa barang yang belum diganti")
                     Else
                         With cmdUpdateGanti
                             .CommandText = cmdUpdateGantiretur.ToString
@@ -287,8 +287,7 @@ Namespace BussinessRules
                     End If
                 End With
 
-                ' These two commands run in both branches above. Only the replacement-balance
-                ' update depends on the check.
+                ' These two commands run only after the check has passed.
                 cmdUpdate.ExecuteNonQuery()
                 cmdHst.ExecuteNonQuery()
                 trans.Commit()

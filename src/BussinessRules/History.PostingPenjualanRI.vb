@@ -38,7 +38,7 @@ Namespace BussinessRules
 
             ' Only a registration that is still open may be posted.
             If Not IsRegRIOpen(Trim(_noReg.Value)) Then
-                ExceptionManager.Publish(New Exception("Pasien dengan Nomor Registrasi: " & Trim(_noReg.Value) & " sudah keluar; data tidak bisa di posting."))
+                Throw New Exception("Pasien dengan Nomor Registrasi: " & Trim(_noReg.Value) & " sudah keluar; data tidak bisa di posting.")
             End If
             cn = New SqlConnection(HisConfiguration.ConnectionString)
             updateHDCmd = New SqlCommand

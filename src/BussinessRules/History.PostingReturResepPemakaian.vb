@@ -125,7 +125,7 @@ Partial Public Class History
 
         ' The registration number is trimmed before the open check; _noReg.Value raises
         ' SqlNullValueException if _noReg is null.
-        If Not Me.IsRegRIOpen(Me._noReg.Value.Trim) Then ExceptionManager.Publish(New Exception("Nomor Registrasi: " + Trim(Me._noReg.Value) + " sudah keluar; data tidak bisa di posting"))
+        If Not Me.IsRegRIOpen(Me._noReg.Value.Trim) Then Throw New Exception("Nomor Registrasi: " + Trim(Me._noReg.Value) + " sudah keluar; data tidak bisa di posting")
 
         oSQLe.Append("spfm_History_UpdateReturRspRiPosting")
         oSQLe1.Append("spfm_History_ReturRspRi_InsertHistory")
