@@ -414,7 +414,8 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
         ''' <summary>
         ''' Sums quantity × price and the two rupiah discounts over the stored lines of the current
         ''' receipt. Example: two lines of 10 × 1,000 and 5 × 2,000, with discounts of 100 and 50,
-        ''' give 20,000 and 150. lblTotal is blanked only when at least one line exists.
+        ''' give 20,000 and 150, and lblTotal shows their difference, 19,850.00, as the grid's line
+        ''' subtotals add up. lblTotal is set only when at least one line exists.
         ''' </summary>
         Private Sub hitungTotal()
             Dim intTemp As Integer
@@ -453,6 +454,7 @@ Namespace Web.secure.transaksi.Farmasi.Pembelian.PenerimaanBarang
                     total = total + dblKuantitas * dblHarga
                     sumdiskon = sumdiskon + dblDiskonRp + dblDiskonRp2
                 Next
+                lblTotal.Text = Format(total - sumdiskon, "#,##0.00")
             End If
 
             PenerimaanDTSet.Dispose()
