@@ -206,6 +206,7 @@ Partial Public Class History
         Catch ex As Exception
             transaction.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             transaction.Dispose()
             transaction = Nothing

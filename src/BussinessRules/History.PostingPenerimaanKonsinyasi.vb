@@ -637,9 +637,10 @@ Namespace BussinessRules
             Catch ex As Exception
                 ' Attempt to roll back the transaction.
                 transaction.Rollback()
-                ' The exception is published and not rethrown, so the sub returns normally after a
-                ' rollback and the receipt stays unposted.
+                ' The exception is published and rethrown, so the caller learns that the receipt
+                ' stays unposted.
                 ExceptionManager.Publish(ex)
+                Throw
             Finally
                 ' Runs on success and on failure alike.
                 transaction.Dispose()

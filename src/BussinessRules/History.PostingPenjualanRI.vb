@@ -259,6 +259,7 @@ Namespace BussinessRules
                 ' postings in the database.
                 trans.Rollback()
                 ExceptionManager.Publish(ex)
+                Throw
             Finally
                 trans.Dispose()
                 trans = Nothing

@@ -93,6 +93,7 @@ Partial Public Class History
         Catch ex As Exception
             oTransaction.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             oTransaction.Dispose()
             oTransaction = Nothing
@@ -162,6 +163,7 @@ Partial Public Class History
         Catch ex As Exception
             oTransaction.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             oTransaction.Dispose()
             oTransaction = Nothing
@@ -220,6 +222,7 @@ Partial Public Class History
         Catch ex As Exception
             oTransaction.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             oTransaction.Dispose()
             oTransaction = Nothing
@@ -278,6 +281,7 @@ Partial Public Class History
         Catch ex As Exception
             oTransaction.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             oTransaction.Dispose()
             oTransaction = Nothing
@@ -396,6 +400,7 @@ Partial Public Class History
         Catch ex As Exception
             oTransaction.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             oTransaction.Dispose()
             oTransaction = Nothing

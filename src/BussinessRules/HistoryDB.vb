@@ -546,9 +546,10 @@ Partial Public Class History
         Catch ex As Exception
             ' Rollback undoes the history inserts, inventory and history price updates, discount
             ' changes and the posting flag. The exception goes to ExceptionManager.Publish and is
-            ' not rethrown here.
+            ' rethrown to the caller.
             trans.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             trans.Dispose()
             trans = Nothing

@@ -108,6 +108,7 @@ Partial Public Class History
         Catch ex As Exception
             trans.Rollback()
             ExceptionManager.Publish(ex)
+            Throw
         Finally
             trans.Dispose()
             cn.Close()
