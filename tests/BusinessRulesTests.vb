@@ -110,4 +110,16 @@ Public Class BusinessRulesTests
         Assert.Equal(10D, itemPrice.pdiskon)
         Assert.Equal(itemPrice.komptr1 / 10, itemPrice.komptr1bb)
     End Sub
+
+    <Fact>
+    Public Sub ReturnLineUpdateStoresItsPackagingQuantity()
+        Dim noBukti As String = "RK" & DateTime.Now.ToString("HHmmssfff")
+        Execute("spfm_ReturResepDt_Insert", New SqlParameter("@snobukti", noBukti), New SqlParameter("@skdbarang", noBukti), New SqlParameter("@fqtykemasr", 1.0))
+        Using line As New returResepDT
+            line.Nobukti = noBukti : line.Kdbarang = noBukti : line.QtyKemasR = 2.0
+            line.Counter = CType(Rows("spfm_ReturResepDt_SelectByNoBukti", New SqlParameter("@snobukti", noBukti)).Rows(0)("counter"), Guid)
+            Assert.True(line.Update())
+        End Using
+        Assert.Equal(2.0, CDbl(Rows("spfm_ReturResepDt_SelectByNoBukti", New SqlParameter("@snobukti", noBukti)).Rows(0)("qtykemasr")))
+    End Sub
 End Class

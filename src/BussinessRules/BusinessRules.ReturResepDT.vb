@@ -128,11 +128,12 @@ Namespace BussinessRules
                 cmdToExecute.Parameters.Add(New SqlClient.SqlParameter("@daexpired", SqlDbType.DateTime, 8, ParameterDirection.Input, False, 23, 3, "", DataRowVersion.Proposed, _expired))
                 cmdToExecute.Parameters.Add(New SqlClient.SqlParameter("@sbuktirsp", SqlDbType.Char, 15, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _buktirsp))
                 cmdToExecute.Parameters.Add(New SqlClient.SqlParameter("@bposting", SqlDbType.Bit, 1, ParameterDirection.Input, False, 1, 0, "", DataRowVersion.Proposed, _posting))
-                ' Update sends no @fqtykemasr, @skemasr, @fqtykemaso or @skemaso, so changes made
-                ' through QtyKemasR, KemasR, QtyKemasO or KemasO after an insert are not passed to
-                ' the database by this method.
+                cmdToExecute.Parameters.Add(New SqlClient.SqlParameter("@fqtykemasr", SqlDbType.Float, 8, ParameterDirection.Input, False, 38, 0, "", DataRowVersion.Proposed, _qtykemasR))
                 cmdToExecute.Parameters.Add(New SqlClient.SqlParameter("@fembalacer", SqlDbType.Float, 8, ParameterDirection.Input, False, 38, 0, "", DataRowVersion.Proposed, _embalaceR))
+                cmdToExecute.Parameters.Add(New SqlClient.SqlParameter("@skemasr", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kemasR))
+                cmdToExecute.Parameters.Add(New SqlClient.SqlParameter("@fqtykemaso", SqlDbType.Float, 8, ParameterDirection.Input, False, 38, 0, "", DataRowVersion.Proposed, _qtykemasO))
                 cmdToExecute.Parameters.Add(New SqlClient.SqlParameter("@fembalaceo", SqlDbType.Float, 8, ParameterDirection.Input, False, 38, 0, "", DataRowVersion.Proposed, _embalaceO))
+                cmdToExecute.Parameters.Add(New SqlClient.SqlParameter("@skemaso", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kemasO))
                 cmdToExecute.Parameters.Add(New SqlClient.SqlParameter("@fuangr", SqlDbType.Float, 8, ParameterDirection.Input, False, 38, 0, "", DataRowVersion.Proposed, _uangR))
                 cmdToExecute.Parameters.Add(New SqlClient.SqlParameter("@skduangr", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kduangR))
                 cmdToExecute.Parameters.Add(New SqlClient.SqlParameter("@curjumlah", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, _jumlah))
@@ -445,9 +446,6 @@ Namespace BussinessRules
             End Set
         End Property
 
-        ''' <summary>
-        ''' Sent only by Insert. Update leaves it out.
-        ''' </summary>
         Public Property QtyKemasR() As SqlTypes.SqlDouble
             Get
                 Return _qtykemasR
@@ -472,9 +470,6 @@ Namespace BussinessRules
                 End If
             End Set
         End Property
-        ''' <summary>
-        ''' Sent only by Insert, like QtyKemasR. Update does not pass it.
-        ''' </summary>
         Public Property KemasR() As SqlTypes.SqlString
             Get
                 Return _kemasR
@@ -488,9 +483,6 @@ Namespace BussinessRules
             End Set
         End Property
 
-        ''' <summary>
-        ''' Sent only by Insert. Update leaves it out.
-        ''' </summary>
         Public Property QtyKemasO() As SqlTypes.SqlDouble
             Get
                 Return _qtykemasO
@@ -515,9 +507,6 @@ Namespace BussinessRules
                 End If
             End Set
         End Property
-        ''' <summary>
-        ''' Sent only by Insert. Update does not pass it.
-        ''' </summary>
         Public Property KemasO() As SqlTypes.SqlString
             Get
                 Return _kemasO

@@ -146,10 +146,12 @@ Public Class returResepOdcDT
             oCommand.Parameters.Add(New SqlClient.SqlParameter("@daexpired", SqlDbType.DateTime, 8, ParameterDirection.Input, False, 23, 3, "", DataRowVersion.Proposed, Me._expired))
             oCommand.Parameters.Add(New SqlClient.SqlParameter("@sbuktirsp", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, Me._buktirsp))
             oCommand.Parameters.Add(New SqlClient.SqlParameter("@bposting", SqlDbType.Bit, 1, ParameterDirection.Input, False, 1, 0, "", DataRowVersion.Proposed, Me._posting))
-            ' Update sends no packaging quantity or packaging type (QtyKemasR, KemasR, QtyKemasO,
-            ' KemasO). Values set on those four properties reach the database only through Insert.
+            oCommand.Parameters.Add(New SqlClient.SqlParameter("@fqtykemasr", SqlDbType.Float, 8, ParameterDirection.Input, False, 38, 0, "", DataRowVersion.Proposed, Me._qtykemasR))
             oCommand.Parameters.Add(New SqlClient.SqlParameter("@fembalacer", SqlDbType.Float, 8, ParameterDirection.Input, False, 38, 0, "", DataRowVersion.Proposed, Me._embalaceR))
+            oCommand.Parameters.Add(New SqlClient.SqlParameter("@skemasr", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, Me._kemasR))
+            oCommand.Parameters.Add(New SqlClient.SqlParameter("@fqtykemaso", SqlDbType.Float, 8, ParameterDirection.Input, False, 38, 0, "", DataRowVersion.Proposed, Me._qtykemasO))
             oCommand.Parameters.Add(New SqlClient.SqlParameter("@fembalaceo", SqlDbType.Float, 8, ParameterDirection.Input, False, 38, 0, "", DataRowVersion.Proposed, Me._embalaceO))
+            oCommand.Parameters.Add(New SqlClient.SqlParameter("@skemaso", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, Me._kemasO))
             oCommand.Parameters.Add(New SqlClient.SqlParameter("@fuangr", SqlDbType.Float, 8, ParameterDirection.Input, False, 38, 0, "", DataRowVersion.Proposed, Me._uangR))
             oCommand.Parameters.Add(New SqlClient.SqlParameter("@skduangr", SqlDbType.Char, 5, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, Me._kduangR))
             oCommand.Parameters.Add(New SqlClient.SqlParameter("@curjumlah", SqlDbType.Money, 8, ParameterDirection.Input, False, 19, 4, "", DataRowVersion.Proposed, Me._jumlah))
