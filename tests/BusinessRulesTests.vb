@@ -122,4 +122,19 @@ Public Class BusinessRulesTests
         End Using
         Assert.Equal(2.0, CDbl(Rows("spfm_ReturResepDt_SelectByNoBukti", New SqlParameter("@snobukti", noBukti)).Rows(0)("qtykemasr")))
     End Sub
+
+    <Fact>
+    Public Sub ConsignmentReturnHeaderKeepsItsReceiptNumber()
+        ' Below the numbers the page gives (KK26120000 and on), so the next number stays as it was.
+        Dim noKembali As String = "KK00" & DateTime.Now.ToString("HHmmss")
+        Using header As New KonsinyasiBackHd
+            header.nokembali = noKembali : header.NoTerima = "KT-TERIMA"
+            Assert.True(header.Insert())
+        End Using
+        Using header As New KonsinyasiBackHd
+            header.nokembali = noKembali
+            header.SelectOne()
+            Assert.Equal("KT-TERIMA", header.NoTerima.Value)
+        End Using
+    End Sub
 End Class

@@ -36,6 +36,7 @@ Public Class KonsinyasiBackHd
     Try
       cmdToExecute.Parameters.Add(New SqlParameter("@snokembali", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _nokembali)) 'mandatory
       cmdToExecute.Parameters.Add(New SqlParameter("@skdsupplier", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdsupplier))
+      cmdToExecute.Parameters.Add(New SqlParameter("@snoterima", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _NoTerima))
       cmdToExecute.Parameters.Add(New SqlParameter("@datgKembali", SqlDbType.DateTime, 8, ParameterDirection.Input, False, 23, 3, "", DataRowVersion.Proposed, _tgKembali))
       cmdToExecute.Parameters.Add(New SqlParameter("@scatatan", SqlDbType.NVarChar, 50, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _catatan))
       cmdToExecute.Parameters.Add(New SqlParameter("@skdgudang", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdgudang))
@@ -72,6 +73,7 @@ Public Class KonsinyasiBackHd
     Try
       cmdToExecute.Parameters.Add(New SqlParameter("@snokembali", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _nokembali)) 'mandatory
       cmdToExecute.Parameters.Add(New SqlParameter("@skdsupplier", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdsupplier))
+      cmdToExecute.Parameters.Add(New SqlParameter("@snoterima", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _NoTerima))
       cmdToExecute.Parameters.Add(New SqlParameter("@datgKembali", SqlDbType.DateTime, 8, ParameterDirection.Input, False, 23, 3, "", DataRowVersion.Proposed, _tgKembali))
       cmdToExecute.Parameters.Add(New SqlParameter("@scatatan", SqlDbType.NVarChar, 50, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _catatan))
       cmdToExecute.Parameters.Add(New SqlParameter("@skdgudang", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdgudang))
@@ -158,6 +160,7 @@ Public Class KonsinyasiBackHd
       With table.Rows(0)
         If Not IsDBNull(.Item("nokembali")) Then _nokembali = CStr(.Item("nokembali"))
         If Not IsDBNull(.Item("kdsupplier")) Then _kdsupplier = CStr(.Item("kdsupplier"))
+        If Not IsDBNull(.Item("noterima")) Then _NoTerima = CStr(.Item("noterima"))
         If Not IsDBNull(.Item("tgKembali")) Then _tgKembali = CDate(.Item("tgKembali"))
         If Not IsDBNull(.Item("catatan")) Then _catatan = CStr(.Item("catatan"))
         If Not IsDBNull(.Item("kdgudang")) Then _kdgudang = CStr(.Item("kdgudang"))
