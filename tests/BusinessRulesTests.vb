@@ -137,4 +137,18 @@ Public Class BusinessRulesTests
             Assert.Equal("KT-TERIMA", header.NoTerima.Value)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub FormulaHeaderKeepsItsSmallUnit()
+        Dim kdFormula As String = "TF" & DateTime.Now.ToString("HHmmssff")
+        Using formula As New formulaHd
+            formula.KdFormula = kdFormula : formula.Keterangan = "FORMULA TES" : formula.SatuanKC = "TAB"
+            Assert.True(formula.Insert())
+        End Using
+        Using formula As New formulaHd
+            formula.KdFormula = kdFormula
+            formula.SelectOne()
+            Assert.Equal("TAB", formula.SatuanKC.Value)
+        End Using
+    End Sub
 End Class

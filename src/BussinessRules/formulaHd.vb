@@ -43,6 +43,7 @@ Namespace BussinessRules
                 cmdToExecute.Parameters.Add(New SqlParameter("@skdFormula", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdFormula))
                 ' NVarChar of size 50 holds up to 50 characters of description.
                 cmdToExecute.Parameters.Add(New SqlParameter("@sketerangan", SqlDbType.NVarChar, 50, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _keterangan))
+                cmdToExecute.Parameters.Add(New SqlParameter("@ssatuankc", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _satuankc))
                 cmdToExecute.Parameters.Add(New SqlParameter("@fcost", SqlDbType.Float, 8, ParameterDirection.Input, False, 38, 0, "", DataRowVersion.Proposed, _fcost))
                 ' Bit sends True as 1 and False as 0.
                 cmdToExecute.Parameters.Add(New SqlParameter("@bpersen", SqlDbType.Bit, 1, ParameterDirection.Input, False, 1, 0, "", DataRowVersion.Proposed, _persen))
@@ -69,6 +70,7 @@ Namespace BussinessRules
             Try
                 cmdToExecute.Parameters.Add(New SqlParameter("@skdFormula", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _kdFormula))
                 cmdToExecute.Parameters.Add(New SqlParameter("@sketerangan", SqlDbType.NVarChar, 50, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _keterangan))
+                cmdToExecute.Parameters.Add(New SqlParameter("@ssatuankc", SqlDbType.Char, 10, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _satuankc))
                 cmdToExecute.Parameters.Add(New SqlParameter("@fcost", SqlDbType.Float, 8, ParameterDirection.Input, False, 38, 0, "", DataRowVersion.Proposed, _fcost))
                 cmdToExecute.Parameters.Add(New SqlParameter("@bpersen", SqlDbType.Bit, 1, ParameterDirection.Input, False, 1, 0, "", DataRowVersion.Proposed, _persen))
                 _mainConnection.Open()
@@ -144,6 +146,7 @@ Namespace BussinessRules
                 With table.Rows(0)
                     If Not IsDBNull(.Item("kdFormula")) Then _kdFormula = CStr(.Item("kdFormula"))
                     If Not IsDBNull(.Item("keterangan")) Then _keterangan = CStr(.Item("keterangan"))
+                    If Not IsDBNull(.Item("satuankc")) Then _satuankc = CStr(.Item("satuankc"))
                     If Not IsDBNull(.Item("fcost")) Then _fcost = CDbl(.Item("fcost"))
                     If Not IsDBNull(.Item("persen")) Then _persen = CBool(.Item("persen"))
                 End With
