@@ -151,4 +151,16 @@ Public Class BusinessRulesTests
             Assert.Equal("TAB", formula.SatuanKC.Value)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub StockBalancesAreSelectedByTheirYearAndMonth()
+        Dim item As String = "HS" & DateTime.Now.ToString("HHmmssff")
+        For Each bulan As String In {"01", "02"}
+            Execute("spfm_HistorySaldo_Insert", New SqlParameter("@tahun", "2031"), New SqlParameter("@bulan", bulan), New SqlParameter("@kdbarang", item))
+        Next
+        Using saldo As New HistorySaldo
+            saldo.Tahun = "2031" : saldo.Bulan = "02"
+            Assert.Equal(1, saldo.SelectByTahunBulan().Select("kdbarang = '" & item & "'").Length)
+        End Using
+    End Sub
 End Class

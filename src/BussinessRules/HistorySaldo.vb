@@ -166,6 +166,8 @@ Public Class HistorySaldo
         Dim _command As SqlCommand = New SqlCommand
         _command.CommandText = "spfm_HistorySaldo_SelectByTahunBulan"
         _command.CommandType = CommandType.StoredProcedure
+        _command.Parameters.Add(New SqlParameter("@tahun", SqlDbType.Char, 4, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _Tahun))
+        _command.Parameters.Add(New SqlParameter("@bulan", SqlDbType.Char, 2, ParameterDirection.Input, False, 0, 0, "", DataRowVersion.Proposed, _Bulan))
         _dataTable = New DataTable("HistorySaldo")
         Dim _sqlDataAdapter As SqlDataAdapter = New SqlDataAdapter(_command)
         _command.Connection = _mainConnection
