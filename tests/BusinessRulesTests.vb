@@ -163,4 +163,14 @@ Public Class BusinessRulesTests
             Assert.Equal(1, saldo.SelectByTahunBulan().Select("kdbarang = '" & item & "'").Length)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub PrescriptionHistoryListsThePrescriptionHistory()
+        ' A row as the outpatient posting writes it.
+        Dim noResep As String = "HR" & DateTime.Now.ToString("HHmmssff")
+        Execute("spfm_HistoryResep_InsertPenjualanRJ", New SqlParameter("@sNotransaksiHis", noResep))
+        Using history As New HistoryResep
+            Assert.Equal(1, history.SelectAll().Select("NotransaksiHis = '" & noResep & "'").Length)
+        End Using
+    End Sub
 End Class

@@ -181,7 +181,7 @@ Namespace BussinessRules
 
             Dim oCommand As New SqlCommand
             With oCommand
-                .CommandText = "sprs_StdField_Header_SelectAll"
+                .CommandText = "spfm_HistoryResep_SelectAll"
                 .CommandType = CommandType.StoredProcedure
                 Dim myDT As New DataTable("bank")
                 Dim myDA As New SqlDataAdapter(oCommand)
