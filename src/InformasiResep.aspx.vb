@@ -8,10 +8,10 @@ Partial Class InformasiResep
     Private MODULE_ID As String = "88001"
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        If Not Me(MODULE_ID) Then
+            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        End If
         If Not IsPostBack Then
-            If Not Me(MODULE_ID) Then
-                Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-            End If
             Dim curDepartmentID As String = String.Empty
             If Not PB_CacheLoggedOnUser Is Nothing Then
                 curDepartmentID = LoggedOnUserGroupID

@@ -8,12 +8,12 @@ Public Class StatusResep
 	Private MODULE_ID As String = "84009"
 
 	Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+		' Only users with write access to this module may open the page or post it back; anyone
+		' else gets an exception.
+		If Not AllowEdit(MODULE_ID) Then
+			Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+		End If
 		If Not IsPostBack Then
-			' Only users with write access to this module may open the page; anyone else gets an
-			' exception. The check runs on first load only.
-			If Not AllowEdit(MODULE_ID) Then
-				Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-			End If
 
             Dim userGroupID As String = String.Empty
             If Me.PB_CacheLoggedOnUser IsNot Nothing Then
