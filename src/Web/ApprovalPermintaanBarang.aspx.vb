@@ -42,19 +42,19 @@ Partial Public Class ApprovalPermintaanBarang
     ''' </summary>
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Put user code to initialize the page here
+        ' cek apakah dia berhak di menu tersebut (aktif, view, add, update, delete) 
+        If Not CBool(Me(MODULE_ID)) Then
+            ' A false right for MODULE_ID ends the request here, postbacks included, before the
+            ' unit list or grid are filled.
+            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        End If
+
         If IsPostBack Then Exit Sub
         '=============================
 
         CSSToolbar.UserGroupID = LoggedOnUserGroupID.Trim
         CSSToolbar.MenuID = MODULE_ID.Trim
         Call setToolbarVisibleButton()
-
-        ' cek apakah dia berhak di menu tersebut (aktif, view, add, update, delete) 
-        If Not CBool(Me(MODULE_ID)) Then
-            ' A false right for MODULE_ID ends the request here, before the unit list or grid are
-            ' filled.
-            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-        End If
 
         ' Must fill ddlBagian before UpdateViewGrid, which reads its SelectedItem. With no units,
         ' SelectedItem is Nothing and the grid load fails.

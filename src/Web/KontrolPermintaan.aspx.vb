@@ -13,7 +13,7 @@ Public Class KontrolPermintaan
 
 #Region "Member Variables"
 	''' <summary>
-	''' Module code checked by the page access check on the first request.
+	''' Module code checked by the page access check on every request.
 	''' </summary>
 	Private MODULE_ID As String = "H11D"
 	Private _kdgudang As String = String.Empty
@@ -54,6 +54,9 @@ Public Class KontrolPermintaan
 	''' shown after processing links to them.
 	''' </summary>
 	Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+		If IsPostBack AndAlso Not Me(Me.MODULE_ID) Then
+			Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
+		End If
 		Dim strBuff2 As New System.Text.StringBuilder
 		With strBuff2
 			.Append("<script language=JavaScript> function openpo(querystring){" & System.Environment.NewLine)
@@ -75,7 +78,7 @@ Public Class KontrolPermintaan
 		End With
 
 		If Not IsPostBack Then
-			' Access is checked only on the first request. Postbacks do not repeat the check.
+			' Access is checked here on the first request; postbacks are checked at the top.
 			If Not Me(Me.MODULE_ID) Then
 				Throw New Exception(CommonFunction.MSG_ACCESS_DENIED)
 			Else

@@ -46,15 +46,14 @@ Public Class PermintaanBarang
 #Region " Event Handlers "
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If Not Me(MODULE_ID) Then
+            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        End If
         If Not IsPostBack Then
             Me.CSSToolbar.UserGroupID = LoggedOnUserGroupID.Trim
             Me.CSSToolbar.MenuID = MODULE_ID.Trim
 
             setToolbarVisibleButton()
-
-            If Not Me(MODULE_ID) Then
-                Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-            End If
 
             InitField()
 
