@@ -38,6 +38,10 @@ Public Class MatriksSupplierItem
 
 #Region "Page Events"
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' Users without the module right get an exception instead of the page, on postbacks too.
+        If Not Me(MODULE_ID) Then
+            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        End If
         ' Runs only on the first request. On postbacks the controls keep their state through
         ' ViewState, and the button handlers rebind only what they change.
         If IsPostBack Then Exit Sub
@@ -47,11 +51,6 @@ Public Class MatriksSupplierItem
         CSSToolbar.MenuID = MODULE_ID.Trim
         ' ** Allow to View only members of Apps(MODULE_ID)
         setToolbarVisibleButton()
-        ' Checked after the toolbar is set up. Users without the module right get an exception
-        ' instead of the page.
-        If Not Me(MODULE_ID) Then
-            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-        End If
         CommonFunction.ShowPanel(panelSupplier, True)
         CommonFunction.ShowPanel(pnlMatriksSupplier, True)
         CommonFunction.ShowPanel(pnlCheckList, False)
