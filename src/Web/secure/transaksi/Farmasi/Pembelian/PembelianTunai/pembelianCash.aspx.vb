@@ -25,6 +25,9 @@ Public Class pembelianCash
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If IsPostBack AndAlso Not Me(MODULE_ID) Then
+            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        End If
         If IsPostBack Then Exit Sub
 
         CSSToolbar.UserGroupID = LoggedOnUserGroupID

@@ -68,6 +68,9 @@ Partial Public Class penerimaanBarang
     Protected WithEvents lBtnNoPenerimaan As Global.System.Web.UI.WebControls.LinkButton
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+        If IsPostBack AndAlso Not Me(MODULE_ID) Then
+            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        End If
         ' Setup runs only on the first request; on postbacks the controls keep their state and the
         ' TextChanged handlers below drive every change.
         If Not IsPostBack Then
