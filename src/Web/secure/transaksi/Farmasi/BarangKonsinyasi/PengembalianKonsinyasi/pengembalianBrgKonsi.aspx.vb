@@ -35,8 +35,8 @@ Public Class pengembalianBrgKonsi
 #Region " SERVER SIDE EVENT HANDLER "
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        If IsPostBack Then Exit Sub
         If Me(MODULE_ID) = False Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        If IsPostBack Then Exit Sub
 
         Me.CSSToolbar.UserGroupID = Me.LoggedOnUserGroupID.Trim
         Me.CSSToolbar.MenuID = MODULE_ID.Trim
