@@ -43,8 +43,13 @@ Partial Public Class Distribusi : Inherits PageBase
     End Sub
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' The access check and client attributes below run only on the first request; postbacks do
-        ' not repeat them.
+        ' Denied access is raised as an exception, not a redirect.
+        If Not Me(MODULE_ID.Trim) Then
+            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        End If
+
+        ' The client attributes below are set only on the first request; postbacks do not repeat
+        ' them.
         If IsPostBack Then Return
         Dim recordFound As Boolean
 
@@ -52,11 +57,6 @@ Partial Public Class Distribusi : Inherits PageBase
         CSSToolbar.MenuID = MODULE_ID.Trim
 
         setToolbarVisibleButton()
-
-        ' Denied access is raised as an exception, not a redirect.
-        If Not Me(MODULE_ID.Trim) Then
-            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-        End If
 
         '***** CONTROL VISIBLE *****
         CommonFunction.ShowPanel(panelHeader, True)

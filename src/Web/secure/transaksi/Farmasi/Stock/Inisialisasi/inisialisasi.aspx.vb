@@ -83,6 +83,10 @@ Public Class inisialisasi
 
     'Page Loadable. Event Handler
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' This throws for users without rights to MODULE_ID, postbacks included, so nothing below
+        ' runs and no data is loaded for them.
+        If Not Me(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+
         ' Setup runs only on the first request. On postbacks the chosen warehouse, location and
         ' grid come back through view state, and rerunning PrepareScreen would clear them.
         If IsPostBack Then Exit Sub
@@ -92,10 +96,6 @@ Public Class inisialisasi
         Me.CSSToolbar.UserGroupID = LoggedOnUserGroupID.Trim
         Me.CSSToolbar.MenuID = MODULE_ID.Trim
         setToolbarVisibleButton()
-
-        ' The toolbar is configured first, but this throws for users without rights to MODULE_ID,
-        ' so nothing below runs and no data is loaded for them.
-        If Not Me(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
 
         ShowPanel(pnlGrid, False)
         ShowPanel(panelAddNewRow, False)
