@@ -37,8 +37,14 @@ Public Class Penyesuaian
 #End Region
 
     Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Toolbar setup, the access check and the client-side lookup handlers run only on the
-        ' first request, not on postbacks.
+        ' Access is checked on every request, postbacks included. Denial throws, so the page does
+        ' not render.
+        If Not Me(MODULE_ID) Then
+            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        End If
+
+        ' Toolbar setup and the client-side lookup handlers run only on the first request, not on
+        ' postbacks.
         If Me.IsPostBack Then
             Exit Sub
         End If
@@ -46,12 +52,6 @@ Public Class Penyesuaian
         CSSToolbar.UserGroupID = LoggedOnUserGroupID.Trim
         CSSToolbar.MenuID = MODULE_ID.Trim
         setToolbarVisibleButton()
-
-        ' Access is checked after the toolbar is configured. Denial throws, so the page does not
-        ' render.
-        If Not Me(MODULE_ID) Then
-            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-        End If
 
         'Jika Read Query String Kosong Diberi Isi
         Dim flagPrepare As Boolean = ReadQueryString()
