@@ -63,11 +63,11 @@ Public Class KartuObatRawatInap
     End Sub
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' The access check runs on every request, postbacks included.
+        If Not Me("B117") Then
+            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        End If
         If Not IsPostBack Then
-            ' The access check runs only on the first request. Postbacks are not rechecked here.
-            If Not Me("B117") Then
-                Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-            End If
             prepareScreen()
 
             ' The prescription dialog reads the registration box at click time, so it sees the

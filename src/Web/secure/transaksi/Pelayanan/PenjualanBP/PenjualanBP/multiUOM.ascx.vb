@@ -32,14 +32,13 @@ Public Class PenjualanC
 #Region " Control Handlers "
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+        If Not Me(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
         If IsPostBack Then Return
 
         CSSToolbar.UserGroupID = LoggedOnUserGroupID
         CSSToolbar.MenuID = MODULE_ID.Trim
 
         setToolbarVisibleButton()
-
-        If Not Me(MODULE_ID) Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
 
         CommonFunction.ShowPanel(panelHeader, True)
         CommonFunction.ShowPanel(panelPenjCAddNewRow, False)

@@ -12,6 +12,14 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
 
         Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
+            ' The access check runs on every request, postbacks included.
+            Dim canAccess As Boolean = Me(MODULE_ID)
+            If Not canAccess Then
+                Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>" + _
+                                    "If you believe you should be able to view this directory or page, " + _
+                                    "please contact your System Administrator.")
+            End If
+
             ' Client OnClick attributes are added only on the first load. WebControl attributes
             ' are kept in ViewState, so they survive postbacks.
             If Not IsPostBack Then
@@ -20,13 +28,6 @@ Namespace Web.secure.transaksi.Pelayanan.PenjualanResep.InformasiResepRI
                 CSSToolbar.MenuID = MODULE_ID.Trim
 
                 setToolbarVisibleButton()
-
-                Dim canAccess As Boolean = Me(MODULE_ID)
-                If Not canAccess Then
-                    Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>" + _
-                                        "If you believe you should be able to view this directory or page, " + _
-                                        "please contact your System Administrator.")
-                End If
 
                 CommonFunction.ShowPanel(PanelROPAddNewRow, False)
                 CommonFunction.ShowPanel(PanelPilihResep, False)

@@ -37,8 +37,13 @@ End Sub
         _fnobuktipnj = CBool(vsetvar.GetValue("nobuktipnj", "RI_"))
         vsetvar = Nothing
 
-        ' On a postback everything below is skipped, including the access check, the toolbar
-        ' setup, the dialog handlers and GetEtiketList, so those run only on the first request.
+        'Security control
+        If Not Me(Me.MODULE_ID) Then
+            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        End If
+
+        ' On a postback everything below is skipped, including the toolbar setup, the dialog
+        ' handlers and GetEtiketList, so those run only on the first request.
         If IsPostBack Then
             Exit Sub 'This is not the first time processing this page (Happen if this page PostBack to itself.)
         End If
@@ -49,11 +54,6 @@ End Sub
 
         'Set visibility of toolbar button based on its security level
         setToolbarVisibleButton()
-
-        'Security control
-        If Not Me(Me.MODULE_ID) Then
-            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-        End If
 
         ' Both panels start hidden; ReadQueryString and prepareScreen run afterwards and may show
         ' them again.
