@@ -25,6 +25,10 @@ Partial Class returBebas
     End Sub
 
     Private Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
+        If Not CBool(Me.Item(MODULE_ID)) Then
+            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        End If
+
         If IsPostBack Then
             Exit Sub
         End If
@@ -32,10 +36,6 @@ Partial Class returBebas
         CSSToolbar.UserGroupID = LoggedOnUserGroupID
         CSSToolbar.MenuID = MODULE_ID.Trim
         setToolbarVisibleButton()
-
-        If Not CBool(Me.Item(MODULE_ID)) Then
-            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-        End If
 
         CommonFunction.ShowPanel(panelHeader, True)
         CommonFunction.ShowPanel(panelReturRspAddNewRow, False)

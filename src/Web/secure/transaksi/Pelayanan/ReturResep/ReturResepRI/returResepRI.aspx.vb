@@ -61,11 +61,11 @@ Namespace Web.secure.transaksi.Pelayanan.ReturResep.ReturResepRI
 
             Dim hasQueryString As Boolean
 
+            ' Access is checked on every request, postbacks included.
+            If Not Me(MODULE_ID) Then
+                Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+            End If
             If Not IsPostBack Then
-                ' Access is checked only on first load. Postbacks are not checked again here.
-                If Not Me(MODULE_ID) Then
-                    Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-                End If
                 CommonFunction.ShowPanel(panelHeader, True)
                 CommonFunction.ShowPanel(panelReturRspAddNewRow, False)
                 CommonFunction.ShowPanel(panelSalinRetur, False)

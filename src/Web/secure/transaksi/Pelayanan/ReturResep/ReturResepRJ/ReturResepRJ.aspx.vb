@@ -32,6 +32,10 @@ Public Class returResep
     '------------------------------------------------------------------------------------------
     '   BeginPage_Load()
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' Without access to this module the page throws before any data is loaded.
+        If Me(MODULE_ID) = False Then
+            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+        End If
         ' Setup below runs only on the first request; postbacks keep control state from view
         ' state.
         If IsPostBack Then Exit Sub
@@ -39,10 +43,6 @@ Public Class returResep
         CSSToolbar.UserGroupID = LoggedOnUserGroupID
         CSSToolbar.MenuID = MODULE_ID.Trim
         setToolbarVisibleButton()
-        ' Without access to this module the page throws before any data is loaded.
-        If Me(MODULE_ID) = False Then
-            Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-        End If
 
         CommonFunction.ShowPanel(panelHeader, True)
         CommonFunction.ShowPanel(panelReturRspAddNewRow, False)
