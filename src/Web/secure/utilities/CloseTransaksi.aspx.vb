@@ -14,8 +14,8 @@ Namespace Web.secure.utilities
 
 
         Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-            If IsPostBack Then Exit Sub
             If Not Me("B132") Then Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+            If IsPostBack Then Exit Sub
 
             Call prepareScreen()
 

@@ -37,11 +37,11 @@ Namespace Web.secure.utilities.ReOrderDist
 			' This runs on every request, postbacks included, because the links to new
 			' distribution numbers call opendist after a postback.
 			If Not Me.Page.IsClientScriptBlockRegistered("opendist") Then Me.Page.RegisterClientScriptBlock("opendist", script.ToString())
+			' The access check runs on every request, postbacks included.
+			If Not Me(Me.MODULE_ID.Trim) Then
+				Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
+			End If
 			If IsPostBack = False Then
-				' The access check runs only on the first load.
-				If Not Me(Me.MODULE_ID.Trim) Then
-					Throw New Exception("ACCESS DENIED<br/>You might not have permission to view this directory or page.<br/>If you believe you should be able to view this directory or page, please contact your System Administrator.")
-				End If
 				' Both buttons stay disabled until a reorder list has been computed.
 				btnGenDistribusi.Enabled = False
 				btnCetak.Enabled = False
