@@ -758,8 +758,9 @@ Public NotInheritable Class CommonFunction
             .KdGudang = kdgudang.Trim()
             .KdLokasi = kdlokasi.Trim()
             .App = "FM_"
-            If .SelectOne().Rows.Count > 0 Then
-                KdGudangUser = .KdGudang
+            Dim dtUser As DataTable = TableUserLogin(.UserID)
+            If dtUser.Rows.Count > 0 Then
+                KdGudangUser = ProcessNull.GetString(dtUser.Rows(0).Item("KdGudang"))
             End If
         End With
 

@@ -1,6 +1,3 @@
-Imports System.Data.SqlClient
-Imports DRAVANIX.BussinessRules
-
 Namespace Common.BussinessRules
     ''' <summary>
     ''' A user with the warehouse and location that a transaction is checked against.
@@ -45,18 +42,5 @@ Namespace Common.BussinessRules
                 _app = value
             End Set
         End Property
-
-        ''' <summary>
-        ''' Reads the warehouse and location of UserID's row into KdGudang and KdLokasi and returns
-        ''' the row; no row leaves them as they were.
-        ''' </summary>
-        Public Overrides Function SelectOne(Optional ByVal recStatus As DRAVANIXRecStatus = DRAVANIXRecStatus.CurrentRecord) As DataTable
-            Dim table As DataTable = ExecuteTable("sprs_User_SelectOneByUserID", New SqlParameter("@UserID", _userID))
-            If table IsNot Nothing AndAlso table.Rows.Count > 0 Then
-                _kdGudang = ProcessNull.GetString(table.Rows(0).Item("KdGudang"))
-                _kdLokasi = ProcessNull.GetString(table.Rows(0).Item("KdLokasi"))
-            End If
-            Return table
-        End Function
     End Class
 End Namespace
