@@ -151,12 +151,12 @@ Public Class StockTests
         Assert.Contains("Maaf, Anda harus mengisi filter gudang anda jika tidak ingin melihat permintaan dari semua gudang", page.Html)
     End Sub
 
-    ''' <summary>A distribution from G01/L01 to G13/L01 with lines (item, quantity), saved line by line.</summary>
-    Private Shared Function NewDistribution(ByVal ParamArray lines() As String) As WebPage
+    ''' <summary>A distribution from one warehouse to another, both at L01, with lines (item, quantity), saved line by line.</summary>
+    Private Shared Function NewDistribution(ByVal fromGudang As String, ByVal toGudang As String, ByVal ParamArray lines() As String) As WebPage
         Dim page As WebPage = WebPage.LogIn()
         page.Open(Distribution)
-        page.Submit("__EVENTTARGET", "txtGudang1", "txtGudang1", "G01")
-        page.Submit("__EVENTTARGET", "txtGudang2", "txtGudang2", "G13")
+        page.Submit("__EVENTTARGET", "txtGudang1", "txtGudang1", fromGudang)
+        page.Submit("__EVENTTARGET", "txtGudang2", "txtGudang2", toGudang)
         For i As Integer = 0 To lines.Length - 2 Step 2
             page.Submit("__EVENTTARGET", "gridDistribusiDt$ctl00$lbtnAddNewRow", "ddlLokasi1", "L01", "ddlLokasi2", "L01")
             page.Submit("__EVENTTARGET", "txtFldKdBarang", "txtFldKdBarang", lines(i))
@@ -168,7 +168,7 @@ Public Class StockTests
     <Fact>
     Public Sub DistributionOfTwoItemsIsSavedPostedPrintedAndReadBack()
         Dim before() As Double = {WebPage.Stock("I13OBAT1", "G01"), WebPage.Stock("I13OBAT2", "G13")}
-        Dim page As WebPage = NewDistribution("I13OBAT1", "5", "I13OBAT2", "7")
+        Dim page As WebPage = NewDistribution("G01", "G13", "I13OBAT1", "5", "I13OBAT2", "7")
         Dim noDist As String = page.Field("txtNodistribusi")
         Assert.StartsWith("MT", noDist)
         page.Submit("DistribusiDt_btnDone", "Selesai")
@@ -187,19 +187,13 @@ Public Class StockTests
 
     <Fact>
     Public Sub DistributionOfAnItemThatTheWarehouseDoesNotHoldIsRefused()
-        Dim page As WebPage = NewDistribution("I13INIT1", "1")
+        Dim page As WebPage = NewDistribution("G01", "G13", "I13INIT1", "1")
         Assert.Contains("Maaf, Barang ini tidak ada di gudang dan lokasi ini", page.Html)
     End Sub
 
     <Fact>
     Public Sub DistributionFromAWarehouseOtherThanTheUsersIsRefused()
-        Dim page As WebPage = WebPage.LogIn()
-        page.Open(Distribution)
-        page.Submit("__EVENTTARGET", "txtGudang1", "txtGudang1", "G13")
-        page.Submit("__EVENTTARGET", "txtGudang2", "txtGudang2", "G01")
-        page.Submit("__EVENTTARGET", "gridDistribusiDt$ctl00$lbtnAddNewRow", "ddlLokasi1", "L01", "ddlLokasi2", "L01")
-        page.Submit("__EVENTTARGET", "txtFldKdBarang", "txtFldKdBarang", "I13HIST")
-        page.Submit("txtFldQtyDist", "1", "DistribusiDt_btnAddNewRow", "Simpan Item")
+        Dim page As WebPage = NewDistribution("G13", "G01", "I13HIST", "1")
         Assert.Contains("Maaf, Anda tidak berhak untuk melakukan transaksi pada gudang dan lokasi ini.", page.Html)
     End Sub
 
